@@ -1,0 +1,31 @@
+Option Explicit On
+Option Strict On
+Option Infer On
+
+''' <summary>
+''' AnyDuration is 0, so an unset mode places no duration limit.
+''' </summary>
+Public Enum VtPlaceholderDurationModeEnum
+    AnyDuration = 0
+    RecommendedDuration = 1
+    SpecificDuration = 2
+    MatchFirstItemDuration = 3
+End Enum
+
+Public Enum VtPlaceholderMultiStationModeEnum
+    SingleStation = 0
+    SplitStations = 1
+End Enum
+
+Public Enum VtPlaceholderMediaIdModeEnum
+    NextAvailableMediaId = 0
+    SpecificMediaId = 1
+End Enum
+
+''' <summary>
+''' The member name gives where templates are kept; the Description gives the label.
+''' </summary>
+Public Enum NewsTemplateLocationTypeEnum
+    <ComponentModel.Description("Available Templates")> InstallationDir = 0
+    <ComponentModel.Description("Existing Myriad News Templates")> MyriadDataLocation = 1
+End Enum

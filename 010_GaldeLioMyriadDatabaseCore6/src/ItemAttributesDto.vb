@@ -1,0 +1,6 @@
+Friend Class ItemAttributesDto
+    Public Property s As Integer
+    Public Property t As Integer
+    Public Property i As Integer
+    Public Property n As Integer
+End Class

@@ -1,0 +1,5 @@
+Imports GaldeLio.Common6
+Imports GaldeLio.MyriadDatabaseCore6.ImporterGroups
+
+Namespace MediaImportWizard
+End Namespace

@@ -1,0 +1,237 @@
+Imports System.Runtime.CompilerServices
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.UI
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadDatabaseCore6.Diagnostics
+Imports GaldeLio.MyriadDatabaseCore6.Media
+Imports GaldeLio.MyriadDatabaseCore6.Media.ItemData
+Imports GaldeLio.MyriadDatabaseCore6.Packets
+Imports GaldeLio.MyriadDatabaseCore6.Database
+Imports GaldeLio.MyriadMediaEngineCore6.Scheduling
+
+Partial Public Class MyriadMedia : Implements GaldeLio.MyriadDatabaseCore6.Media.IMedia, System.ComponentModel.INotifyPropertyChanged
+
+    Private Async Function AddPacketToAllFamilyStationDecksAsync(actualStationId As Integer, packet As MediaPacketInfo, action As AddItemToDeckActionEnum, moveFromCategoryNumber As Integer) As Task(Of BooleanResult)
+
+        ___BRDebug.EnterMethod2(DebugMode.Database, $"PacketRef:{packet?.PacketReference}, actionStationId:{actualStationId}, action:{action}, moveFromCategoryNumber:{moveFromCategoryNumber}")
+
+        If packet Is Nothing OrElse packet.PacketReference <= 0 Then
+            ___BRDebug.ExitMethod2(DebugMode.Database, "Invalid PacketRef")
+            Return New BooleanResult(False, My.Resources.DatabaseResources.ThatNotValidPacketReferenceText)
+        End If
+
+        Try
+            ' Packets share the MediaId column with media items but are stored as negative IDs.
+            ' For example, PacketReference 12 becomes MediaId -12. The guard above keeps this
+            ' value always below zero.
+            Dim mediaId As Integer = packet.PacketReference * -1
+
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+
+                'do not INSERT a row for this media-station-category, but check if one exists and only if not apply it.
+                Dim dcmd As String = "IF NOT EXISTS (SELECT 1 FROM MediaDeck WHERE StationId=@StationId AND MediaId=@MediaId AND CategoryNumber=@CategoryNumber)
+    BEGIN
+      INSERT INTO [dbo].[MediaDeck] 
+              ([MediaId],[StationId],[ItemType],[CategoryIndex],[CategoryNumber],[Position])
+        VALUES
+              (@MediaId, @StationId, @ItemType, @CategoryIndex, @CategoryNumber, @Position)
+    END"
+
+                ' The IF NOT EXISTS guard makes a repeat call harmless. A station that already
+                ' holds this media in this category affects 0 rows and is skipped without error.
+                Using commandd As New SqlClient.SqlCommand(dcmd, connection)
+
+                    'add only
+                    commandd.Parameters.AddWithValue("@StationId", 0)
+                    commandd.Parameters.AddWithValue("@MediaId", mediaId)
+                    commandd.Parameters.AddWithValue("@ItemType", CInt(packet.ItemType))
+                    commandd.Parameters.AddWithValue("@CategoryNumber", packet.CategoryNumber)
+                    commandd.Parameters.AddWithValue("@CategoryIndex", 0)
+                    commandd.Parameters.AddWithValue("@Position", 0)
+
+                    Dim position As Integer = 0
+
+                    ' The packet is added to every station this call returns, each with its own
+                    ' deck position.
+                    Dim sameFamilyStationIds = GetSameFamilyStationIds(actualStationId)
+
+                    For Each sameFamilyStationId In sameFamilyStationIds
+
+                        commandd.Parameters("@StationId").Value = sameFamilyStationId
+
+                        ' Each station's position is read inside the loop, so a new packet goes 30
+                        ' after that station's own last deck item. For example, a last position of
+                        ' 90 gives 120.
+                        position = _MyriadDatabase.ScheduleStorage.ReadLastDeckPosition(sameFamilyStationId, packet.ItemType, packet.CategoryNumber, True) + 30
+                        commandd.Parameters("@Position").Value = position
+
+                        Dim rowsAffectedd As Integer = Await commandd.ExecuteNonQueryRetryAsync(5, 250)
+                        ' Zero rows here means the item was already in that deck, not a failure.
+                        ' The loop continues and the method still reports success.
+                        If rowsAffectedd > 0 Then
+                            Dim msg As String = $"Added To MediaDeck For StationId {sameFamilyStationId}"
+                            ___BRDebug.Append(msg, DebugMode.Database, DebugIndent.None)
+                        End If
+                    Next
+                End Using
+            End Using
+
+            ' The event fires once for the requested station with the negative media ID, even when
+            ' no station got a new row.
+            Dim args As New MyriadMediaActionEventArgs(mediaId, MyriadMediaEventArgsBase.ActionFlags.AddedPacketToDeck) With {
+                       .StationId = actualStationId,
+                       .ParamObject = packet,
+                       .ParamValue = packet.CategoryNumber
+                   }
+            RaiseEvent ActionEvent(Me, args)
+
+            ___BRDebug.Append("Success", DebugMode.Database, DebugIndent.None)
+            Return New BooleanResult(True)
+
+        Catch ex As Exception
+            ' The packet cannot be Nothing here, because the guard returns before the Try.
+            Dim msg As String = ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.AddingPacketValueToDeckForStationValueText, packet.PacketReference, actualStationId), ex, True, False)
+            Return New BooleanResult(False, msg, ex)
+        Finally
+            ___BRDebug.ExitMethod2(DebugMode.Database, "")
+        End Try
+
+    End Function
+
+    Public Async Function MarkDeckItemAsPlayed(stationId As Integer, mediaId As Integer, categoryNumber As Integer) As Task(Of BooleanResult)
+
+        ___BRDebug.EnterMethod2(DebugMode.Database, $"StationId:{stationId}, mediaId:{mediaId}, categoryNumber:{categoryNumber}")
+
+        ' Station 0 passes this check; only negative station IDs are rejected.
+        If stationId < 0 Then
+            ___BRDebug.ExitMethod2(DebugMode.Database, "Invalid StationId")
+            Return New BooleanResult(False, My.Resources.DatabaseResources.InvalidStationIdText)
+        End If
+
+        ' Negative IDs are accepted here so that packet deck entries, stored under negated
+        ' references, can also be marked.
+        If mediaId = 0 Then
+            ___BRDebug.ExitMethod2(DebugMode.Database, "Invalid MediaId")
+            Return New BooleanResult(False, MyriadMediaEngineCore6.My.Resources.MediaResources.InvalidMediaIdText)
+        End If
+
+        If categoryNumber < 0 Then
+            ___BRDebug.ExitMethod2(DebugMode.Database, "Invalid CategoryNumber")
+            Return New BooleanResult(False, My.Resources.DatabaseResources.InvalidCategoryNumberText)
+        End If
+
+        Try
+            Using connection = Await MyriadDatabase.GetNewDbConnectionAsync(False)
+
+                ' COALESCE makes a NULL play count start from zero, so the first play stores 1
+                ' instead of leaving NULL.
+                Dim cmdText As String = "UPDATE md
+                           SET CurTimesPlayed = COALESCE(md.CurTimesPlayed, 0) + 1
+                           FROM dbo.MediaDeck AS md
+                           WHERE md.MediaID = @MediaID
+                             AND md.StationId = @StationId
+                             AND md.CategoryNumber = @CategoryNumber;"
+
+                Using command As New SqlClient.SqlCommand(cmdText, connection)
+                    command.Parameters.AddWithValue("@MediaId", mediaId)
+                    command.Parameters.AddWithValue("@StationId", stationId)
+                    command.Parameters.AddWithValue("@CategoryNumber", categoryNumber)
+
+                    Dim totalRowsAffected As Integer = Await command.ExecuteNonQueryRetryAsync(5, 250)
+
+                    ' Zero rows means there is no deck entry for this media, station and category.
+                    If totalRowsAffected > 0 Then
+                        ___BRDebug.Append("Success", DebugMode.Database, DebugIndent.None)
+                        Return New BooleanResult(True)
+                    Else
+                        ___BRDebug.Append("Not found", DebugMode.Database, DebugIndent.None)
+                        Return New BooleanResult(False, My.Resources.DatabaseResources.ThatItemWasNotFoundInDeckText)
+                    End If
+                End Using
+            End Using
+        Catch ex As Exception
+            Dim msg As String = ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.MarkingItemValueAsPlayedInDeckForStationValueCategoryValueText, mediaId, stationId, categoryNumber), ex, True, False)
+            Return New BooleanResult(False, msg, ex)
+        Finally
+            ___BRDebug.ExitMethod2(DebugMode.Database, "")
+        End Try
+
+    End Function
+
+End Class
+
+Partial Public Class MyriadMedia
+
+#Region "MediaRanges"
+
+    Public Async Function ReadMediaRangesAsync() As Task(Of List(Of MediaRange))
+
+        Try
+            Using connection = _MyriadDatabase.GetNewDbConnection(False)
+
+                Try
+                    Dim rangesList As New List(Of MediaRange)
+
+                    ' Ranges come back ordered by StartId, lowest first.
+                    Dim query = $"SELECT * FROM [MediaRanges] ORDER BY {NameOf(MediaRange.StartId)} ASC"
+
+                    Using command As New SqlClient.SqlCommand(query.ToString, connection)
+
+                        ' A failure while reading is swallowed, so callers may get an empty or
+                        ' partial list. Nothing is returned only when the connection or command
+                        ' setup fails.
+                        Try
+                            Using reader = Await command.ExecuteReaderAsync()
+                                Do While reader.Read
+                                    Dim aRange As MediaRange = FillMediaRangeFromDataReader(reader)
+                                    rangesList.Add(aRange)
+                                Loop
+                            End Using
+                        Catch ex As Exception
+                        End Try
+
+                    End Using
+
+                    Return rangesList
+                Catch ex As Exception
+                    Return Nothing
+                End Try
+
+            End Using
+        Catch ex As Exception
+            Return Nothing
+        End Try
+
+    End Function
+
+#End Region
+
+#Region "Estimated Space Remaining"
+
+#Region "Media Duration"
+
+    Public Async Function CheckHasAvailableMediaStorageAsync() As Task(Of Boolean)
+
+        ' With no cloud storage connection there is no duration limit to enforce.
+        If Not AzureMethods.AzureStorage.IsConnected Then
+            Return True
+        End If
+
+        Dim maxAudioDuration As TimeSpan = AzureMethods.AzureStorage.CurrentSettings.MaxMediaStorageDuration
+
+        Dim currentAudioDuration As TimeSpanResult = Await ReadTotalMediaDurationAsync(False)
+        ' A failed read or a zero total is treated as space available, so the check never blocks
+        ' on a missing total.
+        If currentAudioDuration Is Nothing OrElse currentAudioDuration.Result <= TimeSpan.Zero Then Return True
+
+        ' The comparison is strict. For example, a total of 100 hours against a 100-hour maximum
+        ' returns False.
+        Return currentAudioDuration.Result < maxAudioDuration
+
+    End Function
+
+#End Region
+
+#End Region
+
+End Class

@@ -1,0 +1,20 @@
+Option Explicit On
+Option Strict On
+Option Infer On
+
+''' <summary>
+''' Basic is 0, so an unset value reads basic info only.
+''' </summary>
+Public Enum ReadDisplayItemsInfoEnum
+    Basic = 0
+    MediaAttributes = 1
+End Enum
+
+''' <summary>
+''' FullItem is 0, so an unset mode plays the full item.
+''' </summary>
+Public Enum QuickPlayMediaModeEnum
+    FullItem = 0
+    Extro = 1
+    Hook = 2
+End Enum

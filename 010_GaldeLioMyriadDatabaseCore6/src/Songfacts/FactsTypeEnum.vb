@@ -1,0 +1,10 @@
+Namespace Songfacts
+''' <summary>
+''' Unknown = 0 is what an unset value holds.
+''' </summary>
+Public Enum FactsTypeEnum
+    Unknown = 0
+    Songfacts = 1
+    Artistfacts = 2
+End Enum
+End Namespace

@@ -1,0 +1,66 @@
+Option Explicit On
+Option Strict On
+Option Infer On
+
+''' <summary>
+''' Bit flags combined with Or; 4 and 8192 are unassigned, and with no named zero an item with no
+''' flags prints as 0.
+''' </summary>
+<Flags()>
+Public Enum LogItemFlagsEnum
+    NotDroppable = 1
+    NotTrimmable = 2
+    AutoFilled = 8
+    HourScheduled = 16
+    HourAdvertsMerged = 32
+    HourSegEdited = 64
+    HourInstantTrack = 128
+    HourImported = 256
+    RequestPosition = 512
+    RequestFulfilled = 1024
+    RequestUnmatched = 2048
+    Locked = 4096
+    HourEdited = 16384
+    LegacyHourRunToTime = 32768
+End Enum
+
+''' <summary>
+''' Empty (0) means no bits set; test other states with And or HasFlag, since Good Or SoftDeleted is
+''' 6.
+''' </summary>
+<Flags()>
+Public Enum LogItemStatusEnum
+    Empty = 0
+    Bad = 1
+    Good = 2
+    SoftDeleted = 4
+    Dropped = 16
+    PendingMedia = 32
+End Enum
+
+''' <summary>
+''' Codes combine with Or, for example 1 Or 4096 = 4097.
+''' </summary>
+<Flags()>
+Public Enum LogItemFailureCodeFlags
+    None = 0
+    <ComponentModel.Description("No available player")> NoAvailablePlayer = 1
+    <ComponentModel.Description("AI script generation failed, check User History for details")> AiScriptGenerationFailed = 256
+    <ComponentModel.Description("AI audio/media generation failed, check User History for details")> AiMediaGenerationFailed = 512
+    <ComponentModel.Description("Command failed, check User History for details")> CommandFailed = 4096
+End Enum
+
+Public Enum LogItemPlayingStateEnum
+    None = 0
+    Cued = 10
+    Playing = 20
+End Enum
+
+Public Enum LogItemChainTypeEnum
+    ''' <summary>
+    ''' Brackets are needed because Stop is a Visual Basic keyword.
+    ''' </summary>
+    [Stop] = 0
+    Auto = 50
+    Sweep = 100
+End Enum

@@ -1,0 +1,298 @@
+Imports System.ComponentModel
+Imports System.Data.SqlClient
+Imports System.Threading.Tasks
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.Logging
+Imports GaldeLio.Common6.UI.Safe
+Imports GaldeLio.Common6.UI.Safe.Windows
+Imports GaldeLio.Common6.Utilities
+Imports GaldeLio.MyriadDatabaseCore6.UI.The_first_few_wizard_pages
+Imports GaldeLio.MyriadMediaEngineCore6.UI.Safe.Windows
+Imports GaldeLio.MyriadPublicData.Core
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Documents
+Imports System.Windows.Media.Animation
+
+Namespace MediaImportWizard
+Partial Public Class MediaImportWizardWindow
+    Inherits Window
+    Implements INotifyPropertyChanged
+
+#Region "Constants"
+
+
+#End Region
+
+#Region "Member Variables"
+
+
+#End Region
+
+#Region "Constructors"
+
+
+#End Region
+
+#Region "Properties"
+
+
+#End Region
+
+#Region "Methods"
+
+    Private Async Function OnLeavingPageAsync(args As WizardNavigationArgs) As Task
+
+        Await Task.CompletedTask
+
+        If args.IsForward Then
+            ' Forward wizard navigation.
+
+            Select Case CurrentPage.PageType
+                Case MediaImportWizardPageEnum.EntryPage
+                    ' Proceed to Media Files Page.
+                    args.DestinationPage = MediaImportWizardPageEnum.ImportMediaFilesPage
+
+
+                ' In AudioCartWavCartMode the Audio Options page is skipped; the backward branch
+                ' for Media Destination must make the same test or Back will land on a page that
+                ' was never shown.
+                Case MediaImportWizardPageEnum.ImportMediaFilesPage
+                    ' Proceed to Audio Options Page.
+
+                    If _MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = Multimedia6.MultimediaPlayoutModeEnum.AudioCartWavCartMode Then
+                        args.DestinationPage = MediaImportWizardPageEnum.MediaDestinationPage
+                    Else
+                        args.DestinationPage = MediaImportWizardPageEnum.AudioOptionsPage
+                    End If
+
+                Case MediaImportWizardPageEnum.AudioOptionsPage
+                    ' Proceed to Media Destination Page.
+                    args.DestinationPage = MediaImportWizardPageEnum.MediaDestinationPage
+
+                ' This test must stay in step with the backward branch for the Summary page, so
+                ' Back returns to whichever page Next came from.
+                Case MediaImportWizardPageEnum.MediaDestinationPage
+                    ' Proceed to Find Duplicates page if there are any existing media assets,
+                    ' and to Summary page otherwise.
+
+                    If Await MyriadDatabaseHasMediaAsync() Then
+                        ' Database has existing media.
+                        ' Import data may include duplicate media references that must be cleaned up.
+
+                        args.DestinationPage = MediaImportWizardPageEnum.FindDuplicatesPage
+                    Else
+                        ' Database has no existing media.
+                        ' We know nothing in our import data can be a duplicate of anything.
+
+                        args.DestinationPage = MediaImportWizardPageEnum.SummaryPage
+                    End If
+
+                Case MediaImportWizardPageEnum.FindDuplicatesPage
+                    ' Proceed to Summary Page.
+                    args.DestinationPage = MediaImportWizardPageEnum.SummaryPage
+
+
+                ' Cancelling leaves the user on the Summary page; the import only starts when
+                ' there are items, at least one is good and the user answers Yes.
+                Case MediaImportWizardPageEnum.SummaryPage
+                    ' Proceed to Importing page if appropriate.
+
+                    If Not _ViewModel.ImportItems.Any() OrElse ViewModel.Importer.GoodItemCount = 0 Then
+                        ' vbLf is passed into the resource text as its line break.
+                        Dim message = String.Format(
+                            My.Resources.DatabaseResources.ThereNothingToImportEitherBecauseNoneMediaFilesCouldBeFoundOrStatusInvalidErrorText,
+                            vbLf)
+                        MessageBox.Show(Me, message, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                        args.Cancel = True
+                    Else
+                        ' N0 formats the count with group separators and no decimals, so 12345
+                        ' shows as 12,345 in an English culture.
+                        If MessageBox.Show(Me,
+                                           String.Format(My.Resources.DatabaseResources.BeginImportingValueItemsQuestionText,
+                                                         ViewModel.Importer.GoodItemCount.ToString("N0")),
+                                           GetApplicationTitle(),
+                                           MessageBoxButton.YesNo,
+                                           MessageBoxImage.Question) = MessageBoxResult.No Then
+                            args.Cancel = True
+                        End If
+                    End If
+
+                    ' A cancelled move keeps whatever DestinationPage already held, since it is
+                    ' not assigned on this path.
+                    If args.Cancel Then Exit Select
+
+                    ' Move to the importing page.
+                    args.DestinationPage = MediaImportWizardPageEnum.ImportingPage
+
+                Case MediaImportWizardPageEnum.ImportingPage
+                    ' Proceed to Import Results page.
+                    args.DestinationPage = MediaImportWizardPageEnum.ImportResultsPage
+
+
+                ' No destination is assigned, so args keeps the DestinationPage it was created
+                ' with.
+                Case MediaImportWizardPageEnum.ImportResultsPage
+                    ' Nowhere left to go.
+
+
+            End Select
+
+        Else
+            ' Backward wizard navigation.
+
+            Select Case CurrentPage.PageType
+                ' No destination is assigned, so args keeps the DestinationPage it was created
+                ' with.
+                Case MediaImportWizardPageEnum.EntryPage
+                    ' Can't go back any further.
+
+
+                Case MediaImportWizardPageEnum.ImportMediaFilesPage
+                    ' Go back to the beginning (Entry Page).
+                    args.DestinationPage = MediaImportWizardPageEnum.EntryPage
+
+
+                Case MediaImportWizardPageEnum.AudioOptionsPage
+                    ' Got back to the media files page.
+                    args.DestinationPage = MediaImportWizardPageEnum.ImportMediaFilesPage
+
+
+                Case MediaImportWizardPageEnum.MediaDestinationPage
+                    ' Conditionally go back to media files or audio options page.
+
+                    If _MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = Multimedia6.MultimediaPlayoutModeEnum.AudioCartWavCartMode Then
+                        ' There is no audio options page, go back to media import page.
+                        args.DestinationPage = MediaImportWizardPageEnum.ImportMediaFilesPage
+                    Else
+                        args.DestinationPage = MediaImportWizardPageEnum.AudioOptionsPage
+                    End If
+
+                Case MediaImportWizardPageEnum.FindDuplicatesPage
+                    ' Go back to media destination page as that where we got here from.
+                    args.DestinationPage = MediaImportWizardPageEnum.MediaDestinationPage
+
+
+                Case MediaImportWizardPageEnum.SummaryPage
+                    ' Back to Find Duplicates page if needs be, go to Media Destination page otherwise.
+
+                    If Await MyriadDatabaseHasMediaAsync() Then
+                        ' Database has existing media.
+                        ' Import data may include duplicate media references that must be cleaned up.
+
+                        args.DestinationPage = MediaImportWizardPageEnum.FindDuplicatesPage
+                    Else
+                        ' Database has no existing media.
+                        ' We know nothing in our import data can be a duplicate of anything.
+
+                        args.DestinationPage = MediaImportWizardPageEnum.MediaDestinationPage
+                    End If
+
+                Case MediaImportWizardPageEnum.ImportingPage
+                    ' Back to the Summary page.
+                    args.DestinationPage = MediaImportWizardPageEnum.SummaryPage
+
+
+                ' Back from the results page returns to the Importing page.
+                Case MediaImportWizardPageEnum.ImportResultsPage
+                    ' There is basically no such thing as going back to the Results page as far as
+                    ' the user is concerned so let's redirect back to the Importing page which is
+                    ' where they really came from anyway.
+                    args.DestinationPage = MediaImportWizardPageEnum.ImportingPage
+
+            End Select
+
+        End If
+
+        ' Cleared on every path, including a cancelled move.
+        IsBusy = False
+    End Function
+
+    ''' <summary>
+    ''' Checks if the Media Table exists and contains any Media entries.
+    ''' </summary>
+    ''' <returns>True if database has any media, false if no media.</returns>
+    Private Async Function MyriadDatabaseHasMediaAsync() As Task(Of Boolean)
+        ' Starts as True and is only replaced after the query succeeds, so any failure while
+        ' connecting or querying, including a missing Media table, counts as having media and
+        ' routes the wizard through the Find Duplicates page.
+        Dim valueToReturn As Boolean = True
+
+        Try
+            Using tempConnection As SqlConnection = Await ViewModel.Importer.MyriadDatabase.GetNewDbConnectionAsync(False)
+                ' TOP 1 reads at most one row, so the check costs the same however large the table
+                ' is.
+                Using command As New SqlCommand("SELECT Top 1 ([MediaId]) FROM [Media]", tempConnection)
+                    Dim objectResult = Await DatabaseMethods.ExecuteScalarRetryAsync(command, 5, 250)
+
+                    ' ExecuteScalar gives Nothing when no row comes back, so an empty Media table
+                    ' yields False here.
+                    Dim withMedia = objectResult IsNot Nothing AndAlso objectResult > 0
+                    valueToReturn = withMedia
+                End Using
+            End Using
+
+        Catch ex As Exception
+
+        End Try
+
+        Return valueToReturn
+    End Function
+
+    Private Async Sub NextButton_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles NextButton.Click
+
+        Dim args As New WizardNavigationArgs With {.IsForward = True}
+        ' Captured before leaving, because CurrentPage is replaced below and both pages are needed
+        ' to update the page statuses.
+        Dim oldPage = CurrentPage
+        Await OnLeavingPageAsync(args)
+        If args.Cancel = False Then
+
+            ' If no page in Pages has the destination type, CurrentPage becomes Nothing.
+            CurrentPage = Pages.Where(
+                Function(p)
+                    Return p.PageType = args.DestinationPage
+                End Function).FirstOrDefault()
+
+            UpdatePageStatuses(oldPage, CurrentPage, args.IsForward)
+
+            ' Notify of change of media wizard pages.
+            Await OnEnteredPageAsync(args)
+
+        End If
+
+    End Sub
+
+    Private Async Sub BackButton_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BackButton.Click
+
+        ' IsForward is not set here, so this relies on it being False for OnLeavingPageAsync to
+        ' take the backward branch.
+        Dim args As New WizardNavigationArgs
+        Dim oldPage = CurrentPage
+        Await OnLeavingPageAsync(args)
+        If args.Cancel = False Then
+
+            ' If no page in Pages has the destination type, CurrentPage becomes Nothing.
+            CurrentPage = Pages.Where(
+                Function(p)
+                    Return p.PageType = args.DestinationPage
+                End Function).FirstOrDefault()
+
+            UpdatePageStatuses(oldPage, CurrentPage, args.IsForward)
+
+            ' Notify of change of media wizard pages.
+            Await OnEnteredPageAsync(args)
+
+        End If
+    End Sub
+
+#End Region
+
+#Region "Event Handlers"
+
+
+#End Region
+
+
+End Class
+End Namespace

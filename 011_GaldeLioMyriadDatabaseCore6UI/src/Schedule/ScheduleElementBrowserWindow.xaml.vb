@@ -1,0 +1,138 @@
+Imports System.ComponentModel
+Imports System.Windows
+Imports GaldeLio.Common6
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadDatabaseCore6.Schedule
+Imports GaldeLio.MyriadDatabaseCore6.Schedule.Rules
+Imports GaldeLio.MyriadDatabaseCore6.Schedule.Storage
+Imports Telerik.Windows.Controls
+Imports Telerik.Windows.Controls.GridView
+Imports Telerik.Windows.Controls.Navigation
+Imports Telerik.Windows.Data
+
+Namespace Schedule
+Partial Public Class ScheduleElementBrowserWindow
+	Inherits Window
+	Implements INotifyPropertyChanged
+
+#Region "Properties"
+
+	Private _contentLoaded As Boolean
+
+#End Region
+
+#Region "Layout"
+
+	Public Sub InitializeComponent()
+		If _contentLoaded Then Return
+		_contentLoaded = True
+
+		Me.Name = "ThisBrowserWindow"
+		ThisBrowserWindow = Me
+
+		RibbonControl = New RadRibbonView With {.Name = "RibbonControl"}
+
+		TrResultsTab = New RadRibbonTab With {.Name = "TrResultsTab"}
+		ItemsGroup = New RadRibbonGroup With {.Name = "ItemsGroup"}
+		OptionsGroup = New RadRibbonGroup With {.Name = "OptionsGroup"}
+		ListGroup = New RadRibbonGroup With {.Name = "ListGroup"}
+		TrResultsTab.Items.Add(ItemsGroup)
+		TrResultsTab.Items.Add(OptionsGroup)
+		TrResultsTab.Items.Add(ListGroup)
+		RibbonControl.Items.Add(TrResultsTab)
+
+		TrImportTab = New RadRibbonTab With {.Name = "TrImportTab"}
+		TrImportGroup = New RadRibbonGroup With {.Name = "TrImportGroup"}
+		TrImportIxdeLinGroup = New RadRibbonGroup With {.Name = "TrImportIxdeLinGroup"}
+		TrImportTab.Items.Add(TrImportGroup)
+		TrImportTab.Items.Add(TrImportIxdeLinGroup)
+		RibbonControl.Items.Add(TrImportTab)
+
+		ItemsGridView = New RadGridView With {.Name = "ItemsGridView", .AutoGenerateColumns = False}
+
+		Dim isDefaultCheckBoxFactory As New FrameworkElementFactory(GetType(System.Windows.Controls.CheckBox))
+		isDefaultCheckBoxFactory.AddHandler(System.Windows.Controls.Primitives.ToggleButton.CheckedEvent, New RoutedEventHandler(AddressOf Me.IsDefaultCheckBox_Checked))
+		isDefaultCheckBoxFactory.AddHandler(System.Windows.Controls.Primitives.ToggleButton.UncheckedEvent, New RoutedEventHandler(AddressOf Me.IsDefaultCheckBox_Checked))
+		Dim isDefaultColumn As New Telerik.Windows.Controls.GridViewColumn With {.CellTemplate = New DataTemplate With {.VisualTree = isDefaultCheckBoxFactory}}
+		ItemsGridView.Columns.Add(isDefaultColumn)
+
+		NameColumn = New GridViewDataColumn With {.Name = "NameColumn"}
+		SecondaryInformationColumn = New GridViewDataColumn With {.Name = "SecondaryInformationColumn"}
+		TertiaryInformationColumn = New GridViewDataColumn With {.Name = "TertiaryInformationColumn"}
+		ItemsGridView.Columns.Add(NameColumn)
+		ItemsGridView.Columns.Add(SecondaryInformationColumn)
+		ItemsGridView.Columns.Add(TertiaryInformationColumn)
+
+		Dim layoutPanel As New System.Windows.Controls.DockPanel
+		System.Windows.Controls.DockPanel.SetDock(RibbonControl, System.Windows.Controls.Dock.Top)
+		layoutPanel.Children.Add(RibbonControl)
+		layoutPanel.Children.Add(ItemsGridView)
+		Me.Content = layoutPanel
+	End Sub
+
+#End Region
+
+#Region "Methods"
+
+	Private Async Sub RestoreItemAsync()
+		If Me.SelectedItem Is Nothing Then Return
+
+		' Cases are tested in order, so the confirmation runs first; No, which is also the default
+		' button, ends the restore. Types not listed below do nothing after a Yes.
+		Select Case True
+			Case MessageBox.Show(String.Format(My.Resources.DatabaseResources.AreYouSureYouWantToRestoreValueQuestionText, Me.SelectedItem.ElementName), GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No
+				' Nop
+
+			Case Me.ScheduleElementType = ScheduleElementTypeEnum.Clock,
+				Me.ScheduleElementType = ScheduleElementTypeEnum.ClockTemplate,
+				Me.ScheduleElementType = ScheduleElementTypeEnum.DaySchedule,
+				Me.ScheduleElementType = ScheduleElementTypeEnum.StationRules
+
+				Select Case Me.ScheduleElementType
+					Case ScheduleElementTypeEnum.StationRules
+						Dim item As StationRules = Await _MyriadDatabase.ScheduleStorage.ReadStationRulesAsync(Me.SelectedItem.ElementReference)
+						' A missing item ends the restore without saving or refreshing.
+						If item Is Nothing Then Return
+
+						' The marker search ignores case, so "(deleted" also matches; names
+						' without it are saved unchanged.
+						If item.RulesName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.RulesName = ParseLine(item.RulesName, 0, "(Deleted")
+						' And Not clears only the Inactive bit and leaves every other status flag
+						' as it was.
+						item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Inactive
+						' This branch shows no failure message; the list refreshes only on a True
+						' result.
+						If _MyriadDatabase.ScheduleStorage.WriteStationRules(item)?.Result = True Then RefreshItemsAsync()
+
+
+					' Clock templates are read and written through the same clock calls as clocks.
+					Case ScheduleElementTypeEnum.Clock, ScheduleElementTypeEnum.ClockTemplate
+						Dim item As Clock = Await _MyriadDatabase.ScheduleStorage.ReadClockAsync(Me.SelectedItem.ElementReference, Nothing, _MyriadDatabase.GetStationAttributesId(Me.StationInfo.StationId))
+						If item Is Nothing Then Return
+
+						If item.ClockName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.ClockName = ParseLine(item.ClockName, 0, "(Deleted")
+						item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Inactive
+						Dim result As BooleanResult = _MyriadDatabase.ScheduleStorage.WriteClock(item)
+						' A failure message is shown whenever one is present, but the list
+						' refreshes only when Result is True; a null result does neither.
+						If result?.FailOrExceptionMessage > "" Then MessageBox.Show($"{result?.FailOrExceptionMessage}", GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+						If result?.Result = True Then RefreshItemsAsync()
+					Case ScheduleElementTypeEnum.DaySchedule
+						Dim item As ClockAssignmentSet = Await _MyriadDatabase.ScheduleStorage.ReadClockAssignmentSetAsync(Me.SelectedItem.ElementReference, Me.StationInfo.StationId)
+						If item Is Nothing Then Return
+
+						If item.SetName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.SetName = ParseLine(item.SetName, 0, "(Deleted")
+						item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Inactive
+						Dim result As BooleanResult = Await _MyriadDatabase.ScheduleStorage.WriteClockAssignmentSetAsync(item)
+						If result?.FailOrExceptionMessage > "" Then MessageBox.Show($"{result?.FailOrExceptionMessage}", GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+						If result?.Result = True Then RefreshItemsAsync()
+				End Select
+
+
+		End Select
+	End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,18 @@
+Option Strict On
+Option Explicit On
+
+
+Friend Class Application
+    Inherits Global.System.Windows.Application
+
+    Public Sub New()
+        MyBase.New
+    End Sub
+
+    Friend ReadOnly Property Info() As Global.Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
+        <Global.System.Diagnostics.DebuggerHiddenAttribute()>
+        Get
+            Return New Global.Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(Global.System.Reflection.Assembly.GetExecutingAssembly())
+        End Get
+    End Property
+End Class

@@ -1,0 +1,81 @@
+Option Strict On
+Option Explicit On
+
+
+
+<Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
+ Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "17.3.0.0"),  _
+ Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+Partial Friend NotInheritable Class MySettings
+    Inherits Global.System.Configuration.ApplicationSettingsBase
+    
+    Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()),MySettings)
+    
+#Region "My.Settings Auto-Save Functionality"
+#If _MyType = "WindowsForms" Then
+Private Shared addedHandler As Boolean
+
+Private Shared addedHandlerLockObject As New Object
+
+<Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+Private Shared Sub AutoSaveSettings(sender As Global.System.Object, e As Global.System.EventArgs)
+    If My.Application.SaveMySettingsOnExit Then
+        My.Settings.Save()
+    End If
+End Sub
+#End If
+#End Region
+    
+    Public Shared ReadOnly Property [Default]() As MySettings
+        Get
+            
+#If _MyType = "WindowsForms" Then
+           If Not addedHandler Then
+                SyncLock addedHandlerLockObject
+                    If Not addedHandler Then
+                        AddHandler My.Application.Shutdown, AddressOf AutoSaveSettings
+                        addedHandler = True
+                    End If
+                End SyncLock
+            End If
+#End If
+            Return defaultInstance
+        End Get
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("00:00:30")>  _
+    Public Property RemoteEnginePingInterval() As Global.System.TimeSpan
+        Get
+            Return CType(Me("RemoteEnginePingInterval"),Global.System.TimeSpan)
+        End Get
+        Set
+            Me("RemoteEnginePingInterval") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("00:00:10")>  _
+    Public Property RemoteEngineOpenTimeout() As Global.System.TimeSpan
+        Get
+            Return CType(Me("RemoteEngineOpenTimeout"),Global.System.TimeSpan)
+        End Get
+        Set
+            Me("RemoteEngineOpenTimeout") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("00:00:10")>  _
+    Public Property RemoteEngineCloseTimeout() As Global.System.TimeSpan
+        Get
+            Return CType(Me("RemoteEngineCloseTimeout"),Global.System.TimeSpan)
+        End Get
+        Set
+            Me("RemoteEngineCloseTimeout") = value
+        End Set
+    End Property
+End Class

@@ -1,0 +1,78 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Pairs a note category with display text.
+''' </summary>
+Public Class NoteType
+    ''' <summary>
+    ''' The values are explicit and grouped: general types are low numbers, text types run 11 to
+    ''' 135, and event types start at 501. Declaration order differs from numeric order, because
+    ''' RDS (16) is declared before AIVoiceLink (5).
+    ''' </summary>
+    Public Enum NotesTypeEnum
+        'General types
+        Presenter = 1
+        ''' <summary>
+        ''' The member stays defined, so the value 16 still converts to a name. References to it
+        ''' give compiler warnings.
+        ''' </summary>
+        <Obsolete("Use DigitalRadio instead")>
+        RDS = 16
+        ''' <summary>
+        ''' Members without a Description attribute carry no display text.
+        ''' </summary>
+        <Description("AI Voice Link script")>
+        AIVoiceLink = 5
+
+        'Text types
+        <Description("Digital Radio")>
+        DigitalRadio = 11
+        Web = 121
+        <Obsolete("Use SocialMediaLong instead")>
+        <Description("Social media (short)")>
+        SocialMediaShort = 131
+        <Description("Social media")>
+        SocialMediaLong = 135
+
+        'Event types
+        <Description("Listener Request")>
+        ListenerRequest = 501
+        Technical = 1001
+    End Enum
+    Private _NoteType As NotesTypeEnum
+    Public Property NotesType() As NotesTypeEnum
+        Get
+            Return _NoteType
+        End Get
+        Set(value As NotesTypeEnum)
+            ' There is no validation or change notification, so any integer cast to the enum
+            ' is accepted.
+            _NoteType = value
+        End Set
+    End Property
+
+
+    Private _Description As String
+    Public Property Description() As String
+        Get
+            Return _Description
+        End Get
+        Set(value As String)
+            _Description = value
+        End Set
+    End Property
+
+
+    ''' <summary>
+    ''' This leaves NotesType at 0, which is not a defined member, and Description at Nothing.
+    ''' </summary>
+    Public Sub New()
+
+    End Sub
+
+    Public Sub New(type As NotesTypeEnum, description As String)
+        Me.NotesType = type
+        Me.Description = description
+    End Sub
+
+End Class

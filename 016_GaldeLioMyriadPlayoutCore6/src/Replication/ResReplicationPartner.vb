@@ -1,0 +1,113 @@
+Imports GaldeLio.Common6
+Imports GaldeLio.MyriadCore6.CoreClasses
+Imports GaldeLio.MyriadPlayoutCore6.Connections.SignalR
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.Schedule.Rules
+Imports GaldeLio.MyriadDatabaseCore6.Schedule.Storage
+
+Namespace Replication
+Partial Public Class ResReplicationPartner
+    Implements IReplicationPartner
+
+    ''' <summary>
+    ''' Every read and write below is forwarded to this client, which cannot be swapped after
+    ''' construction.
+    ''' </summary>
+    Private ReadOnly _ResClient As ResClient
+
+    Public Function GetResClient() As ResClient
+        Return _ResClient
+    End Function
+
+    Public ReadOnly IsMyriadAnywhere As Boolean
+
+    Private _MyriadUser As MyriadUser
+    Public Property MyriadUser As MyriadUser Implements IReplicationPartner.MyriadUser
+        Get
+            Return _MyriadUser
+        End Get
+        Set(ByVal value As MyriadUser)
+            _MyriadUser = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' A Nothing client throws a NullReferenceException here, so the instance is never built
+    ''' without one.
+    ''' </summary>
+    Public Sub New(ByVal resClient As ResClient)
+        _ResClient = resClient
+        ' Case-insensitive match; "> 0" means an address that starts with the domain does not
+        ' count, so something must come before it. Evaluated once here and not refreshed later.
+        IsMyriadAnywhere = _ResClient.ServerAddress.IndexOf(".cloudplayout.example", StringComparison.InvariantCultureIgnoreCase) > 0
+    End Sub
+
+    Public Function GetResVersion() As ObjectResult(Of RemoteApplicationVersion)
+        Return New ObjectResult(Of RemoteApplicationVersion)(_ResClient?.ResApplicationVersion)
+    End Function
+
+    Private _DatabaseSettings As DatabaseSettings
+    Public ReadOnly Property DatabaseSettings As DatabaseSettings Implements IReplicationSource.DatabaseSettings
+        Get
+            Return _DatabaseSettings
+        End Get
+    End Property
+
+    Public Property CanDownloadContent As Boolean = False
+    Public Property CanUploadContent As Boolean = False
+
+    Public Function GetMaxMediaId() As Integer Implements IReplicationSource.GetMaxMediaId
+        ' Requires _DatabaseSettings and its Media to be set; otherwise this throws a
+        ' NullReferenceException.
+        Return _DatabaseSettings.Media.MaxMediaId
+    End Function
+
+    ''' <summary>
+    ''' Not Async, so anything the client throws before returning its task reaches the caller
+    ''' directly instead of faulting a task. The Async forwarders below capture such errors in their
+    ''' task.
+    ''' </summary>
+    Public Function WriteStationRulesAsync(ByVal rules As StationRules, ByVal flags As WriteFlags) As Task(Of IntegerResult) Implements IReplicationTarget.WriteStationRulesAsync
+        Return _ResClient.WriteStationRulesAsync(rules, flags)
+    End Function
+    Public Function WriteClockAsync(ByVal clock As Schedule.Clock, ByVal flags As WriteFlags) As Task(Of IntegerResult) Implements IReplicationTarget.WriteClockAsync
+        Return _ResClient.WriteClockAsync(clock, flags)
+    End Function
+
+    Public Async Function ReadDatabaseSettingsAsync() As Task(Of ObjectResult(Of DatabaseSettings)) Implements IReplicationTarget.ReadDatabaseSettingsAsync
+        Return Await _ResClient.ReadDatabaseSettingsAsync()
+    End Function
+
+    Public Async Function WriteDatabaseSettingsAsync(ByVal settings As DatabaseSettings, ByVal params As IDatabaseSr.WriteDatabaseSettingsParams) As Task(Of BooleanResult) Implements IReplicationTarget.WriteDatabaseSettingsAsync
+        Return Await _ResClient.WriteDatabaseSettingsAsync(settings, params)
+    End Function
+
+    Public Async Function ReadMediaRangesAsync() As Task(Of ObjectResult(Of List(Of MediaRange))) Implements IReplicationTarget.ReadMediaRangesAsync
+        Return Await _ResClient.ReadMediaRangesAsync()
+    End Function
+    Public Async Function WriteMediaRangesAsync(ByVal ranges As List(Of MediaRange)) As Task(Of BooleanResult) Implements IReplicationTarget.WriteMediaRangesAsync
+        Return Await _ResClient.WriteMediaRangesAsync(ranges)
+    End Function
+
+    Public Async Function ReadStationSettingsAsync(ByVal stationId As Integer) As Task(Of ObjectResult(Of StationSettings)) Implements IReplicationTarget.ReadStationSettingsAsync
+        Return Await _ResClient.GetStationSettingsAsync(stationId)
+    End Function
+
+    Public Async Function WriteStationSettingsAsync(ByVal settings As StationSettings) As Task(Of BooleanResult) Implements IReplicationTarget.WriteStationSettingsAsync
+        Return Await _ResClient.WriteStationSettingsAsync(settings)
+    End Function
+
+    ''' <summary>
+    ''' Not part of IReplicationPartner; only callers holding this concrete type can open a station
+    ''' or close the database.
+    ''' </summary>
+    Public Async Function OpenStationAsync(ByVal stationId As Integer) As Task(Of BooleanResult)
+        Return Await _ResClient.OpenStationAsync(stationId)
+    End Function
+
+    Public Async Function CloseDatabaseAsync() As Task(Of VoidResult)
+        Return Await _ResClient.CloseDatabaseAsync()
+    End Function
+
+End Class
+End Namespace

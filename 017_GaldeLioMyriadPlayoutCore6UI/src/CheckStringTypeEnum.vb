@@ -1,0 +1,10 @@
+Public Enum CheckStringTypeEnum
+  ''' <summary>
+  ''' Numbering starts at 1, so the default value 0 matches no member.
+  ''' </summary>
+  Numbers = 1
+  AlphaNumeric = 2
+  UCaseAlphabet = 3
+  AlphabetAndSpace = 4
+  NumbersAndSpace = 5
+End Enum

@@ -1,0 +1,742 @@
+Imports System.ComponentModel
+Imports System.Threading.Tasks
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.Metrics
+Imports GaldeLio.Common6.UI
+Imports GaldeLio.HardCoreClient6
+Imports GaldeLio.Multimedia6
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.Audio
+Imports GaldeLio.MyriadDatabaseCore6.Stations
+Imports GaldeLio.MyriadDatabaseCore6.StationExports
+Imports GaldeLio.MyriadDatabaseCore6.UI
+Imports GaldeLio.MyriadMediaEngineCore6
+Imports GaldeLio.MyriadMediaEngineCore6.UI
+Imports GaldeLio.MyriadPlayoutCore6.Hardware
+Imports GaldeLio.MyriadPlayoutCore6.Reports
+Imports GaldeLio.MyriadPublicData.Core
+Imports GongSolutions.Wpf.DragDrop
+Imports Prism.Commands
+''' <summary>
+''' Interaction logic for LogView.xaml
+''' </summary>
+Partial Public Class LogView
+   Inherits System.Windows.Controls.UserControl
+   Implements INotifyPropertyChanged, IDragSource, IDropTarget, IRowReorderBehaviorDropHandler, IViewTileSmartInfoSource, IViewTileDatabase, IViewTileDatabaseBasic, IViewTileStation, IViewRibbon, IViewTilePlayout, IViewTileEngine, IViewTileQae, IViewTileHardware, IViewTileDirectory, IViewTileReplication, IViewTileScheduledLog, IViewTileNotification, IViewTilePreferences, IJogable
+
+#Region "Properties"
+
+#Region "Property PropertyChangedEvent"
+   Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+#End Region
+
+#Region "Property _StationEnabler"
+   Private _StationEnabler As StationEnablerCodeInfo
+#End Region
+
+#Region "Property AdvancedLogDisplayMode"
+   Private _AdvancedLogDisplayMode As Boolean
+#End Region
+
+#Region "Property IsRibbonMinimised"
+   Private _IsRibbonMinimised As Boolean
+#End Region
+
+#Region "Property _SharedSettings"
+   Private _SharedSettings As SharedSettings
+#End Region
+
+#Region "Property _MyriadDatabaseBasic"
+#End Region
+
+#Region "Property _LockToStationId"
+   Private _LockToStationId As Integer
+#End Region
+
+#Region "Property _InternalStationId"
+   Private _InternalStationId As Integer
+#End Region
+
+#Region "Property _AttributesStationId"
+   Private _AttributesStationId As Integer
+#End Region
+
+#Region "Property _Log"
+#End Region
+
+#Region "Property _StationInfo"
+   Private _StationInfo As StationInfo
+#End Region
+
+#Region "Property _FavouritesModel"
+#End Region
+
+#Region "Property _HardwareManager"
+#End Region
+
+#Region "Property _AppCallback"
+#End Region
+
+#Region "Property _CurrentUser"
+#End Region
+
+#Region "Property _MetricsWatcher"
+#End Region
+
+#Region "Property _MediaEngine"
+#End Region
+
+#Region "Property _PadMediaList"
+#End Region
+
+#Region "Property _DirectoryDatabase"
+   Private _DirectoryDatabase As Directory6.DirectoryDatabase
+#End Region
+
+#Region "Property _SmartInfoEngineId"
+#End Region
+
+#Region "Property DisplaySmartInfoEvent"
+   Public Event DisplaySmartInfoEvent As IViewTileSmartInfoSource.DisplaySmartInfoEventHandler Implements IViewTileSmartInfoSource.DisplaySmartInfo
+
+#End Region
+
+#Region "Property DisplayItemInfoEvent"
+   Public Event DisplayItemInfo As IViewTileSmartInfoSource.DisplayItemInfoEventHandler Implements IViewTileSmartInfoSource.DisplayItemInfo
+
+#End Region
+
+#Region "Property _IsTileStarted"
+   Private _IsTileStarted As Boolean
+#End Region
+
+#Region "Property _IsSettingUserPreferences"
+   Private _IsSettingUserPreferences As Boolean
+#End Region
+
+#Region "Property _SendHighlitItemNotifications"
+   Private _SendHighlitItemNotifications As Boolean
+#End Region
+
+#Region "Property SendEventNotificationEvent"
+   Public Event SendEventNotification As IViewTileNotification.SendEventNotificationEventHandler Implements IViewTileNotification.SendEventNotification
+#End Region
+
+#Region "Property _EventSubscriber"
+   Friend WithEvents _EventSubscriber As EventSubscriber
+#End Region
+
+#Region "Property _StationRecentInfo"
+   Private _StationRecentInfo As StationRecentInformation
+#End Region
+
+#Region "Property _Qae"
+   Friend WithEvents _Qae As QnxtAudioEngine
+#End Region
+
+#Region "Property _QaeAutoTrimInProgress"
+   Private _QaeAutoTrimInProgress As Boolean
+#End Region
+
+#Region "Property _CurrentSequenceLogDisplayItems"
+   Private ReadOnly _CurrentSequenceLogDisplayItemsLock As Object
+   Private _CurrentSequenceLogDisplayItems As LogItems
+#End Region
+
+#Region "Property _VisibleLogViewItems"
+#End Region
+
+#Region "Property HighlitItemChangedEvent"
+   '--------------------------------------------------------------------------------------
+   ' HighlitItemChangedEvent report when the highlit item has changed
+   '--------------------------------------------------------------------------------------
+   Public Event HighlitItemChangedEvent As HighlitItemChangedEventEventHandler
+#End Region
+
+#Region "Property _LastSelectedItemSequence"
+   Private _LastSelectedItemSequence As LogItemSequence
+#End Region
+
+#Region "Property _FirstHourUtc"
+   Private _FirstHourUtc As Date
+#End Region
+
+#Region "Property _LastHourUtc"
+   Private _LastHourUtc As Date
+#End Region
+
+#Region "Property AdvancedViewNumberOfHours"
+   Private _AdvancedViewNumberOfHours As Integer
+#End Region
+
+#Region "Property _BaseLogItemSequence"
+   Private _BaseLogItemSequence As LogItemSequence
+#End Region
+
+#Region "Property _NumberItemsToDisplay"
+   Private _NumberItemsToDisplay As Integer
+#End Region
+
+#Region "Property _DisplayUpdateSemaphore"
+   Private ReadOnly _DisplayUpdateSemaphore As System.Threading.SemaphoreSlim
+#End Region
+
+#Region "Property _RefreshDisplayTask"
+   Private _RefreshDisplayTask As Task(Of Boolean)
+#End Region
+
+#Region "Property _RefreshDisplayCancelSource"
+   Private _RefreshDisplayCancelSource As Threading.CancellationTokenSource
+#End Region
+
+#Region "Property _RefreshDisplayCommand"
+   Private _RefreshDisplayCommand As DelegateCommand
+#End Region
+
+#Region "Property _DatabaseNotification"
+   Friend WithEvents _DatabaseNotification As SqlNotification
+#End Region
+
+#Region "Property _IsFollowingPlayback"
+   Private _IsFollowingPlayback As Boolean
+#End Region
+
+#Region "Property _LastUserActivityUtc"
+   Private _LastUserActivityUtc As Date
+#End Region
+
+#Region "Property _AutoFollowPlaybackTimer"
+   Friend WithEvents _AutoFollowPlaybackTimer As System.Timers.Timer
+#End Region
+
+#Region "Property _SecondsUntilAutoHome"
+   Private _SecondsUntilAutoHome As Integer
+#End Region
+
+#Region "<JumpAttributeName10>Property _ChangeHighlitItemChainTypeCommand"
+   Private _ChangeHighlitItemChainTypeCommand As DelegateCommand(Of LogItemChainTypeEnum?)
+#End Region
+
+#Region "<JumpAttributeName10>Property _ToggleItemChainTypeCommand"
+   Private _ToggleItemChainTypeCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName10>Property _EditClockForLogHourCommand"
+   Private _EditClockForLogHourCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName10>Property _CreateClockForLogHourCommand"
+   Private _CreateClockForLogHourCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName10>Property _RunScheduledHourInfoReportCommand"
+   Private _RunScheduledHourInfoReportCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _RunScheduleWarningsReportCommand"
+   Private _RunScheduleWarningsReportCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _RunScheduleSummaryReportCommand"
+   Private _RunScheduleSummaryReportCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _RunScheduleDiscrepanciesReportCommand"
+   Private _RunScheduleDiscrepanciesReportCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _RunTestedLogItemsReportCommand"
+   Private _RunTestedLogItemsReportCommand As DelegateCommand(Of LogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName10>Property _RunLogAnalysisCommand"
+   Private _RunLogAnalysisCommand As DelegateCommand(Of LogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpBackward24HoursCommand"
+   Private _JumpBackward24HoursCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpForward24HoursCommand"
+   Private _JumpForward24HoursCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpToPreviousHourStartCommand"
+   Private _JumpToPreviousHourStartCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpToNextHourStartCommand"
+   Private _JumpToNextHourStartCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpToDateTimeCommand"
+   Private _JumpToDateTimeCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpToNowCommand"
+   Private _JumpToNowCommand As DelegateCommand(Of DelegateCommandCallerTypeEnum?)
+#End Region
+
+#Region "<JumpAttributeName10>Property _JumpToNowInProgress"
+   Private _JumpToNowInProgress As Boolean
+#End Region
+
+#Region "Property _UpdatingTimeBarSelection"
+   Private _UpdatingTimeBarSelection As Boolean
+#End Region
+
+#Region "Property _AdvancedSelectedItem"
+   Private _AdvancedSelectedItem As QaeLogItemViewModel
+#End Region
+
+#Region "<JumpAttributeName10>Property _HandleSearchResultsDoubleClickCommand"
+   Private _HandleSearchResultsDoubleClickCommand As DelegateCommand(Of Object)
+#End Region
+
+#Region "<JumpAttributeName10>Property _ScrollItemUpCommand"
+   Private _ScrollItemUpCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _ScrollItemDownCommand"
+   Private _ScrollItemDownCommand As DelegateCommand
+#End Region
+
+#Region "Property _IsScrolling"
+   Private _IsScrolling As Boolean
+#End Region
+
+#Region "<JumpAttributeName10>Property _ScrollPageUpCommand"
+   Private _ScrollPageUpCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _ScrollPageDownCommand"
+   Private _ScrollPageDownCommand As DelegateCommand
+#End Region
+
+#Region "Property _ToggleQaeModeCommand"
+   Private _ToggleQaeModeCommand As DelegateCommand
+#End Region
+
+#Region "Property _ChangeQaeModeCommand"
+   Private _ChangeQaeModeCommand As DelegateCommand(Of DbCoreShared.QaeModeEnum?)
+#End Region
+
+#Region "<JumpAttributeName10>Property _RequestJumpToMediaItemCommand"
+   Private _RequestJumpToMediaItemCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _MixdownSelectionCommand"
+   Private _MixdownSelectionCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _MixdownSelectionToMediaItemCommand"
+   Private _MixdownSelectionToMediaItemCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName10>Property _ExportSelectionCommand"
+   Private _ExportSelectionCommand As DelegateCommand
+#End Region
+
+#Region "Property _AddToPadCommand"
+   Private _AddToPadCommand As DelegateCommand
+#End Region
+
+#Region "<JumpAttributeName11>Property _DisplayItemInfoCommand"
+   Private _DisplayItemInfoCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName11>Property _EditItemCommand"
+   Private _EditItemCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName11>Property _ToggleHighlitItemFlagsCommand"
+   Private _ToggleHighlitItemFlagsCommand As DelegateCommand(Of LogItemFlagsEnum?)
+#End Region
+
+#Region "<JumpAttributeName11>Property _ToggleItemLockedCommand"
+   Private _ToggleItemLockedCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName11>Property _ToggleRequestPositionCommand"
+   Private _ToggleRequestPositionCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName11>Property _UpdateItemWithListenerRequestCommand"
+   Private _UpdateItemWithListenerRequestCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "<JumpAttributeName11>Property _PreviewItemCommand"
+   Private _PreviewItemCommand As DelegateCommand(Of QuickPlayMediaModeEnum?)
+#End Region
+
+#Region "<JumpAttributeName11>Property _PlayLogItemCommand"
+   Private _PlayLogItemCommand As DelegateCommand(Of QuickPlayMediaModeEnum?)
+#End Region
+
+#Region "<JumpAttributeName11>Property _CueLogItemCommand"
+   Private _CueLogItemCommand As DelegateCommand(Of QuickPlayMediaModeEnum?)
+#End Region
+
+#Region "Property _SegEditCommand"
+   Private _SegEditCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property SegEditItemEvent"
+   Public Event SegEditItem As IViewTileScheduledLog.SegEditItemEventHandler Implements IViewTileScheduledLog.SegEditItem
+
+#End Region
+
+#Region "Property ScheduleHoursEvent"
+   Public Event ScheduleHours As IViewTileScheduledLog.ScheduleHoursEventHandler Implements IViewTileScheduledLog.ScheduleHours
+
+#End Region
+
+#Region "Property ReplicateItemEvent"
+   Public Event ReplicateItem As IViewTileReplication.ReplicateItemEventHandler Implements IViewTileReplication.ReplicateItem
+
+#End Region
+
+#Region "Property _LastTrashedLogItem"
+   Private _LastTrashedLogItem As LogItem
+#End Region
+
+#Region "Property _DeleteItemCommand"
+   Private _DeleteItemCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property _SoftDeleteRestoreItemCommand"
+   Private _SoftDeleteRestoreItemCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property _ReplaceItemCommand"
+   Private _ReplaceItemCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property _AddNewItemCommand"
+   Private _AddNewItemCommand As DelegateCommand(Of MyriadItemTypes?)
+#End Region
+
+#Region "Property _FillHourRangeInLogCommand"
+   Private _FillHourRangeInLogCommand As DelegateCommand
+#End Region
+
+#Region "Property _ImportHourIntoLogCommand"
+   Private _ImportHourIntoLogCommand As DelegateCommand
+#End Region
+
+#Region "Property _ImportEntireLogFileIntoLogCommand"
+   Private _ImportEntireLogFileIntoLogCommand As DelegateCommand
+#End Region
+
+#Region "Property _ScheduleAdvertsIntoLogCommand"
+   Private _ScheduleAdvertsIntoLogCommand As DelegateCommand
+#End Region
+
+#Region "Property _RemoveAdvertsFromLogCommand"
+   Private _RemoveAdvertsFromLogCommand As DelegateCommand
+#End Region
+
+#Region "Property _MixdownHourToFileCommand"
+   Private _MixdownHourToFileCommand As DelegateCommand
+#End Region
+
+#Region "Property _MixdownHourToMediaItemCommand"
+   Private _MixdownHourToMediaItemCommand As DelegateCommand
+#End Region
+
+#Region "Property _ExportHourToFileCommand"
+   Private _ExportHourToFileCommand As DelegateCommand
+#End Region
+
+#Region "Property _StationExports"
+   Private _StationExports As List(Of IStationExportSettings)
+#End Region
+
+#Region "Property _SendToStationExportCommand"
+#End Region
+
+#Region "Property _ReplicateToRemoteCommand"
+   Private _ReplicateToRemoteCommand As DelegateCommand
+#End Region
+
+#Region "Property _CopyHourCommand"
+   Private _CopyHourCommand As DelegateCommand
+#End Region
+
+#Region "Property _ReplicateFromRemoteCommand"
+   Private _ReplicateFromRemoteCommand As DelegateCommand
+#End Region
+
+#Region "Property _SendToHindenburgCommand"
+#End Region
+
+#Region "Property _RemoveHoursFromLogCommand"
+#End Region
+
+#Region "Property _PrintLogCommand"
+#End Region
+
+#Region "Property _PrintSelectedHourCommand"
+#End Region
+
+#Region "Property _ChangeHourModeCommand"
+#End Region
+
+#Region "Property _RefreshHourTimingCommand"
+#End Region
+
+#Region "Property _RemoveHourPlayedInformationCommand"
+#End Region
+
+#Region "Property _PreCalculateHourTimingCommand"
+#End Region
+
+#Region "Property _ChangeRestOfHourChainTypeCommand"
+#End Region
+
+#Region "Property _IsValidDragOverActive"
+   Private _IsValidDragOverActive As Boolean
+#End Region
+
+#Region "Property _LogScrollTimerAction"
+   Private _LogScrollTimerAction As LogScrollTimerActionEnum
+#End Region
+
+#Region "Property _LogScrollTimer"
+#End Region
+
+#Region "Property _TilePreferences"
+#End Region
+
+#Region "Property Selection Mode"
+   Private _SelectionMode As LogItemSelectedEnum
+#End Region
+
+#Region "Property Selection Start DateTime"
+   Private _SelectionStartItemSequence As LogItemSequence
+#End Region
+
+#Region "Property Selection End DateTime"
+   Private _SelectionEndItemSequence As LogItemSequence
+#End Region
+
+#Region "Property _ClearClipboardCommand"
+   Private _ClearClipboardCommand As DelegateCommand
+#End Region
+
+#Region "Property _ClearSelectionCommand"
+   Private _ClearSelectionCommand As DelegateCommand
+#End Region
+
+#Region "Property _CopyItemsCommand"
+   Private _CopyItemsCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property _CutItemsCommand"
+   Private _CutItemsCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property _PasteItemsCommand"
+   Private _PasteItemsCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#Region "Property _IsSwapModeActive"
+   Private _IsSwapModeActive As Boolean
+#End Region
+
+#Region "Property _SwapItemCommand"
+   Private _SwapItemCommand As DelegateCommand(Of QaeLogItemViewModel)
+#End Region
+
+#End Region
+
+#Region "Jog"
+   Private ReadOnly _JogSemaphore As System.Threading.SemaphoreSlim
+#End Region
+
+#Region "Auto-Generated Data Bindings"
+   '------------------------------------------------------------------------------
+   '-- These are auto-generated data bindings
+   '-- They have been autogenerated from the .xaml UI file
+   '------------------------------------------------------------------------------
+
+#Region "<AutoGeneratedDataBinding>Property LogViewControl"
+   Friend WithEvents LogViewControl As LogView
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property RibbonControl"
+   Friend WithEvents RibbonControl As Telerik.Windows.Controls.RadRibbonView
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property HomeTab"
+   Friend WithEvents HomeTab As Telerik.Windows.Controls.RadRibbonTab
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property NavigationGroup"
+   Friend WithEvents NavigationGroup As Telerik.Windows.Controls.RadRibbonGroup
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property ModeGroup"
+   Friend WithEvents ModeGroup As Telerik.Windows.Controls.RadRibbonGroup
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property QaeToggleButton"
+   Friend WithEvents QaeToggleButton As Telerik.Windows.Controls.RadRibbonToggleButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property QaeLiveButton"
+   Friend WithEvents QaeLiveButton As Telerik.Windows.Controls.RadRibbonToggleButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property QaeAutoFadeButton"
+   Friend WithEvents QaeAutoFadeButton As Telerik.Windows.Controls.RadRibbonToggleButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property HomeDisplayOptionsGroup"
+   Friend WithEvents HomeDisplayOptionsGroup As Telerik.Windows.Controls.RadRibbonGroup
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property PasteButton"
+   Friend WithEvents PasteButton As Telerik.Windows.Controls.RadRibbonSplitButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property AddItemDropDownButton"
+   Friend WithEvents AddItemDropDownButton As Telerik.Windows.Controls.RadRibbonDropDownButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property SingleHeightRadioButton"
+   Friend WithEvents SingleHeightRadioButton As System.Windows.Controls.RadioButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property DoubleHeightRadioButton"
+   Friend WithEvents DoubleHeightRadioButton As System.Windows.Controls.RadioButton
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property JumpToNowButton"
+   Friend WithEvents JumpToNowButton As System.Windows.Controls.Button
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property TrashCanButton"
+   Friend WithEvents TrashCanButton As System.Windows.Controls.Button
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property LogDisplayContainerGrid"
+   Friend WithEvents LogDisplayContainerGrid As System.Windows.Controls.Grid
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property LogItemsListBox"
+   Friend WithEvents LogItemsListBox As System.Windows.Controls.ItemsControl
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property LogDateTimePicker"
+   Friend WithEvents LogDateTimePicker As Telerik.Windows.Controls.RadDateTimePicker
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property HourSlider"
+   Friend WithEvents HourSlider As Telerik.Windows.Controls.RadSlider
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property LogItemsGridView"
+   Friend WithEvents LogItemsGridView As Telerik.Windows.Controls.RadGridView
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property EstimatedStartDateTimeColumn"
+   Friend WithEvents EstimatedStartDateTimeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property ItemStatusColumn"
+   Friend WithEvents ItemStatusColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property ItemTypeColumn"
+   Friend WithEvents ItemTypeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property ItemTitleColumn"
+   Friend WithEvents ItemTitleColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property ItemSubTitleColumn"
+   Friend WithEvents ItemSubTitleColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property ItemDescriptionColumn"
+   Friend WithEvents ItemDescriptionColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property AlbumTitleColumn"
+   Friend WithEvents AlbumTitleColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property FirstReleaseYearColumn"
+   Friend WithEvents FirstReleaseYearColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property CategoryCaptionColumn"
+   Friend WithEvents CategoryCaptionColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property TypeCaptionColumn"
+   Friend WithEvents TypeCaptionColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property GenderCaptionColumn"
+   Friend WithEvents GenderCaptionColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property EraCaptionColumn"
+   Friend WithEvents EraCaptionColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property EnergyAttributeColumn"
+   Friend WithEvents EnergyAttributeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property TempoAttributeColumn"
+   Friend WithEvents TempoAttributeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property TextureAttributeColumn"
+   Friend WithEvents TextureAttributeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property MoodAttributeColumn"
+   Friend WithEvents MoodAttributeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property BurnoutAttributeColumn"
+   Friend WithEvents BurnoutAttributeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property MediaIdColumn"
+   Friend WithEvents MediaIdColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property MediaExtRefColumn"
+   Friend WithEvents MediaExtRefColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property IntroLengthTextColumn"
+   Friend WithEvents IntroLengthTextColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property OriginalLengthWithEndingTextColumn"
+   Friend WithEvents OriginalLengthWithEndingTextColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property EffectiveChainTypeColumn"
+   Friend WithEvents EffectiveChainTypeColumn As Telerik.Windows.Controls.GridViewDataColumn
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property LogScrollUpBorder"
+   Friend WithEvents LogScrollUpBorder As System.Windows.Controls.Border
+#End Region
+
+#Region "<AutoGeneratedDataBinding>Property LogScrollDownBorder"
+   Friend WithEvents LogScrollDownBorder As System.Windows.Controls.Border
+#End Region
+
+#End Region
+
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' Values are implicit: CurrentTime is 0 and ScheduledLogPosition is 1.
+''' </summary>
+Public Enum MediaItemInfoHistoryDateTypeEnum
+  CurrentTime
+  ScheduledLogPosition
+End Enum

@@ -1,0 +1,177 @@
+Imports System.Threading
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.DirectoryMenuStruct
+Imports GaldeLio.Common6.Extensions
+Imports GaldeLio.Common6.File
+Imports GaldeLio.Common6.ListExtensions
+Imports GaldeLio.Common6.UI
+Imports GaldeLio.Common6.UI.Control
+Imports GaldeLio.Common6.UI.Threading.TaskExtensions
+Imports GaldeLio.Multimedia6.UI.Controls
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadCore6.Extensions
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.Extensions
+Imports GaldeLio.MyriadDatabaseCore6.UI
+Imports GaldeLio.MyriadMediaEngineCore6
+Imports GaldeLio.MyriadMediaEngineCore6.Extensions
+Imports GaldeLio.MyriadMediaEngineCore6.ItemPlayback
+Imports GaldeLio.MyriadMediaEngineCore6.UI
+Imports GaldeLio.MyriadMediaEngineCore6.UI.OperationalPreferences
+Imports GaldeLio.MyriadPlayoutCore6.Replication
+Imports Microsoft.Win32
+Imports MyriadPublicData.Core
+Imports MyriadPublicData.Core.SqlEntity
+Imports Prism.Commands
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Windows
+Imports System.Windows.Controls
+Imports GaldeLio.MyriadDatabaseCore6.Visitors
+Imports GaldeLio.MyriadPlayoutCore6.UI.My.Resources
+
+Namespace Replication
+
+Partial Public Class ReplicateMediaWindow
+    Inherits Window
+    Implements INotifyPropertyChanged
+
+    ''' <summary>
+    ''' Order matters: filter, confirm, set up the log and progress window, copy on a worker thread,
+    ''' then report usage and the result.
+    ''' </summary>
+    Public Async Sub StartButton_Click(sender As Object, e As RoutedEventArgs)
+        Dim itemsToReplicate As New List(Of ReplicateMediaItemInfo)
+        For Each i In MediaItems
+            ' Only add and link actions are copied, so the count in the confirmation matches what
+            ' will run.
+            If i.Action <> ReplicateMediaActionEnum.DoNothing AndAlso i.Action <> ReplicateMediaActionEnum.Delete Then
+                itemsToReplicate.Add(i)
+            End If
+        Next
+        ' An empty selection stops before any dialog, log or progress window is created.
+        If itemsToReplicate.Count = 0 Then
+            MessageBox.Show(PlayoutStringResources.ThereAreNoItemsSelectedToDownloadText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
+            Return
+        End If
+
+        If MatchedAttributes.Count = 0 Then
+            ' No is the default button, so pressing Enter cancels rather than continuing without
+            ' mappings.
+            If MessageBox.Show(PlayoutStringResources.WarningYouHaveNotSetUpAnyAttributeMappingsDoYouWantToContinueQuestionText, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Warning, MessageBoxResult.No) <> MessageBoxResult.Yes Then
+                Return
+            End If
+        End If
+
+        If MessageBox.Show(String.Format(PlayoutStringResources.AreYouSureYouWantToDownloadItemsToYourLocalMediawallImportantAttributesCategoryTagsEtcWillOnlyBeDownloadedTheyMatchViaAttrbuteMappingText, itemsToReplicate.Count), GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) <> MessageBoxResult.Yes Then
+            Return
+        End If
+
+        ' Stays disabled until Finally, so a second click cannot start an overlapping run.
+        StartButton.IsEnabled = False
+        IsBusy = True
+        ' A new source is made for each run; the progress window's cancel button signals it.
+        _Cts = New CancellationTokenSource()
+        Dim token As CancellationToken = _Cts.Token
+
+        ' Cleared first so a failed run never shows the previous run's log; it is set again at the
+        ' end.
+        LastLogFileName = Nothing
+        _AppLog = New AppLog()
+        _AppLog.SetupLogging(Path.Combine(_MyriadDatabase.FileLocations.Logs, "Replication"), My.Computer.Name.ToUpper, CType(3, AppLog.FileFlags), True)
+
+        Progress = New ProgressClass(PlayoutStringResources.DownloadingMediaEllipsisText) With {.MultiLine = False, .ShowCancel = True, .CancellationTokenSource = _Cts}
+        Dim progressBarWindow = New ProgressBarWindow(Progress) With {
+            .Owner = Me, .ShowEventLog = True}
+
+        Call HelperWpf.CenterOverElement(progressBarWindow, Me)
+
+        progressBarWindow.Show()
+        _ProgressBarWindow = progressBarWindow
+
+        Dim trackProperties As New Dictionary(Of String, String)
+        Dim trackMetrics As New Dictionary(Of String, Double)
+
+        trackProperties("connectBy") = If(_RemotePlayoutServerDetails.ConnectByProfile, "profile", "remote")
+
+        ' Example: three matched attributes sharing one item type and attribute type give one
+        ' metric "matchedAttributes.{ItemType}.{AttributeType}" with value 3.
+        Dim matchedGroupsCounts = (From attr In MatchedAttributes
+                                       Group By attr.RemoteAttribute.ItemType, attr.RemoteAttribute.AttributeType Into Group
+                                       Select ItemType, AttributeType, Count = Group.Count).ToList
+
+        For Each c In matchedGroupsCounts
+            trackMetrics($"matchedAttributes.{c.ItemType}.{c.AttributeType}") = c.Count
+        Next
+
+        Dim newGroupsCounts = (From attr In NewAttributes
+                               Group By attr.ItemType, attr.AttributeType Into Group
+                               Select ItemType, AttributeType, Count = Group.Count).ToList
+
+
+        For Each c In newGroupsCounts
+            trackMetrics($"newAttributes.{c.ItemType}.{c.AttributeType}") = c.Count
+        Next
+
+        Dim downloadCount = 0
+        Dim downloaded As Boolean
+
+        Try
+            ' Runs off the UI thread so the progress window keeps updating; the Await resumes on
+            ' the UI thread for the Finally block.
+            Await Task.Run(
+                Async Function()
+                    For Each itemToReplicate In itemsToReplicate
+                        Dim displayName = If(itemToReplicate.Action = ReplicateMediaActionEnum.AddAsNewLink,
+                                            $"Link {itemToReplicate.NewLinkSourceInfo.Link.ClusterName}",
+                                            $"Media {itemToReplicate.MediaItem.SubTitle}")
+
+                        Select Case itemToReplicate.Action
+                            ' These actions were already filtered out above.
+                            Case ReplicateMediaActionEnum.DoNothing,
+                                 ReplicateMediaActionEnum.Delete
+                                Continue For
+                        End Select
+
+                    Next
+                End Function)
+
+            ' Set only when copying ends without an exception; after an error the event is sent
+            ' without these totals.
+            trackMetrics("totalItems") = itemsToReplicate.Count
+            trackMetrics("downloadedItems") = downloadCount
+
+            If (downloadCount <> 0) Then
+                downloaded = True
+                _AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Information, "Replication", String.Format(PlayoutStringResources.SuccessfullyDownloaded0ItemsFromRemoteDatabase1Text, downloadCount, _RemoteDatabaseDescription.Description))
+            Else
+                downloaded = False
+                _AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Information, "Replication", String.Format(PlayoutStringResources.NoItemsWereDownloadedFromRemoteDatabase0Text, _RemoteDatabaseDescription.Description))
+            End If
+
+        Catch ex As Exception
+            ReportError(PlayoutStringResources.ReplicatingWithRemoteStationText, ex, False)
+        Finally
+            ' Runs on success, error or cancel, so the window is always closed and the button
+            ' re-enabled.
+            _ProgressBarWindow?.Close()
+            _ProgressBarWindow = Nothing
+            StartButton.IsEnabled = True
+            IsBusy = False
+
+        End Try
+
+        ' Called after Finally, so usage is reported even when copying failed.
+        Call _WindowWatcher.TrackEvent("ReplicateMediaResult", trackProperties, trackMetrics)
+
+        If downloaded Then
+            MessageBox.Show(String.Format(PlayoutStringResources.Downloaded01FromRemoteDatabaseText, downloadCount, Pluralise("item", downloadCount)), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+        End If
+
+        ' A null file name becomes an empty string.
+        LastLogFileName = If(_AppLog?.GetLogFileName(), "")
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,9 @@
+''' <summary>
+''' Brackets let the keywords Single and End serve as member names.
+''' </summary>
+Public Enum TimingParamEnum
+    [Single]
+    Start
+    Middle
+    [End]
+End Enum

@@ -1,0 +1,20 @@
+Imports System.ComponentModel
+
+Namespace Connections
+
+    ''' <summary>
+    ''' The type of server being connected to
+    ''' </summary>
+    Public Enum ConnectionTypeEnum
+        ''' <summary>
+        ''' Unknown is 0, so an unset connection type reads as Unknown.
+        ''' </summary>
+        Unknown = 0
+        <Description("VALVINOR Encoder v1")> BREncoder1 = 1
+        MyriadSplits = 2
+        MyriadOCP4 = 3 'old Commander
+        <Description("Myriad OCP")> MyriadOCP6 = 4 'replaced Commander
+        RemoteDatabase = 101
+    End Enum
+
+End Namespace

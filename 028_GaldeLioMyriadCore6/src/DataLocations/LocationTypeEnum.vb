@@ -1,0 +1,22 @@
+Imports GaldeLio.Common6
+
+Namespace DataLocations
+
+    ''' <summary>
+    ''' The type of data store being accessed
+    ''' </summary>
+    Public Enum LocationTypeEnum
+
+        ''' <summary>
+        ''' The single copy of the data source - usually a remote SQL database, but for Playout Remote this could be the local file
+        ''' </summary>
+        Primary
+
+        ''' <summary>
+        ''' An local copy of data from a master source, which will periodically be synchronized with the source
+        ''' </summary>
+        LocalCache
+    End Enum
+
+
+End Namespace

@@ -1,0 +1,16 @@
+''' <summary>
+''' AllItems is -1, outside MyriadItemTypes, so it cannot collide. The other members copy
+''' MyriadItemTypes values, so casts keep their meaning.
+''' </summary>
+Public Enum MediaItemTypeFilterEnum
+    AllItems = -1
+
+    BasicMediaItem = MyriadItemTypes.BasicMediaItem
+    Link = MyriadItemTypes.Link
+    Advert = MyriadItemTypes.Advert
+    Song = MyriadItemTypes.Song
+
+    NewsMedia = MyriadItemTypes.NewsMedia
+    VoiceLink = MyriadItemTypes.VoiceLink
+
+End Enum

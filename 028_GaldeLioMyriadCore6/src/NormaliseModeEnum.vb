@@ -1,0 +1,13 @@
+Imports System.ComponentModel
+Imports GaldeLio.Common6.EnumFunctions
+
+
+Public Enum NormaliseModeEnum
+    ''' <summary>
+    ''' Values start at -1, so EnumOrder gives the 0-based order. Peak, not Disabled, is the
+    ''' default 0.
+    ''' </summary>
+    <Description("No normalisation")> <EnumOrder(Order:=0)> Disabled = -1
+    <Description("Peak normalise")> <EnumOrder(Order:=1)> Peak = 0
+    <Description("RMS normalise")> <EnumOrder(Order:=2)> RMS = 1
+End Enum

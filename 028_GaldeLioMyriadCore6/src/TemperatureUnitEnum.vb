@@ -1,0 +1,8 @@
+Imports System.ComponentModel
+Public Enum TemperatureUnitEnum
+    ''' <summary>
+    ''' Description supplies the display symbol. Celsius is the default 0.
+    ''' </summary>
+    <Description("°C")> Celsius = 0
+    <Description("°F")> Fahrenheit = 1
+End Enum

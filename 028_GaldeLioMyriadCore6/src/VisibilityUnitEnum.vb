@@ -1,0 +1,12 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Metres is 0, so an unset value reads as metres.
+''' </summary>
+Public Enum VisibilityUnitEnum
+    <Description("metres")>
+    Metres = 0
+
+    <Description("feet")>
+    Feet = 1
+End Enum

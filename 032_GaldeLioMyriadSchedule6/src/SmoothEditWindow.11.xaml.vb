@@ -1,0 +1,40 @@
+Imports System.ComponentModel
+Imports System.Windows.Controls.Primitives
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.Extensions
+Imports GaldeLio.Common6.ModalDialog
+Imports GaldeLio.Common6.Utility
+Imports GaldeLio.MyriadMediaEngineCore6
+Imports GaldeLio.MyriadMediaEngineCore6.Extensions
+Imports GaldeLio.MyriadMediaEngineCore6.UI
+Imports GaldeLio.MyriadPlayoutCore6
+Imports GaldeLio.MyriadPlayoutCore6.UI
+Imports Microsoft.Web.WebView2.Core
+Imports System.Windows
+Imports System.Windows.Media.Animation
+Imports System.Windows.Controls
+Imports GaldeLio.Common6.UI.BasicEditWindow
+Imports GaldeLio.MyriadPlayoutCore6.UI.WaveFormAudioEdit
+Imports Xceed.Wpf.Toolkit.Core
+Imports GaldeLio.Directory6.UI
+Imports GaldeLio.Directory6
+Imports Telerik.Windows.Controls.Charting
+Imports GaldeLio.MyriadDatabaseCore6.UI
+Imports GaldeLio.MyriadDatabaseCore6.Reports
+Imports System.Windows.Interop
+Imports Telerik.Windows.Documents.Flow.Model
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadMediaEngineCore6.CartFormats
+Imports GaldeLio.HardCoreClient6
+Imports Telerik.Windows.Documents.Flow.Model.Styles
+Imports Microsoft.Web.WebView2.Wpf
+Imports GaldeLio.MyriadPlayoutCore6.UI.MyriadAutoCompleteBox
+Imports GaldeLio.MyriadDatabaseCore6.UI.WaveformDisplay
+Imports Telerik.Windows.Controls.SyntaxEditor.CodeEditor
+
+Partial Public Class SmoothEditWindow
+    Inherits Window
+    Implements INotifyPropertyChanged
+    Implements IJogable
+
+End Class
