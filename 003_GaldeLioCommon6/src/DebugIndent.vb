@@ -29,4 +29,19 @@ Public Enum DebugIndent
     ''' </summary>
     ''' ----------------------------------------------------------------------------
     ResetIndent = 3
+
+    ' Names callers across the suite use for the operations above.
+    DefaultIndent = None
+    Normal = None
+    NoDebugIndent = None
+    Append = None
+    IncrementBefore = Indent
+    IncreaseIndent = Indent
+    Upwards = Indent
+    DecrementBefore = Outdent
+    DecreaseIndent = Outdent
+    Dedent = Outdent
+    Downwards = Outdent
+    Reset = ResetIndent
+    Level0 = ResetIndent
 End Enum

@@ -32,7 +32,10 @@ Public Class AudioFormat
         <System.ComponentModel.Description("11,025Hz")> FQ_11_KHZ = 11025
         <System.ComponentModel.Description("22,050Hz")> FQ_22_KHZ = 22050
         <System.ComponentModel.Description("44,100Hz")> FQ_44_KHZ = 44100
+        <System.ComponentModel.Description("32,000Hz")> FQ_32_KHZ = 32000
+        <System.ComponentModel.Description("33,075Hz")> FQ_33_KHZ = 33075
         <System.ComponentModel.Description("48,000Hz")> FQ_48_KHZ = 48000
+        <System.ComponentModel.Description("96,000Hz")> FQ_96_KHZ = 96000
     End Enum
 
     ''' <summary>
@@ -62,8 +65,14 @@ Public Class AudioFormat
         ''' member.
         ''' </summary>
         <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> None = 1
+        ''' <summary>
+        ''' Same value as None: what GetAudioFormatTypeFromFileExtension returns for a file it can't
+        ''' place.
+        ''' </summary>
+        Unknown = None
         <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> Wav = 2
         <System.ComponentModel.Description("MPEG Layer 3 (.mp3)")> <EnumFunctions.EnumOrderAttribute(Order:=2)> Mp3 = 4
+        <System.ComponentModel.Description("Windows Media Audio (.wma)")> <EnumFunctions.EnumOrderAttribute(Order:=3)> Wma = 16
         <System.ComponentModel.Description("Ogg Vorbis (.ogg)")> <EnumFunctions.EnumOrderAttribute(Order:=4)> Ogg = 8
         <System.ComponentModel.Description("MPEG Layer 2 (.mp2)")> <EnumFunctions.EnumOrderAttribute(Order:=5)> Mp2 = 32
         <System.ComponentModel.Description("Opus Audio")> <EnumFunctions.EnumOrderAttribute(Order:=5)> Opus = 64

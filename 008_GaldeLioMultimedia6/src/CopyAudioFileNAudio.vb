@@ -700,13 +700,13 @@ Public Class CopyAudioFileNAudio
 
             Dim buffer() As Byte = ArrayPool(Of Byte).Shared.Rent(bufferSize)
 
-            ' This reinterprets the Short array as its raw bytes in machine order without copying.
-            ' ToArray makes the copy that the buffered provider keeps.
-            Dim rawSamples As Span(Of Byte) = MemoryMarshal.Cast(Of Short, Byte)(samplesArray.AsSpan)
+            ' The Short array's raw bytes in machine order, copied: the buffered provider keeps them.
+            Dim rawSamples(bufferSize - 1) As Byte
+            System.Buffer.BlockCopy(samplesArray, 0, rawSamples, 0, bufferSize)
 
             Try
                 ' A full buffer throws here and is reported without writing anything.
-                _AddSamplesBufferProvider.AddSamples(rawSamples.ToArray, 0, rawSamples.Length)
+                _AddSamplesBufferProvider.AddSamples(rawSamples, 0, rawSamples.Length)
             Catch ex As Exception
                 Return CopyResultEnum.FailedToAddBuffer
             End Try

@@ -71,3 +71,19 @@ Public Enum CopyResultEnum
     <Description("The bits per sample was invalid")> InvalidBitsPerSample = -16
     <Description("Failed to add data to the internal buffer")> FailedToAddBuffer = -17
 End Enum
+
+''' <summary>
+''' How a database's audio is played out; AudioCartWavCartMode keeps files as cart-chunk WAV.
+''' </summary>
+Public Enum MultimediaPlayoutModeEnum
+    Normal = 0
+    AudioCartWavCartMode = 1
+End Enum
+
+''' <summary>
+''' The state of a media player's transport.
+''' </summary>
+Public Enum MediaTransportStatusEnum
+    Stopped = 0
+    Playing = 1
+End Enum

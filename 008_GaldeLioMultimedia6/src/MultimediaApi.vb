@@ -36,6 +36,13 @@ Public Module MultimediaApi
         WAVE_FORMAT_48S16 = &H8000     '  /* 48kHz, Stereo, 16-bit */
     End Enum
 
+    ''' <summary>
+    ''' Format tags written to WAVEFORMATEX.wFormatTag.
+    ''' </summary>
+    Public Enum WaveFormats
+        PCM = 1 ' WAVE_FORMAT_PCM
+    End Enum
+
     Public Enum MMSYSERREnum
 
         ' general error return values */

@@ -184,7 +184,7 @@ Public Class RiffReader
 
         ' Descending with the RIFF chunk as parent visits only its direct subchunks.
         ' mmioAscend then moves past each one, including any pad byte.
-        Do While mmioDescend(hf, ck2, ck, 0) = MMSYSERR_NOERROR
+        Do While mmioDescend(hf, ck2, ck, 0) = MMSYSERREnum.MMSYSERR_NOERROR
             Dim rcc As New RiffChunk
             With rcc
                 .Name = ReadFourCC(ck2.ckID)
