@@ -132,7 +132,7 @@ Public Class BroadcastDotRadioListenerRequest
                         End If
                         Return New ObjectResult(Of BdotRAllListenerRequestsResponse) With {.FailMessage = failMessage}
                     Catch ex As Exception
-                        Dim ft = ReportError("processing the vote response from the server", ex, True, True)
+                        Dim ft = ___BRDebug.ReportError("processing the vote response from the server", ex, True, True)
                         Return New ObjectResult(Of BdotRAllListenerRequestsResponse)(ft, ex)
                     End Try
                 End If
@@ -143,7 +143,7 @@ Public Class BroadcastDotRadioListenerRequest
                 Return New ObjectResult(Of BdotRAllListenerRequestsResponse)(requestsResponse)
             End Using
         Catch ex As Exception
-            AppendException2(ex)
+            ___BRDebug.AppendException2(ex)
             Return New ObjectResult(Of BdotRAllListenerRequestsResponse)(ex)
         End Try
 
@@ -216,7 +216,7 @@ Public Class BroadcastDotRadioListenerRequest
                         End If
                         Return New BooleanResult With {.FailMessage = failMessage}
                     Catch ex As Exception
-                        Dim ft = ReportError($"processing the request {statusText} response from the server", ex, True, True)
+                        Dim ft = ___BRDebug.ReportError($"processing the request {statusText} response from the server", ex, True, True)
                         Return New BooleanResult(ft, ex)
                     End Try
                 End If
@@ -225,7 +225,7 @@ Public Class BroadcastDotRadioListenerRequest
                 Return New BooleanResult(True)
             End Using
         Catch ex As Exception
-            Dim ft = ReportError("marking a B.R Listener Request as fulfilled", ex, True, True)
+            Dim ft = ___BRDebug.ReportError("marking a B.R Listener Request as fulfilled", ex, True, True)
             Return New BooleanResult(ft, ex)
         End Try
 

@@ -78,6 +78,11 @@ Public Enum CurrencyEnum
     ''' those after it.
     ''' </summary>
     <Description("Generic Bank notes")> Banknotes = 999
+    ' Names callers use for the currencies above, and no currency
+    GbpStarling = Pound
+    Dollar = USDollar
+    Dollars = USDollar
+    <Description("None")> None = 1000
 End Enum
 
 Public Enum CheckStringTypeEnum

@@ -18,6 +18,17 @@ Public Class DatabaseDescription
     <ComponentModel.Description("Myriad Common Data v4")> MyriadData4 = 51
     <ComponentModel.Description("Myriad Logging v5/v6")> MyriadLogging5 = 55
     <ComponentModel.Description("Myriad News v6")> MyriadNews6 = 65
+    ' Names callers use for the types above
+    All = Any
+    AutoTrack = AutoTrackv3
+    Myriad = MyriadDB5
+    MyriadDatabase = MyriadDB5
+    MyriadMediaDatabase = MyriadDB5
+    MyriadPlayout = MyriadDB5
+    Music = MyriadDB5
+    News = MyriadNews6
+    MyriadVersion4SE = StationDB4
+    MyriadV4SeDatabase = StationDB4
   End Enum
 
   Public Property DatabaseType As DatabaseTypeEnum

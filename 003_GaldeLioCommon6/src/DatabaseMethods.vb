@@ -113,6 +113,17 @@ Public Module DatabaseMethods
     End Function
 
     ''' <summary>
+    ''' A SqlDataReader with a String or value-type default matches both the Object overload above
+    ''' and the DbDataReader ones; these take it and hand it to the DbDataReader ones.
+    ''' </summary>
+    Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As String) As String
+        Return SafeItem(DirectCast(reader, DbDataReader), colField, defaultValue)
+    End Function
+    Public Function SafeItem(Of T As Structure)(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As T) As T
+        Return SafeItem(Of T)(DirectCast(reader, DbDataReader), colField, defaultValue)
+    End Function
+
+    ''' <summary>
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>

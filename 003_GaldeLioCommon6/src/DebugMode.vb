@@ -41,6 +41,7 @@ Public Enum DebugMode
     MajorStep = 2
     Low = 2
     User = 5
+    DeviceOnly = 5
     Standard = 5
     [Default] = 5
     Info = 5

@@ -39,6 +39,7 @@ Public Class MetricsSettings
         InternalTester = 64
         ExternalTester = 256
         Developer = 8192
+        Normal = [Default]
     End Enum
 
     Public ReadOnly Property IsLocalMachineSettingForced As Boolean
@@ -141,6 +142,8 @@ Public Class MetricsSettings
         ''' </summary>
         ''' <remarks></remarks>
         Enabled = 1
+        Yes = Enabled
+        No = Disabled
     End Enum
     ''' <summary>
     ''' Overrides the setting based upon the UserLevel. If set, this setting will be used instead. Set to IsEnabledEnum.Assumed to use UserLevel setting instead.

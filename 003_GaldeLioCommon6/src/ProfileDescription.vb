@@ -161,6 +161,15 @@ Public Class ProfileDescription
         ''' Equals Modern Or LegacyRegistry (1 + 4096).
         ''' </summary>
         All = 4097
+        ' Names callers use for the locations above
+        Local = Modern
+        Both = All
+        NewsCapture6 = Modern
+        ProfileImageFull = All
+        ''' <summary>
+        ''' Profile held in a database
+        ''' </summary>
+        SQL = 2
     End Enum
     ''' <summary>
     ''' Local=0, Network=1, Database=2. Cloud is pinned to 4, so 3 has no name.

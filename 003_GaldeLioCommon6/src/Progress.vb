@@ -486,6 +486,33 @@ Public Class ProgressItem
         None
         Success
         Failed
+        ' Names callers use for the three results above
+        NotSet = None
+        Successful = Success
+        Succeeded = Success
+        DoneSuccessful = Success
+        Complete = Success
+        Completed = Success
+        OK = Success
+        Optimal = Success
+        Yes = Success
+        [True] = Success
+        _Success = Success
+        Fail = Failed
+        Failure = Failed
+        [Error] = Failed
+        DoneFailed = Failed
+        No = Failed
+        [False] = Failed
+        _Failed = Failed
+        ' States between start and result
+        InProgress
+        Working = InProgress
+        WorkingButNotParted
+        Cancelled
+        Indeterminate
+        Incomplete
+        Unknown
     End Enum
 
     <Runtime.Serialization.DataMember(EmitDefaultValue:=False)>

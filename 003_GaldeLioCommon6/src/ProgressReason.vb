@@ -6,6 +6,12 @@ Public Class ProgressReason
         Progress
         Started
         Finished
+        ' Names callers use for the reasons above
+        ProgressUpdated = Progress
+        Begin = Started
+        Finish = Finished
+        Completed = Finished
+        StatusChanged
     End Enum
     Public Property Reason As ReasonEnum = ReasonEnum.Progress
     Public Property Progress As ProgressClass

@@ -22,7 +22,7 @@ Public Class WaitCursor : Implements IDisposable
         MyBase.New()
 
         ' increase the number of wait cursor objects that are holding the cursor to the wait icon
-        Threading.Interlocked.Increment(_SharedMouseWaitCursorCount)
+        System.Threading.Interlocked.Increment(_SharedMouseWaitCursorCount)
 
         Try
             If Application.Current IsNot Nothing Then
@@ -123,7 +123,7 @@ Public Class WaitCursor : Implements IDisposable
         ' below zero.
         If _Element Is Nothing Then
             If _SharedMouseWaitCursorCount > 0 Then
-                Threading.Interlocked.Decrement(_SharedMouseWaitCursorCount)
+                System.Threading.Interlocked.Decrement(_SharedMouseWaitCursorCount)
             End If
             If _SharedMouseWaitCursorCount > 0 Then Exit Sub
         End If

@@ -3,8 +3,8 @@ Public Class MultimediaCoreShared
         If config IsNot Nothing Then
             ' A Nothing config leaves logging untouched, and the start message is written only
             ' after InitDebug has run.
-            InitDebug(config, True)
-            Append("Multimedia Initialised", DebugMode.Information, DebugIndent.None)
+            ___BRDebug.InitDebug(config, True)
+            ___BRDebug.Append("Multimedia Initialised", DebugMode.Information, DebugIndent.None)
         End If
     End Sub
 End Class

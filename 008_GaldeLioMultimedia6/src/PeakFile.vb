@@ -307,7 +307,7 @@ Public Class PeakFile
                 Dim tempArray As Byte() = StructTools.RawSerialize(tyFile.Header)
                 .FileBinaryWriter.Write(tempArray)
             Catch ex As Exception
-                ReportError($"opening the PeakFile '{workFilename}' to write peak values to ", ex, False)
+                ___BRDebug.ReportError($"opening the PeakFile '{workFilename}' to write peak values to ", ex, False)
                 .FileBinaryWriter.Close()
                 .FileBinaryWriter = Nothing
                 Return PeakFileErrorEnum.OpenDestFileFail
@@ -535,13 +535,13 @@ Public Class PeakFile
     ''' passes "".
     ''' </summary>
     Public Function ScanAudioFile(audioFilename As String, Optional ByRef peakFilename As String = "", Optional forceScan As Boolean = False, Optional iProgress As IProgress(Of ProgressReason) = Nothing) As PeakFileErrorEnum
-        EnterMethod2(DebugMode.Verbose, $"audioFilename '{audioFilename}', peakFileName '{peakFilename}', forceScan {forceScan.ToString}")
+        ___BRDebug.EnterMethod2(DebugMode.Verbose, $"audioFilename '{audioFilename}', peakFileName '{peakFilename}', forceScan {forceScan.ToString}")
         Me.Scanning = True
         Dim progressInfo As New ProgressClass
         If GetFileLength(audioFilename) <= 0 Then
             _LastErrorCode = PeakFileErrorEnum.InvalidAudioFile
             Me.Scanning = False
-            ExitMethod2(DebugMode.Verbose, "audiofile missing/empty", "ScanAudioFile")
+            ___BRDebug.ExitMethod2(DebugMode.Verbose, "audiofile missing/empty", "ScanAudioFile")
             Return _LastErrorCode
         End If
 
@@ -550,7 +550,7 @@ Public Class PeakFile
             If peakFilename = "" Then
                 _LastErrorCode = PeakFileErrorEnum.InvalidAudioFile
                 Me.Scanning = False
-                ExitMethod2(DebugMode.Verbose, "couldn't get a peakfile name", "ScanAudioFile")
+                ___BRDebug.ExitMethod2(DebugMode.Verbose, "couldn't get a peakfile name", "ScanAudioFile")
                 Return _LastErrorCode
             End If
         End If
@@ -560,7 +560,7 @@ Public Class PeakFile
         Catch ex As Exception
             _LastErrorCode = PeakFileErrorEnum.OpenDestFileFail
             Me.Scanning = False
-            ExitMethod2(DebugMode.Verbose, "couldn't create Peakfiles directory", "ScanAudioFile")
+            ___BRDebug.ExitMethod2(DebugMode.Verbose, "couldn't create Peakfiles directory", "ScanAudioFile")
             Return _LastErrorCode
         End Try
 
@@ -577,7 +577,7 @@ Public Class PeakFile
             If CheckPeakFileValidInternal(newFileConnection) Then
                 _LastErrorCode = PeakFileErrorEnum.Ok
                 Me.Scanning = False
-                ExitMethod2(DebugMode.Verbose, "failed CheckPeakFileValid", "ScanAudioFile")
+                ___BRDebug.ExitMethod2(DebugMode.Verbose, "failed CheckPeakFileValid", "ScanAudioFile")
                 Return _LastErrorCode
             End If
         End If
@@ -586,7 +586,7 @@ Public Class PeakFile
         If OpenAudioFileRead(newFileConnection) <> 0 Then
             _LastErrorCode = PeakFileErrorEnum.OpenAudioFileFail
             Me.Scanning = False
-            ExitMethod2(DebugMode.Verbose, "failed to OpenAudioFileRead", "ScanAudioFile")
+            ___BRDebug.ExitMethod2(DebugMode.Verbose, "failed to OpenAudioFileRead", "ScanAudioFile")
             Return _LastErrorCode
         End If
 
@@ -594,7 +594,7 @@ Public Class PeakFile
             _LastErrorCode = PeakFileErrorEnum.OpenDestFileFail
             CloseFileConnection(newFileConnection, False)
             Me.Scanning = False
-            ExitMethod2(DebugMode.Verbose, "failed to OpenPeakFileWrite", "ScanAudioFile")
+            ___BRDebug.ExitMethod2(DebugMode.Verbose, "failed to OpenPeakFileWrite", "ScanAudioFile")
             Return _LastErrorCode
         End If
 
@@ -609,7 +609,7 @@ Public Class PeakFile
             Dim audioToBeRead As Integer
             Dim arrReadSamples() As Short
 
-            Append("Setting ScanStarted", DebugMode.Verbose, DebugIndent.None)
+            ___BRDebug.Append("Setting ScanStarted", DebugMode.Verbose, DebugIndent.None)
             progressInfo.SetStarted()
 
             If iProgress IsNot Nothing Then iProgress.Report(New ProgressReason(progressInfo, ProgressReason.ReasonEnum.StatusChanged))
@@ -686,7 +686,7 @@ Public Class PeakFile
                 CloseFileConnection(newFileConnection, Not progressInfo.Cancel)
             Catch ex As Exception
                 skipAudio = True
-                ReportError("creating the Peak file", ex, True)
+                ___BRDebug.ReportError("creating the Peak file", ex, True)
                 _LastErrorCode = PeakFileErrorEnum.OpenDestFileFail
                 CloseFileConnection(newFileConnection, False)
             Finally
@@ -705,7 +705,7 @@ Public Class PeakFile
         End With
 
         Me.Scanning = False
-        ExitMethod2(DebugMode.Verbose, "result:" & _LastErrorCode.ToString, "ScanAudioFile")
+        ___BRDebug.ExitMethod2(DebugMode.Verbose, "result:" & _LastErrorCode.ToString, "ScanAudioFile")
         Return _LastErrorCode
     End Function
 

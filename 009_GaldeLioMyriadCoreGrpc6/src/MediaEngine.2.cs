@@ -5,7 +5,7 @@ using grpc = global::Grpc.Core;
 
 namespace GaldeLio.MyriadCoreGrpc6 {
 #region Services
-public static class MediaEngine
+public static partial class MediaEngine
 {
   /// <summary>
   /// Static fields initialise in the order they appear in the text. This name and the marshallers
@@ -919,7 +919,7 @@ public static class MediaEngine
   }
 
   /// <summary>Client for MediaEngine</summary>
-  public class MediaEngineClient : grpc::ClientBase<MediaEngineClient>
+  public partial class MediaEngineClient : grpc::ClientBase<MediaEngineClient>
   {
     /// <summary>Creates a new client for MediaEngine</summary>
     /// <param name="channel">The channel to use to make remote calls.</param>

@@ -331,16 +331,6 @@ Partial Public Class MyriadLog
 
 #Region "Read single items"
     ''' <summary>
-    ''' ExactItem reads the reference itself, and NextItem and PreviousItem read its neighbour
-    ''' in log order.
-    ''' </summary>
-    Private Enum ReadSingleItemPositionEnum
-        ExactItem
-        NextItem
-        PreviousItem
-    End Enum
-
-    ''' <summary>
     ''' Reads a single item from the database based on the reference
     ''' </summary>
     ''' <param name="startReference">log reference to start read from</param>

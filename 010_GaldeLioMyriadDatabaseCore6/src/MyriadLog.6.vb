@@ -341,11 +341,6 @@ Private Sub CheckAndLimitRejectedItems(item As LogItem)
 End Sub
 
 
-Private Class GroupedByRules
-    Public RuleNumber As Rules.RuleBase.RuleNumberEnum
-    Public RejectedItems As List(Of RejectedItem)
-End Class
-
 ''' <summary>
 ''' Ordered by ascending group size, which the even split in CheckAndLimitRejectedItems depends on.
 ''' Take then keeps each rule's items in their original order.

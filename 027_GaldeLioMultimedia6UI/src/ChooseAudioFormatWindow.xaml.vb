@@ -24,7 +24,7 @@ Partial Friend Class ChooseAudioFormatWindow
 
     End Sub
 
-    Private _FormatChooserSectionFlags As AudioFormat.FormatChooserSectionEnum = AudioFormat.FormatChooserSectionEnum.All
+    Private _FormatChooserSectionFlags As AudioFormat.FormatChooserSectionEnum = AudioFormat.FormatChooserSectionEnum.FF_ALL
 
     Friend Sub SetSectionFlags(ByVal flags As AudioFormat.FormatChooserSectionEnum)
         Me._FormatChooserSectionFlags = flags
@@ -36,21 +36,21 @@ Partial Friend Class ChooseAudioFormatWindow
 
     Public ReadOnly Property CanEditChannels As Boolean
         Get
-            Return (Me._FormatChooserSectionFlags And AudioFormat.FormatChooserSectionEnum.Channels) <> 0
+            Return (Me._FormatChooserSectionFlags And AudioFormat.FormatChooserSectionEnum.FF_CHANNELSELECTION) <> 0
         End Get
     End Property
 
     Public ReadOnly Property CanEditBitRate As Boolean
         Get
-            Return (Me._FormatChooserSectionFlags And AudioFormat.FormatChooserSectionEnum.BitRate) <> 0
+            Return (Me._FormatChooserSectionFlags And AudioFormat.FormatChooserSectionEnum.FF_BITRATESELECTION) <> 0
         End Get
     End Property
 
     Public ReadOnly Property CanEditSampleRate As Boolean
         Get
             ' WMA9PRO always locks the sample rate, whatever the flags allow.
-            If (AudioFormatType = AudioFormat.FormatTypeEnum.WMA9PRO) Then Return False
-            Return (Me._FormatChooserSectionFlags And AudioFormat.FormatChooserSectionEnum.SampleRate) <> 0
+            If (AudioFormatType = AudioFormat.FormatTypeEnum.Wma) Then Return False
+            Return (Me._FormatChooserSectionFlags And AudioFormat.FormatChooserSectionEnum.FF_SAMPLERATESELECTION) <> 0
         End Get
     End Property
 
@@ -88,7 +88,7 @@ Partial Friend Class ChooseAudioFormatWindow
 
     Public Property AudioFormatType As AudioFormat.FormatTypeEnum
         Get
-            If _AudioFormat Is Nothing Then Return AudioFormat.FormatTypeEnum.MPEG
+            If _AudioFormat Is Nothing Then Return AudioFormat.FormatTypeEnum.Mp3
             Return _AudioFormat.FormatType
         End Get
         Set(value As AudioFormat.FormatTypeEnum)
@@ -154,8 +154,8 @@ Partial Friend Class ChooseAudioFormatWindow
                 ' WMA9PRO. Any other format gets the last listed rate.
                 If Not found Then
                     Select Case AudioFormatType
-                        Case AudioFormat.FormatTypeEnum.WMA9PRO
-                            Me.SelectedBitRate = AudioFormat.BitRateEnum.BITRATE_256
+                        Case AudioFormat.FormatTypeEnum.Wma
+                            Me.SelectedBitRate = AudioFormat.BitRateEnum.Br256Kbps
                         Case Else
                             ' Last needs GetValidBitrates to return at least one value.
                             Me.SelectedBitRate = list.Last.EnumValue

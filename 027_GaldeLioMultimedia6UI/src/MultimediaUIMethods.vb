@@ -22,7 +22,7 @@ Public Module MultimediaUIMethods
     ''' centre the window over an element.</remarks>
     Public Function ShowFormatChooser(ByVal format As AudioFormat, _
                                       Optional ByVal allowedFormatTypes As AudioFormat.FormatTypeEnum = AudioFormat.FormatTypeEnum.All, _
-                                      Optional ByVal flags As AudioFormat.FormatChooserSectionEnum = AudioFormat.FormatChooserSectionEnum.All) As Boolean
+                                      Optional ByVal flags As AudioFormat.FormatChooserSectionEnum = AudioFormat.FormatChooserSectionEnum.FF_ALL) As Boolean
         ' Nothing as the element is handed on unchanged to the centring overload.
         Return ShowFormatChooser(format, Nothing, allowedFormatTypes, flags)
     End Function
@@ -42,7 +42,7 @@ Public Module MultimediaUIMethods
     Public Function ShowFormatChooser(ByVal format As AudioFormat, _
                                       ByVal centerOverElement As FrameworkElement, _
                                       Optional ByVal allowedFormatTypes As AudioFormat.FormatTypeEnum = AudioFormat.FormatTypeEnum.All, _
-                                      Optional ByVal flags As AudioFormat.FormatChooserSectionEnum = AudioFormat.FormatChooserSectionEnum.All) As Boolean
+                                      Optional ByVal flags As AudioFormat.FormatChooserSectionEnum = AudioFormat.FormatChooserSectionEnum.FF_ALL) As Boolean
         ' Both flag values are logged in hex, e.g. 255 logs as &HFF.
         ___BRDebug.EnterMethod("AllowedFormatTypes: &H" & Hex(allowedFormatTypes) & ", &H" & Hex(flags))
         Dim result As Boolean

@@ -11,7 +11,6 @@ namespace LanviVia
 	[ComImport()]
 	[Guid("0DF1DFF3-1CC4-40EA-8ED4-6CCC2B0ED970")]
 	[CoClass(typeof(AudioEditor2Class))]
-	[ComSourceInterfaces("LanviVia._IAudioEditor2Events\0\0")]
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	public interface AudioEditor2 : IAudioEditor2
 	{
@@ -102,7 +101,7 @@ namespace LanviVia
 	[ComSourceInterfaces("LanviVia._IAudioEditor2Events\0\0")]
 	[Guid("0DF1DFF3-1CC4-40EA-8ED4-6CCC2B0ED970")]
 	[ClassInterface(ClassInterfaceType.None)]
-	public class AudioEditor2Class : IAudioEditor2, AudioEditor2, _IAudioEditor2Events_Event
+	public partial class AudioEditor2Class : IAudioEditor2, AudioEditor2, _IAudioEditor2Events_Event
 	{
 		/// <summary>
 		/// The runtime forwards every InternalCall extern in this class to the COM object through
@@ -280,7 +279,7 @@ namespace LanviVia
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[Guid("FF4A9B31-939C-4F11-94C2-7160DEB110FF")]
 	[ClassInterface(ClassInterfaceType.None)]
-	public class AudioEditor2DeviceLineClass : IAudioEditor2DeviceLine, AudioEditor2DeviceLine
+	public partial class AudioEditor2DeviceLineClass : IAudioEditor2DeviceLine, AudioEditor2DeviceLine
 	{
 		/// <summary>
 		/// The getter and setter share DispId 8, which makes them one indexed COM property keyed by
@@ -310,7 +309,7 @@ namespace LanviVia
 	[ClassInterface(ClassInterfaceType.None)]
 	[Guid("86C1C8A6-A095-4106-B0F9-BD8B67705FFE")]
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
-	public class AudioEditor2FileFormatClass : IAudioEditor2FileFormat, AudioEditor2FileFormat
+	public partial class AudioEditor2FileFormatClass : IAudioEditor2FileFormat, AudioEditor2FileFormat
 	{
 		/// <summary>
 		/// The bool result is returned by the component, not computed here.
@@ -433,7 +432,7 @@ namespace LanviVia
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[Guid("A39E1025-A7D5-4A42-B17C-4E358433B3FE")]
 	[ClassInterface(ClassInterfaceType.None)]
-	public class AudioEditor2FileInfoClass : IAudioEditor2FileInfo, AudioEditor2FileInfo
+	public partial class AudioEditor2FileInfoClass : IAudioEditor2FileInfo, AudioEditor2FileInfo
 	{
 		/// <summary>
 		/// The genre code is a short, and the text comes back as a BSTR marshaled to string.
@@ -451,7 +450,7 @@ namespace LanviVia
 	[Guid("25FE8767-2462-4A4C-8FB8-C50128210777")]
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[ClassInterface(ClassInterfaceType.None)]
-	public class AudioEditor2LameEncClass : IAudioEditor2LameEnc, AudioEditor2LameEnc
+	public partial class AudioEditor2LameEncClass : IAudioEditor2LameEnc, AudioEditor2LameEnc
 	{
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(1)]
@@ -477,7 +476,7 @@ namespace LanviVia
 	[Guid("00137744-048B-492E-8A6B-372B22EE45A5")]
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[ClassInterface(ClassInterfaceType.None)]
-	public class AudioEditor2MarkersClass : IAudioEditor2Markers, AudioEditor2Markers
+	public partial class AudioEditor2MarkersClass : IAudioEditor2Markers, AudioEditor2Markers
 	{
 		/// <summary>
 		/// Note defaults to an empty string. Position and Length are ints, like the other sample
@@ -499,7 +498,7 @@ namespace LanviVia
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
 	[ClassInterface(ClassInterfaceType.None)]
 	[Guid("ED1CE968-9A9C-41EB-839A-3C80959C2A33")]
-	public class AudioEditor2PositionClass : IAudioEditor2Position, AudioEditor2Position
+	public partial class AudioEditor2PositionClass : IAudioEditor2Position, AudioEditor2Position
 	{
 		/// <summary>
 		/// The input is an int named Millisec and the result an int. Values that do not fit in 32
@@ -528,7 +527,7 @@ namespace LanviVia
 	[ClassInterface(ClassInterfaceType.None)]
 	[Guid("47AAFCDA-93C3-46AE-9B14-DDD85E6A9539")]
 	[TypeLibType(TypeLibTypeFlags.FCanCreate)]
-	public class AudioEditor2ScaleClass : IAudioEditor2Scale, AudioEditor2Scale
+	public partial class AudioEditor2ScaleClass : IAudioEditor2Scale, AudioEditor2Scale
 	{
 		/// <summary>
 		/// The "let_" prefix with SpecialName binds this to the COM property-put (by value)

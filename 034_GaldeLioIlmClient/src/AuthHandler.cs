@@ -17,7 +17,7 @@ namespace GaldeLio.IlmClient
     /// </summary>
     public sealed class AuthHandler : DelegatingHandler
     {
-        private const string TokenEndpoint = "https://auth.prd.ilikemusic.com/realms/ilm-realm/protocol/openid-connect/token";
+        public static string TokenEndpoint { get; set; } = "https://auth.prd.ilikemusic.com/realms/ilm-realm/protocol/openid-connect/token";
         private const string ClientId = "YOUR_CLIENT_ID";
 
         private readonly IlmCredentials _creds;

@@ -383,12 +383,12 @@ Namespace AudioMonitorCore6
                     client.Send(mymessage)
                 Catch ex As Exception
                     ' failed to send email message
-                    ReportError("Failed to send silence Email", ex, True, False)
+                    ___BRDebug.ReportError("Failed to send silence Email", ex, True, False)
                 End Try
 
             Catch ex As Exception
                 ' failed to prepare email message
-                ReportError("Failed to prepare silence Email", ex, True, False)
+                ___BRDebug.ReportError("Failed to prepare silence Email", ex, True, False)
             End Try
         End Using
     End Sub

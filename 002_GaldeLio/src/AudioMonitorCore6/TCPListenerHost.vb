@@ -176,6 +176,7 @@ Friend Class TCPListenerHost
       Starting
       Started
       Stopping
+      NotSet
    End Enum
    Private _Status As StatusEnum = StatusEnum.Stopped
    Property Status As StatusEnum

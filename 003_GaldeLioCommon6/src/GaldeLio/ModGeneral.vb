@@ -1094,6 +1094,16 @@ Imports System.Text.RegularExpressions
             ' Convert.ToInt32 throws for enum values outside the Int32 range.
             Return Convert.ToInt32(enumValue).ToString(CultureInfo.InvariantCulture)
         End Function
+        ''' <summary>
+        ''' An enum member widens both to [Enum] and to the numeric types above; this overload
+        ''' takes it first and hands it to the [Enum] one.
+        ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
+        Public Function ToInvariantString(Of T As Structure)(ByVal value As T) As String
+            Dim boxed As Object = value
+            If TypeOf boxed Is [Enum] Then Return ToInvariantString(DirectCast(boxed, [Enum]))
+            Return Convert.ToString(boxed, CultureInfo.InvariantCulture)
+        End Function
         Public Function ToLongDateTimeString(dt As DateTime) As String
             Return String.Format("{0} {1}", dt.ToLongDateString, dt.ToLongTimeString)
         End Function

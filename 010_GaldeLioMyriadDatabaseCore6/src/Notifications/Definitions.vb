@@ -90,6 +90,20 @@ Namespace Notifications
         PublishAlbumTaskFailed = Constants.MYRIADTASK_NOTIFICATIONTYPE_BASE + 1 ' Dedicated to Publishing Albums task
         CloseAlbumTaskFailed = Constants.MYRIADTASK_NOTIFICATIONTYPE_BASE + 2   ' Dedicated to Clossing a Album task
 
+        ' Members the callers use with the numbers the other copy of this enum fixed
+        <System.ComponentModel.Description("AI Voice Links: New audio creation failed")> AiVoiceLinkGenerateMediaFailed = 111122
+        <System.ComponentModel.Description("AI Voice Links: New audio created")> AiVoiceLinkGenerateMediaSuccess = 111121
+        <System.ComponentModel.Description("Myriad AutoImporter: Import Failed (will retry)")> AutoImporterImportRetryable = 200111
+        <System.ComponentModel.Description("Myriad AutoImporter: Imported Successfully")> AutoImporterImportSuccess = 200101
+        <System.ComponentModel.Description("Myriad Task: Finished")> MyriadTaskFinished = 500121
+        <System.ComponentModel.Description("Myriad Task: Started Successfully")> MyriadTaskStarted = 500101
+        <System.ComponentModel.Description("Myriad Schedule: Myriad removed old hours")> ScheduleAutoRemovedOldEntries = 109141
+        <System.ComponentModel.Description("Myriad Schedule: Myriad auto-scheduled/imported Adverts")> ScheduleAutoScheduledAdverts = 109161
+        <System.ComponentModel.Description("Myriad Schedule: Myriad emergency scheduled Adverts")> ScheduleEmergencyScheduledAdverts = 109171
+        <System.ComponentModel.Description("Myriad Schedule: Myriad removed old hours to be replaced")> ScheduleOverwritingHours = 109145
+        <System.ComponentModel.Description("Myriad Schedule: User removed scheduled hours")> ScheduleUserRemovedHours = 109149
+        <System.ComponentModel.Description("Myriad Schedule: User scheduled Adverts")> ScheduleUserScheduledAdverts = 109151
+
     End Enum
 
 

@@ -93,7 +93,7 @@ Namespace SmartInfo.Weather
 
       ' The forecast elements are taken in document order, one paragraph each after the summary.
       Dim periods As IEnumerable(Of XElement) = XDocument.Parse(xmlText).XPathSelectElements("//siteData/forecastGroup/forecast")
-      If settings.Period = StationSettings.CanadaPeriodEnum.TodayOnly Then
+      If settings.Period = StationSettings.CanadaMSCPeriodEnum.CurrentDay Then
         ' TodayOnly keeps just the first two forecast elements.
         periods = periods.Take(2)
       End If

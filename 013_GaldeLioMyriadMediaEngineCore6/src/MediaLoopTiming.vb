@@ -1,0 +1,86 @@
+' A loop within a media item: the span played over again, with its caption, how many times it
+' loops and whether the end of the loop jumps to the end of the item. Written from its callers.
+Imports System.Runtime.Serialization
+Imports System.Xml.Linq
+
+<DataContract>
+Public Class MediaLoopTiming
+  Inherits MediaTiming
+
+  Public Sub New()
+  End Sub
+
+  Public Sub New(start As TimeSpan, ByVal [end] As TimeSpan)
+    MyBase.New(start, [end])
+  End Sub
+
+  <DataMember(EmitDefaultValue:=False)>
+  Public Property Caption As String
+    Get
+      Return _Caption
+    End Get
+    Set(value As String)
+      If _Caption IsNot Nothing AndAlso _Caption.Equals(value) Then Exit Property
+      _Caption = value
+      NotifyPropertyChanged("Caption")
+    End Set
+  End Property
+  Private _Caption As String = ""
+
+  <DataMember(EmitDefaultValue:=False)>
+  Public Property MaxLoops As Integer
+    Get
+      Return _MaxLoops
+    End Get
+    Set(value As Integer)
+      If _MaxLoops.Equals(value) Then Exit Property
+      _MaxLoops = value
+      NotifyPropertyChanged("MaxLoops")
+    End Set
+  End Property
+  Private _MaxLoops As Integer
+
+  <DataMember(EmitDefaultValue:=False)>
+  Public Property JumpToEnd As Boolean
+    Get
+      Return _JumpToEnd
+    End Get
+    Set(value As Boolean)
+      If _JumpToEnd.Equals(value) Then Exit Property
+      _JumpToEnd = value
+      NotifyPropertyChanged("JumpToEnd")
+    End Set
+  End Property
+  Private _JumpToEnd As Boolean
+
+  Public Overrides Function HasSettings() As Boolean
+    Return MyBase.HasSettings() OrElse _MaxLoops <> 0 OrElse _JumpToEnd OrElse Not String.IsNullOrEmpty(_Caption)
+  End Function
+
+  Public Overrides Function GetXml() As XElement
+    Dim xml = MyBase.GetXml()
+    xml.Name = XName.Get("loopInfo")
+    xml.Add(If(String.IsNullOrWhiteSpace(_Caption), Nothing, _Caption.ToXElementCData("caption")))
+    xml.Add(_MaxLoops.ToXElement("maxLoops"))
+    xml.Add(If(_JumpToEnd, _JumpToEnd.ToXElement("jumpToEnd"), Nothing))
+    Return xml
+  End Function
+
+  Public Overrides Function SetXml(loopX As XElement) As Boolean
+    If Not MyBase.SetXml(loopX) Then Return False
+    Caption = ReadSettingFromXml(loopX, "caption", "")
+    MaxLoops = ReadSettingFromXml(loopX, "maxLoops", 0)
+    JumpToEnd = ReadSettingFromXml(loopX, "jumpToEnd", False)
+    Return True
+  End Function
+
+  Public Overrides Function Equals(obj As Object) As Boolean
+    Dim other = TryCast(obj, MediaLoopTiming)
+    If other Is Nothing OrElse Not MyBase.Equals(obj) Then Return False
+    Return _MaxLoops = other._MaxLoops AndAlso _JumpToEnd = other._JumpToEnd AndAlso String.Equals(_Caption, other._Caption)
+  End Function
+
+  Public Overrides Function GetHashCode() As Integer
+    Return MyBase.GetHashCode()
+  End Function
+End Class

@@ -1,0 +1,6 @@
+// Stands in for the XAML namespace mapping of Telerik UI for WPF's input controls, which the package
+// registry does not serve.
+using System.Windows.Markup;
+
+[assembly: XmlnsDefinition("http://schemas.telerik.com/2008/xaml/presentation", "Telerik.Windows.Controls")]
+[assembly: XmlnsDefinition("http://schemas.telerik.com/2008/xaml/presentation/input", "Telerik.Windows.Controls")]
