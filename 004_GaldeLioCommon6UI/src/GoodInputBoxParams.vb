@@ -10,6 +10,23 @@ Public Class GoodInputBoxParams
         Numbers = 1
         FilenameOnly = 2
         FloatNumbers = 3
+        Alphanumeric = 4
+        IcAllCharsExceptComma = 5
+        LettersNumbersHyphensUnderscores = 6
+        ' Other names callers give the same rules.
+        All = AnyText
+        AllChars = AnyText
+        Any = AnyText
+        None = AnyText
+        NoRestriction = AnyText
+        TextAllowed = AnyText
+        NumbersOnly = Numbers
+        Numeric = Numbers
+        _Numeric = Numbers
+        NumberedCharacters = Numbers
+        File = FilenameOnly
+        FileName = FilenameOnly
+        _ValidFileName = FilenameOnly
     End Enum
 
     Sub New()
@@ -48,6 +65,13 @@ Public Class GoodInputBoxParams
                 ' Use our regular expression to determine whether this input only has valid filename characters
                 Dim _NotFileReg As New Regex("[^\s\w\.@-]")
                 Return Not _NotFileReg.IsMatch(text)
+
+            Case ValidCharsEnum.Alphanumeric
+                Return New Regex("^[A-Za-z0-9]*$").IsMatch(text)
+            Case ValidCharsEnum.IcAllCharsExceptComma
+                Return Not text.Contains(",")
+            Case ValidCharsEnum.LettersNumbersHyphensUnderscores
+                Return New Regex("^[\w-]*$").IsMatch(text)
 
             Case Else
                 Return True

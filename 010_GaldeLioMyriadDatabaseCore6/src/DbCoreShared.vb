@@ -29,10 +29,6 @@ Partial Public Class DbCoreShared
     Public Const QAE_RECALC_THRESHOLD As Single = 0.15F
     Public Const QAE_RECALC_IT_THRESHOLD As Single = 2.0F
 
-    Private Const CRYPTO_PASSWORD As String = "CRYPTO_PASSWORD_PLACEHOLDER"
-    Private Const CRYPTO_SALT As String = "CRYPTO_SALT_PLACEHOLDER"
-    Private Const CRYPTO_INIT_VECTOR As String = "CRYPTO_IV_PLACEHOLDER"
-
     ''' <summary>
     ''' Gets a new instance of a synthetic category attribute used for 'category for items that don't fit' in a logged schedule.
     ''' </summary>

@@ -165,6 +165,39 @@ Partial Public Class StationSettings
         Custom2
     End Enum
 
+    Public Class InternetServicesSettings
+        Public Property LocationLatitude As Decimal = 51.507351D
+        Public Property LocationLongitude As Decimal = -0.127758D
+    End Class
+
+    Public Class LibrarySettings
+        Public Property ItemHistoryDisplayDays As Integer = 28
+        Public Property UseRecentPlayWarningThreshold As Boolean
+        Public Property RecentPlayWarningThreshold As TimeSpan = TimeSpan.FromHours(2)
+    End Class
+
+    Public Class SmartInfoSettings
+
+        Public Class CustomTabSettings
+            Public Class RssSettingsClass
+                Public Property Url As String
+            End Class
+
+            Public Property Caption As String = "Custom"
+            Public Property Provider As CustomTabProviderEnum = CustomTabProviderEnum.None
+            Public Property RssSettings As RssSettingsClass
+        End Class
+
+        Public Property CustomTab1 As New CustomTabSettings
+
+        Public ReadOnly Property HasCustomTab1Provider As Boolean
+            Get
+                Return CustomTab1 IsNot Nothing AndAlso CustomTab1.Provider <> CustomTabProviderEnum.None
+            End Get
+        End Property
+
+    End Class
+
     Partial Public Class WeatherSettings
         Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
@@ -204,7 +237,7 @@ Partial Public Class StationSettings
         Public Class UkMetOfficeSettingsClass
             Public Property MetOfficeWeatherSiteId As Integer
             Public Property DataHubApiKey As String = ""
-            Public Property ForecastPeriod As UKMetOfficePeriodEnum
+            Public Property ForecastPeriod As GaldeLio.MyriadCore6.UKMetOfficePeriodEnum
             Public Property DailyDaysAhead As Integer = 3
             Public Property WeatherUnits As WeatherUnitsEnum = WeatherUnitsEnum.British
         End Class
@@ -234,6 +267,60 @@ Partial Public Class StationSettings
             ''' One or more feed addresses, separated by ";".
             ''' </summary>
             Public Property Urls As String = ""
+        End Class
+
+        Partial Public Class NationalHighwaysSettingsClass
+            Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+            Public Property SubscriptionKey As String
+                Get
+                    Return _SubscriptionKey
+                End Get
+                Set(value As String)
+                    _SubscriptionKey = value
+                    RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("SubscriptionKey"))
+                End Set
+            End Property
+
+            Public Property IncidentRadiusKm As Integer
+                Get
+                    Return _IncidentRadiusKm
+                End Get
+                Set(value As Integer)
+                    _IncidentRadiusKm = value
+                    RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("IncidentRadiusKm"))
+                End Set
+            End Property
+
+            Public Property RefreshIntervalMins As Integer
+                Get
+                    Return _RefreshIntervalMins
+                End Get
+                Set(value As Integer)
+                    _RefreshIntervalMins = value
+                    RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("RefreshIntervalMins"))
+                End Set
+            End Property
+
+            Public Property NumberOfDays As Integer
+                Get
+                    Return _NumberOfDays
+                End Get
+                Set(value As Integer)
+                    _NumberOfDays = value
+                    RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("NumberOfDays"))
+                End Set
+            End Property
+
+            Public Property IncludeTFLStatus As Boolean
+                Get
+                    Return _IncludeTFLStatus
+                End Get
+                Set(value As Boolean)
+                    _IncludeTFLStatus = value
+                    RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("IncludeTFLStatus"))
+                End Set
+            End Property
         End Class
 
         Public Class HERETrafficSettingsClass

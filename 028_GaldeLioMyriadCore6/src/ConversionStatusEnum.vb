@@ -6,4 +6,9 @@ Public Enum ConversionStatusEnum
     Working = 1
     Failed = 2
     Completed = 3
+
+    ' Members the callers use, numbered on from the ones above.
+    Complete = 4
+    InProgress = 5
+
 End Enum

@@ -7,4 +7,16 @@ Public Enum CueSheetFormatEnum
     DAO = 2
     PlayoutONE = 3
     CueSheet = 4
+
+    ' Members the callers use, numbered on from the ones above.
+    CDStandardIndex = 5
+    CDStandardTrack = 6
+    CSV = 7
+    CueSheetRCSBD = 8
+    GaldeLioItemType = 9
+    NoCueSheet = 10
+    None = 11
+    REAPER = 12
+    ecLog = 13
+
 End Enum

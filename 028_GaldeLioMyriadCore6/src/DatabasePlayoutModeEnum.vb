@@ -11,5 +11,15 @@ Public Enum DatabasePlayoutModeEnum
     ''' </summary>
     ThirdParty = STREAMBASE
 
+    ' Members the callers use, numbered on from the ones above.
+    Disabled = 4097
+    External = 4098
+    FileBasedFirstThenVaultOrNonlinear = 4099
+    HybridSmoothStream = 4100
+    Live = 4101
+    Normal = 4102
+    OneContent = 4103
+    VaultOrNonlinearOnly = 4104
+    VerifyChecksumBeforePlayout = 4105
 
 End Enum

@@ -26,4 +26,9 @@ Public Enum ItemStatusFlags
     '[Unused]                   '0000 0000 0000 0000    0000 0000 0000 0010
     '[Unused]                   '0000 0000 0000 0000    0000 0000 0000 0001
 
+    ' Members the callers use, numbered on from the ones above.
+    Active = 1
+    Inactive = 2
+    None = Normal
+
 End Enum

@@ -45,5 +45,37 @@ Public Enum LogFileTypeEnum
 
     WideOrbitAfrLog = &H4A7           '1191
 
+    ' Members the callers use, numbered on from the ones above.
+    Advertising = 1192
+    ArchiveMyBroadcaster = 1193
+    BCSLog = 1194
+    CsvIdLog = 1195
+    Dpl = 1196
+    ErrorOrUnknown = 1197
+    IdLog = 1198
+    Log = 1199
+    Mml = 1200
+    Mmlj = 1201
+    MyBroadcasterLogCsv = 1202
+    MyBroadcasterLogRCSXML = 1203
+    MyriadAdvertsLog = 1204
+    MyriadCsv = 1205
+    MyriadLog = 1206
+    MyriadMainLogV1 = 1207
+    MyriadMainLogV2 = 1208
+    MyriadMainLogXML = 1209
+    MyriadMainLogXMLPreviewUnscheduled = 1210
+    MyriadMusicMixDropList = 1211
+    P1MusicLog = 1212
+    RCSBreaksXML = 1213
+    RCSOnAirLog = 1214
+    RCSXMLLog = 1215
+    Schedule = 1216
+    ScheduleSchema = 1217
+    Serial = 1218
+    SimianInternational = 1219
+    Sonar30 = 1220
+    SoundFirePdf = 1221
+    XMLPlaylist = 1222
 
 End Enum

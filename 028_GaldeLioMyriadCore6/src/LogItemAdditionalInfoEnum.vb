@@ -31,5 +31,35 @@ Public Enum LogItemAdditionalInfoEnum
 
     Full = &HFFFF               '1111 1111 1111 1111
 
+    ' Members the callers use, numbered on from the ones above.
+    AdditionalInfoEnumFix = 1
+    All = Full
+    AllInformation = Full
+    AlwaysShowNotes = 16
+    Artist = 32
+    BroadcastLogItemAddons = 64
+    CartNumber = 128
+    Categories = 512
+    Client = 1024
+    [End] = 2048
+    ExternalSchedulerData = 4096
+    ExtraTimings = 8192
+    FirstNoteReference = 16384
+    Information = 32768
+    ItemNotes = 65536
+    LiveDataSet = 131072
+    MediaAndScheduled = 262144
+    MediaExternalReference = 524288
+    MediaFilenames = 1048576
+    MediaLibrary = 2097152
+    MediaSong = 4194304
+    Minimum = 8388608
+    NoteReferences = 16777216
+    Notes = 33554432
+    QaeMedItemLoadInfo = 67108864
+    SegueInfo = 134217728
+    SequenceTypeName = 268435456
+    SerialNumberInformation = 536870912
+    Title = 1073741824
 
 End Enum

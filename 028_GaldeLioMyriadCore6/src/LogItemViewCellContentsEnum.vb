@@ -11,4 +11,11 @@ Public Enum LogItemViewCellContentsEnum
     ''' MediaItemDescription is &amp;H65 = 101, well apart from the basic fields 1 to 4.
     ''' </summary>
     <Description("Item Description (Media Item)")> MediaItemDescription = &H65
+
+    ' Members the callers use, numbered on from the ones above.
+    Description = 102
+    Length = 103
+    StartId = 104
+    Unknown = 105
+
 End Enum

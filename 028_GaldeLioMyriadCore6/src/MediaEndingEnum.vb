@@ -10,4 +10,30 @@ Public Enum MediaEndingEnum
     <Description("Sustain")> Sustain = 4
     <Description("Slow fade")> SlowFade = 8
 
+    ' Members the callers use, numbered on from the ones above.
+    Auto = 9
+    Cold = 10
+    Cut = 11
+    [Default] = 12
+    Eom = 13
+    Fade = 14
+    FadeAndExtro = 15
+    Fast = 16
+    InfinityIntro = 17
+    LiveFade = 18
+    LongFade = 19
+    None = 20
+    NotSet = 21
+    QuickFade = 22
+    ShortFadeSmooth = 23
+    SoftStart = 24
+    Timesout = 25
+    ToNext = 26
+    Track_C = 27
+    Track_F = 28
+    Track_LF = 29
+    Undefined = 30
+    Unknown = 31
+    UseItemAttribute = 32
+
 End Enum

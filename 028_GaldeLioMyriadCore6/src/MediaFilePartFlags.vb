@@ -7,4 +7,10 @@ Public Enum MediaFilePartFlags
     Start = &H2&  '2
     [End] = &H4&  '4
     Full = &H8&   '8
+
+    ' Members the callers use, numbered on from the ones above.
+    PreviewExtro = 8
+    PreviewIntro = 16
+    PreviewMain = 32
+
 End Enum

@@ -2,7 +2,7 @@
 ''' Flags enum. Requests combine with Or, e.g. HasNotes Or FullNotes = 12.
 ''' </summary>
 <Flags>
-Public Enum MediaItemAdditionalInfoEnum
+Public Enum MediaItemAdditionalInfoEnum As Long
     None = 0                    '0000 0000 0000 0000    0000 0000 0000 0000
 
     '[Unused]                   '0000 0000 0000 0000    0000 0000 0000 0001
@@ -39,6 +39,95 @@ Public Enum MediaItemAdditionalInfoEnum
     ''' </summary>
     Full = &HFFFF&              '0000 0000 0000 0000 1111 1111 1111 1111
 
+    ' Members the callers use, numbered on from the ones above.
+    ALL = Full
+    AccessedBy = 1
+    AlbumData = Album
+    AlbumId = Album
+    AlbumInfo = Album
+    AlbumTitle = Album
+    AlbumTitles = Album
+    AllAttributesStations = PerStationAllAttributes
+    AllInfo = Full
+    AllReadWrite = 2
+    AllRulesAttributes = 65536
+    ArtistNames = 131072
+    Artists = 262144
+    Attributes = FullAttributes
+    AttributesFull = FullAttributes
+    AudioFormat = MediaFormat
+    BasicItemFullInfo = 524288
+    BinningLegacyData = 1048576
+    Categories = FirstCategory
+    ChartTitles = 2097152
+    CopyrightArtists = Copyright
+    CopyrightInfo = Copyright
+    Cues = 4194304
+    DeleteDateInfo = AllDates
+    DeleteReason = 8388608
+    DeletedDate = AllDates
+    DeletedDateTime = AllDates
+    DiffusionsData = 16777216
+    Enhanced = 33554432
+    Fades = 67108864
+    FilePaths = 134217728
+    ForPreview = 268435456
+    FoundInDirectory = 536870912
+    GetMoreInfo = 1073741824
+    GetQuickLog = 2147483648L
+    GetSongCompositionQuick = 4294967296L
+    GroupContent = 8589934592L
+    HasImageLocations = AllImages
+    HotKeys = 17179869184L
+    Image = FirstImage
+    ImageAlbumDetails = Album
+    ImageLocations = AllImages
+    ImageLocationsNoVisualisations = AllImages
+    Images = AllImages
+    IncludeCoreAttributes = FullAttributes
+    IncludeItemAttributes = FullAttributes
+    IncludeMetadata = 34359738368L
+    IncludeVoiceTracks = 68719476736L
+    ItemAttributes = FullAttributes
+    ItemData = 137438953472L
+    ItemInTrashCan = 274877906944L
+    ItemInfo = 549755813888L
+    ItemMetaData = 1099511627776L
+    ItemNotes = HasNotes
+    ItemSchedule = ItemScheduling
+    Levels = 2199023255552L
+    Link = 4398046511104L
+    LoadItemAttributes = FullAttributes
+    LoadItemSchedulingBasic = ItemScheduling
+    Location = 8796093022208L
+    MediaCopyright = Copyright
+    MusicBrainzId = 17592186044416L
+    NoteDocuments = FullNotes
+    Notes = HasNotes
+    NotesFull = FullNotes
+    NotesInfo = HasNotes
+    [Nothing] = None
+    OriginalMediaLocation = 35184372088832L
+    OrphanedMediaItems = 70368744177664L
+    PacketItemInUseCount = 140737488355328L
+    PerStationAttrs = PerStationAllAttributes
+    PerStationCategories = FirstCategory
+    Pointers = 281474976710656L
+    ProductionEpisodes = 562949953421312L
+    ReadExtendedCodes = 1125899906842624L
+    Release = 2251799813685248L
+    Scheduling = ItemScheduling
+    Song = 4503599627370496L
+    Status = 9007199254740992L
+    TechAndPlayrecCountLastSubcatSecondaryMedia = 18014398509481984L
+    TrackCommands = 36028797018963968L
+    Usage = 72057594037927936L
+    _All = Full
+    _Attributes = FullAttributes
+    _RelatedMediaItems = 144115188075855872L
+    includeAttributes = FullAttributes
+    includeSchedulingAfterDate = ItemScheduling
+
 End Enum
 
 ''' <summary>
@@ -50,5 +139,8 @@ Public Enum MediaItemExtraInfoEnum
     None = 0                    '0000 0000 0000 0000    0000 0000 0000 0000
 
     MostRecentPlay = &H1&
+
+    ' Members the callers use, numbered on from the ones above.
+    _None = None
 
 End Enum

@@ -64,4 +64,44 @@ Public Enum MediaItemTimingPointsEnum
     ''' </summary>
     <Description("Now Playing Max")> NowPlayingItemMax = &HBB7&  '2999
 
+    ' Members the callers use, numbered on from the ones above.
+    BackTiming = 3000
+    EndPoint = 3001
+    ExtroEnd = 3002
+    ExtroStart = 3003
+    ExtroStartMarker = 3004
+    FirstLoopStart = 3005
+    HookEnd = 3006
+    HookInfo = 3007
+    HookMarker = 3008
+    HookPoint = 3009
+    HookStart = 3010
+    IntroEnd = 3011
+    IntroEndMarker = 3012
+    IntroFinishPoint = 3013
+    IntroIn = 3014
+    IntroItem = 3015
+    IntroMidMarker = 3016
+    IntroMidTimingInfo = 3017
+    IntroMiddle = 3018
+    IntroSevenTeen = 3019
+    IntroStart = 3020
+    IntroStartPoint = 3021
+    IntroTimingInfo = 3022
+    IntroZero = 3023
+    LoopAllSections = 3024
+    LoopInfo = 3025
+    LoopInfoStartMax = 3026
+    LoopInfoStartMin = 3027
+    LoopMarker = 3028
+    NowPlayingInfo = 3029
+    NowPlayingItemMarker = 3030
+    NpInfoStartMax = 3031
+    NpInfoStartMin = 3032
+    Outro = 3033
+    Start = 3034
+    StartPoint = 3035
+    StopPlay = 3036
+    Talk = 3037
+
 End Enum

@@ -13,4 +13,7 @@ Public Enum MediaItemTypeFilterEnum
     NewsMedia = MyriadItemTypes.NewsMedia
     VoiceLink = MyriadItemTypes.VoiceLink
 
+    ' Members the callers use, numbered on from the ones above.
+    All = AllItems
+
 End Enum

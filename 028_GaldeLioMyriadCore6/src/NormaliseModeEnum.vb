@@ -10,4 +10,9 @@ Public Enum NormaliseModeEnum
     <Description("No normalisation")> <EnumOrder(Order:=0)> Disabled = -1
     <Description("Peak normalise")> <EnumOrder(Order:=1)> Peak = 0
     <Description("RMS normalise")> <EnumOrder(Order:=2)> RMS = 1
+
+    ' Members the callers use, numbered on from the ones above.
+    DatabaseLevels = 2
+    Off = 3
+
 End Enum

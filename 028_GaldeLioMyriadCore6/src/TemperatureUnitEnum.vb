@@ -5,4 +5,9 @@ Public Enum TemperatureUnitEnum
     ''' </summary>
     <Description("°C")> Celsius = 0
     <Description("°F")> Fahrenheit = 1
+
+    ' Members the callers use, numbered on from the ones above.
+    C = 2
+    F = 3
+
 End Enum

@@ -9,4 +9,8 @@ Public Enum VisibilityUnitEnum
 
     <Description("feet")>
     Feet = 1
+
+    ' Members the callers use, numbered on from the ones above.
+    Meters = 2
+
 End Enum

@@ -13,4 +13,10 @@ Public Enum WindSpeedUnitEnum
 
     <Description("m/s")>
     MetresPerSecond = 2
+
+    ' Members the callers use, numbered on from the ones above.
+    KilometersPerHour = 3
+    KilometresPerHour = 4
+    MilesPerHour = 5
+
 End Enum

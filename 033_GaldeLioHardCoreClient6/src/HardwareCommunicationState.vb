@@ -10,4 +10,8 @@ Public Enum HardwareCommunicationState
     Closed
     Faulted
 
+    ' Members the callers use, numbered on from the ones above.
+    Connected = Opened
+    Unavailable = 6
+
 End Enum

@@ -9,4 +9,20 @@ Public Enum HardwareLineStateEnum
     Flash
     Pulse
 
+    ' Members the callers use, numbered on from the ones above.
+    Activated = [Set]
+    Active = [Set]
+    Available = 4
+    Deactivated = Clear
+    FaderStart = 5
+    High = [Set]
+    Inactive = Clear
+    Low = Clear
+    Off = Clear
+    Offline = 6
+    [On] = [Set]
+    Pending = 7
+    Play = 8
+    Standby = 9
+
 End Enum

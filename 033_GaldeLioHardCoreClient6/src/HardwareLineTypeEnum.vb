@@ -8,4 +8,10 @@ Public Enum HardwareLineTypeEnum
     Output
     InputOutput
 
+    ' Members the callers use, numbered on from the ones above.
+    Analogue = 4
+    DualSocket = 5
+    MediaOutput = 6
+    SingleTransition = 7
+
 End Enum

@@ -24,4 +24,8 @@ Public Enum HardwareReturnCodeEnum
     <Description("Heartbeat Line Not Registered")> HeartbeatLineNotRegistered = 115
     <Description("Timed Out")> TimedOut = 116
     <Description("Permission Denied")> PermissionDenied = 117
+
+    ' Members the callers use, numbered on from the ones above.
+    ConnectionSuccessful = OK
+
 End Enum

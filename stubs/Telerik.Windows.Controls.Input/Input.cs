@@ -78,9 +78,12 @@ namespace Telerik.Windows.Controls
         private void UpdateWatermark()
         {
             var watermark = WatermarkContent;
-            Background = string.IsNullOrEmpty(Text) && watermark != null
-                ? new VisualBrush(new TextBlock { Text = watermark.ToString(), Foreground = Brushes.Gray, Margin = new Thickness(2, 0, 0, 0) }) { AlignmentX = AlignmentX.Left, Stretch = Stretch.None }
-                : null;
+            if (watermark == null)
+                return;
+            if (string.IsNullOrEmpty(Text))
+                Background = new VisualBrush(new TextBlock { Text = watermark.ToString(), Foreground = Brushes.Gray, Margin = new Thickness(2, 0, 0, 0) }) { AlignmentX = AlignmentX.Left, AlignmentY = AlignmentY.Center, Stretch = Stretch.None };
+            else
+                ClearValue(BackgroundProperty);
         }
     }
 
@@ -145,9 +148,12 @@ namespace Telerik.Windows.Controls
         public bool IsReadOnly { get => (bool)GetValue(IsReadOnlyProperty); set => SetValue(IsReadOnlyProperty, value); }
         public CultureInfo Culture { get => (CultureInfo)GetValue(CultureProperty); set => SetValue(CultureProperty, value); }
 
+        public event SelectionChangedEventHandler SelectionChanged;
+
         protected override void OnSelectedDateChanged(SelectionChangedEventArgs e)
         {
             base.OnSelectedDateChanged(e);
+            SelectionChanged?.Invoke(this, e);
             var date = SelectedDate;
             var old = SelectedValue;
             if (date.HasValue && old.HasValue && date.Value.Date != old.Value.Date)

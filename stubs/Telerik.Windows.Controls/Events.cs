@@ -36,6 +36,14 @@ namespace Telerik.Windows.Controls
     public class RadSelectionChangedEventArgs : SelectionChangedEventArgs
     {
         public RadSelectionChangedEventArgs(RoutedEvent id, IList removedItems, IList addedItems) : base(id, removedItems, addedItems) { }
+
+        protected override void InvokeEventHandler(Delegate genericHandler, object genericTarget)
+        {
+            if (genericHandler is RadSelectionChangedEventHandler handler)
+                handler(genericTarget, this);
+            else
+                base.InvokeEventHandler(genericHandler, genericTarget);
+        }
     }
 
     public delegate void RadSelectionChangedEventHandler(object sender, RadSelectionChangedEventArgs e);

@@ -22,6 +22,15 @@ Namespace Connections
         ReplicationUi = 461
         AutomatedReplication = 471
         SplitSlave = 501
+
+        ' Members the callers use, numbered on from the ones above.
+        AnywhereServer = 502
+        AppRemoteReplication = 503
+        GaldeLio_MyriadSchedule = 504
+        MyriadPlayout = 505
+        Playout = 506
+        SecondaryPlayout = 507
+
     End Enum
 
 

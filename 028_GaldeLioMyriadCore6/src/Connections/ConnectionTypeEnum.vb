@@ -15,6 +15,22 @@ Namespace Connections
         MyriadOCP4 = 3 'old Commander
         <Description("Myriad OCP")> MyriadOCP6 = 4 'replaced Commander
         RemoteDatabase = 101
+
+        ' Members the callers use, numbered on from the ones above.
+        BasicConnection = 102
+        DbConnection = 103
+        Encoder = 104
+        None = 105
+        Ocp = 106
+        RemoteBroadcastManager = 107
+        RemoteSchedule = 108
+        Split = 109
+        Undefined = 110
+        VirtualDatabase = 111
+        eEncoder = 112
+        eOcpDisplayUnit = 113
+        eRemoteDatabase = 114
+
     End Enum
 
 End Namespace

@@ -66,6 +66,41 @@ Namespace Connections
 
         DirectoryItems = 4194304
 
+        ' Members the callers use, numbered on from the ones above.
+        DeleteTargetRange = 4
+        FromMyriad = 8
+        ReadSourceBackup = 32
+        ReplicateAllOrChangedMedia = 64
+        ReplicateArtistGroups = 262144
+        ReplicateArtistGroupsAllDirections = 524288
+        ReplicateChangedMediaItems = 8388608
+        ReplicateConfigurationFromRemoteServer = 16777216
+        ReplicateConfigurationToRemoteServer = 33554432
+        ReplicateDatabaseSettingsFromRemoteOnly = 67108864
+        ReplicateDatabaseSettingsFromRemoteServer = 134217728
+        ReplicateDatabaseSettingsToRemoteOnly = 268435456
+        ReplicateDatabaseSettingsToRemoteServer = 536870912
+        ReplicateDirItemsAllDirections = 1073741824
+        ReplicateDirSettingsFromRemoteOnly = 2147483648L
+        ReplicateDirSettingsToRemoteOnly = 4294967296L
+        ReplicateDirectory = 8589934592L
+        ReplicateFromRemoteServerOnly = 17179869184L
+        ReplicateLog = 34359738368L
+        ReplicateLogHour = 68719476736L
+        ReplicateMediaItem = 137438953472L
+        ReplicateMediaItemsAllDirections = 274877906944L
+        ReplicateOnlyChangedMedia = 549755813888L
+        ReplicateScheduleAllDirections = 1099511627776L
+        ReplicateScheduled = 2199023255552L
+        ReplicateSourceBackup = 4398046511104L
+        ReplicateStationSettingsFromRemoteOnly = 8796093022208L
+        ReplicateStationSettingsToRemoteOnly = 17592186044416L
+        ReplicateStationsFromRemoteServer = 35184372088832L
+        ReplicateStationsToRemoteServer = 70368744177664L
+        ReplicateToRemoteServerOnly = 140737488355328L
+        ToRemote = 281474976710656L
+        WhereSpecified = 562949953421312L
+
     End Enum
 
 End Namespace

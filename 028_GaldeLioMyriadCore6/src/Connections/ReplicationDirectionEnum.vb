@@ -12,6 +12,17 @@ Namespace Connections
         Download = -1
         Bidirectional = 0
         Upload = 1
+
+        ' Members the callers use, numbered on from the ones above.
+        BothDirections = 2
+        DownloadOnly = 3
+        Export = 4
+        Import = 5
+        None = 6
+        ReplicatePlayoutToRemote = 7
+        ReplicateRemoteToPlayout = 8
+        UploadOnly = 9
+
     End Enum
 
 End Namespace

@@ -16,6 +16,15 @@ Namespace DataLocations
         ''' An local copy of data from a master source, which will periodically be synchronized with the source
         ''' </summary>
         LocalCache
+
+        ' Members the callers use, numbered on from the ones above.
+        Audio = 2
+        Cached = 3
+        Local = 4
+        LocalPrimary = 5
+        LocationMedia = 6
+        Media = 7
+
     End Enum
 
 

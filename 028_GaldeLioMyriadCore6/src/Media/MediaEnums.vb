@@ -46,6 +46,14 @@ Namespace Media
         <Description("Checkbox")>
         [Boolean]
 
+        ' Members the callers use, numbered on from the ones above.
+        [Decimal] = 4
+        [Double] = 5
+        FloatingPoint = 6
+        SimpleTextBox = 7
+        [String] = 8
+        TrueFalse = 9
+
     End Enum
 
 End Namespace

@@ -13,6 +13,15 @@ Namespace Replication
         SendToRemote
         DeleteFromRemote
         ReceiveFromRemote
+
+        ' Members the callers use, numbered on from the ones above.
+        DownloadRequired = 5
+        LocalNewerChange = 6
+        NoChange = 7
+        NoChangeNeeded = 8
+        RemoteNewerChange = 9
+        UploadRequired = 10
+
     End Enum
 
 End Namespace

@@ -29,6 +29,12 @@ Namespace Connections.Responses
         ''' communication fault
         ''' </summary>
         Faulted
+
+        ' Members the callers use, numbered on from the ones above.
+        Broken = 5
+        Disconnected = 6
+        Ready = 7
+
     End Enum
 
 End Namespace
