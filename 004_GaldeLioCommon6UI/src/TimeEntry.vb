@@ -36,8 +36,11 @@ Friend Module DialogOwner
     ''' in the middle of the screen.
     ''' </summary>
     Public Sub SetOwner(ByVal window As Window, ByVal owner As Object)
-        Dim ownerWindow As Window = TryCast(owner, Window)
-        If ownerWindow Is Nothing AndAlso TypeOf owner Is DependencyObject Then ownerWindow = Window.GetWindow(DirectCast(owner, DependencyObject))
+        ' An owner on another thread, such as the splash, cannot own the window.
+        Dim ownerObject As DependencyObject = TryCast(owner, DependencyObject)
+        If ownerObject IsNot Nothing AndAlso Not ownerObject.CheckAccess() Then ownerObject = Nothing
+        Dim ownerWindow As Window = TryCast(ownerObject, Window)
+        If ownerWindow Is Nothing AndAlso ownerObject IsNot Nothing Then ownerWindow = Window.GetWindow(ownerObject)
         If ownerWindow Is Nothing AndAlso Application.Current IsNot Nothing AndAlso Application.Current.MainWindow IsNot Nothing AndAlso Application.Current.MainWindow IsNot window AndAlso Application.Current.MainWindow.IsVisible Then ownerWindow = Application.Current.MainWindow
         If ownerWindow IsNot Nothing Then
             window.Owner = ownerWindow

@@ -14,7 +14,7 @@ Partial Public Class DirectoryDatabase
     ''' </summary>
     Public Async Function WriteContactCategoriesAsync(categories As List(Of Category)) As Task(Of BooleanResult)
 #If DEBUG Then
-        Const DebugMode As DebugMode = Common6.DebugMode
+        Const DebugMode As DebugMode = Common6.DebugMode.Database
         EnterMethod(DebugMode)
         ' This check only logs. An empty list still runs the delete and leaves the table
         ' empty.
@@ -62,7 +62,7 @@ Partial Public Class DirectoryDatabase
 
     Private Async Function InsertDefaultGeneralContactsCategoryAsync(silentMode As Boolean) As Task(Of Boolean)
 #If DEBUG Then
-        Const DebugMode As DebugMode = Common6.DebugMode
+        Const DebugMode As DebugMode = Common6.DebugMode.Database
         EnterMethod(DebugMode)
 #End If
         Try

@@ -138,7 +138,7 @@ Partial Public Class DirectoryDatabase
             ___BRDebug.ReportError(My.Resources.DirectoryStringResources.ChangingPasswordErrorText, ex, True, False)
         End Try
 
-        Dim eventItem As New EventItem(EventTypes.UserPasswordChanged, ApplicationEventIdsEnum.DirectoryClientApp) With {
+        Dim eventItem As New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserPasswordChanged) With {
             .IsSystemEvent = False,
             .ContactReference = user.Reference,
             .Notes = $"{_ProductInfo.ProductName}"

@@ -13,11 +13,11 @@ Partial Public Class DirectoryDatabase
 
         Try
 
-            Using connection As SqlConnection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName)
+            Using connection As SqlConnection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName, True)
                 Using command As SqlCommand = New SqlCommand("SELECT [Description] FROM [ContactCategories] WHERE [Reference] = @Ref", connection)
                     command.Parameters.AddWithValue("@Ref", reference)
 
-                    Using reader As SqlDataReader = Await DatabaseMethods.ExecuteReaderRetryAsync(command, retries:=5, pauseMilliSeconds:=250)
+                    Using reader As SqlDataReader = Await DatabaseMethods.ExecuteReaderRetryAsync(command, 5, 250)
                         If Await reader.ReadAsync = True Then
                             ' Appending "" turns a NULL Description into an empty string.
                             categoryName = reader("Description") & ""
@@ -70,7 +70,7 @@ Partial Public Class DirectoryDatabase
 
         Catch ex As Exception
 
-            ___BRDebug.Append($"Failed to write Contact category : {ex.Message}", DebugMode.PrintConsole, ___BRDebug.DebugIndent.NoDebugIndent)
+            ___BRDebug.Append($"Failed to write Contact category : {ex.Message}", DebugMode.PrintConsole, DebugIndent.None)
             Throw
 
 
@@ -113,7 +113,7 @@ Partial Public Class DirectoryDatabase
                 ' children back. Sub-categories no longer in the tree disappear this way.
                 Using deleteCommand As SqlCommand = New SqlCommand("DELETE FROM [ContactCategories] WHERE [ParentReference] = @Reference", conn)
                     deleteCommand.Parameters.AddWithValue("@Reference", theCategory.Reference)
-                    If Await DatabaseMethods.ExecuteNonQueryRetryAsync(deleteCommand, retries:=5, pauseMilliSeconds:=250) <> 0 Then
+                    If Await DatabaseMethods.ExecuteNonQueryRetryAsync(deleteCommand, 5, 250) <> 0 Then
                     End If
                 End Using
 
@@ -126,7 +126,7 @@ Partial Public Class DirectoryDatabase
                     commsCommand.Parameters.AddWithValue("@SortKey", theCategory.SortKey)
                     commsCommand.Parameters.AddWithValue("@Description", theCategory.Description)
 
-                    If Await DatabaseMethods.ExecuteNonQueryRetryAsync(commsCommand, retries:=5, pauseMilliSeconds:=250) <> 0 Then
+                    If Await DatabaseMethods.ExecuteNonQueryRetryAsync(commsCommand, 5, 250) <> 0 Then
                     End If
                 End Using
 

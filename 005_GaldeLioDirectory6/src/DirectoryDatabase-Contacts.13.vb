@@ -178,7 +178,7 @@ Partial Public Class DirectoryDatabase
 
         ' An event is written whether or not the update succeeded; only its status differs.
         Dim evt As New EventItem(201, _
-                                 EventType.Information) With _
+                                 DirectoryDatabaseEventsEnum.Information) With _
             {.IsSystemEvent = False,
              .ContactReference = contact.Reference,
              .Notes = String.Format(My.Resources.DirectoryStringResources.ChangedOTPInformationViaText, _
@@ -211,13 +211,13 @@ Partial Public Class DirectoryDatabase
 
         ' A missing key is reported separately, so a code is never checked against an empty key.
         If String.IsNullOrWhiteSpace(otpKey) Then
-            _Logger.ExitMethod("No OTPKey found")
+            ___BRDebug.ExitMethod("No OTPKey found")
             Return VerifyUserOTPCodeResult.NoOTPKey
         End If
 
         Dim result As Boolean = MFAHandler.VerifyOTPCode(otpKey,
                                                          code)
-        _Logger.ExitMethod($"Result: {result}")
+        ___BRDebug.ExitMethod($"Result: {result}")
         Return If(result, 255, 0)
 
     End Function

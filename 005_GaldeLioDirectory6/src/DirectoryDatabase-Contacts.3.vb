@@ -107,7 +107,7 @@ FROM    Contacts
             End Using
          End Using
       Catch ex As Exception
-         DebugWrite(String.Format("Failed to read contacts : {0}", ex.Message))
+         Append(String.Format("Failed to read contacts : {0}", ex.Message))
       End Try
       Return returnValues
    End Function
@@ -143,7 +143,7 @@ FROM    Contacts
             End Using
          End Using
       Catch ex As Exception
-         DebugWrite(String.Format("Failed to read contacts : {0}", ex.Message))
+         Append(String.Format("Failed to read contacts : {0}", ex.Message))
          ' Unlike ReadFilteredContactsAsync, this rethrows after logging.
          Throw
       End Try

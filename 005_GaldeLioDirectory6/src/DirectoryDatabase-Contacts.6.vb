@@ -97,7 +97,7 @@ Partial Public Class DirectoryDatabase : Implements INotifyPropertyChanged
             End Using ' sqlClD
 
         Catch exSQL As Exception
-            Debug.Append($"Failed to read contact names : {exSQL.Message}")
+            Append($"Failed to read contact names : {exSQL.Message}")
         End Try
 
         ' After a failure this returns any rows read before the error, possibly none. The error is
@@ -130,7 +130,7 @@ Partial Public Class DirectoryDatabase : Implements INotifyPropertyChanged
             End Using ' sqlClD
 
         Catch exSQL As Exception
-            Debug.Append($"Failed to read contact's Login names : {exSQL.Message}")
+            Append($"Failed to read contact's Login names : {exSQL.Message}")
         End Try
 
         ' As in ReadContactNamesAsync, a failure returns a partial or empty list.

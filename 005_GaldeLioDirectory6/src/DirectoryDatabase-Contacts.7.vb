@@ -131,7 +131,7 @@ Partial Public Class DirectoryDatabase
 				' LEN ignores trailing spaces, so NULL, empty and all-space login names are not
 				' counted. A contact is also skipped when the blocked bit is set, whatever its
 				' other LoginFlags bits.
-				Using cmd As New SqlCommand($"SELECT COUNT([Reference]) FROM [Contacts] WHERE LEN([LoginName]) > 0 AND [SoftwareAccount] = 0 AND ([LoginFlags] & {CType(LoginFlags.BlockedFlag, Integer)} = 0)", cn)
+				Using cmd As New SqlCommand($"SELECT COUNT([Reference]) FROM [Contacts] WHERE LEN([LoginName]) > 0 AND [SoftwareAccount] = 0 AND ([LoginFlags] & {CType(Contact.LoginFlagsEnum.Disabled, Integer)} = 0)", cn)
 
 					recordCount = CInt(Await cmd.ExecuteScalarAsync)
 

@@ -9,22 +9,22 @@ Partial Public Class DirectoryDatabase
 
     Public Async Function WriteContactAsync(theContact As Contact, params As WriteParams) As Task(Of BooleanResult)
 
-        ENTER_METHOD
+        EnterMethod2()
         If params Is Nothing Then
             params = New WriteParams()
         End If
 
         If theContact Is Nothing Then
-            EXIT_METHOD("Null Contact")
+            ExitMethod2(, "Null Contact")
             Return New BooleanResult With {.FailMessage = My.Resources.DirectoryStringResources.CannotSaveNullContactErrorText}
         Else
             If theContact.IsSystemAccount Then
-                EXIT_METHOD("System account")
+                ExitMethod2(, "System account")
                 Return New BooleanResult With {.FailMessage = My.Resources.DirectoryStringResources.CannotSaveContactSystemAccountErrorText}
             End If
         End If
 
-        APPEND($"Writing contact '{theContact.Name}' to db")
+        Append($"Writing contact '{theContact.Name}' to db")
 
         Dim result As Boolean = True
 
@@ -44,7 +44,7 @@ Partial Public Class DirectoryDatabase
             Using Conn As SqlConnection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName, params.SilentMode)
 
                 If Conn Is Nothing Then
-                    EXIT_METHOD("No connection")
+                    ExitMethod2(, "No connection")
                     Return New BooleanResult With {.FailMessage = My.Resources.DirectoryStringResources.NewConnectionCouldNotBeCreatedErrorText}
                 End If
 
@@ -59,7 +59,7 @@ Partial Public Class DirectoryDatabase
                         Dim DupeCount As Object = Await DatabaseMethods.ExecuteScalarRetryAsync(cmd, 5, 250)
 
                         If DupeCount > 0 Then
-                            EXIT_METHOD("Duplicate email address")
+                            ExitMethod2(, "Duplicate email address")
                             Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DirectoryStringResources.ContactEmailInUseErrorText, theContact.Email1)}
                         End If
                     End Using
@@ -77,7 +77,7 @@ Partial Public Class DirectoryDatabase
                         Dim DupeCount As Object = Await DatabaseMethods.ExecuteScalarRetryAsync(cmd, 5, 250)
 
                         If DupeCount > 0 Then
-                            EXIT_METHOD("Duplicate login name")
+                            ExitMethod2(, "Duplicate login name")
                             Return New BooleanResult With {.FailMessage = My.Resources.DirectoryStringResources.ConectLoginNameInUseErrorText}
                         End If
                     End Using
@@ -181,7 +181,7 @@ Partial Public Class DirectoryDatabase
                         Else
                             .AddWithValue("@AccessEndDate", DBNull.Value)
                         End If
-                        .AddWithValue("@LastNetworkName", ComputerName)
+                        .AddWithValue("@LastNetworkName", My.Computer.Name)
                         .AddWithValue("@PersonalToContact", theContact.PersonalToContact)
 
                         Dim cflags As Contact.LoginFlagsEnum = Contact.LoginFlagsEnum.Empty
@@ -241,7 +241,7 @@ Partial Public Class DirectoryDatabase
             ' Record event
             Dim newEvent As New EventItem(201, If((isNew), 6, 7)) With {
                 .Notes = theContact.ToString(),
-                .Status = GaldeLio.Common6.APIShared.DirectoryEventStatusEnum.Success,
+                .Status = DirectoryEventStatusEnum.Success,
                 .IsSystemEvent = False
             }
 
@@ -258,7 +258,7 @@ Partial Public Class DirectoryDatabase
             End If
         End If
 
-        EXIT_METHOD(String.Format("{0}", result.ToString))
+        ExitMethod2(, String.Format("{0}", result.ToString))
         Return New BooleanResult(result)
     End Function
 

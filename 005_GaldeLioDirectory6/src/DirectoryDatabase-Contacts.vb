@@ -32,11 +32,11 @@ Partial Public Class DirectoryDatabase
                     ' When no row matches the token, the outcome is logged as a failed
                     ' security event and returned as a failed result rather than thrown.
                     If rowsAffected = 0 Then
-                        AddEventAsync(New EventItem(EventLogSourceEnum.Security, SecurityEvents.RevokeSecurityToken,
+                        AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenRevoked,
                                   String.Format(RevokeSecurityTokenFailedText, params.RevokedByLoginName), DirectoryEventStatusEnum.Failed))
                         Return New BooleanResult With {.FailMessage = ExitMethod2(, "Failed to write to the database")}
                     End If
-                    AddEventAsync(New EventItem(EventLogSourceEnum.Security, SecurityEvents.RevokeSecurityToken,
+                    AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenRevoked,
                                   String.Format(RevokedSecurityTokenText, params.RevokedByLoginName), DirectoryEventStatusEnum.Success))
                     ExitMethod2(, "Success")
                     Return BooleanResult.TrueResult()
@@ -45,7 +45,7 @@ Partial Public Class DirectoryDatabase
         Catch ex As Exception
             ' The failure event is built before ReportError, so the login name of the user who
             ' attempted the revoke is recorded even when the update throws.
-            AddEventAsync(New EventItem(EventLogSourceEnum.Security, SecurityEvents.RevokeSecurityToken,
+            AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenRevoked,
                             String.Format(RevokeSecurityTokenIssuedByText, params.RevokedByLoginName, ex.Message), DirectoryEventStatusEnum.Failed))
             Dim msg As String = ReportError(Nothing, DeletingNewSecurityTokenErrorText, ex, True, False)
             ExitMethod2()

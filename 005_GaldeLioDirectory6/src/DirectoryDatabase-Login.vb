@@ -54,7 +54,7 @@ Partial Public Class DirectoryDatabase
             End If
 
             ' Get the generic username
-            Dim genericUsername As String = $"{defaultLoginNamePrefix}.{ComputerName}"
+            Dim genericUsername As String = $"{defaultLoginNamePrefix}.{My.Computer.Name}"
 
             ' Check if we should load from the registry
             Using rk As RegistryKey = RegistryKey.OpenBaseKey(regHive, RegistryView.Registry32)

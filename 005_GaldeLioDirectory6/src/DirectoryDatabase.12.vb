@@ -75,17 +75,17 @@ Partial Public Class DirectoryDatabase
     ''' </summary>
     ''' <returns>ObjectResult(Of UserSecurityToken)</returns>
     Public Async Function IssueUserSecurityTokenAsync(params As IssueUserSecurityTokenParams) As Task(Of ObjectResult(Of UserSecurityToken))
-        DebugMode.EnterMethod2("")
+        ___BRDebug.EnterMethod2("")
 
         ' Missing params return a failure before any database or audit log access.
-        If params Is Nothing Then Return New ObjectResult(Of UserSecurityToken) With {.FailMessage = DebugMode.ExitMethod2(DirectoryStringResources.NoParamsErrorText)}
+        If params Is Nothing Then Return New ObjectResult(Of UserSecurityToken) With {.FailMessage = ___BRDebug.ExitMethod2(DirectoryStringResources.NoParamsErrorText)}
 
         Dim result As Contact = Await ReadContactAsync(params.UserGuid, True)
 
         Dim existingContact As Contact = result
 
         ' An unknown user guid fails here, before any token is generated.
-        If existingContact Is Nothing Then Return New ObjectResult(Of UserSecurityToken) With {.FailMessage = DebugMode.ExitMethod2(DirectoryStringResources.ContactNotFoundErrorText)}
+        If existingContact Is Nothing Then Return New ObjectResult(Of UserSecurityToken) With {.FailMessage = ___BRDebug.ExitMethod2(DirectoryStringResources.ContactNotFoundErrorText)}
 
         ' CheckContactCanLogin reports refusal by throwing. The exception becomes the failure
         ' result, and nothing is written to the audit log on this path.
@@ -94,7 +94,7 @@ Partial Public Class DirectoryDatabase
             'be able to save these details if remote access is locked down
             CheckContactCanLogin(existingContact, True)
         Catch ex As Exception
-            DebugMode.ExitMethod2("")
+            ___BRDebug.ExitMethod2("")
             Return New ObjectResult(Of UserSecurityToken)(ex)
         End Try
 
@@ -143,7 +143,7 @@ VALUES
                         ' AddEventAsync is not awaited, so the result is returned without waiting
                         ' for the audit write to finish.
                         Call AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenIssued, String.Format(DirectoryStringResources.IssueSecurityTokenFailedText, params.IssuedByLoginName), DirectoryEventStatusEnum.Failed))
-                        Return New ObjectResult(Of UserSecurityToken) With {.FailMessage = DebugMode.ExitMethod2("Failed to write to the database")}
+                        Return New ObjectResult(Of UserSecurityToken) With {.FailMessage = ___BRDebug.ExitMethod2("Failed to write to the database")}
                     End If
 
 
@@ -154,7 +154,7 @@ VALUES
                     ' null-conditional chain passes Nothing through as the result.
                     Dim newToken As ObjectResult(Of UserValidatedByToken) = Await ReadUserByValidTokenAsync(t.Token, True, False)
 
-                    DebugMode.ExitMethod2($"Token: {newToken?.Result?.UserSecurityToken?.Reference}")
+                    ___BRDebug.ExitMethod2($"Token: {newToken?.Result?.UserSecurityToken?.Reference}")
                     Return New ObjectResult(Of UserSecurityToken)(newToken?.Result?.UserSecurityToken)
                 End Using 'cmd
             End Using 'connection
@@ -163,8 +163,8 @@ VALUES
             ' Any exception in the try block is logged as a failed issue with its message. This
             ' includes opening the connection and the read-back.
             Call AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenIssued, String.Format(DirectoryStringResources.IssuedByFailedText, params.IssuedByLoginName, ex.Message), DirectoryEventStatusEnum.Failed))
-            Dim es = DebugMode.ReportError(Nothing, DirectoryStringResources.IssuingNewSecurityTokenErrorText, ex, True, False)
-            DebugMode.ExitMethod2("")
+            Dim es = ___BRDebug.ReportError(Nothing, DirectoryStringResources.IssuingNewSecurityTokenErrorText, ex, True, False)
+            ___BRDebug.ExitMethod2("")
             Return New ObjectResult(Of UserSecurityToken)(es, ex)
         End Try
 
@@ -175,10 +175,10 @@ VALUES
     ''' </summary>
     ''' <returns>BooleanResult</returns>
     Public Async Function DeleteUserSecurityTokenAsync(params As DeleteTokenParams) As Task(Of BooleanResult)
-        DebugMode.EnterMethod2("")
+        ___BRDebug.EnterMethod2("")
 
         'Check incoming parameters
-        If params Is Nothing Then Return New BooleanResult With {.FailMessage = DebugMode.ExitMethod2(DirectoryStringResources.NoParamsErrorText)}
+        If params Is Nothing Then Return New BooleanResult With {.FailMessage = ___BRDebug.ExitMethod2(DirectoryStringResources.NoParamsErrorText)}
 
 
         Try
@@ -193,12 +193,12 @@ VALUES
                     ' matching token is removed, so the count can be more than one.
                     If outcome = 0 Then
                         Call AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenDeleted, String.Format(DirectoryStringResources.DeleteSecurityTokenFailedText, params.DeletedByLoginName), DirectoryEventStatusEnum.Failed))
-                        Return New BooleanResult With {.FailMessage = DebugMode.ExitMethod2("Failed to write to the database")}
+                        Return New BooleanResult With {.FailMessage = ___BRDebug.ExitMethod2("Failed to write to the database")}
                     End If
 
                     Call AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenDeleted, String.Format(DirectoryStringResources.DeletedByText, params.DeletedByLoginName), DirectoryEventStatusEnum.Success))
 
-                    DebugMode.ExitMethod2("Success")
+                    ___BRDebug.ExitMethod2("Success")
                     Return BooleanResult.TrueResult()
 
                 End Using 'cmd
@@ -208,8 +208,8 @@ VALUES
             ' Any exception in the try block is logged as a failed delete with its message. This
             ' includes opening the connection.
             Call AddEventAsync(New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.UserSecurityTokenDeleted, String.Format(DirectoryStringResources.DeleteUserSecurityTokenErrorText, params.DeletedByLoginName, ex.Message), DirectoryEventStatusEnum.Failed))
-            Dim es = DebugMode.ReportError(Nothing, DirectoryStringResources.DeletingNewSecurityTokenErrorText, ex, True, False)
-            DebugMode.ExitMethod2("")
+            Dim es = ___BRDebug.ReportError(Nothing, DirectoryStringResources.DeletingNewSecurityTokenErrorText, ex, True, False)
+            ___BRDebug.ExitMethod2("")
             Return New BooleanResult(es, ex)
         End Try
 

@@ -294,7 +294,7 @@ Partial Public Class DirectoryDatabase
                                                _ProductInfo.ProductName, True)
 
             ' ContactReference is filled only when a user is still set at this point.
-            Dim newEvent As EventItem = New EventItem(201, DirectoryEventType.DirectoryOpened) _
+            Dim newEvent As EventItem = New EventItem(201, DirectoryDatabaseEventsEnum.DirectoryOpened) _
             With {.Status = DirectoryEventStatusEnum.Success,
                   .IsSystemEvent = True}
 

@@ -95,7 +95,7 @@ Partial Public Class DirectoryDatabase
         If Not _IsOpen Then
             ' Closing a directory that is not open only writes a debug line; no event is logged
             ' and nothing is reset.
-            DebugWrite("Directory Database is not open")
+            Append("Directory Database is not open")
         Else
 
             Dim directoryClosedEvent As New EventItem With

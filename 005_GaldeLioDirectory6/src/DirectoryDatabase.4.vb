@@ -24,7 +24,7 @@ Partial Public Class DirectoryDatabase
                 End Using
             End Using
         Catch e As Exception
-            Debug($"Failed to read registered applications : {e.Message}")
+            Append($"Failed to read registered applications : {e.Message}")
         End Try
         ' If a row fails partway through, the rows already read are still returned, so a
         ' failure does not always mean an empty list.
@@ -47,7 +47,7 @@ Partial Public Class DirectoryDatabase
                 End Using
             End Using
         Catch e As Exception
-            Debug($"Failed to read registered events : {e.Message}")
+            Append($"Failed to read registered events : {e.Message}")
         End Try
         Return m_list
     End Function
@@ -57,7 +57,7 @@ Partial Public Class DirectoryDatabase
         Try
             m_item.EventItem = Await ReadEventAsync(reference, silentMode)
         Catch e As Exception
-            Debug($"Failed to read Directory log item for display : {e.Message}")
+            Append($"Failed to read Directory log item for display : {e.Message}")
         End Try
         ' A view model is always returned; if the read throws, EventItem keeps its constructor
         ' default.

@@ -118,7 +118,7 @@ Partial Public Class DirectoryDatabase
                         ' Each batch commits on its own, so if a later batch fails, the rows
                         ' already deleted stay deleted.
                         Dim rowsDeleted As Integer = Await DatabaseMethods.ExecuteNonQueryRetryAsync(deleteCommand, 5, 10)
-                        ReportInformation($"Deleted {rowsDeleted} tested items")
+                        Append($"Deleted {rowsDeleted} tested items")
                         totalRowsDeleted += rowsDeleted
 
                         'exit when nothing further was deleted
@@ -157,7 +157,7 @@ Partial Public Class DirectoryDatabase
 
         Try
 
-            ReportInformation($"AutoRemoveLogEvents:{DirectorySettings.AutoRemoveLogEvents} after {DirectorySettings.AutoRemoveLogEventsAfterDays} days")
+            Append($"AutoRemoveLogEvents:{DirectorySettings.AutoRemoveLogEvents} after {DirectorySettings.AutoRemoveLogEventsAfterDays} days")
             If DirectorySettings.AutoRemoveLogEvents Then
                 'delete old events
                 startDate = Date.UtcNow.Date.Subtract(TimeSpan.FromDays(Max(DirectorySettings.AutoRemoveLogEventsAfterDays, 1)))
@@ -170,7 +170,7 @@ Partial Public Class DirectoryDatabase
                 End If
 
                 'add an event after running directory housekeeping tasks
-                Dim houseEvent As EventItem = New EventItem(DirectoryEventGroupEnum.Application, CInt(DirectoryApplicationEventEnum.DirectoryEvent)) With {
+                Dim houseEvent As EventItem = New EventItem(DirectoryEventLogApplicationAreas.Security, DirectoryDatabaseEventsEnum.Information) With {
                     .Status = DirectoryEventStatusEnum.Success,
                     .IsSystemEvent = True,
                     .Notes = String.Format(My.Resources.DirectoryStringResources.HousekeepingEventInfoText, startDate, deleteResult?.ToString())

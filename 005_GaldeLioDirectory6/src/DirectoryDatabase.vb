@@ -42,7 +42,7 @@ Partial Public Class DirectoryDatabase
             End If
 
             ' Creation is requested only when the probe found no database.
-            Return Await OpenDatabaseAsync(DatabaseName, If(autoCreate, AutoCreateEnum.YesIfDatabaseIsNew, AutoCreateEnum.No), silentMode)
+            Return Await OpenDatabaseAsync(DatabaseName, If(autoCreate, AutoCreateEnum.Always, AutoCreateEnum.Never), silentMode)
 
         Catch ex As Exception
             ___BRDebug.AppendException(___BRDebug.DebugMode, ex)

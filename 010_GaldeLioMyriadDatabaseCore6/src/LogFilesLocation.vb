@@ -134,7 +134,8 @@ Public Class LogFilesLocation
             Case LocationTypeEnum.FTP
                 Dim host As String = If(FtpHost, "").Trim()
                 If Not host.StartsWith("ftp://", StringComparison.OrdinalIgnoreCase) Then host = "ftp://" & host
-                filenames.Add(host.TrimEnd("/"c) & "/" & If(FirstFilePath, "").Replace("\", "/").Trim("/"c) & If(String.IsNullOrWhiteSpace(FirstFilePath), "", "/") & filename)
+                ' The host may carry the folder, as in ftp.example.com/logs/0002.
+                filenames.Add(host.TrimEnd("/"c) & "/" & filename)
             Case LocationTypeEnum.Dropbox
                 filenames.Add("/" & If(DropboxPath, "").Replace("\", "/").Trim("/"c) & If(String.IsNullOrWhiteSpace(DropboxPath), "", "/") & filename)
             Case Else

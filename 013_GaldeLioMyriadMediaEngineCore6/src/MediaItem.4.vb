@@ -666,7 +666,7 @@ Partial Public Class MediaItem
 		End Set
 	End Property
 
-	Public Function UpdateTimingFromRelated() As Boolean
+	Public Overloads Function UpdateTimingFromRelated() As Boolean
 		Return UpdateTimingFromRelated(Nothing, Nothing, 0)
 	End Function
 

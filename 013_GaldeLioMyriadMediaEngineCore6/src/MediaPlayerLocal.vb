@@ -652,7 +652,7 @@ Public Class MediaPlayerLocal : Inherits MediaPlayerBase
         End If
     End Function
 
-    Private Async Function CueItemAsync(newMediaItem As MediaItem, params As ItemParams, raiseEvents As Boolean) As Task(Of Boolean)
+    Private Overloads Async Function CueItemAsync(newMediaItem As MediaItem, params As ItemParams, raiseEvents As Boolean) As Task(Of Boolean)
         Dim debugmethodname As String = $"playerReference:{_Reference}"
         BRDebug.EnterMethod(debugmethodname)
         If Not CheckCanProceed(newMediaItem) Then

@@ -311,7 +311,7 @@ Public Class RemotePreferences
 
                 If _HasPendingChanges Then
                     Dim result As BooleanResult = SaveToFile(FileName)
-                    If result.IsSuccess Then
+                    If IsSuccess(result) Then
                         _HasPendingChanges = False
                     End If
                     Return result

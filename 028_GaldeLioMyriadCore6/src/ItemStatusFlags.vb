@@ -26,7 +26,7 @@ Public Enum ItemStatusFlags
     '[Unused]                   '0000 0000 0000 0000    0000 0000 0000 0010
     '[Unused]                   '0000 0000 0000 0000    0000 0000 0000 0001
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     Active = 1
     Inactive = 2
     None = Normal

@@ -31,7 +31,7 @@ Public Enum LogItemAdditionalInfoEnum
 
     Full = &HFFFF               '1111 1111 1111 1111
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     AdditionalInfoEnumFix = 1
     All = Full
     AllInformation = Full

@@ -39,7 +39,7 @@ Public Enum MediaItemAdditionalInfoEnum As Long
     ''' </summary>
     Full = &HFFFF&              '0000 0000 0000 0000 1111 1111 1111 1111
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     ALL = Full
     AccessedBy = 1
     AlbumData = Album
@@ -140,7 +140,7 @@ Public Enum MediaItemExtraInfoEnum
 
     MostRecentPlay = &H1&
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     _None = None
 
 End Enum

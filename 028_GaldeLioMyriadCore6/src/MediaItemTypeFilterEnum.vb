@@ -13,7 +13,7 @@ Public Enum MediaItemTypeFilterEnum
     NewsMedia = MyriadItemTypes.NewsMedia
     VoiceLink = MyriadItemTypes.VoiceLink
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     All = AllItems
 
 End Enum

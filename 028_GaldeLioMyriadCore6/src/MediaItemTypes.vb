@@ -12,7 +12,7 @@ Public Enum MediaItemTypes
     <Description("Voice track")> VoiceLink = MyriadItemTypes.VoiceLink
     <Description("News item")> NewsMedia = MyriadItemTypes.NewsMedia
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use, with the values of the MyriadItemTypes members of the same name.
     Ad = MyriadItemTypes.Ad
     AdCategory = MyriadItemTypes.AdCategory
     AdvertCategory = MyriadItemTypes.AdvertCategory

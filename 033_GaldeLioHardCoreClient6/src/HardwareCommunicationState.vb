@@ -10,7 +10,7 @@ Public Enum HardwareCommunicationState
     Closed
     Faulted
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     Connected = Opened
     Unavailable = 6
 

@@ -9,7 +9,7 @@ Public Enum HardwareLineStateEnum
     Flash
     Pulse
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     Activated = [Set]
     Active = [Set]
     Available = 4

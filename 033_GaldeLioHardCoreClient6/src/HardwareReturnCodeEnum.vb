@@ -25,7 +25,7 @@ Public Enum HardwareReturnCodeEnum
     <Description("Timed Out")> TimedOut = 116
     <Description("Permission Denied")> PermissionDenied = 117
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     ConnectionSuccessful = OK
 
 End Enum

@@ -99,7 +99,7 @@ Namespace Connections
         ''' </summary>
         ''' <param name="newMediaItem">The Cue Media Reference</param>
         ''' <param name="params">Item Player Parameters</param>
-        Public Overrides Async Function CueItemSegmentAsync(ByVal newMediaItem As MediaItem, ByVal segment As MediaTiming, ByVal segmentType As SegmentTypeEnum, Optional params As ItemParams = Nothing) As Task(Of Boolean)
+        Public Overrides Async Function CueItemSegmentAsync(ByVal newMediaItem As MediaItem, ByVal segment As MediaTiming, ByVal segmentType As MediaPlayerState.SegmentTypeEnum, Optional params As ItemParams = Nothing) As Task(Of Boolean)
             Dim debugInfo As String
 
             BRDebug.EnterMethod2(DebugMode.Remote, $"Player Reference {_Reference}")
@@ -164,7 +164,7 @@ Namespace Connections
         ''' Post the current Queued Item to be Recued. 
         ''' </summary>
         ''' <returns>Success of this action.</returns>
-        Public Overrides Async Function ReCueAsync(Optional actionSource As ActionSourceEnum = ActionSourceEnum.System) As Task(Of Boolean)
+        Public Overrides Async Function ReCueAsync(Optional actionSource As MediaPlayerState.PlayerEventArgs.ActionSourceEnum = MediaPlayerState.PlayerEventArgs.ActionSourceEnum.System) As Task(Of Boolean)
             Dim debugInfo As String
 
             BRDebug.EnterMethod2(DebugMode.Remote, $"Player Reference {_Reference}")

@@ -3,6 +3,7 @@ Namespace Publishing6
 ''' This class declares no members, so its instances hold no state.
 ''' </summary>
 Public Class PublishingSocialAuth
+    Inherits SocialAuth
 
 End Class
 End Namespace

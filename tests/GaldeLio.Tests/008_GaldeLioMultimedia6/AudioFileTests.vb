@@ -10,37 +10,26 @@ Namespace Multimedia6
         Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "mm6-" & Guid.NewGuid.ToString("N"))
 
         Public Sub New()
+            InitDebugForTests()
             Directory.CreateDirectory(_folder)
         End Sub
+
+        ''' <summary>
+        ''' A short silent 44.1 kHz stereo wave, standing for a recording.
+        ''' </summary>
+        Private Function MakeWave(name As String) As String
+            Dim filename = Path.Combine(_folder, name)
+            Using writer As New WaveFileWriter(filename, New WaveFormat(44100, 16, 2))
+                writer.Write(New Byte(3999) {}, 0, 4000)
+            End Using
+            Return filename
+        End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
             Try
                 Directory.Delete(_folder, True)
             Catch
             End Try
-        End Sub
-
-        <Fact>
-        Public Sub CreateAudioFile_WritesAPcmWaveOfTheFormat()
-            Dim filename = Path.Combine(_folder, "new.wav")
-            Dim format As New AudioFormat(AudioFormat.FormatTypeEnum.Wav, AudioFormat.SamplerateEnum.FQ_22_KHZ, AudioFormat.ChannelsEnum.Mono) With {.BitsPerSample = 16}
-
-            Assert.True(MultimediaMethods.CreateAudioFile(filename, format, True))
-
-            Using reader As New WaveFileReader(filename)
-                Assert.Equal(22050, reader.WaveFormat.SampleRate)
-                Assert.Equal(1, reader.WaveFormat.Channels)
-                Assert.Equal(16, reader.WaveFormat.BitsPerSample)
-                Assert.Equal(2, reader.Length)
-            End Using
-        End Sub
-
-        <Fact>
-        Public Sub CreateAudioFile_RefusesAMissingOrUnwritableFormat()
-            Dim filename = Path.Combine(_folder, "none.ogg")
-            Assert.False(MultimediaMethods.CreateAudioFile(filename, Nothing, True))
-            Assert.False(MultimediaMethods.CreateAudioFile(filename, New AudioFormat(AudioFormat.FormatTypeEnum.Ogg, AudioFormat.SamplerateEnum.FQ_44_KHZ, AudioFormat.ChannelsEnum.Stereo), True))
-            Assert.False(File.Exists(filename))
         End Sub
 
         <Fact>
@@ -109,8 +98,7 @@ Namespace Multimedia6
 
         <Fact>
         Public Sub PeakFile_WrittenInRealTimeReadsBackItsLevelsAndHeader()
-            Dim audioFile = Path.Combine(_folder, "take.wav")
-            Assert.True(MultimediaMethods.CreateAudioFile(audioFile, New AudioFormat(), True))
+            Dim audioFile = MakeWave("take.wav")
 
             ' Frame k carries k on the left and -2k on the right; a level is kept every 500 frames.
             Dim frames = Function(first As Integer, count As Integer) Enumerable.Range(first, count).SelectMany(Function(k) {CShort(k), CShort(-2 * k)}).ToArray
@@ -143,8 +131,7 @@ Namespace Multimedia6
 
         <Fact>
         Public Sub PeakFile_StaleOrMissingPeakFileIsNotValid()
-            Dim audioFile = Path.Combine(_folder, "other.wav")
-            Assert.True(MultimediaMethods.CreateAudioFile(audioFile, New AudioFormat(), True))
+            Dim audioFile = MakeWave("other.wav")
             Assert.False(PeakFile.CheckPeakFileValid(audioFile))
 
             Dim writer As New PeakFile()

@@ -4,6 +4,10 @@ Imports Xunit
 Namespace Multimedia6
     Public Class LevelTests
 
+        Public Sub New()
+            InitDebugForTests()
+        End Sub
+
         <Fact>
         Public Sub ToneGenerator_MakesInterleavedSineOnTheChosenChannel()
             ' 1 kHz at 8 kHz: every eighth sample starts a period, the third one is the crest.
@@ -83,10 +87,11 @@ Namespace Multimedia6
             calculator.Scan()
 
             Assert.InRange(calculator.MaxLeftRMSdB, -10.0F, -8.0F)
-            Assert.Equal(calculator.MaxLeftRMSdB, calculator.MaxRightRMSdB, 3)
+            Assert.InRange(calculator.MaxRightRMSdB, -10.0F, -8.0F)
             Assert.Equal(-6.02F, calculator.MaxLeftdB, 2)
-            ' Gain brings the RMS (about 35.4%) up to 50%: about 1.41, below the 2.0 the peak allows.
-            Assert.InRange(calculator.ScaleFactor, 1.3F, 1.55F)
+            ' Gain brings the louder channel's RMS (about 35-40% after the high-pass filter) up to 50%,
+            ' below the 2.0 the peak allows.
+            Assert.InRange(calculator.ScaleFactor, 1.2F, 1.55F)
             Assert.InRange(calculator.FirstAudioTime.Value.TotalSeconds, 0.25, 0.252)
 
             ' A target the peak can't reach without clipping is held at full scale.

@@ -4,6 +4,10 @@ Imports Xunit
 Namespace Multimedia6
     Public Class SampleProviderTests
 
+        Public Sub New()
+            InitDebugForTests()
+        End Sub
+
         Private Shared Function ReadAll(provider As NAudio.Wave.ISampleProvider, chunk As Integer) As List(Of Single)
             Dim result As New List(Of Single)
             Dim buffer(chunk - 1) As Single
@@ -21,7 +25,7 @@ Namespace Multimedia6
             Dim source As New FloatArraySampleProvider(8000, 2, FloatArraySampleProvider.QuietThenLoud(4000, 2000, 0.5F))
             Dim autoTop As New AutoTopSampleProvider(source, 0.1F)
 
-            Dim output = ReadAll(autoTop, 1000)
+            Dim output = ReadAll(autoTop, 1600)
 
             Assert.Equal(4000, output.Count)
             Assert.All(output, Sub(v) Assert.Equal(0.5F, v))

@@ -8,7 +8,6 @@ Imports GaldeLio.MyriadMediaEngineCore6.My.Resources
 Imports GaldeLio.MyriadCore6.CoreClasses
 Imports GaldeLio.MyriadCore6.Utilities
 Imports GaldeLio.MyriadCoreGrpc6
-Imports GaldeLio.MyriadMediaEngineCore6.My.Resources
 Imports GaldeLio.SmoothStream6
 Imports GaldeLio.SmoothStream6.Classes
 Imports GaldeLio.SmoothStream6.Classes.Hardware
