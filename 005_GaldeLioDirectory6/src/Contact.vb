@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Security.Claims
-Imports System.Text
 Imports Microsoft.IdentityModel.Tokens
 
 ''' <summary>
@@ -149,28 +148,25 @@ Public Class Contact
     ''' The contact as a vCard 3.0 text.
     ''' </summary>
     Public Function GetVCard() As String
-        Dim sb As New StringBuilder
-        sb.AppendLine("BEGIN:VCARD")
-        sb.AppendLine("VERSION:3.0")
-        sb.AppendLine("FN:" & VCardEscape(Name))
-        sb.AppendLine("N:" & VCardEscape(Name) & ";;;;")
-        If CompanyName > "" Then sb.AppendLine("ORG:" & VCardEscape(CompanyName))
-        If JobTitle > "" Then sb.AppendLine("TITLE:" & VCardEscape(JobTitle))
-        If Telephone1 > "" Then sb.AppendLine("TEL;TYPE=WORK,VOICE:" & VCardEscape(Telephone1))
-        If Telephone2 > "" Then sb.AppendLine("TEL;TYPE=HOME,VOICE:" & VCardEscape(Telephone2))
-        If Mobile > "" Then sb.AppendLine("TEL;TYPE=CELL:" & VCardEscape(Mobile))
-        If Fax > "" Then sb.AppendLine("TEL;TYPE=FAX:" & VCardEscape(Fax))
-        For Each address In {Email1, Email2, Email3}
-            If address > "" Then sb.AppendLine("EMAIL;TYPE=INTERNET:" & VCardEscape(address))
+        ' vCard lines end with CRLF whatever the platform.
+        Dim lines As New List(Of String) From {"BEGIN:VCARD", "VERSION:3.0", "FN:" & VCardEscape(Name), "N:" & VCardEscape(Name) & ";;;;"}
+        If CompanyName > "" Then lines.Add("ORG:" & VCardEscape(CompanyName))
+        If JobTitle > "" Then lines.Add("TITLE:" & VCardEscape(JobTitle))
+        If Telephone1 > "" Then lines.Add("TEL;TYPE=WORK,VOICE:" & VCardEscape(Telephone1))
+        If Telephone2 > "" Then lines.Add("TEL;TYPE=HOME,VOICE:" & VCardEscape(Telephone2))
+        If Mobile > "" Then lines.Add("TEL;TYPE=CELL:" & VCardEscape(Mobile))
+        If Fax > "" Then lines.Add("TEL;TYPE=FAX:" & VCardEscape(Fax))
+        For Each mailAddress In {Email1, Email2, Email3}
+            If mailAddress > "" Then lines.Add("EMAIL;TYPE=INTERNET:" & VCardEscape(mailAddress))
         Next
-        If Address > "" Then sb.AppendLine("ADR;TYPE=WORK:;;" & VCardEscape(Address) & ";;;;")
+        If Address > "" Then lines.Add("ADR;TYPE=WORK:;;" & VCardEscape(Address) & ";;;;")
         For Each site In {Website1, Website2}
-            If site > "" Then sb.AppendLine("URL:" & VCardEscape(site))
+            If site > "" Then lines.Add("URL:" & VCardEscape(site))
         Next
-        If Notes > "" Then sb.AppendLine("NOTE:" & VCardEscape(Notes))
-        sb.AppendLine("UID:" & GUID.ToString)
-        sb.AppendLine("END:VCARD")
-        Return sb.ToString
+        If Notes > "" Then lines.Add("NOTE:" & VCardEscape(Notes))
+        lines.Add("UID:" & GUID.ToString)
+        lines.Add("END:VCARD")
+        Return String.Join(vbCrLf, lines) & vbCrLf
     End Function
 
     Private Shared Function VCardEscape(text As String) As String

@@ -149,6 +149,20 @@ Partial Public Class DirectoryDatabase
         Public Property MetaChecksum2 As String
     End Class
 
+    Public Class WriteParams
+        Public Property SilentMode As Boolean
+        Public Property PreserveLastModifiedDate As Boolean
+    End Class
+
+    Public Class TombstoneParams
+        Public Property NewGuid As Guid
+        Public Property LastModifiedDateUtc As Date?
+    End Class
+
+    Public Class ReadContactsParams
+        Public Property IncludeDeleted As Boolean
+    End Class
+
 #End Region
 
 #Region "Profile"
@@ -238,17 +252,17 @@ Partial Public Class DirectoryDatabase
     ''' <summary>
     ''' Stores settings in the Settings table and makes them the current DirectorySettings.
     ''' </summary>
-    Public Async Function WriteSettingsAsync(settings As DirectorySettings) As Task(Of BooleanResult)
+    Public Function WriteSettings(settings As DirectorySettings) As BooleanResult
         If settings Is Nothing Then Return New BooleanResult With {.FailMessage = NoParamsErrorText}
         Try
-            Using connection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName, True)
+            Using connection = SqlConnectionSettings.GetDatabaseConnection(DatabaseName, True)
                 Using command As New SqlCommand("IF EXISTS (SELECT 1 FROM [Settings] WHERE [Name]=@Name) UPDATE [Settings] SET [Value]=@Value WHERE [Name]=@Name ELSE INSERT INTO [Settings] ([Name],[Value]) VALUES (@Name,@Value)", connection)
                     Dim nameParameter = command.Parameters.Add("@Name", SqlDbType.NVarChar, 128)
                     Dim valueParameter = command.Parameters.Add("@Value", SqlDbType.NVarChar)
                     For Each name In DirectorySettings.SettingNames
                         nameParameter.Value = name
                         valueParameter.Value = Convert.ToString(GetType(DirectorySettings).GetProperty(name).GetValue(settings), Globalization.CultureInfo.InvariantCulture)
-                        Await command.ExecuteNonQueryAsync()
+                        command.ExecuteNonQuery()
                     Next
                 End Using
             End Using
@@ -258,6 +272,49 @@ Partial Public Class DirectoryDatabase
             Dim message = ReportError(Nothing, SavingDirectorySettingsErrorText, ex, True, False)
             Return New BooleanResult(message, ex)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The stored settings, read afresh from the database.
+    ''' </summary>
+    Public Async Function ReadSettingsFromDatabaseAsync() As Task(Of ObjectResult(Of DirectorySettings))
+        Try
+            Using connection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName, True)
+                Dim settings As New DirectorySettings
+                ReadSettingsFromConnection(settings, connection)
+                Return New ObjectResult(Of DirectorySettings)(settings)
+            End Using
+        Catch ex As Exception
+            Dim message = ReportError(Nothing, ReadingDirectorySettingsErrorText, ex, True, False)
+            Return New ObjectResult(Of DirectorySettings)(message, ex)
+        End Try
+    End Function
+
+    Public Function ReadContactCategoriesLastModifiedDate() As Date
+        Return ReadSettingDate("ContactCategoriesLastModified")
+    End Function
+
+    Public Function ReadSecurityGroupsLastModifiedDate() As Date
+        Return ReadSettingDate("SecurityGroupsLastModified")
+    End Function
+
+    ''' <summary>
+    ''' A UTC date stored in the Settings table, or Date.MinValue.
+    ''' </summary>
+    Private Function ReadSettingDate(name As String) As Date
+        Try
+            Using connection = SqlConnectionSettings.GetDatabaseConnection(DatabaseName, True)
+                Using command As New SqlCommand("SELECT [Value] FROM [Settings] WHERE [Name]=@Name", connection)
+                    command.Parameters.AddWithValue("@Name", name)
+                    Dim value = command.ExecuteScalar()
+                    Dim result As Date
+                    If value IsNot Nothing AndAlso Date.TryParse(CStr(value), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.RoundtripKind, result) Then Return result
+                End Using
+            End Using
+        Catch ex As Exception
+            Append($"Failed to read setting {name} : {ex.Message}")
+        End Try
+        Return Date.MinValue
     End Function
 
     Private Sub WriteContactCategoriesLastModifiedDate(lastModifiedUtc As Date)
@@ -504,19 +561,48 @@ Partial Public Class DirectoryDatabase
     ''' </summary>
     Public Async Function LoginAsync(username As String, passwordPlain As String, verifyUserCode As Boolean, userCode As String) As Task(Of Contact)
         Dim contact = Await ValidateLoginWithOTPAsync(username, passwordPlain, verifyUserCode, userCode, False)
-        Await SetCurrentUserAsync(contact)
-        Return contact
+        Return If(LoginContact(contact, True), contact, Nothing)
     End Function
 
     ''' <summary>
-    ''' Makes a contact the current user, logs the login and raises ContactLogin.
+    ''' Makes an already checked contact the current user, logs the login and raises ContactLogin.
+    ''' Returns False (or throws, when not silent) if the contact may not log in.
     ''' </summary>
-    Public Async Function SetCurrentUserAsync(contact As Contact) As Task
-        If IsLoggedIn Then Await LogoutAsync()
+    Public Function LoginContact(contact As Contact, silentMode As Boolean) As Boolean
+        Try
+            CheckContactCanLogin(contact, True)
+        Catch ex As Exception
+            If Not silentMode Then Throw
+            Append($"Login refused : {ex.Message}", DebugMode.Logon, DebugIndent.None)
+            Return False
+        End Try
+        If IsLoggedIn Then Call LogoutAsync()
         CurrentUser = contact
-        Await AddEventAsync(New EventItem(201, DirectoryDatabaseEventsEnum.UserLogin, $"{LoginEventInfoText} {_ProductInfo.ProductName}", DirectoryEventStatusEnum.Success) With {.ContactReference = contact.Reference})
+        Call AddEventAsync(New EventItem(201, DirectoryDatabaseEventsEnum.UserLogin, $"{LoginEventInfoText} {_ProductInfo.ProductName}", DirectoryEventStatusEnum.Success) With {.ContactReference = contact.Reference})
         MetricsWatcher.TrackEvent("UserLogin")
         RaiseEvent ContactLogin(Me, EventArgs.Empty)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The contact's latest successful login event, or Nothing.
+    ''' </summary>
+    Public Async Function ReadContactLastLoginAsync(contactReference As Integer, silentMode As Boolean) As Task(Of EventItem)
+        Try
+            Using connection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName, silentMode)
+                Using command As New SqlCommand("SELECT TOP 1 [Reference] FROM [Events] WHERE [ContactReference]=@ContactReference AND [ApplicationAreaId]=201 AND [EventId]=@EventId AND [Status]=@Status ORDER BY [EventDateTimeUtc] DESC", connection)
+                    command.Parameters.AddWithValue("@ContactReference", contactReference)
+                    command.Parameters.AddWithValue("@EventId", CInt(DirectoryDatabaseEventsEnum.UserLogin))
+                    command.Parameters.AddWithValue("@Status", CInt(DirectoryEventStatusEnum.Success))
+                    Dim reference = Await command.ExecuteScalarAsync()
+                    If reference Is Nothing OrElse IsDBNull(reference) Then Return Nothing
+                    Return Await ReadEventAsync(CInt(reference), silentMode)
+                End Using
+            End Using
+        Catch ex As Exception
+            Append($"Failed to read the last login : {ex.Message}")
+            Return Nothing
+        End Try
     End Function
 
     Public Async Function LogoutAsync() As Task

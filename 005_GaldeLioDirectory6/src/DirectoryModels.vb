@@ -315,11 +315,11 @@ End Class
 Public Class FilteredContact
     Public ReadOnly Property Reference As Integer
     Public ReadOnly Property Guid As Guid
-    Public ReadOnly Property LastModifiedUtc As Date
+    Public ReadOnly Property LastModifiedDateUtc As Date
     Public ReadOnly Property Name As String
     Public ReadOnly Property LoginName As String
     Public ReadOnly Property Email As String
-    Public ReadOnly Property CategoryDescription As String
+    Public Property CategoryDescription As String
     Public ReadOnly Property SecurityGroupDescription As String
     Public ReadOnly Property IsDisabled As Boolean
     Public ReadOnly Property ItemStatus As DirectoryItemStatusFlags
@@ -328,7 +328,7 @@ Public Class FilteredContact
                    categoryDescription As String, securityGroupDescription As String, isDisabled As Boolean, itemStatus As DirectoryItemStatusFlags)
         Me.Reference = reference
         Me.Guid = guid
-        Me.LastModifiedUtc = lastModifiedUtc
+        Me.LastModifiedDateUtc = lastModifiedUtc
         Me.Name = name
         Me.LoginName = loginName
         Me.Email = email
@@ -338,7 +338,7 @@ Public Class FilteredContact
         Me.ItemStatus = itemStatus
     End Sub
 
-    Public ReadOnly Property IsUser As Boolean
+    Public ReadOnly Property AllowLogin As Boolean
         Get
             Return LoginName > ""
         End Get
@@ -355,20 +355,6 @@ Public Class ContactUrlStreamInfo
     Public Property ContactReference As Integer
     Public Property ContactName As String
     Public Property StreamUrl As String
-End Class
-
-Public Class WriteParams
-    Public Property SilentMode As Boolean
-    Public Property PreserveLastModifiedDate As Boolean
-End Class
-
-Public Class TombstoneParams
-    Public Property NewGuid As Guid
-    Public Property LastModifiedDateUtc As Date?
-End Class
-
-Public Class ReadContactsParams
-    Public Property IncludeDeleted As Boolean
 End Class
 
 Public Class UserValidatedByToken

@@ -13,7 +13,7 @@ Partial Public Class MyriadDatabase
 
     Public Async Function CreateStationAsync(params As CreateStationParams,
                                         progress As Common6.ProgressClass,
-                                        silentMode As Boolean) As Threading.Tasks.Task(Of Common6.BooleanResult)
+                                        silentMode As Boolean) As Task(Of Common6.BooleanResult)
 
         _brdebug.EnterMethod2()
 

@@ -512,7 +512,7 @@ Partial Public Class MyriadDatabase
         ' "Main:" with no station part.
         Return DatabaseName & ":" & If(stationId >= 0, ModGeneral.ToInvariantString(stationId), "")
     End Function
-    Public Sub LogActionToHistory(newEvent As Directory6.EventItem, stationId As Integer)
+    Public Overloads Sub LogActionToHistory(newEvent As Directory6.EventItem, stationId As Integer)
         ' A null event is ignored and no event is raised.
         If newEvent Is Nothing Then Return
         ' Only an unset (default) date and an empty DatabaseStation are filled in, so values the
@@ -527,14 +527,14 @@ Partial Public Class MyriadDatabase
     ''' Obsolete with error set to True, so any call to this overload fails to compile.
     ''' </summary>
     <Obsolete("Use a different overload instead", True)>
-    Public Sub LogActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, eventId As Integer, stationName As String, ByRef dateTime1Utc As DateTime, ByRef dateTime2Utc As DateTime, notes As String, isSystemEvent As Boolean, status As Directory6.DirectoryEventStatusEnum)
+    Public Overloads Sub LogActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, eventId As Integer, stationName As String, ByRef dateTime1Utc As DateTime, ByRef dateTime2Utc As DateTime, notes As String, isSystemEvent As Boolean, status As Directory6.DirectoryEventStatusEnum)
         Dim newEvent = New Directory6.EventItem(appAreaId, eventId, stationName, dateTime1Utc, dateTime2Utc, (If(notes, "")).Trim, status)
         newEvent.EventDateUtc = DateTime.UtcNow
         newEvent.IsSystemEvent = isSystemEvent
         RaiseEvent LogActionEvent(Me, newEvent)
     End Sub
     <Obsolete("Use a different overload including stationId", True)>
-    Public Sub LogActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, eventId As Integer, stationName As String, ByRef dateTime1Utc As DateTime, ByRef dateTime2Utc As DateTime, notes As String, status As Directory6.DirectoryEventStatusEnum)
+    Public Overloads Sub LogActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, eventId As Integer, stationName As String, ByRef dateTime1Utc As DateTime, ByRef dateTime2Utc As DateTime, notes As String, status As Directory6.DirectoryEventStatusEnum)
         Dim newEvent = New Directory6.EventItem(appAreaId, eventId, stationName, dateTime1Utc, dateTime2Utc, (If(notes, "")).Trim, status)
         newEvent.EventDateUtc = DateTime.UtcNow
         RaiseEvent LogActionEvent(Me, newEvent)

@@ -288,8 +288,6 @@ Partial Public Class MyriadDatabase
 
 #Region "Station functions"
 
-    Public Overrides ReadOnly Property Stations As Dictionary(Of Integer, StationInfo)
-
     ''' <summary>
     ''' Opens its own connection and returns the number of rows in Stations that have a non-null
     ''' StationId. Every failure returns 0, so callers cannot tell an error from an empty table.

@@ -173,3 +173,19 @@ Public Enum TrimTimeParts As Integer
   LHoursMinsSecsHundredths = 4111
   LHoursMinsSecsMilliseconds = 4126
 End Enum
+
+''' <summary>
+''' What kind of control started a DelegateCommand, as DbCoreUIShared.GetDelegateCommandCallerType
+''' finds it on the stack. NotSet is zero, the value a missing trace gives.
+''' </summary>
+Public Enum DelegateCommandCallerTypeEnum
+  NotSet = 0
+  Unknown
+  Button
+  RibbonButton
+  RadButton
+  PanelBarItem
+  MenuItem
+  RadMenuItem
+  DragOver
+End Enum

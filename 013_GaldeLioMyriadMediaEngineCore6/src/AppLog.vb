@@ -28,6 +28,17 @@ Public Class AppLog
         UseUniqueFileIndex = &H1
         UseFilePerDay = &H2
         UseComputerName = &H4
+        ' Members the callers use, numbered on from the ones above.
+        Daily = &H8
+        Normal = &H10
+        FilterMethods = &H20
+        LocalFile = &H40
+        RemotingService = &H80
+        EventLog = &H100
+        LogFile = &H200
+        CoreItems = &H400
+        OwnItems = &H800
+        OnlyMyriadFiles = &H1000
     End Enum
 
     ''' <summary>

@@ -41,6 +41,22 @@ Public Enum ExitCodesEnum
     '17x = metadata update exit codes
 	MediaIdNotSpecified = 171
 	MediaIdInvalid = 172
+    ' Names the programs use: success is Ok; the failures are numbered on.
+	Success = Ok
+	NoError = Ok
+	ProfileNotSelected = 201
+	UserCancelled = 202
+	CannotCreateDirectory = 203
+	CouldntReadSharedDatabaseSettings = 204
+	FailedToSaveDirectoryDatabase = 205
+	CouldntLoadPlayoutSettings = 206
+	CouldntLoadMediaEngine = 207
+	CouldntLoadDirectoryProfileErorr = 208
+	CouldntOpenThePlayoutDatabase = 209
+	CouldNotRegisterSoftwareLocation = 210
+	LoadDirectoryFailure = 211
+	LoadDatabaseFailure = 212
+	InsufficientDiskSpace = 213
 
 End Enum
 

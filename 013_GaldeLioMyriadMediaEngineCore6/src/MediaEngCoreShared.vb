@@ -591,7 +591,7 @@ Public Class MediaEngCoreShared
                 Return "Time stretch by " + stretchAmount.ToString("P1")
             End If
         Else
-            Return My.Resources.GeneralResources.NotApplicableInitialsText
+            Return Localisation.My.Resources.GeneralResources.NotApplicableInitialsText
         End If
     End Function
 

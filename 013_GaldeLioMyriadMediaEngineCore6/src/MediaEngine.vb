@@ -1035,7 +1035,7 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
             'When running the control, check the redistributable RTF license.
             If Not _licenseChecked AndAlso Not LicenseManager.IsLicensed(GetType(MediaEngine)) Then
                 System.Windows.MessageBox.Show(My.Resources.MediaResources.AppWasCreatedUsingUnlicensedVersionGaldeLioMediaEngineText,
-                                My.Resources.GeneralResources.UnlicensedApplicationText, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
+                                Localisation.My.Resources.GeneralResources.UnlicensedApplicationText, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             End If
         End If
 

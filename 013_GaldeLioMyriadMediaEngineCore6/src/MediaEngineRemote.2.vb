@@ -52,7 +52,7 @@ Partial Public Class MediaEngineRemote
 					Return b
 			End Select
 
-			Return New BooleanResult With {.FailMessage = My.Resources.GeneralResources.NotSupportedWithThisConnectionTypeText}
+			Return New BooleanResult With {.FailMessage = Localisation.My.Resources.GeneralResources.NotSupportedWithThisConnectionTypeText}
 
 		Catch ex As Exception
 			Return New BooleanResult(ex)
@@ -77,7 +77,7 @@ Partial Public Class MediaEngineRemote
 					Return v
 			End Select
 
-			Return New VoidResult With {.FailMessage = My.Resources.GeneralResources.NotSupportedWithThisConnectionTypeText}
+			Return New VoidResult With {.FailMessage = Localisation.My.Resources.GeneralResources.NotSupportedWithThisConnectionTypeText}
 
 		Catch ex As Exception
 			Return New VoidResult(ex)

@@ -39,6 +39,11 @@ Public Class MediaEngineSettings
     PlayoutSplit = 7
     AutoPlayer = 8
     AutoPlayerDaemon = 9
+    ' Names the applications pass: the engine host and the Schedule program are the ones above;
+    ' a licensed station is numbered on.
+    EngineHost = RemoteEngineHost
+    MyriadSchedule = Schedule
+    LicensedStation = 10
   End Enum
 
   Private Sub SetupDefaults()

@@ -765,7 +765,7 @@ Public Class MediaList
                                                 Case Is < 1
                                                     durationText = My.Resources.MediaResources.LessThanOneSecondText
                                                 Case 1
-                                                    durationText = My.Resources.DateTimeResources.OneSecondText
+                                                    durationText = Localisation.My.Resources.DateTimeResources.OneSecondText
                                                 Case Else
                                                     durationText = TrimmedTime(itemLength, TrimTimeParts.HoursMinsSecs)
                                             End Select

@@ -14,6 +14,53 @@ Public Class MediaLoopTiming
     MyBase.New(start, [end])
   End Sub
 
+  Public Sub New(start As TimeSpan, ByVal [end] As TimeSpan, mode As ModeEnum, maxLoops As Integer, jumpToEnd As Boolean)
+    MyBase.New(start, [end])
+    _Mode = mode
+    _MaxLoops = maxLoops
+    _JumpToEnd = jumpToEnd
+  End Sub
+
+  ''' <summary>
+  ''' Whether a loop is taken when the item plays: an Always loop is switched on at cue time, an
+  ''' Optional one only by the user.
+  ''' </summary>
+  Public Enum ModeEnum
+    Normal = 0
+    [Optional]
+    Always
+    Forward
+  End Enum
+
+  <DataMember(EmitDefaultValue:=False)>
+  Public Property Mode As ModeEnum
+    Get
+      Return _Mode
+    End Get
+    Set(value As ModeEnum)
+      If _Mode.Equals(value) Then Exit Property
+      _Mode = value
+      NotifyPropertyChanged("Mode")
+    End Set
+  End Property
+  Private _Mode As ModeEnum
+
+  ''' <summary>
+  ''' Set while a player has this loop switched on; not stored.
+  ''' </summary>
+  <IgnoreDataMember>
+  Public Property IsEnabledInPlayback As Boolean
+    Get
+      Return _IsEnabledInPlayback
+    End Get
+    Set(value As Boolean)
+      If _IsEnabledInPlayback.Equals(value) Then Exit Property
+      _IsEnabledInPlayback = value
+      NotifyPropertyChanged("IsEnabledInPlayback")
+    End Set
+  End Property
+  Private _IsEnabledInPlayback As Boolean
+
   <DataMember(EmitDefaultValue:=False)>
   Public Property Caption As String
     Get
@@ -54,13 +101,14 @@ Public Class MediaLoopTiming
   Private _JumpToEnd As Boolean
 
   Public Overrides Function HasSettings() As Boolean
-    Return MyBase.HasSettings() OrElse _MaxLoops <> 0 OrElse _JumpToEnd OrElse Not String.IsNullOrEmpty(_Caption)
+    Return MyBase.HasSettings() OrElse _Mode <> ModeEnum.Normal OrElse _MaxLoops <> 0 OrElse _JumpToEnd OrElse Not String.IsNullOrEmpty(_Caption)
   End Function
 
   Public Overrides Function GetXml() As XElement
     Dim xml = MyBase.GetXml()
     xml.Name = XName.Get("loopInfo")
     xml.Add(If(String.IsNullOrWhiteSpace(_Caption), Nothing, _Caption.ToXElementCData("caption")))
+    xml.Add(_Mode.ToXElement("mode"))
     xml.Add(_MaxLoops.ToXElement("maxLoops"))
     xml.Add(If(_JumpToEnd, _JumpToEnd.ToXElement("jumpToEnd"), Nothing))
     Return xml
@@ -69,6 +117,7 @@ Public Class MediaLoopTiming
   Public Overrides Function SetXml(loopX As XElement) As Boolean
     If Not MyBase.SetXml(loopX) Then Return False
     Caption = ReadSettingFromXml(loopX, "caption", "")
+    Mode = ReadSettingFromXml(loopX, "mode", ModeEnum.Normal)
     MaxLoops = ReadSettingFromXml(loopX, "maxLoops", 0)
     JumpToEnd = ReadSettingFromXml(loopX, "jumpToEnd", False)
     Return True
@@ -77,7 +126,7 @@ Public Class MediaLoopTiming
   Public Overrides Function Equals(obj As Object) As Boolean
     Dim other = TryCast(obj, MediaLoopTiming)
     If other Is Nothing OrElse Not MyBase.Equals(obj) Then Return False
-    Return _MaxLoops = other._MaxLoops AndAlso _JumpToEnd = other._JumpToEnd AndAlso String.Equals(_Caption, other._Caption)
+    Return _Mode = other._Mode AndAlso _MaxLoops = other._MaxLoops AndAlso _JumpToEnd = other._JumpToEnd AndAlso String.Equals(_Caption, other._Caption)
   End Function
 
   Public Overrides Function GetHashCode() As Integer

@@ -828,6 +828,10 @@ Public Class MediaPlayerState
 		PreExtroSecondStage = 5
 		<Description("After extro")>
 		PostExtro = 6
+		' Members the callers use, numbered on from the ones above.
+		Extro = 7
+		Fade = 8
+		Unload = 9
 	End Enum
 
 	Public Enum StatusEnum
@@ -855,6 +859,9 @@ Public Class MediaPlayerState
 	Public Enum PlayModeEnum
 		PlayAll = 0
 		PlaySegment
+		' Members the callers use, numbered on from the ones above.
+		PlayEntireItem
+		Null
 	End Enum
 
 End Class

@@ -131,6 +131,15 @@ Public Class MediaTiming
   End Sub
 
   ''' <summary>
+  ''' Takes the times of another span (Nothing leaves this one as it is).
+  ''' </summary>
+  Public Sub SetStartAndEnd(timing As MediaTiming)
+    If timing Is Nothing Then Return
+    SetStartAndEnd(timing.Start, timing.End)
+    Middle = timing.Middle
+  End Sub
+
+  ''' <summary>
   ''' True when any time or media id is set; a span of all zeroes is not written out.
   ''' </summary>
   Public Overridable Function HasSettings() As Boolean

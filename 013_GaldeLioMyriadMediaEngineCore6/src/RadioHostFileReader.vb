@@ -140,7 +140,7 @@ Public Class RadioHostFileReader
             Dim cuePN As String = p.Substring(0, 7) ' 01 mm sss CD
             Dim cueType As String = cuePN.Substring(0, 4)
             Dim cueTime As String = cuePN.Substring(4)
-            myInfo.CuePoints.Add(New CuePoint(Val(cueTime), Val(cueType)))
+            myInfo.CuePoints.Add(New CuePoint(Val(cueType), Val(cueTime)))
             p = p.Substring(7) 'len
           Next
         End If

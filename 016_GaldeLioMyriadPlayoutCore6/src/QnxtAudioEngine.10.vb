@@ -1313,7 +1313,7 @@ Partial Public Class QnxtAudioEngine
                     Using remoteDbConnection As SqlConnection = myrLoc.GetNewDbConnection(False)
                         Dim sqlUpdateLogItem As String = "UPDATE [" & FullLog.TableName & "] " &
                             " SET [AutoTrimMode]=@autoTrimMode,AutoTrim=@autoTrim,AutoTrimPlayRate=@autoTrimPlayRate, " &
-                            " ItemStatus=@itemStatus,PlayingLocation=@PlayingLocation,@PlayingState=@PlayingState WHERE [Reference]=@Reference"
+                            " ItemStatus=@itemStatus,PlayingLocation=@PlayingLocation,PlayingState=@PlayingState WHERE [Reference]=@Reference"
                         Using updateCommand As New SqlCommand(sqlUpdateLogItem, remoteDbConnection)
                             ' Parameters are declared once and their values reset for each
                             ' row.

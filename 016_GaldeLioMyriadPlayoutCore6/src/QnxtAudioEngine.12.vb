@@ -34,7 +34,7 @@ Partial Public Class QnxtAudioEngine
 	''' holds the same media ID and log reference. Otherwise a started item is marked completed, an
 	''' unstarted one drops back to part cued, and either way it is closed.
 	''' </summary>
-	Private Async Sub _MediaEngine_EngineConnectedEvent(engine As MediaEngine, engineType As MediaEngine.PlayerTypeEnum) Handles MediaEngine.EngineConnectedEvent
+	Private Async Sub _MediaEngine_EngineConnectedEvent(engine As MediaEngine, engineType As MediaEngine.PlayerTypeEnum) Handles _MediaEngine.EngineConnectedEvent
 
 		If Me.QaeState IsNot Nothing AndAlso Me.QaeState.IsRunning Then
 			' Exceptions are caught here because this is an Async Sub event handler, where an
@@ -186,7 +186,7 @@ Partial Public Class QnxtAudioEngine
 	''' <param name="sender">Hardware Manager</param>
 	''' <param name="assignment">The Hardware Manager Object sending the event</param>
 	''' <param name="e">The event reason</param>
-	Private Async Sub _HardwareManager_LineEvent(ByVal sender As HardwareManagerBase, ByVal assignment As HardwareManagerBase.LineAssignment, ByVal e As HardCoreClient6.HardwareEvent) Handles HardwareManager.LineEvent
+	Private Async Sub _HardwareManager_LineEvent(ByVal sender As HardwareManagerBase, ByVal assignment As HardwareManagerBase.LineAssignment, ByVal e As HardCoreClient6.HardwareEvent) Handles _HardwareManager.LineEvent
 
 		If QaeState?.IsRunning Then
 			Dim qaeItem As QaeBaseItem = ActiveItems?.GetItem(0)
@@ -213,7 +213,7 @@ Partial Public Class QnxtAudioEngine
 
 #Region "SplitManagerMediaEngineConnection"
 
-	Private Async Sub _SplitManagerConnection_SplitBreakLogEdited(sender As ISplitManager, e As EventArgs) Handles SplitManagerConnection.SplitBreakLogEdited
+	Private Async Sub _SplitManagerConnection_SplitBreakLogEdited(sender As ISplitManager, e As EventArgs) Handles _SplitManagerConnection.SplitBreakLogEdited
 
 		' Split lengths are refreshed only while the engine is in use.
 		If _QaeState IsNot Nothing AndAlso _QaeState.Mode <> DbCoreShared.QaeModeEnum.NotInUse Then

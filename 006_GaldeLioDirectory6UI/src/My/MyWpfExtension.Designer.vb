@@ -47,7 +47,6 @@ Namespace My
             End Get
         End Property
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)> _
-        <Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
         Friend NotInheritable Class MyWindows
 
 #Region " Windows "

@@ -42,5 +42,6 @@ Public Enum StationExportSupportedFeaturesFlags
     LogExportDirectConnection = 1 << 8
     LogExportFileLocations = 1 << 9
     LogExportSupportsUtc = 1 << 12
+    CanUseFolderAsLogDestination = 1 << 13
 End Enum
 End Namespace

@@ -8,7 +8,6 @@ Imports GaldeLio.HardCoreClient6
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.MyriadMediaEngineCore6.AudioAnalysis
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 
 Namespace MediaImportWizard
 Partial Public Class MediaImportWizardWindow

@@ -13,7 +13,6 @@ Imports GaldeLio.Common6.Metrics
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.MediaImportWizard
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.Multimedia6.UI
 Imports Microsoft.Win32
 Imports Prism.Commands

@@ -1,7 +1,6 @@
 Imports System.Windows
 Imports GaldeLio.Licensing6
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports System.Net.NetworkInformation
 Imports GaldeLio.MyriadDatabaseCore6.Reports
 Imports GaldeLio.MyriadDatabaseCore6.Reports.Media
@@ -9,7 +8,6 @@ Imports Telerik.Windows.Controls
 Imports Telerik.Windows.Data
 Imports Telerik.Windows.Controls.GridView
 Imports System.Windows.Data
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.Localisation
 
 Namespace Reports

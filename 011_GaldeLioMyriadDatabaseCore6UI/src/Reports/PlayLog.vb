@@ -3,8 +3,6 @@ Imports Telerik.Windows.Controls
 Imports GaldeLio.MyriadDatabaseCore6.Reports.PlayLog
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 
 Namespace Reports
 

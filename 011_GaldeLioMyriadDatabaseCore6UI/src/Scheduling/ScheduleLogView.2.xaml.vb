@@ -491,6 +491,8 @@ Namespace Scheduling
 
 #Region "ProcessFinished"
 
+        Public Delegate Sub ProcessFinishedEventHandler(sender As Object, e As EventArgs)
+
 #End Region
 
 #Region "Cancellation"

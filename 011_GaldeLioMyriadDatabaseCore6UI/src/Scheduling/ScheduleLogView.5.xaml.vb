@@ -4,12 +4,10 @@ Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6.Adverts
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.Scheduling
 Imports GaldeLio.MyriadDatabaseCore6.StationExports
 Imports GaldeLio.MyriadDatabaseCore6.UI.Reports
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 
 Namespace Scheduling
   Partial Public Class ScheduleLogView

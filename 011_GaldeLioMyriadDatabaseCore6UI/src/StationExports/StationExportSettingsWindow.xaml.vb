@@ -7,7 +7,6 @@ Imports GaldeLio.MyriadDatabaseCore6.StationExports
 Imports GaldeLio.Common6.Databases
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.StationExports.EncoDAD
 Imports GaldeLio.MyriadDatabaseCore6.StationExports.GenericText
 Imports GaldeLio.MyriadDatabaseCore6.StationExports.Myriad

@@ -35,6 +35,13 @@ Namespace Replication
             Healthy = 0
             Warning = 1
             FatalFailure = 2
+
+            ' The names the replication windows use for the same levels.
+            Success = Healthy
+            Info = Healthy
+            Warn = Warning
+            Failed = FatalFailure
+            Fail = FatalFailure
         End Enum
 
 #End Region

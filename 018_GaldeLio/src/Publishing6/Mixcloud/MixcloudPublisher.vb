@@ -29,9 +29,10 @@ Public Class MixcloudPublisher
     Public Property SilentMode As Boolean = True
     Public Property CanEditSettings As Boolean
     ''' <summary>
-    ''' The element the sign-in window is owned by and centred over.
+    ''' The FrameworkElement the sign-in window is owned by and centred over (held as Object, so
+    ''' the publisher itself needs no WPF to upload).
     ''' </summary>
-    Public Property ParentElement As FrameworkElement
+    Public Property ParentElement As Object
 
     Private ReadOnly Property AccessToken As String
         Get
@@ -66,9 +67,10 @@ Public Class MixcloudPublisher
     Private Function SignIn() As BooleanResult
         Dim result As New BooleanResult(False, "The sign-in to Mixcloud was cancelled.")
         Dim authWindow As New SocialAuthWindow With {.ViewModel = New SocialAuthWindowViewModel(New PublishingSocialAuth)}
-        If ParentElement IsNot Nothing Then
-            authWindow.Owner = Window.GetWindow(ParentElement)
-            HelperWpf.CenterOverElement(authWindow, ParentElement)
+        Dim parent = TryCast(ParentElement, FrameworkElement)
+        If parent IsNot Nothing Then
+            authWindow.Owner = Window.GetWindow(parent)
+            HelperWpf.CenterOverElement(authWindow, parent)
         End If
         AddHandler authWindow.Navigating,
             Async Sub(sender As Object, e As CoreWebView2NavigationStartingEventArgs)

@@ -1,0 +1,101 @@
+Imports System.Collections.ObjectModel
+Imports System.ComponentModel
+Imports System.Threading
+Imports System.Windows.Controls
+Imports GaldeLio.MyriadDatabaseCore6.Reports
+
+''' <summary>
+''' Shows one report: runs its work when the window opens, lists the results in the grid the
+''' caller gave columns to, and prints them through the report's print columns.
+''' </summary>
+Public Class ReportWindow
+    Implements INotifyPropertyChanged
+
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+    Protected Friend Sub NotifyPropertyChanged(ByVal propName As String)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+    End Sub
+
+    Private ReadOnly _ResultsLock As New Object
+    Private _Cts As CancellationTokenSource
+
+    Public Sub New(report As ReportBase)
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        _Report = report
+        ' The report may add its rows from a worker thread.
+        BindingOperations.EnableCollectionSynchronization(Results, _ResultsLock)
+        ResultsRadGrid.ShowGroupPanel = report.ShowGroupBy
+        If report.ShowAlternatingRowColors Then
+            ResultsRadGrid.AlternationCount = 2
+            ResultsGrid.AlternationCount = 2
+        End If
+    End Sub
+
+    Public ReadOnly Property Report As ReportBase
+        Get
+            Return _Report
+        End Get
+    End Property
+    Private ReadOnly _Report As ReportBase
+
+    Public ReadOnly Property Results As New ObservableCollection(Of ReportItem)
+
+    Public ReadOnly Property ResultsCount As Integer
+        Get
+            Return Results.Count
+        End Get
+    End Property
+
+    Public Property IsPrintable As Boolean
+        Get
+            Return _IsPrintable
+        End Get
+        Set(value As Boolean)
+            If Not _IsPrintable.Equals(value) Then
+                _IsPrintable = value
+                PrintButton.Visibility = If(value, Visibility.Visible, Visibility.Collapsed)
+                NotifyPropertyChanged(NameOf(IsPrintable))
+            End If
+        End Set
+    End Property
+    Private _IsPrintable As Boolean = True
+
+    Private Async Sub ReportWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        _Cts = New CancellationTokenSource
+        ReportProgressBar.Visibility = Visibility.Visible
+        Try
+            Await _Report.CreateReportWorkAsync(Results, New ProgressClass, _Cts.Token)
+        Catch ex As OperationCanceledException
+            Return
+        Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Title, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+        Finally
+            ReportProgressBar.Visibility = Visibility.Collapsed
+            NotifyPropertyChanged(NameOf(ResultsCount))
+        End Try
+    End Sub
+
+    Private Sub ReportWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+        _Cts?.Cancel()
+    End Sub
+
+    Private Sub CloseButton_Click(sender As Object, e As RoutedEventArgs) Handles CloseButton.Click
+        Close()
+    End Sub
+
+    Private Sub PrintButton_Click(sender As Object, e As RoutedEventArgs) Handles PrintButton.Click
+        Dim columns = _Report.GetPrintColumns
+        Dim values = _Report.GetPrintRowValues(Results)
+        ' Reports without print columns have nothing to lay out.
+        If columns Is Nothing OrElse values Is Nothing Then Return
+        Dim dialog As New PrintDialog
+        If dialog.ShowDialog <> True Then Return
+        Dim paginator As New DynamicGridPaginator(columns, values, _Report.DisplayTitle, New Size(dialog.PrintableAreaWidth, dialog.PrintableAreaHeight), Nothing)
+        paginator.CreatePages()
+        dialog.PrintDocument(paginator, _Report.DisplayTitle)
+    End Sub
+
+End Class
