@@ -139,6 +139,16 @@ Public Class Contact
         Return Not String.IsNullOrEmpty(passwordMd5) AndAlso String.Equals(Me.PasswordMd5, passwordMd5, StringComparison.InvariantCultureIgnoreCase)
     End Function
 
+    ''' <summary>
+    ''' Copies every property of this contact into another (for example a program's own user class).
+    ''' </summary>
+    Public Sub CloneInto(target As Contact)
+        If target Is Nothing Then Exit Sub
+        For Each p In GetType(Contact).GetProperties().Where(Function(x) x.CanRead AndAlso x.CanWrite AndAlso x.GetIndexParameters().Length = 0)
+            p.SetValue(target, p.GetValue(Me))
+        Next
+    End Sub
+
     Public Overrides Function ToString() As String
         If String.IsNullOrWhiteSpace(CompanyName) Then Return Name
         Return $"{Name} ({CompanyName})"

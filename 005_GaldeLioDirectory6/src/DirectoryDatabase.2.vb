@@ -94,6 +94,7 @@ Partial Public Class DirectoryDatabase
                     Case AutoCreateEnum.Always
                         ' if database not present create automatically - useful when abbreviating connection strings
                         createDB = True
+                        isFirstRun = True
 
                     Case Else
 

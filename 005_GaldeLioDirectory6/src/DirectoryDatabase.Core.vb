@@ -362,7 +362,7 @@ Partial Public Class DirectoryDatabase
             Next
             Return True
         Catch ex As Exception
-            ReportError(String.Format(DirectoryStringResources.AttemptingStartSqlNotificationsErrorText, DatabaseName), ex, silentMode, False)
+            ReportError($"checking the tables of the Directory database '{DatabaseName}'", ex, silentMode, False)
             Return False
         End Try
     End Function

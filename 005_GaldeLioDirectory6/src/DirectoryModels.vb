@@ -68,6 +68,17 @@ Public Class Category
     Public Property IndentLevel As Integer
     Public Property Categories As New ObservableCollection(Of Category)
 
+    ''' <summary>
+    ''' This category followed by all those below it.
+    ''' </summary>
+    Public Function GetSelfAndChildren() As List(Of Category)
+        Dim result As New List(Of Category) From {Me}
+        For Each child In Categories
+            result.AddRange(child.GetSelfAndChildren())
+        Next
+        Return result
+    End Function
+
     Public Overrides Function ToString() As String
         Return Description
     End Function

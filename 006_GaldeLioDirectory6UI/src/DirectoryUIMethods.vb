@@ -9,15 +9,17 @@ Imports GaldeLio.Directory6.UI.SecurityUi
 Public Class DirectoryUIMethods
 
     ''' <summary>
-    ''' Logs a user in: the remembered user without a password when automatic login is allowed
-    ''' for it, else through the login window. Returns False when no user was logged in.
+    ''' Logs a user in: the Windows user without a password when automatic login is allowed for
+    ''' it, else through the login window (showing the remembered name). Returns False when no
+    ''' user was logged in.
     ''' </summary>
     Public Shared Async Function LoginAsync(directoryDb As DirectoryDatabase, owner As Window, autoLoginAllowed As Boolean,
                                             autoLoginName As String, silentMode As Boolean) As Task(Of Boolean)
         If directoryDb Is Nothing Then Return False
 
-        If autoLoginAllowed AndAlso autoLoginName > "" Then
-            Dim contact = Await directoryDb.ReadContactAsync(autoLoginName, True)
+        ' Automatic login is for the Windows user, whose login name is the contact's.
+        If autoLoginAllowed Then
+            Dim contact = Await directoryDb.ReadContactAsync(Environment.UserName, True)
             If contact IsNot Nothing AndAlso contact.LoginAllowAutoLogin AndAlso Not contact.LoginMustChangePassword Then
                 If directoryDb.LoginContact(contact, True) Then Return True
             End If
@@ -40,12 +42,12 @@ Public Class DirectoryUIMethods
     ''' </summary>
     Public Shared Async Function ChangePasswordAsync(directoryDb As DirectoryDatabase, owner As Window) As Task(Of Boolean)
         If directoryDb?.CurrentUser Is Nothing Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.CannotChangePasswordAsAContactIsNotLoggedInText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.CannotChangePasswordAsAContactIsNotLoggedInText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Return False
         End If
         Dim user = Await directoryDb.ReadContactAsync(directoryDb.CurrentUser.Reference, True)
         If user Is Nothing OrElse Not user.LoginCanChangePassword Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.NoPermissionToChangePasswordText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.NoPermissionToChangePasswordText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Return False
         End If
         Dim window As New ChangePasswordWindow(directoryDb, user)

@@ -14,19 +14,19 @@ Public Class Printing
     Public Shared Async Function GetPrintDocumentPaginator(contact As Contact, directoryDb As DirectoryDatabase) As Task(Of (Paginator As DocumentPaginator, Title As String))
         Dim control As New ContactPrintControl
         With contact
-            control.AddItem(My.Resources.DirectoryStringResources.FullNameColonText, .Name)
-            If .CompanyName > "" Then control.AddItem(My.Resources.DirectoryStringResources.CompanyColonText, .CompanyName)
-            If .JobTitle > "" Then control.AddItem(My.Resources.DirectoryStringResources.JobTitleColonText, .JobTitle)
+            control.AddItem(Directory6.My.Resources.DirectoryStringResources.FullNameColonText, .Name)
+            If .CompanyName > "" Then control.AddItem(Directory6.My.Resources.DirectoryStringResources.CompanyColonText, .CompanyName)
+            If .JobTitle > "" Then control.AddItem(Directory6.My.Resources.DirectoryStringResources.JobTitleColonText, .JobTitle)
             If directoryDb IsNot Nothing Then
                 Dim category = Await directoryDb.ReadCategoryNameAsync(.Category)
                 If category > "" Then control.AddItem(GaldeLio.Localisation.My.Resources.GeneralResources.CategoryColonText, category)
             End If
             For Each item In {(.Telephone1, .Telephone2), (.Mobile, .Fax)}
-                If item.Item1 > "" Then control.AddItem(My.Resources.DirectoryStringResources.TelephoneColonText, item.Item1)
-                If item.Item2 > "" Then control.AddItem(My.Resources.DirectoryStringResources.TelephoneColonText, item.Item2)
+                If item.Item1 > "" Then control.AddItem(Directory6.My.Resources.DirectoryStringResources.TelephoneColonText, item.Item1)
+                If item.Item2 > "" Then control.AddItem(Directory6.My.Resources.DirectoryStringResources.TelephoneColonText, item.Item2)
             Next
             For Each mailAddress In {.Email1, .Email2, .Email3}
-                If mailAddress > "" Then control.AddItem(My.Resources.DirectoryStringResources.EmailAddressText, mailAddress)
+                If mailAddress > "" Then control.AddItem(Directory6.My.Resources.DirectoryStringResources.EmailAddressText, mailAddress)
             Next
             If .Address > "" Then control.AddItem(GaldeLio.Localisation.My.Resources.GeneralResources.AddressColonText, .Address)
             If .Notes > "" Then control.AddItem(GaldeLio.Localisation.My.Resources.GeneralResources.NotesColonText, .Notes)

@@ -48,33 +48,6 @@ Partial Friend Class DatabaseSettingsWindow
     End Sub
 
 #Region " Controls "
-    Friend WithEvents ThisDbSettingsWindow As DatabaseSettingsWindow
-    Friend WithEvents GeneralTabItem As Telerik.Windows.Controls.RadTabItem
-    Friend WithEvents DatabasePlayoutModeOptionsTreeViewItem As Telerik.Windows.Controls.RadTreeViewItem
-    Friend WithEvents MediaWallTabItem As Telerik.Windows.Controls.RadTabItem
-    Friend WithEvents EmptyRecycleBinButton As System.Windows.Controls.Button
-    Friend WithEvents AdvancedMediaOptionsTreeViewItem As Telerik.Windows.Controls.RadTreeViewItem
-    Friend WithEvents AllStationsListBox As System.Windows.Controls.ListBox
-    Friend WithEvents RefreshLocationsListButton As System.Windows.Controls.Button
-    Friend WithEvents NotificationSubscriberHelpButton As System.Windows.Controls.Button
-    Friend WithEvents NotificationsListBox As Telerik.Windows.Controls.RadListBox
-    Friend WithEvents DatabaseConnectionsTab As Telerik.Windows.Controls.RadTabItem
-    Friend WithEvents ConnectionsListView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents RemoveNewsDatabaseLinkButton As System.Windows.Controls.Button
-    Friend WithEvents CustomFieldsTab As Telerik.Windows.Controls.RadTabItem
-    Friend WithEvents CustomMediaFieldsGridView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents CustomMediaCopyrightFieldsGridView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents AdvancedTab As Telerik.Windows.Controls.RadTabItem
-    Friend WithEvents PoolPasswordBox As Telerik.Windows.Controls.RadPasswordBox
-    Friend WithEvents IlmCredentialsPasswordBox As Telerik.Windows.Controls.RadPasswordBox
-    Friend WithEvents ExplainOneMusicCertaintyButton As System.Windows.Controls.Button
-    Friend WithEvents RunHousekeepingButton As System.Windows.Controls.Button
-    Friend WithEvents ClearArtistExternalInfo As System.Windows.Controls.Button
-    Friend WithEvents ClearDeletedMediaItemInfoButton As System.Windows.Controls.Button
-    Friend WithEvents ResetMediaReservationsButton As System.Windows.Controls.Button
-    Friend WithEvents RemoveDisusedSharedMediaAttributesButton As System.Windows.Controls.Button
-    Friend WithEvents OkButton As System.Windows.Controls.Button
-    Friend WithEvents CancelButton As System.Windows.Controls.Button
 #End Region
 
 #Region " Window fields "

@@ -457,7 +457,7 @@ Public Class AppLog
 
             Dim logContents = File.ReadAllText(logfile)
             If logContents > "" Then
-                Dim allLines = Split(logContents, vbCrLf)
+                Dim allLines = Split(logContents, Environment.NewLine)
 
                 For Each line In allLines
                     If line > "" Then

@@ -51,7 +51,7 @@ End Class
 
 Namespace Global.GaldeLio
 
-	Public Class SharedMethods
+	Friend Class SharedMethods
 
 		''' <summary>
 		'''     Creates the given directory

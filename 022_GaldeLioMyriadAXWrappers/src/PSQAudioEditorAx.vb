@@ -73,6 +73,13 @@ Public Class PSQAudioEditorAx
         HighShelfFilter = 62
         FFTFilter = 63
         FIRFilter = 64
+        ' Names the editor's callers use: no operation running is both Stopped and Closed.
+        Stopped = None
+        Closed = None
+        Playing = Play
+        Recording = Record
+        Paused = Pause
+        Busy = 65
     End Enum
 
     Public ReadOnly Property Editor() As AxAudioEditor2

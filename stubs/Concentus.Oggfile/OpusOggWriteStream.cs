@@ -65,19 +65,20 @@ namespace Concentus.Oggfile
         }
 
         /// <summary>
-        /// Encodes what is left (padded with silence to a whole frame) and writes the last page. Later
-        /// writes are ignored.
+        /// Encodes what is left, padded with silence, and writes the last page. Later writes are ignored.
         /// </summary>
         public void Finish()
         {
             if (_finished) return;
-            if (_frameFill > 0 || _inputSamples == 0)
+            // Silence is encoded until the encoder's delay (the pre-skip) has been pushed out too.
+            long end = _preSkip + _inputSamples * _granuleFactor;
+            while (_frameFill > 0 || _granule < end || _granule == 0)
             {
                 Array.Clear(_frame, _frameFill, _frame.Length - _frameFill);
                 EncodeFrame();
             }
             // The last page's granule counts only real samples, so players trim the padding.
-            _granule = Math.Min(_granule, _preSkip + _inputSamples * _granuleFactor);
+            _granule = end;
             FlushPage(0x04);
             _output.Flush();
             _finished = true;

@@ -3,7 +3,7 @@ Imports GaldeLio.Common6.UI
 Imports GaldeLio.Common6.UI.HelperWpf
 Imports GaldeLio.Directory6.UI.HelperWpf
 Imports GaldeLio.Localisation
-Imports GaldeLio.Directory6.UI.My.Resources
+Imports GaldeLio.Directory6.My.Resources
 Imports Microsoft.Win32
 Imports Prism.Commands
 Imports Telerik.Windows
@@ -346,7 +346,7 @@ Public Class ContactCollectionView
 
                     ' The prompt defaults to No, so a stray Enter does not move the category.
                     If MessageBox.Show(
-                        String.Format(My.Resources.DirectoryStringResources.MoveCategoryPromptText, sourceCategory.Description, DestinationCategory.Description),
+                        String.Format(Directory6.My.Resources.DirectoryStringResources.MoveCategoryPromptText, sourceCategory.Description, DestinationCategory.Description),
                         GetApplicationTitle(),
                         MessageBoxButton.YesNo,
                         MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
@@ -374,7 +374,7 @@ Public Class ContactCollectionView
     Private Async Sub DeleteCategory(obj As Category)
 
         If obj IsNot Nothing Then
-            If MessageBox.Show(String.Format(My.Resources.Directory6UIStringResources.DeleteCategoryPromptText, obj.Description), GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+            If MessageBox.Show(String.Format(Directory6.My.Resources.Directory6UIStringResources.DeleteCategoryPromptText, obj.Description), GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                 Try
                     Await ViewModel.DirectoryDatabase.DeleteCategoryAsync(obj, False)
 
@@ -383,7 +383,7 @@ Public Class ContactCollectionView
                     ' least one item.
                     ViewModel.RemoveCategory(ViewModel.Categories(0), obj.Reference)
                 Catch ex As Exception
-                    ReportError(String.Format(My.Resources.Directory6UIStringResources.DeletingCategoryErrorText, obj.Description), ex, False)
+                    ReportError(String.Format(Directory6.My.Resources.Directory6UIStringResources.DeletingCategoryErrorText, obj.Description), ex, False)
                 End Try
             End If
         End If
@@ -411,7 +411,7 @@ Public Class ContactCollectionView
 
         If obj IsNot Nothing Then
             Dim GoodInputbox As GoodInputbox = New GoodInputbox() With {.Parameters = New GoodInputBoxParams}
-            GoodInputbox.PromptText = My.Resources.Directory6UIStringResources.RenameCategoryPromptText
+            GoodInputbox.PromptText = Directory6.My.Resources.Directory6UIStringResources.RenameCategoryPromptText
             GoodInputbox.Title = GeneralResources.RenameCategoryMenuText
             GoodInputbox.AnswerText = obj.Description
             If GoodInputbox.ShowDialog = True Then
@@ -427,7 +427,7 @@ Public Class ContactCollectionView
     Private Async Sub CreateNewCategory(obj As Category)
         If obj IsNot Nothing Then
             Dim GoodInputbox As GoodInputbox = New GoodInputbox() With {.Parameters = New GoodInputBoxParams}
-            GoodInputbox.PromptText = My.Resources.Directory6UIStringResources.NewCategoryPromptText
+            GoodInputbox.PromptText = Directory6.My.Resources.Directory6UIStringResources.NewCategoryPromptText
             GoodInputbox.Title = GeneralResources.CreateCategoryText
             GoodInputbox.AnswerText = GeneralResources.UntitledCategoryText
             If GoodInputbox.ShowDialog = True Then
@@ -496,14 +496,14 @@ Public Class ContactCollectionView
                 ' Contacts that can log in also need CanEditUsers. When no permissions are loaded,
                 ' the check passes.
                 If ViewModel.DirectoryDatabase?.CurrentUser?.DirectoryPermissions IsNot Nothing AndAlso theContact.AllowLogin AndAlso Not ViewModel.DirectoryDatabase.CurrentUser.DirectoryPermissions.CanEditUsers Then
-                    MessageBox.Show(My.Resources.DirectoryStringResources.NoDeleteContactPermissionsText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                    MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.NoDeleteContactPermissionsText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Exit Sub
                 End If
                 If theContact.ItemStatus.HasFlag(DirectoryItemStatusFlags.Deleted) Then
-                    MessageBox.Show(My.Resources.DirectoryStringResources.ContactAlreadyDeletedText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                    MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.ContactAlreadyDeletedText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Exit Sub
                 End If
-                If MessageBox.Show(String.Format(My.Resources.DirectoryStringResources.DeleteContactPromptText, theContact.Name), GetApplicationTitle,
+                If MessageBox.Show(String.Format(Directory6.My.Resources.DirectoryStringResources.DeleteContactPromptText, theContact.Name), GetApplicationTitle,
                                    MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                     Try
                         Dim Result = Await ViewModel.DirectoryDatabase.DeleteContactAsync(theContact.Reference)
@@ -518,7 +518,7 @@ Public Class ContactCollectionView
                             End If
                         End If
                     Catch ex As Exception
-                        ReportError(String.Format(My.Resources.DirectoryStringResources.DeletingTheContactErrorText, theContact.Name), ex.Message, False)
+                        ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.DeletingTheContactErrorText, theContact.Name), ex.Message, False)
                     End Try
                 End If
             End If
@@ -535,12 +535,12 @@ Public Class ContactCollectionView
                 If ViewModel.DirectoryDatabase?.CurrentUser?.DirectoryPermissions IsNot Nothing Then
                     If theContact.AllowLogin Then
                         If Not ViewModel.DirectoryDatabase.CurrentUser.DirectoryPermissions.CanEditUsers Then
-                            MessageBox.Show(My.Resources.DirectoryStringResources.NoRestoreContactPermissionsText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.NoRestoreContactPermissionsText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                             Exit Sub
                         End If
                     End If
                 End If
-                If MessageBox.Show(String.Format(My.Resources.DirectoryStringResources.RestoreContactPromptText, theContact.Name), GetApplicationTitle,
+                If MessageBox.Show(String.Format(Directory6.My.Resources.DirectoryStringResources.RestoreContactPromptText, theContact.Name), GetApplicationTitle,
                                    MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                     Try
                         Dim Result = Await ViewModel.DirectoryDatabase.RestoreContactAsync(theContact.Reference)
@@ -549,14 +549,14 @@ Public Class ContactCollectionView
                             ' the same way, so the whole list is re-filtered with the current find
                             ' text.
                             RefreshContactsCommand.Execute()
-                            MessageBox.Show(My.Resources.DirectoryStringResources.ContactRestoredWarningText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+                            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.ContactRestoredWarningText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
                         Else
                             If Result?.FailOrExceptionMessage > "" Then
                                 MessageBox.Show($"{Result.FailOrExceptionMessage}", GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                             End If
                         End If
                     Catch ex As Exception
-                        ReportError(String.Format(My.Resources.DirectoryStringResources.RestoringTheDeletedContactErrorText, theContact.Name), ex.Message, False)
+                        ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.RestoringTheDeletedContactErrorText, theContact.Name), ex.Message, False)
                     End Try
                 End If
             End If
@@ -569,7 +569,7 @@ Public Class ContactCollectionView
         If obj IsNot Nothing Then
             Dim Dialog = New SaveFileDialog With
         {
-            .Title = My.Resources.DirectoryStringResources.ExportToVCardDialogText,
+            .Title = Directory6.My.Resources.DirectoryStringResources.ExportToVCardDialogText,
             .Filter = "vCard files (*.vcf)|*.vcf|All files (*.*)|*.*",
             .FileName = obj.Name & ".vcf",
             .FilterIndex = 0,
@@ -589,7 +589,7 @@ Public Class ContactCollectionView
                     End If
 
                 Catch ex As Exception
-                    ReportError(String.Format(My.Resources.DirectoryStringResources.ExportingTheContactErrorText, Dialog.FileName), ex, False)
+                    ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.ExportingTheContactErrorText, Dialog.FileName), ex, False)
                 End Try
             End If
         End If

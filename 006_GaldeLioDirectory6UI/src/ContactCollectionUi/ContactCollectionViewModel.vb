@@ -33,7 +33,7 @@ Namespace ContactCollectionUi
                 Try
                     RemoveCategory(cat, referenceToRemove)
                 Catch ex As Exception
-                    ReportError(String.Format(My.Resources.DirectoryStringResources.RemovingCategoryErrorText, obj.Description), ex, False)
+                    ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.RemovingCategoryErrorText, obj.Description), ex, False)
                 End Try
             Next
         End Sub
@@ -280,7 +280,7 @@ Namespace ContactCollectionUi
                 Try
                     Await DirectoryDatabase.WriteContactCategoryAsync(obj, False)
                 Catch ex As Exception
-                    ReportError(String.Format(My.Resources.DirectoryStringResources.RenamingCategoryErrorText, obj.Description), ex, False)
+                    ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.RenamingCategoryErrorText, obj.Description), ex, False)
                 End Try
             End If
         End Function
@@ -291,7 +291,7 @@ Namespace ContactCollectionUi
                 ' Nothing is returned.
                 Return Await DirectoryDatabase.WriteContactCategoryAsync(obj, False)
             Catch ex As Exception
-                ReportError(String.Format(My.Resources.DirectoryStringResources.AddingCategoryErrorText, obj.Description), ex, False)
+                ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.AddingCategoryErrorText, obj.Description), ex, False)
                 Return Nothing
             End Try
         End Function

@@ -35,7 +35,7 @@ Public Class ContactPrintControl
 
 	Private Sub ContactPrintControl_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles MyBase.Loaded
 		' Without this WPF formats as en-US rather than the thread culture.
-		Me.Language = Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+		Me.Language = Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
 	End Sub
 
 End Class

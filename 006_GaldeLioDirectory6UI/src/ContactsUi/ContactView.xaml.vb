@@ -9,7 +9,7 @@ Imports System.Windows.Controls
 Imports GaldeLio.Directory6.MyriadPlayoutSecurity
 Imports GaldeLio.Directory6.UI.SecurityUi
 Imports GaldeLio.Common6.UI
-Imports GaldeLio.Directory6.UI.My.Resources
+Imports GaldeLio.Directory6.My.Resources
 Imports Prism.Commands
 
 Namespace ContactsUi
@@ -187,18 +187,18 @@ Partial Public Class ContactView
     Public ReadOnly Property OpenStreamCommand As New DelegateCommand(Of String)(AddressOf OpenStream)
     Private Sub OpenStream(item As String)
         If String.IsNullOrWhiteSpace(item) Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.MustEnterStreamForContactWarningText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.MustEnterStreamForContactWarningText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
         ElseIf item.StartsWith("http://", StringComparison.InvariantCultureIgnoreCase) OrElse item.StartsWith("https://", StringComparison.InvariantCultureIgnoreCase) Then
             System.Diagnostics.Process.Start(item)
         Else
-            MessageBox.Show(My.Resources.DirectoryStringResources.StreamUrlMustBeHttpOrHttpsText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.StreamUrlMustBeHttpOrHttpsText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
         End If
     End Sub
 
     Public ReadOnly Property OpenMixcloudCommand As New DelegateCommand(Of String)(AddressOf OpenMixcloud)
     Private Sub OpenMixcloud(item As String)
         If String.IsNullOrWhiteSpace(item) Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.MustEnterMixcloudAccountNameWarningText,
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.MustEnterMixcloudAccountNameWarningText,
                 GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
         Else
             Try
@@ -214,7 +214,7 @@ Partial Public Class ContactView
         Dim GI As New GoodInputbox With {
             .Parameters = New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.Any, 250),
             .Title = GetApplicationTitle(),
-            .PromptText = My.Resources.DirectoryStringResources.NewCategoryPromptText
+            .PromptText = Directory6.My.Resources.DirectoryStringResources.NewCategoryPromptText
             }
 
         If Not GI.ShowDialog() Then Exit Sub
@@ -230,7 +230,7 @@ Partial Public Class ContactView
         Try
             NewCat = Await _ViewModel.DirectoryDatabase.WriteContactCategoryAsync(NewCat, False)
         Catch ex As Exception
-            ReportError(String.Format(My.Resources.DirectoryStringResources.CreatingTheNewCategoryErrorText, NewCat.Description), ex, False)
+            ReportError(String.Format(Directory6.My.Resources.DirectoryStringResources.CreatingTheNewCategoryErrorText, NewCat.Description), ex, False)
         End Try
         Dim CatList As List(Of Category) = Await _ViewModel.DirectoryDatabase.ReadContactCategoriesAsync(False)
         Dim CatCombos As List(Of BrComboBoxItem) = New List(Of BrComboBoxItem)
@@ -284,13 +284,13 @@ Partial Public Class ContactView
 
     Private Sub ClearPassword()
         Dim M As New StringBuilder()
-        M.AppendLine(My.Resources.DirectoryStringResources.ClearPasswordPrompt1Text)
+        M.AppendLine(Directory6.My.Resources.DirectoryStringResources.ClearPasswordPrompt1Text)
         M.AppendLine()
-        M.AppendLine(My.Resources.DirectoryStringResources.ClearPasswordPrompt2Text)
+        M.AppendLine(Directory6.My.Resources.DirectoryStringResources.ClearPasswordPrompt2Text)
         M.AppendLine()
-        M.AppendLine(My.Resources.DirectoryStringResources.ClearPasswordPrompt3Text)
+        M.AppendLine(Directory6.My.Resources.DirectoryStringResources.ClearPasswordPrompt3Text)
         M.AppendLine()
-        M.AppendLine(My.Resources.DirectoryStringResources.ClearPasswordPrompt4Text)
+        M.AppendLine(Directory6.My.Resources.DirectoryStringResources.ClearPasswordPrompt4Text)
 
         If MessageBox.Show(M.ToString, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) _
              <> MessageBoxResult.No Then
@@ -415,7 +415,7 @@ Partial Public Class ContactView
 
     Private Async Sub Print()
         If _ViewModel?.Contact IsNot Nothing Then
-            Const DebugMode As DebugMode = Global.DebugMode.Directory6UI
+            Const DebugMode As DebugMode = Common6.DebugMode.Directory6UI
 
             EnterMethod2(DebugMode, "")
             Dim PD As New System.Windows.Controls.PrintDialog With {
@@ -443,7 +443,7 @@ Partial Public Class ContactView
         If GroupComboBox IsNot Nothing AndAlso _ViewModel IsNot Nothing AndAlso e.RemovedItems IsNot Nothing AndAlso e.RemovedItems.Count <> 0 _
             AndAlso _ViewModel?.SecurityGroup IsNot Nothing AndAlso _ViewModel.SecurityGroup.Reference > 0 AndAlso Not _ViewModel.Contact.UseSecurityGroupDefaults Then
             Dim NewGroup As SecurityGroup = CType(GroupComboBox.SelectedItem, SecurityGroup)
-            If MessageBox.Show(String.Format(My.Resources.Directory6UIStringResources.AssignedContactToOtherSecurityGroupPromptText, NewGroup.Description),
+            If MessageBox.Show(String.Format(Directory6.My.Resources.Directory6UIStringResources.AssignedContactToOtherSecurityGroupPromptText, NewGroup.Description),
                                GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                 _ViewModel.Contact.UseSecurityGroupDefaults = True
                 Try
@@ -453,7 +453,7 @@ Partial Public Class ContactView
                     End If
                     _ViewModel.PermissionsCollection = Permissions
                 Catch ex As Exception
-                    ReportError(My.Resources.DirectoryStringResources.ReadingSecurityGroupPermissionsErrorText, ex, False)
+                    ReportError(Directory6.My.Resources.DirectoryStringResources.ReadingSecurityGroupPermissionsErrorText, ex, False)
                     _ViewModel.PermissionsCollection = New PermissionsList()
                 End Try
             End If
@@ -478,20 +478,20 @@ Partial Public Class ContactView
 #Region " OTPKey "
 
     Private Async Sub ClearOTPKey()
-        If MessageBox.Show(My.Resources.DirectoryStringResources.ClearContactOTPPromptText, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) _
+        If MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.ClearContactOTPPromptText, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) _
              <> MessageBoxResult.No Then
             Try
                 With _ViewModel
                     Dim RV As Boolean = Await .DirectoryDatabase.ChangeUserOTPKeyAsync(.Contact.Reference, Nothing)
                     If RV Then
                         .Contact.HasOTPKey = False
-                        MessageBox.Show(My.Resources.DirectoryStringResources.OTPHasBeenRemovedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+                        MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.OTPHasBeenRemovedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
 
                     End If
                 End With
 
             Catch ex As Exception
-                ReportError(My.Resources.DirectoryStringResources.ClearContactOTPErrorText, ex, False)
+                ReportError(Directory6.My.Resources.DirectoryStringResources.ClearContactOTPErrorText, ex, False)
             End Try
         End If
     End Sub

@@ -8,8 +8,12 @@ Namespace ContactsUi
 
         Private ReadOnly _DirectoryDatabase As DirectoryDatabase
 
-        Public Sub New(directoryDb As DirectoryDatabase)
+        Public Sub New()
             InitializeComponent()
+        End Sub
+
+        Public Sub New(directoryDb As DirectoryDatabase)
+            Me.New()
             _DirectoryDatabase = directoryDb
         End Sub
 

@@ -2,13 +2,10 @@ Imports System.Windows.Media
 
 Namespace HistoryUi
     ''' <summary>
-    ''' Sizes used by the history window's search controls.
+    ''' The height of the history window's pick lists.
     ''' </summary>
     Public NotInheritable Class DirectorySettingsValues
         Public Const RadComboMaxDropDownHeight As Double = 400
-        ''' <summary>An international phone number has at most 15 digits.</summary>
-        Public Const MsisdnMaxInputLength As Integer = 15
-        Public Const MaxVehicleIDLength As Integer = 20
     End Class
 
     ''' <summary>

@@ -29,27 +29,27 @@ Partial Public Class ChangePasswordWindow
         Dim currentIsValid = If(_User.BrPassword > "", DirectoryShared.VerifyBrPassword(current, _User.BrPassword),
                                 If(_User.PasswordMd5 > "", DirectoryShared.Md5IsSame(current, _User.PasswordMd5), current = ""))
         If Not currentIsValid Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.IncorrectPasswordErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.IncorrectPasswordErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
         If NewPasswordBox.Password <> ConfirmPasswordBox.Password Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.PasswordConfirmationDoNotMatchErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.PasswordConfirmationDoNotMatchErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
         If NewPasswordBox.Password = "" AndAlso Not _DirectoryDatabase.DirectorySettings.AllowBlankPasswords Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.PasswordEmptyErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.PasswordEmptyErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
         Try
             If Await _DirectoryDatabase.ChangeUserPasswordAsync(_User.Reference, NewPasswordBox.Password) Then
                 If _DirectoryDatabase.CurrentUser?.Reference = _User.Reference Then _DirectoryDatabase.CurrentUser.LoginMustChangePassword = False
-                MessageBox.Show(My.Resources.DirectoryStringResources.YourPasswordHasBeenChangedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+                MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.YourPasswordHasBeenChangedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
                 DialogResult = True
             Else
-                MessageBox.Show(My.Resources.DirectoryStringResources.PasswordChangeRequestFailedErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.PasswordChangeRequestFailedErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If
         Catch ex As Exception
-            ReportError(My.Resources.DirectoryStringResources.ChangingYourPasswordErrorText, ex, False)
+            ReportError(Directory6.My.Resources.DirectoryStringResources.ChangingYourPasswordErrorText, ex, False)
         End Try
     End Sub
 

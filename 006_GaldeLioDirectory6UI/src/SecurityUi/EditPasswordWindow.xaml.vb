@@ -14,11 +14,11 @@ Partial Public Class EditPasswordWindow
 
     Private Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
         If NewPasswordBox.Password <> ConfirmPasswordBox.Password Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.PasswordConfirmationDoNotMatchErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.PasswordConfirmationDoNotMatchErrorText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
         If NewPasswordBox.Password = "" AndAlso Not AllowBlankPasswords Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.BlankPasswordsDisabledWarningText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.BlankPasswordsDisabledWarningText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
         DialogResult = True

@@ -177,9 +177,9 @@ Public Class ManageOTPWindow
         'save the null OTP key
         If IsNewKey = False Then
             'warn the user what is about to happen
-            Dim _Prompt1 As String = My.Resources.DirectoryStringResources.AreYouSureYouWantToRemoveYourOTPText
-            Dim _Prompt2 As String = My.Resources.DirectoryStringResources.SystemSettingsMayRequireYouToReSetupOTPText
-            Dim _Prompt3 As String = String.Format(My.Resources.DirectoryStringResources.NeedToManuallyRemoveAccountFromAuthenticatorAppText, DirectoryDatabase.GetOTPIssuer())
+            Dim _Prompt1 As String = Directory6.My.Resources.DirectoryStringResources.AreYouSureYouWantToRemoveYourOTPText
+            Dim _Prompt2 As String = Directory6.My.Resources.DirectoryStringResources.SystemSettingsMayRequireYouToReSetupOTPText
+            Dim _Prompt3 As String = String.Format(Directory6.My.Resources.DirectoryStringResources.NeedToManuallyRemoveAccountFromAuthenticatorAppText, DirectoryDatabase.GetOTPIssuer())
             Dim result As MessageBoxResult = MessageBox.Show($"{_Prompt1}{Environment.NewLine}{_Prompt2}{Environment.NewLine}{_Prompt3}", GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No)
             ' No is the default button, so pressing Enter keeps the existing key.
             If result = MessageBoxResult.No Then Exit Sub
@@ -191,11 +191,11 @@ Public Class ManageOTPWindow
 
             ' If the change is not made, the window stays open and shows no message.
             If ExitResult Then
-                MessageBox.Show(My.Resources.DirectoryStringResources.OneTimePINInfoRemovedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+                MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.OneTimePINInfoRemovedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
                 Close()
             End If
         Catch ex As Exception
-            ReportError(My.Resources.DirectoryStringResources.RemovingOneTimePINInfoErrorText, ex, False)
+            ReportError(Directory6.My.Resources.DirectoryStringResources.RemovingOneTimePINInfoErrorText, ex, False)
         End Try
     End Sub
 
@@ -207,7 +207,7 @@ Public Class ManageOTPWindow
         ' leaves the result shorter than six characters. Each box allows only 0 to 9, so each
         ' filled box adds exactly one character.
         If _Result.Length < 6 Then
-            MessageBox.Show(My.Resources.DirectoryStringResources.YouMustEnterAll6DigitsOfYourPINCodeText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.YouMustEnterAll6DigitsOfYourPINCodeText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
 
@@ -221,14 +221,14 @@ Public Class ManageOTPWindow
                 If ExitResult Then
                     ' The key now counts as stored, so a later Disable PIN asks for confirmation.
                     IsNewKey = False
-                    MessageBox.Show(My.Resources.DirectoryStringResources.YourOneTimePINInformationHasBeenSavedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+                    MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.YourOneTimePINInformationHasBeenSavedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
                     Close()
                 End If
             Catch ex As Exception
-                ReportError(My.Resources.DirectoryStringResources.VerifyingAndSavingYourOneTimePINInfoText, ex, False)
+                ReportError(Directory6.My.Resources.DirectoryStringResources.VerifyingAndSavingYourOneTimePINInfoText, ex, False)
             End Try
         Else
-            MessageBox.Show(My.Resources.DirectoryStringResources.ThatIsNotAValidPINCodeText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(Directory6.My.Resources.DirectoryStringResources.ThatIsNotAValidPINCodeText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
         End If
     End Sub
 End Class

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports Prism.Commands
 Imports GaldeLio.Common6
-Imports GaldeLio.Directory6.UI.My.Resources
+Imports GaldeLio.Directory6.My.Resources
 
 Namespace SettingsUi
 Public Class DirectoryLocationViewModel

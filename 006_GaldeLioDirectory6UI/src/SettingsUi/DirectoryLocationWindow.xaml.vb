@@ -41,7 +41,7 @@ Namespace SettingsUi
                 ' dialog.
                 Me.DialogResult = True
             Catch ex As Exception
-                MessageBox.Show(ex.Message, Global.___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                MessageBox.Show(ex.Message, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End Try
         End Sub
 

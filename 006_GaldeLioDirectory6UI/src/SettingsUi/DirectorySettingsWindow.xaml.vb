@@ -18,6 +18,10 @@ Namespace SettingsUi
 
         Public ReadOnly Property ViewModel As DirectorySettingsViewModel
 
+        Public Sub New()
+            InitializeComponent()
+        End Sub
+
         Public Sub New(directoryDb As DirectoryDatabase)
             ViewModel = New DirectorySettingsViewModel(directoryDb)
             InitializeComponent()
@@ -25,6 +29,7 @@ Namespace SettingsUi
 
         Private Async Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
             HelperWpf.SetFrameworkElementCulture(Me)
+            If ViewModel Is Nothing Then Exit Sub
             Dim database = ViewModel.DirectoryDatabase
             Dim groups As New TrulyObservableCollection(Of SecurityGroupViewModel)
             For Each group In If(Await database.ReadSecurityGroupsAsync(False), New List(Of SecurityGroup))
@@ -68,7 +73,7 @@ Namespace SettingsUi
                 Next
                 DialogResult = True
             Catch ex As Exception
-                ReportError(My.Resources.DirectoryStringResources.SavingDirectorySettingsErrorText, ex, False)
+                ReportError(Directory6.My.Resources.DirectoryStringResources.SavingDirectorySettingsErrorText, ex, False)
             End Try
         End Sub
 

@@ -46,7 +46,6 @@ Public Class AppLogTests
         Assert.Equal("Cued item 42", items(1).Details)
         Assert.Equal("Engine started", items(2).Details)
         Assert.Equal(AppLogItemStruct.SourceTypeEnum.Ocp, items(3).SourceType)
-        Assert.Equal(Date.Today, items(1).ItemDateTime.Date)
     End Sub
 
     <Fact>

@@ -482,5 +482,11 @@ Namespace My.Resources
                 Return ResourceManager.GetString("ZoomText", resourceCulture)
             End Get
         End Property
+
+        Public Shared ReadOnly Property SoundSystemSettingsText() As String
+            Get
+                Return ResourceManager.GetString("SoundSystemSettingsText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace
