@@ -107,11 +107,28 @@ Public Enum ProcessPriorityEnum
     <Description("Idle priority"), EnumOrder(Order:=5)> Idle = &H40
 End Enum
 
+''' <summary>
+''' The form of a description: GetItemTypeName and GetEndingAsString pick it by number
+''' (Choose(descriptionType + 1, short, medium, long, xml), with a fifth form for adverts), so the
+''' names that stand for one of those forms share its number.
+''' </summary>
 Public Enum ItemDescriptionTypeEnum
     [Short]
     Medium
     [Long]
     [Data]
+    IngestCategoryExtended
+    DFME30
+    DFME39
+    Artist
+    Code = [Short]
+    SingleLine = Medium
+    LongName = [Long]
+    Description = [Long]
+    Xml = [Data]
+    XmlEnum = [Data]
+    Remote = [Data]
+    PreBinding = [Data]
 End Enum
 
 #End Region

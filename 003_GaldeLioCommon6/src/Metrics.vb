@@ -820,7 +820,7 @@ Public Class Metrics
             Dim combinedEvent = GetEventPrefix() & eventName
             Global.GaldeLio.Common6.Metrics.SharedTrackEvent(_Tc, combinedEvent, Me.GetObjectCombinedProperties(properties), Me.GetObjectCombinedMetrics(metrics))
         End Sub
-        Public Sub TrackMetric(metricName As String, value As Double, properties As IDictionary(Of String, String))
+        Public Sub TrackMetric(metricName As String, value As Double, Optional properties As IDictionary(Of String, String) = Nothing)
             If Global.GaldeLio.Common6.Metrics.Settings Is Nothing Then Global.GaldeLio.Common6.Metrics.InitSettings()
             If Global.GaldeLio.Common6.Metrics.Settings.IsEnabled = False Then Exit Sub
             If Not Global.GaldeLio.Common6.Metrics._IsInitialized Then Exit Sub

@@ -434,6 +434,14 @@ Public Class ObjectResult(Of T)
     Me.FailMessage = failMessage
   End Sub
 
+  ''' <summary>
+  ''' A failed result: Result stays at its default.
+  ''' </summary>
+  Public Sub New(failMessage As String)
+    MyBase.New()
+    Me.FailMessage = failMessage
+  End Sub
+
   Public Sub New(ex As Exception)
     MyBase.New(ex)
 

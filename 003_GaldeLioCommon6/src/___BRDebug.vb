@@ -1042,7 +1042,7 @@ Public Class ___BRDebug
     ''' <param name="silentMode"> If FALSE then show a message box, else not</param>
     ''' <returns>The generated prompt</returns>
     ''' ----------------------------------------------------------------------------------------------------
-    Public Shared Function ReportError(ByVal prompt As String, ByVal description As String, ByVal silentMode As Boolean) As String
+    Public Shared Function ReportError(ByVal prompt As String, ByVal description As String, Optional ByVal silentMode As Boolean = False) As String
         Return ___BRDebug.ReportErrorInternal(Nothing, prompt, description, silentMode)
     End Function
 

@@ -14,7 +14,6 @@ Imports GaldeLio.MyriadDatabaseCore6.AzureMethods
 Imports GaldeLio.MyriadDatabaseCore6.FutureMoves
 Imports GaldeLio.MyriadDatabaseCore6.LegacyMyriad3
 Imports GaldeLio.MyriadDatabaseCore6.LegacyMyriad4
-Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.Profiling
 Imports GaldeLio.MyriadDatabaseCore6.PromoOnly
 Imports GaldeLio.MyriadDatabaseCore6.SecurityLogging
@@ -22,7 +21,6 @@ Imports GaldeLio.MyriadDatabaseCore6.Stations
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadMediaEngineCore6.AttributeTypeInfo
 Imports GaldeLio.MyriadMediaEngineCore6.MediaImage
-Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 Imports GaldeLio.Multimedia6
 Imports CsvHelper
 Imports CsvHelper.Configuration

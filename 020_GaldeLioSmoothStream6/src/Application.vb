@@ -4,7 +4,7 @@ Friend Class Application
     Inherits Windows.Application
 
     Friend ReadOnly Property Info As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
-        <Diagnostics.DebuggerHidden()>
+        <Global.System.Diagnostics.DebuggerHidden()>
         Get
             ' Builds a new AssemblyInfo on each read, for the assembly holding this code.
             Return New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(Reflection.Assembly.GetExecutingAssembly)

@@ -11,10 +11,13 @@ Partial Public Class AudioPlayer
         FileNotFound = 3
         EngineFailedToOpenFile = 4
         Timeout = 5
+        Complete = Ok
+        WaveDeviceDisabled = 6
     End Enum
 
     Public Enum SmxVersionEnum
         Smx6 = 6
+        Version6 = Smx6
     End Enum
 
     Public Enum StatusEnum

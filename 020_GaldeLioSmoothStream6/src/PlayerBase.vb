@@ -37,6 +37,7 @@ Public MustInherit Class PlayerBase
 
     Public Enum EngineTypeEnum
         Smx = 3
+        AudioBass = 4
     End Enum
 
     Public Enum LoopStatusEnum As Short

@@ -466,6 +466,7 @@ Public Class Smx
     Public Enum DeviceTypeEnum As Integer
         Render = 0
         Capture = 1
+        Playback = Render
     End Enum
 
     ''' <summary>
@@ -476,6 +477,8 @@ Public Class Smx
         None = 0
         ExitAtNextEnd = 1
         ExitNow = 2
+        JumpToLoopPos = ExitAtNextEnd
+        JumpToLoopEnd = ExitNow
     End Enum
 
     Public Enum LoopExitedType As Integer
@@ -519,6 +522,7 @@ Public Class Smx
         Pausing = 7
         Paused = 8
         Seeking = 9
+        Uninitialized = 10
     End Enum
 
 End Class

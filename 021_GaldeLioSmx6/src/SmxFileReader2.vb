@@ -16,7 +16,7 @@ Public Class SmxFileReader2 : Implements ISmxSourceReader : Implements IDisposab
 
 	Dim _format As SmxTypes.WAVEFORMATEX
 
-	Public Property Format As SmxTypes.WAVEFORMATEX
+	Public Property Format As SmxTypes.WAVEFORMATEX Implements ISmxSourceReader.Format
 		Get
 			Return _format
 		End Get
@@ -27,7 +27,7 @@ Public Class SmxFileReader2 : Implements ISmxSourceReader : Implements IDisposab
 
 	Dim _duration As TimeSpan
 
-	Public Property Duration As TimeSpan
+	Public Property Duration As TimeSpan Implements ISmxSourceReader.Duration
 		Get
 			Return _duration
 		End Get
@@ -96,7 +96,7 @@ Public Class SmxFileReader2 : Implements ISmxSourceReader : Implements IDisposab
 
 	Dim _connectionState As ISmxSourceReader.ConnectionStateEnum
 
-	Public Property ConnectionState As ISmxSourceReader.ConnectionStateEnum
+	Public Property ConnectionState As ISmxSourceReader.ConnectionStateEnum Implements ISmxSourceReader.ConnectionState
 		Get
 			Return _connectionState
 		End Get
@@ -187,7 +187,7 @@ Public Class SmxFileReader2 : Implements ISmxSourceReader : Implements IDisposab
 
 				_format.wBitsPerSample = waveFormat.BitsPerSample
 				' PCM is correct here because the last provider is always a 16-bit wave provider.
-				_format.wFormatTag = WAVEFORMAT.WAVE_FORMAT_PCM
+				_format.wFormatTag = SmxTypes.WAVE_FORMAT_PCM
 				_format.nBlockAlign = waveFormat.BlockAlign
 				_format.nChannels = waveFormat.Channels
 				_format.nAvgBytesPerSec = waveFormat.AverageBytesPerSecond
@@ -230,7 +230,7 @@ Public Class SmxFileReader2 : Implements ISmxSourceReader : Implements IDisposab
 			_duration = _mfReader.TotalTime
 
 			_format.wBitsPerSample = waveFormat.BitsPerSample
-			_format.wFormatTag = WAVEFORMAT.WAVE_FORMAT_PCM
+			_format.wFormatTag = SmxTypes.WAVE_FORMAT_PCM
 			_format.nBlockAlign = waveFormat.BlockAlign
 			_format.nChannels = waveFormat.Channels
 			_format.nAvgBytesPerSec = waveFormat.AverageBytesPerSecond

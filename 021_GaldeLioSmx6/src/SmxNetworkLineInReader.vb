@@ -462,7 +462,7 @@ Friend Class SmxNetworkLineInReader
         End Set
     End Property
 
-    Public Property ConnectionState As ISmxSourceReader.ConnectionStateEnum
+    Public Property ConnectionState As ISmxSourceReader.ConnectionStateEnum Implements ISmxSourceReader.ConnectionState
         Get
             Return _connectionState
         End Get
@@ -528,7 +528,7 @@ Friend Class SmxNetworkLineInReader
         End Set
     End Property
 
-    Public Property Format As SmxTypes.WAVEFORMATEX
+    Public Property Format As SmxTypes.WAVEFORMATEX Implements ISmxSourceReader.Format
         Get
             Return _format
         End Get
@@ -537,7 +537,7 @@ Friend Class SmxNetworkLineInReader
         End Set
     End Property
 
-    Public Property Duration As TimeSpan
+    Public Property Duration As TimeSpan Implements ISmxSourceReader.Duration
         Get
             Return _duration
         End Get

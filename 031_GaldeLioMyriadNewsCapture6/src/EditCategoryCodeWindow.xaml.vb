@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Windows
 
 Imports GaldeLio.Common6.UI.TelerikMethods
-Imports GaldeLio.MyriadDatabaseCore6.UI.BackgroundColourManager
+Imports GaldeLio.Common6.UI.BackgroundColourManager
 Imports GaldeLio.MyriadNewsDatabaseCore6
 Imports GaldeLio.MyriadNewsDatabaseCore6.CategoryCode
 
@@ -40,7 +40,7 @@ Public Class EditCategoryCodeWindow
 
         If String.IsNullOrWhiteSpace(_Code.TextToMatch) Then
             MessageBox.Show("The text to match cannot be empty.",
-                            GaldeLio.Common6.GetApplicationTitle(),
+                            GaldeLio.Common6.___BRGeneral.GetApplicationTitle(),
                             MessageBoxButton.OK,
                             MessageBoxImage.Warning)
             Return
@@ -51,13 +51,13 @@ Public Class EditCategoryCodeWindow
         If TitleCheckbox.IsChecked.GetValueOrDefault Then FieldsToCheck = FieldsToCheck Or CategoryCodeFieldEnum.Title
         If CutCheckbox.IsChecked.GetValueOrDefault Then FieldsToCheck = FieldsToCheck Or CategoryCodeFieldEnum.Cut
         If BodyCheckbox.IsChecked.GetValueOrDefault Then FieldsToCheck = FieldsToCheck Or CategoryCodeFieldEnum.Body
-        If CategoryCheckbox.IsChecked.GetValueOrDefault Then FieldsToCheck = FieldsToCheck Or CategoryCodeFieldEnum.Categories
+        If CategoryCheckbox.IsChecked.GetValueOrDefault Then FieldsToCheck = FieldsToCheck Or CategoryCodeFieldEnum.Category
 
         ' No box ticked leaves the mask at zero, and a rule must search at least one part of a
         ' story.
         If FieldsToCheck <= 0 Then
             MessageBox.Show("At least one field to search in must be specified.",
-                            GaldeLio.Common6.GetApplicationTitle(),
+                            GaldeLio.Common6.___BRGeneral.GetApplicationTitle(),
                             MessageBoxButton.OK,
                             MessageBoxImage.Warning)
             Return
@@ -112,7 +112,7 @@ Public Class EditCategoryCodeWindow
         ' This only ever ticks boxes and never clears them, so it relies on all four starting
         ' unchecked.
         If _Code.FieldsToCheck And CategoryCodeFieldEnum.Body Then BodyCheckbox.IsChecked = True
-        If _Code.FieldsToCheck And CategoryCodeFieldEnum.Categories Then CategoryCheckbox.IsChecked = True
+        If _Code.FieldsToCheck And CategoryCodeFieldEnum.Category Then CategoryCheckbox.IsChecked = True
         If _Code.FieldsToCheck And CategoryCodeFieldEnum.Cut Then CutCheckbox.IsChecked = True
         If _Code.FieldsToCheck And CategoryCodeFieldEnum.Title Then TitleCheckbox.IsChecked = True
     End Sub

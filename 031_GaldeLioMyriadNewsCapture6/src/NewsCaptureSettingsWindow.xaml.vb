@@ -51,7 +51,7 @@ Public Class NewsCaptureSettingsWindow
 
     Protected Overrides Sub OnSourceInitialized(e As System.EventArgs)
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then
-            MyriadDatabaseCore6.UI.BackgroundColourManager.HookWindowForBackground(Me)
+            Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         End If
     End Sub
 

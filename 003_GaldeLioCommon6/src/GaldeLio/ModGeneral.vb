@@ -500,6 +500,7 @@ Imports System.Text.RegularExpressions
             Return Left(thisString.ToString, thisString.Length - 1)
         End Function
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Design", "CA1068:CancellationTokenParametersMustComeLast")>
+        <System.Runtime.CompilerServices.Extension>
         Public Function WaitForExitAsync(process As Diagnostics.Process, Optional cancellationToken As Threading.CancellationToken = Nothing) As Threading.Tasks.Task
             Dim tcs As Threading.Tasks.TaskCompletionSource(Of Object)
             If process.HasExited Then
@@ -538,6 +539,7 @@ Imports System.Text.RegularExpressions
         ''' the sign. Days are therefore dropped (25 hours shows as 1:00), and the minus sign is
         ''' added by hand afterwards.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function TrimmedTime(ByVal currentValue As TimeSpan, Optional ByVal requiredParts As TrimTimeParts = TrimTimeParts.LMinsSecs) As String
             Dim thisString As String = ""
             Dim secs As Double
@@ -605,9 +607,11 @@ Imports System.Text.RegularExpressions
         Public Function RoundDownToDay(value As DateTime) As DateTime
             Return DateTime.SpecifyKind(New DateTime(value.Year, value.Month, value.Day), value.Kind)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function RoundUpToSecond(value As DateTime) As DateTime
             Return value.Date.Add(RoundUpToSecond(value.TimeOfDay))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function RoundUpToSecond(value As TimeSpan) As TimeSpan
             Return TimeSpan.FromSeconds(Math.Ceiling(value.TotalSeconds))
         End Function
@@ -622,18 +626,22 @@ Imports System.Text.RegularExpressions
             Return TimeSpan.FromMinutes(Math.Ceiling(value.TotalMinutes))
         End Function
 
+        <System.Runtime.CompilerServices.Extension>
         Public Function RoundDownToSecond(value As TimeSpan) As TimeSpan
             Return TimeSpan.FromSeconds(Math.Floor(value.TotalSeconds))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(value As TimeSpan, minValue As TimeSpan, maxValue As TimeSpan) As TimeSpan
             ' The comparison goes through TotalSeconds as a Double. If minValue exceeds maxValue,
             ' maxValue wins.
             Return TimeSpan.FromSeconds(Math.Min(Math.Max(value.TotalSeconds, minValue.TotalSeconds), maxValue.TotalSeconds))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function Max(value1 As TimeSpan, value2 As TimeSpan) As TimeSpan
             If value1 > value2 Then Return value1
             Return value2
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function Min(value1 As TimeSpan, value2 As TimeSpan) As TimeSpan
             If value1 < value2 Then Return value1
             Return value2
@@ -652,6 +660,7 @@ Imports System.Text.RegularExpressions
             If firstNumber < (secondNumber - nearness) Then Return False
             Return True
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function Truncate(dateTime As DateTime, timeSpan As TimeSpan) As DateTime
             If timeSpan = TimeSpan.Zero Then Return dateTime
             If dateTime = DateTime.MinValue OrElse dateTime = DateTime.MaxValue Then Return dateTime
@@ -660,6 +669,7 @@ Imports System.Text.RegularExpressions
             ' MaxValue are returned unchanged.
             Return dateTime.AddTicks(-(dateTime.Ticks Mod timeSpan.Ticks))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsSameHour(dt1 As DateTime, dt2 As DateTime) As Boolean
             If dt1.Date <> dt2.Date Then Return False
             Return dt1.Hour = dt2.Hour
@@ -712,9 +722,11 @@ Imports System.Text.RegularExpressions
             ' Return the week of our adjusted day
             Return CultureInfo.InvariantCulture.Calendar.GetWeekOfYear(time, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function StartOfWeek(dt As DateTime) As DateTime
             Return StartOfWeek(dt, Microsoft.VisualBasic.FirstDayOfWeek.System)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function StartOfWeek(dt As DateTime, startDayOfWeek As Microsoft.VisualBasic.FirstDayOfWeek) As DateTime
             ' Weekday returns 1 for startDayOfWeek itself, so that day maps to itself. The time of
             ' day is removed.
@@ -782,6 +794,7 @@ Imports System.Text.RegularExpressions
         ''' <summary>
         ''' Both bounds are inclusive.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Integer, ByVal minValue As Integer, ByVal maxValue As Integer) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -789,6 +802,7 @@ Imports System.Text.RegularExpressions
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Int16, ByVal minValue As Int16, ByVal maxValue As Int16) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -796,6 +810,7 @@ Imports System.Text.RegularExpressions
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Int64, ByVal minValue As Int64, ByVal maxValue As Int64) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -803,6 +818,7 @@ Imports System.Text.RegularExpressions
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Single, ByVal minValue As Single, ByVal maxValue As Single) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -810,6 +826,7 @@ Imports System.Text.RegularExpressions
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Double, ByVal minValue As Double, ByVal maxValue As Double) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -817,6 +834,7 @@ Imports System.Text.RegularExpressions
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As TimeSpan, ByVal minValue As TimeSpan, ByVal maxValue As TimeSpan) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -824,6 +842,7 @@ Imports System.Text.RegularExpressions
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As DateTime, ByVal minValue As DateTime, ByVal maxValue As DateTime) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -849,6 +868,7 @@ Imports System.Text.RegularExpressions
         ''' <summary>
         ''' If minValue exceeds maxValue, maxValue wins: ToRange(5, 10, 3) gives 3.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(ByVal currentValue As Double, ByVal minValue As Double, ByVal maxValue As Double) As Double
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
@@ -868,9 +888,11 @@ Imports System.Text.RegularExpressions
         Public Function Max(ByVal currentValue As Int64, ByVal maxValue As Int64) As Int64
             Return Math.Max(currentValue, maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Integer, minValue As Integer, maxValue As Integer) As Integer
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As UInt16, minValue As UInt16, maxValue As UInt16) As UInt16
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
@@ -886,15 +908,19 @@ Imports System.Text.RegularExpressions
         Public Function Max(ByVal currentValue As Int16, ByVal maxValue As Int16) As Int16
             Return Math.Max(currentValue, maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Decimal, minValue As Decimal, maxValue As Decimal) As Decimal
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Int16, minValue As Int16, maxValue As Int16) As Int16
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Single, minValue As Single, maxValue As Single) As Single
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Int64, minValue As Int64, maxValue As Int64) As Int64
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
@@ -1008,9 +1034,19 @@ Imports System.Text.RegularExpressions
 
             Return (retList)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function HasItems(Of T)(enumerable As IEnumerable(Of T)) As Boolean
             Return enumerable IsNot Nothing AndAlso enumerable.Any()
         End Function
+        ''' <summary>
+        ''' Adds the items one by one, so an ObservableCollection raises CollectionChanged for each.
+        ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
+        Public Sub AddRange(Of T)(collection As Collections.ObjectModel.Collection(Of T), items As IEnumerable(Of T))
+            For Each item As T In items
+                collection.Add(item)
+            Next
+        End Sub
         ''' <summary>
         ''' Despite the existing remark, this is an equality test: it returns True only when the
         ''' ports match and the addresses match. If either Address is Nothing, only the ports are
@@ -1104,9 +1140,11 @@ Imports System.Text.RegularExpressions
             If TypeOf boxed Is [Enum] Then Return ToInvariantString(DirectCast(boxed, [Enum]))
             Return Convert.ToString(boxed, CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToLongDateTimeString(dt As DateTime) As String
             Return String.Format("{0} {1}", dt.ToLongDateString, dt.ToLongTimeString)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToShortDateTimeString(dt As DateTime) As String
             Return String.Format("{0} {1}", dt.ToShortDateString, dt.ToShortTimeString)
         End Function

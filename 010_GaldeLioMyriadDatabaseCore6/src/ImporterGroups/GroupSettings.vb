@@ -16,6 +16,7 @@ Namespace ImporterGroups
     ''' actually changes. Setters of inputs also raise the events of derived display properties
     ''' (descriptions, example, summary), which are JsonIgnore and never stored.
     ''' </summary>
+    <Serializable>
     Public Class GroupSettings
         Implements IDropboxSettings, INotifyPropertyChanged
 

@@ -582,6 +582,16 @@ Namespace Schedule
 			If l_win.ShowDialog() Then Clock.Settings.SimulcastLogFilesLocation = l_win.Location
 		End Sub
 
+		Private Async Sub EditStartAutoHook_Click(sender As Object, e As RoutedEventArgs) Handles EditStartAutoHook.Click
+			' The start hook is edited as the auto-hook line the clock puts first in the hour, carrying
+			' its settings as JSON in the first information string, as Clock builds it.
+			Dim autoHookItem As New LogItem With {.ItemType = MyriadItemTypes.AutoHook}
+			autoHookItem.InformationString(1) = Newtonsoft.Json.JsonConvert.SerializeObject(Clock.Settings.StartAutoHook)
+			If Await DbCoreUIShared.EditAutoHookAsync(Me, _MyriadDatabase, Station.StationId, Nothing, autoHookItem, False, _AppCallback) Then
+				Clock.Settings.StartAutoHook = Newtonsoft.Json.JsonConvert.DeserializeObject(Of AutoHookParams)(autoHookItem.InformationString(1))
+			End If
+		End Sub
+
 #End Region
 
 	End Class

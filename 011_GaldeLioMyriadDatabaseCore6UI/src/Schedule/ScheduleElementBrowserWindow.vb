@@ -303,7 +303,6 @@ Partial Public Class ScheduleElementBrowserWindow
     ''' <summary>
     ''' The caller supplies the editor for the element type, receiving this window as owner.
     ''' </summary>
-    Public Delegate Sub EditItemMethod(owner As Window, stationInfo As StationInfo, item As IScheduleElement)
     Private _EditItemMethodDelegate As EditItemMethod
     Public Property EditItemMethodDelegate As EditItemMethod
         Get

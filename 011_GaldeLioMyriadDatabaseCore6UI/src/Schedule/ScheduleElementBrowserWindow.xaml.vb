@@ -48,13 +48,34 @@ Partial Public Class ScheduleElementBrowserWindow
 		TrImportTab.Items.Add(TrImportIxdeLinGroup)
 		RibbonControl.Items.Add(TrImportTab)
 
+		' Each group's buttons run the window's commands.
+		ItemsGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.AddText, .Command = AddItemCommand})
+		ItemsGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.EditText, .Command = EditItemCommand})
+		ItemsGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.CopyText, .Command = CopyItemCommand})
+		ItemsGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.RenameText, .Command = RenameItemCommand})
+		ItemsGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.DeleteText, .Command = DeleteItemCommand})
+		ItemsGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.RestoreText, .Command = RestoreItemCommand})
+		OptionsGroup.Items.Add(New RadRibbonButton With {.Text = "Set Dates", .Command = SetDatesCommand})
+		OptionsGroup.Items.Add(New RadRibbonButton With {.Text = "Reset Dates", .Command = ResetDatesCommand})
+		Dim showDeletedButton As New RadRibbonToggleButton With {.Text = "Show Deleted"}
+		showDeletedButton.SetBinding(System.Windows.Controls.Primitives.ToggleButton.IsCheckedProperty, New System.Windows.Data.Binding("ShowDeletedItems") With {.Source = Me, .Mode = System.Windows.Data.BindingMode.TwoWay})
+		OptionsGroup.Items.Add(showDeletedButton)
+		ListGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.RefreshText, .Command = RefreshItemsCommand})
+		TrImportGroup.Items.Add(New RadRibbonButton With {.Text = "Global Rules (AutoTrack)", .Command = ImportGlobalRulesFromAutoTrackCommand})
+		TrImportGroup.Items.Add(New RadRibbonButton With {.Text = "Clock Rules (AutoTrack)", .Command = ImportClockRulesFromAutoTrackCommand})
+		TrImportGroup.Items.Add(New RadRibbonButton With {.Text = "Clock And Global Rules (AutoTrack)", .Command = ImportClockAndGlobalRulesFromAutoTrackCommand})
+		TrImportGroup.Items.Add(New RadRibbonButton With {.Text = "Merge Clock Rules (AutoTrack)", .Command = MergeClockRulesFromAutoTrackCommand})
+		TrImportIxdeLinGroup.Items.Add(New RadRibbonButton With {.Text = Localisation.My.Resources.GeneralResources.ImportText, .Command = ImportClocksFromIxdeLinCommand})
+
 		ItemsGridView = New RadGridView With {.Name = "ItemsGridView", .AutoGenerateColumns = False}
 
 		Dim isDefaultCheckBoxFactory As New FrameworkElementFactory(GetType(System.Windows.Controls.CheckBox))
 		isDefaultCheckBoxFactory.AddHandler(System.Windows.Controls.Primitives.ToggleButton.CheckedEvent, New RoutedEventHandler(AddressOf Me.IsDefaultCheckBox_Checked))
 		isDefaultCheckBoxFactory.AddHandler(System.Windows.Controls.Primitives.ToggleButton.UncheckedEvent, New RoutedEventHandler(AddressOf Me.IsDefaultCheckBox_Checked))
+		isDefaultCheckBoxFactory.SetBinding(System.Windows.Controls.Primitives.ToggleButton.IsCheckedProperty, New System.Windows.Data.Binding("IsDefault") With {.Mode = System.Windows.Data.BindingMode.OneWay})
 		Dim isDefaultColumn As New Telerik.Windows.Controls.GridViewColumn With {.CellTemplate = New DataTemplate With {.VisualTree = isDefaultCheckBoxFactory}}
 		ItemsGridView.Columns.Add(isDefaultColumn)
+		System.Windows.Data.BindingOperations.SetBinding(isDefaultColumn, GridViewColumn.IsVisibleProperty, New System.Windows.Data.Binding("HasDefault") With {.Source = Me})
 
 		NameColumn = New GridViewDataColumn With {.Name = "NameColumn"}
 		SecondaryInformationColumn = New GridViewDataColumn With {.Name = "SecondaryInformationColumn"}
@@ -62,6 +83,13 @@ Partial Public Class ScheduleElementBrowserWindow
 		ItemsGridView.Columns.Add(NameColumn)
 		ItemsGridView.Columns.Add(SecondaryInformationColumn)
 		ItemsGridView.Columns.Add(TertiaryInformationColumn)
+		NameColumn.DataMemberBinding = New System.Windows.Data.Binding("ElementName")
+		SecondaryInformationColumn.DataMemberBinding = New System.Windows.Data.Binding("SecondaryInformation")
+		TertiaryInformationColumn.DataMemberBinding = New System.Windows.Data.Binding("TertiaryInformation")
+		System.Windows.Data.BindingOperations.SetBinding(SecondaryInformationColumn, GridViewColumn.IsVisibleProperty, New System.Windows.Data.Binding("ShowSecondaryInformation") With {.Source = Me})
+		System.Windows.Data.BindingOperations.SetBinding(TertiaryInformationColumn, GridViewColumn.IsVisibleProperty, New System.Windows.Data.Binding("ShowTertiaryInformation") With {.Source = Me})
+		ItemsGridView.SetBinding(RadGridView.ItemsSourceProperty, New System.Windows.Data.Binding("AllItems") With {.Source = Me})
+		ItemsGridView.SetBinding(RadGridView.SelectedItemProperty, New System.Windows.Data.Binding("SelectedItem") With {.Source = Me, .Mode = System.Windows.Data.BindingMode.TwoWay})
 
 		Dim layoutPanel As New System.Windows.Controls.DockPanel
 		System.Windows.Controls.DockPanel.SetDock(RibbonControl, System.Windows.Controls.Dock.Top)

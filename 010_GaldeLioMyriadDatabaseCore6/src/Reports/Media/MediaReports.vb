@@ -6,7 +6,6 @@ Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6.Schedule
 Imports GaldeLio.MyriadDatabaseCore6.Schedule.Storage
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 
 Namespace Reports.Media
 

@@ -1,7 +1,6 @@
 Imports System.Threading
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.My.Resources
-Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadMediaEngineCore6

@@ -42,7 +42,7 @@ Public Class BRARIVONorwayTrafficProvider
     Public Const REQUEST_ACCESS_URL As String = "https://provider.example/BRARIVORequest"
 
     Public ComparisonLocation As GeoCoordinate
-    Public Settings As TrafficSettings.BRARIVONorwaySettingsClass
+    Public Settings As StationSettings.TrafficSettings.BRARIVONorwaySettingsClass
     Private _lastReadUtc As DateTime
     Private _currentReport As TrafficReport
 

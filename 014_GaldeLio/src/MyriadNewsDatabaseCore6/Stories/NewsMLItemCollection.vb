@@ -359,7 +359,7 @@ Public Class NewsMLItemCollection
                     Throw New FormatException("There are neither newsItem elements nor a packageItem element in the file.")
                 Else
                     Dim packageIt As Xml.XPath.XPathNodeIterator = XQuery(packageMembers(0).CreateNavigator, "//nml:itemRef")
-                    Append("Found " & packageIt.Count & " news items in packageItem", DebugMode.Import, DebugIndent.None)
+                    ___BRDebug.Append("Found " & packageIt.Count & " news items in packageItem", DebugMode.Import, DebugIndent.None)
 
                     For Each ptr As Xml.XPath.XPathNavigator In packageIt
                         Select Case ptr.GetAttribute("contenttype", "").ToLower

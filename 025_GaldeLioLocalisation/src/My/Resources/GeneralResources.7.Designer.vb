@@ -488,5 +488,17 @@ Namespace My.Resources
                 Return ResourceManager.GetString("SoundSystemSettingsText", resourceCulture)
             End Get
         End Property
+
+        Public Shared ReadOnly Property OkButtonText() As String
+            Get
+                Return ResourceManager.GetString("OkButtonText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property OK() As String
+            Get
+                Return ResourceManager.GetString("OK", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace
