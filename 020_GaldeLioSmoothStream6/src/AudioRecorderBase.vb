@@ -508,7 +508,7 @@ Public MustInherit Class AudioRecorderBase
                 Select Case .FormatType
                     ' Only these three format types are accepted. The empty Case just lets
                     ' them through.
-                    Case AudioFormat.FormatTypeEnum.Multimedia_Pcm, AudioFormat.FormatTypeEnum.Wave_Replay, AudioFormat.FormatTypeEnum.Wave_Pcm
+                    Case AudioFormat.FormatTypeEnum.Wav
 
                     Case Else
                         _DebugWriter.ExitMethod2(DebugMode.Method, $"invalid FormatType {.FormatType.ToString()}")
@@ -594,7 +594,7 @@ Public MustInherit Class AudioRecorderBase
 
             ' If the peak file cannot be created the recording still goes ahead, without a
             ' peak file.
-            If peak.CreateRealtimePeakFile(_DestinationFilename, params.DestinationFormat, "", peakFilename) = PeakFile.PeakFileErrorEnum.Success Then
+            If peak.CreateRealtimePeakFile(_DestinationFilename, params.DestinationFormat, "", peakFilename) = PeakFile.PeakFileErrorEnum.Ok Then
                 PeakFile = peak
                 WritePeakFile = True
             End If

@@ -1,5 +1,9 @@
 Public Enum MediaDeviceTypeEnum
     Audio
+    smtNone
+    Record
+    Render
+    Wasapi
 End Enum
 
 ''' <summary>

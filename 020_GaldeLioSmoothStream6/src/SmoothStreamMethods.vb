@@ -273,7 +273,7 @@ Public Structure PlayerDeviceInfo
 
     Public Sub New(deviceType As MediaDeviceTypeEnum, device As Smx6.SmxDeviceInfo, subIndex As Short, name As String, legacyDeviceNumber As Integer)
         ' Needs to be an explicit call as in the non-new, we need to make sure the structure is cleared before the other fields are set
-        Me = New PlayerDeviceInfo()
+        Me.New()
         Me.Type = deviceType
         ' Built in the same "<Id>|<sub>" form that the UID parsers split on "|", with the sub
         ' index in invariant form.

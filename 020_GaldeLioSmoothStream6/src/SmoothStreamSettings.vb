@@ -121,6 +121,9 @@ Public Class SmoothStreamSettings
     Off = 0
     [Normal] = 5
     Maximum = 10
+    NoDebugging = Off
+    DebugNormal = [Normal]
+    DebugMaximum = Maximum
   End Enum
 #End Region '/Properties
 

@@ -217,7 +217,12 @@ Friend Class SmxBufferQueue
       End If
       Dim lOutput As New List(Of Integer)
       Resample(lTail, lOutput)
-      lOutput.AddRange(_resampleInput)
+      ' The last frames have no neighbour to interpolate towards, so they are held.
+      Dim lStep As Double = ResampleStep
+      While CInt(Math.Floor(_resampleReadPosition)) < _resampleInput.Count
+        lOutput.Add(_resampleInput(CInt(Math.Floor(_resampleReadPosition))))
+        _resampleReadPosition += lStep
+      End While
       If lOutput.Count > 0 Then
         Dim lFrames As Integer = lOutput.Count
         Dim lDuration As TimeSpan = TimeSpan.FromTicks(CLng(lFrames * CDbl(SmxTypes.ONE_REFERENCE_TIME_IN_SECS) / OutputRate))
@@ -347,8 +352,7 @@ Friend Class SmxBufferQueue
   ''' frame averages the frames it passes over.
   ''' </summary>
   Private Sub Resample(input As List(Of Integer), output As List(Of Integer))
-    Dim lStep As Double = SourceRate / OutputRate
-    If Not _profile.PreservePitch Then lStep *= _profile.Rate
+    Dim lStep As Double = ResampleStep
     If lStep.Equals(1.0) AndAlso _resampleInput.Count = 0 Then
       output.AddRange(input)
       Return
@@ -382,6 +386,17 @@ Friend Class SmxBufferQueue
     _resampleInput.RemoveRange(0, lConsumed)
     _resampleReadPosition -= lConsumed
   End Sub
+
+  ''' <summary>
+  ''' Source frames per output frame in the resampling stage.
+  ''' </summary>
+  Private ReadOnly Property ResampleStep As Double
+    Get
+      Dim lStep As Double = SourceRate / OutputRate
+      If Not _profile.PreservePitch Then lStep *= _profile.Rate
+      Return lStep
+    End Get
+  End Property
 
   Private Shared Function ToFrame(left As Double, right As Double) As Integer
     Dim lSample As New SmxTypes.Sample32(0)

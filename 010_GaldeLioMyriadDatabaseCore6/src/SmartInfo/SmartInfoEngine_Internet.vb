@@ -142,7 +142,7 @@ Partial Public Class SmartInfoEngine
 
 		' Max clamps a negative station id to 0.
 		Dim StationSettings As StationSettings = Me.MyriadDatabaseBasic.GetStationSettings(Max(Me.StationId, 0), True)
-		If StationSettings Is Nothing OrElse StationSettings.Weather Is Nothing OrElse StationSettings.Weather.Provider = IWeatherProvider.PrimaryWeatherProviderEnum.None Then
+		If StationSettings Is Nothing OrElse StationSettings.Weather Is Nothing OrElse StationSettings.Weather.Provider = StationSettings.WeatherProviderEnum.None Then
 			Me.SmartInfoWeatherReport = Nothing
 			Return False
 		End If
