@@ -36,6 +36,22 @@ Public Class AudioFormat
         <System.ComponentModel.Description("33,075Hz")> FQ_33_KHZ = 33075
         <System.ComponentModel.Description("48,000Hz")> FQ_48_KHZ = 48000
         <System.ComponentModel.Description("96,000Hz")> FQ_96_KHZ = 96000
+        ''' <summary>
+        ''' Other names the callers give the CD rate (44,100Hz) and the 48,000Hz rate.
+        ''' </summary>
+        Rate044100Hz = FQ_44_KHZ
+        Is44Hz = FQ_44_KHZ
+        SR44100 = FQ_44_KHZ
+        _44100 = FQ_44_KHZ
+        SR_CD_44100 = FQ_44_KHZ
+        cdQuality = FQ_44_KHZ
+        SR48000 = FQ_48_KHZ
+        SR_48K = FQ_48_KHZ
+        SR_48KHZ = FQ_48_KHZ
+        _48000Hz = FQ_48_KHZ
+        Rate48000 = FQ_48_KHZ
+        R48000_48kHz = FQ_48_KHZ
+        SampleRate48000 = FQ_48_KHZ
     End Enum
 
     ''' <summary>
@@ -80,6 +96,22 @@ Public Class AudioFormat
         <System.ComponentModel.Description("Snd file")> <EnumFunctions.EnumOrderAttribute(Order:=6)> Snd = 256
         <System.ComponentModel.Description("Other supported Formats")> <EnumFunctions.EnumOrderAttribute(Order:=98)> MfCompatible = 32768
         <System.ComponentModel.Description("Main Formats")> <EnumFunctions.EnumOrderAttribute(Order:=99)> All = Wav + Mp3 + Opus
+        ''' <summary>
+        ''' Other names the callers give these formats: a broadcast wave is a wave file and PCM
+        ''' is linear PCM wave; the file extension alone tells no broadcast MP3 from a plain one.
+        ''' </summary>
+        Broadcast_Wav = Wav
+        Pcm = Wav
+        WAVE = Wav
+        _Wav = Wav
+        WAV_PCM16 = Wav
+        Pcm16bit = Wav
+        Standard_Mp3 = Mp3
+        Broadcast_Mp3 = Mp3
+        mp3_MPEG1_Layer3 = Mp3
+        FormatNone = None
+        FormatUnknown = None
+        _Unknown = None
     End Enum
 
     ''' <summary>
@@ -124,6 +156,9 @@ Public Class AudioFormat
         <System.ComponentModel.Description("224 Kilobits p/s")> Br224Kbps = 224
         <System.ComponentModel.Description("256 Kilobits p/s")> Br256Kbps = 256
         <System.ComponentModel.Description("320 Kilobits p/s")> Br320Kbps = 320
+        Rate320Kbps = Br320Kbps
+        _320 = Br320Kbps
+        BR_320_kbps_CBR = Br320Kbps
     End Enum
 
     ''' <summary>

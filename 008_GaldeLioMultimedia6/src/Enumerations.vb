@@ -70,6 +70,11 @@ Public Enum CopyResultEnum
     <Description("The existing destination file could not be deleted")> DelExistingDestFileFail = -15
     <Description("The bits per sample was invalid")> InvalidBitsPerSample = -16
     <Description("Failed to add data to the internal buffer")> FailedToAddBuffer = -17
+    ''' <summary>Other names the callers give OK.</summary>
+    Success = OK
+    Succeeded = OK
+    Successful = OK
+    None = OK
 End Enum
 
 ''' <summary>

@@ -78,6 +78,8 @@ Public Module MultimediaApi
         Unknown = 0
         AudioFile = 1
         VideoFile = 2
+        Audio = AudioFile
+        Video = VideoFile
     End Enum
 
 #Region " WaveFormat Functions/types "

@@ -111,6 +111,15 @@ Public Class MediaEngCoreShared
     End Enum
 
     ''' <summary>
+    ''' The content types the item type mapping below tests, as values of MediaContentTypesEnum.
+    ''' </summary>
+    Public Enum MediaItemContentTypes
+        ctNewsStory = MediaContentTypesEnum.News
+        ctRotatorGroup = MediaContentTypesEnum.MediaListRotate
+        ctSocial = 32940
+    End Enum
+
+    ''' <summary>
     ''' Only news, social, soundtrack and zero-length items with notes give an override. All
     ''' other items give Nothing.
     ''' </summary>

@@ -153,7 +153,7 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
         ' In Visual Basic, comparing to "" is also true for Nothing, so a missing name is
         ' rejected as well.
         If loadProfileName = "" Then
-            ___BRDebug.ReportError(My.Resources.MediaResources.LoadingMediaEngineProfileBecauseNoProfilenameWasSuppliedText, Nothing, silentMode)
+            ___BRDebug.ReportError(My.Resources.MediaResources.LoadingMediaEngineProfileBecauseNoProfilenameWasSuppliedText, "", silentMode)
             ___BRDebug.ExitMethod2(DebugMode.AllLevel, "no profilename specified")
             Return False
         End If

@@ -340,7 +340,7 @@ Partial Public Class AudioPlayer
   Public Async Function CueAudioAsync() As Task(Of Boolean)
     If _Status = StatusEnum.Closed OrElse _OpenParams Is Nothing Then Return False
 
-    If _CurrentEngine.IsPlaying Then
+    If _CurrentEngine.State = Smx.PlayerStateEnum.Playing Then
       Await _CurrentEngine.PausePlaybackAsync()
     End If
 
@@ -362,7 +362,7 @@ Partial Public Class AudioPlayer
     End Select
 
     Await _CurrentEngine.StartPlaybackAsync()
-    If _CurrentEngine.IsPlaying Then
+    If _CurrentEngine.State = Smx.PlayerStateEnum.Playing Then
       Status = StatusEnum.Playing
       Return True
     End If
@@ -378,7 +378,7 @@ Partial Public Class AudioPlayer
     End Select
 
     Await _CurrentEngine.PausePlaybackAsync()
-    If Not _CurrentEngine.IsPlaying Then
+    If _CurrentEngine.State <> Smx.PlayerStateEnum.Playing Then
       Status = StatusEnum.Paused
       Return True
     End If

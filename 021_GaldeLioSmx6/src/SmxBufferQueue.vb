@@ -217,9 +217,10 @@ Friend Class SmxBufferQueue
       End If
       Dim lOutput As New List(Of Integer)
       Resample(lTail, lOutput)
-      ' The last frames have no neighbour to interpolate towards, so they are held.
+      ' The last frames have no neighbour to interpolate towards, so they are held. The small
+      ' margin keeps a read position that rounding left just short of the end from adding a frame.
       Dim lStep As Double = ResampleStep
-      While CInt(Math.Floor(_resampleReadPosition)) < _resampleInput.Count
+      While _resampleReadPosition + 0.000001 < _resampleInput.Count
         lOutput.Add(_resampleInput(CInt(Math.Floor(_resampleReadPosition))))
         _resampleReadPosition += lStep
       End While

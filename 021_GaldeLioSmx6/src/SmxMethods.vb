@@ -28,11 +28,11 @@ Friend Module SmxMethods
   ''' <summary>
   ''' Sets one property of a property store to a 32-bit value of the given variant type.
   ''' </summary>
-  Public Function AddProperty(store As IPropertyStore, formatId As Guid, propertyId As Integer, type As VarEnum, value As Integer) As Integer
+  Public Sub AddProperty(store As IPropertyStore, formatId As Guid, propertyId As Integer, type As VarEnum, value As Integer)
     Dim lKey As New PropertyKey(formatId, propertyId)
     Dim lValue As New PropVariant With {.vt = CShort(type), .intVal = value}
-    Return store.SetValue(lKey, lValue)
-  End Function
+    store.SetValue(lKey, lValue)
+  End Sub
 
   ''' <summary>
   ''' Rounds a value down to a whole multiple of the alignment, e.g. 1005 aligned to 10 gives

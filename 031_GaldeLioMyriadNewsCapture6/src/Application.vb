@@ -475,6 +475,8 @@ Partial Public Class Application
       MainWindow?.Close()
     Catch ex As Exception
     End Try
+    _WebApi?.Dispose()
+    _WebApi = Nothing
     NewsDatabase?.CloseDatabase()
     MyriadDatabaseCore6.HttpController.CloseInstance()
 
@@ -490,6 +492,25 @@ Partial Public Class Application
 
     Await Task.CompletedTask
   End Function
+
+#End Region
+
+#Region "Web API"
+
+  Private _WebApi As IDisposable
+
+  ''' <summary>
+  ''' Serves the web API that StartupWebApp configures (status, start and stop of sources) on the
+  ''' port of the capture settings, until the program shuts down. A failure is logged and the
+  ''' program runs on without it.
+  ''' </summary>
+  Private Sub StartWebApi()
+    Try
+      _WebApi = Microsoft.Owin.Hosting.WebApp.Start(Of Capture.StartupWebApp)($"http://+:{CaptureSettings.WebApiPort}/")
+    Catch ex As Exception
+      ___BRDebug.ReportError($"starting the web API on port {CaptureSettings.WebApiPort}", ex, True)
+    End Try
+  End Sub
 
 #End Region
 
@@ -1191,6 +1212,7 @@ Partial Public Class Application
 
     ' Capture is started before the main window is created.
     Await CaptureEngine.StartupAsync()
+    StartWebApi()
 
     Dim mainWin = New MainWindow
     MainWindow = mainWin

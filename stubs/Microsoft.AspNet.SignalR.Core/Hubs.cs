@@ -71,7 +71,7 @@ namespace Microsoft.AspNet.SignalR
         IHubContext<TClient> GetHubContext<THub, TClient>() where THub : IHub;
     }
 
-    public static class GlobalHost
+    public static partial class GlobalHost
     {
         public static IConnectionManager ConnectionManager { get; } = new ConnectionManager();
     }

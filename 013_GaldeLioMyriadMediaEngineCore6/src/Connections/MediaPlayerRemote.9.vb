@@ -19,7 +19,7 @@ Partial Public Class MediaPlayerRemote
     ''' </summary>
     Public Overrides Async Function GetVolumeChangeReferencesAsync() As Task(Of List(Of Integer))
 
-        Using (___BRDebug.EnterMethod($"Player Reference {_Reference}"))
+        ___BRDebug.EnterMethod2(DebugMode.Remote, $"Player Reference {_Reference}")
 
             ' Awaited before Try so that Finally releases only a slot this call acquired. Every
             ' call on this player waits here, so one request is sent at a time.
@@ -73,10 +73,9 @@ Partial Public Class MediaPlayerRemote
             Finally
 
                 _SendInProgressSlim.Release()
+                ___BRDebug.ExitMethod2(DebugMode.Remote, "")
 
             End Try
-
-        End Using
 
     End Function
 
@@ -86,7 +85,7 @@ Partial Public Class MediaPlayerRemote
     ''' </summary>
     Public Overrides Async Function GetVolumeChangesAsync() As Task(Of List(Of VolumeChange))
 
-        Using (___BRDebug.EnterMethod($"Player Reference {_Reference}"))
+        ___BRDebug.EnterMethod2(DebugMode.Remote, $"Player Reference {_Reference}")
 
             Await _SendInProgressSlim.WaitAsync
 
@@ -160,10 +159,9 @@ Partial Public Class MediaPlayerRemote
             Finally
 
                 _SendInProgressSlim.Release()
+                ___BRDebug.ExitMethod2(DebugMode.Remote, "")
 
             End Try
-
-        End Using
 
     End Function
 
@@ -173,7 +171,7 @@ Partial Public Class MediaPlayerRemote
     ''' </summary>
     Public Overrides Async Function FadeAsync(startTime As TimeSpan, duration As TimeSpan, notifyVolume As Single, changeReference As MediaPlayerState.VolumeChangeReasonEnum) As Task(Of Boolean)
 
-        Using (___BRDebug.EnterMethod($"Player Reference {_Reference}, startTime:{startTime}, duration:{duration}, changeReference:{changeReference}"))
+        ___BRDebug.EnterMethod2(DebugMode.Remote, $"Player Reference {_Reference}, startTime:{startTime}, duration:{duration}, changeReference:{changeReference}")
 
             Await _SendInProgressSlim.WaitAsync
 
@@ -222,10 +220,9 @@ Partial Public Class MediaPlayerRemote
             Finally
 
                 _SendInProgressSlim.Release()
+                ___BRDebug.ExitMethod2(DebugMode.Remote, "")
 
             End Try
-
-        End Using
 
     End Function
 

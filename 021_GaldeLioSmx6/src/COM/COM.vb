@@ -1,7 +1,8 @@
 Imports System.Runtime.InteropServices
 
 ' Declarations of the COM property-store types the engine calls, as the Windows SDK defines them
-' (propidl.h, propsys.h, wtypes.h). Only the members the engine uses are given.
+' (propidl.h, propsys.h, wtypes.h). Only the members the engine uses are given; the property
+' store raises a failed HRESULT as an exception.
 Namespace COM
 
   <Flags>
@@ -94,8 +95,8 @@ Namespace COM
   Public Interface IPropertyStore
     <PreserveSig> Function GetCount(ByRef count As Integer) As Integer
     <PreserveSig> Function GetAt(index As Integer, ByRef key As PropertyKey) As Integer
-    <PreserveSig> Function GetValue(ByRef key As PropertyKey, ByRef value As PropVariant) As Integer
-    <PreserveSig> Function SetValue(ByRef key As PropertyKey, ByRef value As PropVariant) As Integer
+    Sub GetValue(ByRef key As PropertyKey, ByRef value As PropVariant)
+    Sub SetValue(ByRef key As PropertyKey, ByRef value As PropVariant)
     <PreserveSig> Function Commit() As Integer
   End Interface
 

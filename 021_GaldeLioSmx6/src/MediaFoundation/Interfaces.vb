@@ -5,6 +5,8 @@ Imports GaldeLio.Smx6.COM
 ' SDK defines them (mfidl.h, mfobjects.h, mfreadwrite.h, mmdeviceapi.h). Methods before the last
 ' one the engine calls are declared so that each keeps its place in the interface's table; an
 ' interface derived from IMFAttributes repeats its methods, as COM interop needs.
+' A method whose HRESULT the engine reads returns it; any other raises a failure as an exception.
+
 Namespace MediaFoundation
 
   Public Enum DataFlow As Integer
@@ -84,24 +86,24 @@ Namespace MediaFoundation
 
   <ComImport, Guid("A95664D2-9614-4F35-A746-DE8DB63617E6"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IMMDeviceEnumerator
-    <PreserveSig> Function EnumAudioEndpoints(dataFlow As DataFlow, stateMask As Wasapi.DeviceState, ByRef devices As IMMDeviceCollection) As Integer
-    <PreserveSig> Function GetDefaultAudioEndpoint(dataFlow As DataFlow, role As Role, ByRef endpoint As IMMDevice) As Integer
-    <PreserveSig> Function GetDevice(<MarshalAs(UnmanagedType.LPWStr)> id As String, ByRef device As IMMDevice) As Integer
+    Sub EnumAudioEndpoints(dataFlow As DataFlow, stateMask As Wasapi.DeviceState, ByRef devices As IMMDeviceCollection)
+    Sub GetDefaultAudioEndpoint(dataFlow As DataFlow, role As Role, ByRef endpoint As IMMDevice)
+    Sub GetDevice(<MarshalAs(UnmanagedType.LPWStr)> id As String, ByRef device As IMMDevice)
     <PreserveSig> Function RegisterEndpointNotificationCallback(client As IMMNotificationClient) As Integer
-    <PreserveSig> Function UnregisterEndpointNotificationCallback(client As IMMNotificationClient) As Integer
+    Sub UnregisterEndpointNotificationCallback(client As IMMNotificationClient)
   End Interface
 
   <ComImport, Guid("0BD7A1BE-7A1A-44DB-8397-CC5392387B5E"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IMMDeviceCollection
-    <PreserveSig> Function GetCount(ByRef numDevices As Integer) As Integer
-    <PreserveSig> Function Item(deviceNumber As Integer, ByRef device As IMMDevice) As Integer
+    Sub GetCount(ByRef numDevices As Integer)
+    Sub Item(deviceNumber As Integer, ByRef device As IMMDevice)
   End Interface
 
   <ComImport, Guid("D666063F-1587-4E43-81F1-B948E807363F"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IMMDevice
-    <PreserveSig> Function Activate(<[In]> ByRef id As Guid, clsCtx As CLS_CTX, activationParams As IntPtr, <MarshalAs(UnmanagedType.IUnknown)> ByRef interfacePointer As Object) As Integer
-    <PreserveSig> Function OpenPropertyStore(stgmAccess As StorageAccessMode, ByRef properties As IPropertyStore) As Integer
-    <PreserveSig> Function GetId(ByRef id As IntPtr) As Integer
+    Sub Activate(<[In]> ByRef id As Guid, clsCtx As CLS_CTX, activationParams As IntPtr, <MarshalAs(UnmanagedType.IUnknown)> ByRef interfacePointer As Object)
+    Sub OpenPropertyStore(stgmAccess As StorageAccessMode, ByRef properties As IPropertyStore)
+    Sub GetId(ByRef id As IntPtr)
     <PreserveSig> Function GetState(ByRef state As Wasapi.DeviceState) As Integer
   End Interface
 
@@ -120,7 +122,7 @@ Namespace MediaFoundation
     <PreserveSig> Function GetItemType(<[In]> ByRef guidKey As Guid, ByRef type As Integer) As Integer
     <PreserveSig> Function CompareItem(<[In]> ByRef guidKey As Guid, valuePtr As IntPtr, ByRef result As Boolean) As Integer
     <PreserveSig> Function Compare(theirs As IMFAttributes, matchType As Integer, ByRef result As Boolean) As Integer
-    <PreserveSig> Function GetUINT32(<[In]> ByRef guidKey As Guid, ByRef value As UInteger) As Integer
+    Sub GetUINT32(<[In]> ByRef guidKey As Guid, ByRef value As UInteger)
     <PreserveSig> Function GetUINT64(<[In]> ByRef guidKey As Guid, ByRef value As ULong) As Integer
     <PreserveSig> Function GetDouble(<[In]> ByRef guidKey As Guid, ByRef value As Double) As Integer
     <PreserveSig> Function GetGUID(<[In]> ByRef guidKey As Guid, ByRef value As Guid) As Integer
@@ -134,13 +136,13 @@ Namespace MediaFoundation
     <PreserveSig> Function SetItem(<[In]> ByRef guidKey As Guid, valuePtr As IntPtr) As Integer
     <PreserveSig> Function DeleteItem(<[In]> ByRef guidKey As Guid) As Integer
     <PreserveSig> Function DeleteAllItems() As Integer
-    <PreserveSig> Function SetUINT32(<[In]> ByRef guidKey As Guid, value As Integer) As Integer
+    Sub SetUINT32(<[In]> ByRef guidKey As Guid, value As Integer)
     <PreserveSig> Function SetUINT64(<[In]> ByRef guidKey As Guid, value As Long) As Integer
     <PreserveSig> Function SetDouble(<[In]> ByRef guidKey As Guid, value As Double) As Integer
-    <PreserveSig> Function SetGUID(<[In]> ByRef guidKey As Guid, <[In]> ByRef value As Guid) As Integer
-    <PreserveSig> Function SetString(<[In]> ByRef guidKey As Guid, <MarshalAs(UnmanagedType.LPWStr)> value As String) As Integer
+    Sub SetGUID(<[In]> ByRef guidKey As Guid, <[In]> ByRef value As Guid)
+    Sub SetString(<[In]> ByRef guidKey As Guid, <MarshalAs(UnmanagedType.LPWStr)> value As String)
     <PreserveSig> Function SetBlob(<[In]> ByRef guidKey As Guid, buffer As IntPtr, size As Integer) As Integer
-    <PreserveSig> Function SetUnknown(<[In]> ByRef guidKey As Guid, unknown As IntPtr) As Integer
+    Sub SetUnknown(<[In]> ByRef guidKey As Guid, unknown As IntPtr)
     <PreserveSig> Function LockStore() As Integer
     <PreserveSig> Function UnlockStore() As Integer
     <PreserveSig> Function GetCount(ByRef items As Integer) As Integer
@@ -154,7 +156,7 @@ Namespace MediaFoundation
     <PreserveSig> Function GetItemType(<[In]> ByRef guidKey As Guid, ByRef type As Integer) As Integer
     <PreserveSig> Function CompareItem(<[In]> ByRef guidKey As Guid, valuePtr As IntPtr, ByRef result As Boolean) As Integer
     <PreserveSig> Function Compare(theirs As IMFAttributes, matchType As Integer, ByRef result As Boolean) As Integer
-    <PreserveSig> Function GetUINT32(<[In]> ByRef guidKey As Guid, ByRef value As UInteger) As Integer
+    Sub GetUINT32(<[In]> ByRef guidKey As Guid, ByRef value As UInteger)
     <PreserveSig> Function GetUINT64(<[In]> ByRef guidKey As Guid, ByRef value As ULong) As Integer
     <PreserveSig> Function GetDouble(<[In]> ByRef guidKey As Guid, ByRef value As Double) As Integer
     <PreserveSig> Function GetGUID(<[In]> ByRef guidKey As Guid, ByRef value As Guid) As Integer
@@ -168,13 +170,13 @@ Namespace MediaFoundation
     <PreserveSig> Function SetItem(<[In]> ByRef guidKey As Guid, valuePtr As IntPtr) As Integer
     <PreserveSig> Function DeleteItem(<[In]> ByRef guidKey As Guid) As Integer
     <PreserveSig> Function DeleteAllItems() As Integer
-    <PreserveSig> Function SetUINT32(<[In]> ByRef guidKey As Guid, value As Integer) As Integer
+    Sub SetUINT32(<[In]> ByRef guidKey As Guid, value As Integer)
     <PreserveSig> Function SetUINT64(<[In]> ByRef guidKey As Guid, value As Long) As Integer
     <PreserveSig> Function SetDouble(<[In]> ByRef guidKey As Guid, value As Double) As Integer
-    <PreserveSig> Function SetGUID(<[In]> ByRef guidKey As Guid, <[In]> ByRef value As Guid) As Integer
-    <PreserveSig> Function SetString(<[In]> ByRef guidKey As Guid, <MarshalAs(UnmanagedType.LPWStr)> value As String) As Integer
+    Sub SetGUID(<[In]> ByRef guidKey As Guid, <[In]> ByRef value As Guid)
+    Sub SetString(<[In]> ByRef guidKey As Guid, <MarshalAs(UnmanagedType.LPWStr)> value As String)
     <PreserveSig> Function SetBlob(<[In]> ByRef guidKey As Guid, buffer As IntPtr, size As Integer) As Integer
-    <PreserveSig> Function SetUnknown(<[In]> ByRef guidKey As Guid, unknown As IntPtr) As Integer
+    Sub SetUnknown(<[In]> ByRef guidKey As Guid, unknown As IntPtr)
     <PreserveSig> Function LockStore() As Integer
     <PreserveSig> Function UnlockStore() As Integer
     <PreserveSig> Function GetCount(ByRef items As Integer) As Integer
@@ -184,10 +186,10 @@ Namespace MediaFoundation
 
   <ComImport, Guid("045FA593-8799-42b8-BC8D-8968C6453507"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IMFMediaBuffer
-    <PreserveSig> Function Lock(ByRef buffer As IntPtr, ByRef maxLength As Integer, ByRef currentLength As Integer) As Integer
-    <PreserveSig> Function Unlock() As Integer
+    Sub Lock(ByRef buffer As IntPtr, ByRef maxLength As Integer, ByRef currentLength As Integer)
+    Sub Unlock()
     <PreserveSig> Function GetCurrentLength(ByRef currentLength As Integer) As Integer
-    <PreserveSig> Function SetCurrentLength(currentLength As Integer) As Integer
+    Sub SetCurrentLength(currentLength As Integer)
   End Interface
 
   <ComImport, Guid("c40a00f2-b93a-4d80-ae8c-5a1c634f58e4"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -225,13 +227,13 @@ Namespace MediaFoundation
     <PreserveSig> Function GetSampleFlags(ByRef sampleFlags As Integer) As Integer
     <PreserveSig> Function SetSampleFlags(sampleFlags As Integer) As Integer
     <PreserveSig> Function GetSampleTime(ByRef sampleTime As Long) As Integer
-    <PreserveSig> Function SetSampleTime(sampleTime As Long) As Integer
-    <PreserveSig> Function GetSampleDuration(ByRef sampleDuration As Long) As Integer
-    <PreserveSig> Function SetSampleDuration(sampleDuration As Long) As Integer
+    Sub SetSampleTime(sampleTime As Long)
+    Sub GetSampleDuration(ByRef sampleDuration As Long)
+    Sub SetSampleDuration(sampleDuration As Long)
     <PreserveSig> Function GetBufferCount(ByRef bufferCount As Integer) As Integer
     <PreserveSig> Function GetBufferByIndex(index As Integer, ByRef buffer As IMFMediaBuffer) As Integer
-    <PreserveSig> Function ConvertToContiguousBuffer(ByRef buffer As IMFMediaBuffer) As Integer
-    <PreserveSig> Function AddBuffer(buffer As IMFMediaBuffer) As Integer
+    Sub ConvertToContiguousBuffer(ByRef buffer As IMFMediaBuffer)
+    Sub AddBuffer(buffer As IMFMediaBuffer)
   End Interface
 
   <ComImport, Guid("DF598932-F10C-4E39-BBA2-C308F101DAA3"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -266,9 +268,9 @@ Namespace MediaFoundation
     <PreserveSig> Function GetCount(ByRef items As Integer) As Integer
     <PreserveSig> Function GetItemByIndex(index As Integer, ByRef guidKey As Guid, valuePtr As IntPtr) As Integer
     <PreserveSig> Function CopyAllItems(destination As IMFAttributes) As Integer
-    <PreserveSig> Shadows Function [GetType](ByRef eventType As MediaEventType) As Integer
+    Shadows Sub [GetType](ByRef eventType As MediaEventType)
     <PreserveSig> Function GetExtendedType(ByRef extendedType As Guid) As Integer
-    <PreserveSig> Function GetStatus(ByRef status As Integer) As Integer
+    Sub GetStatus(ByRef status As Integer)
   End Interface
 
   <ComImport, Guid("56c03d9c-9dbb-45f5-ab4b-d80f47c05938"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -303,7 +305,7 @@ Namespace MediaFoundation
     <PreserveSig> Function GetCount(ByRef items As Integer) As Integer
     <PreserveSig> Function GetItemByIndex(index As Integer, ByRef guidKey As Guid, valuePtr As IntPtr) As Integer
     <PreserveSig> Function CopyAllItems(destination As IMFAttributes) As Integer
-    <PreserveSig> Function GetStreamIdentifier(ByRef streamIdentifier As UInteger) As Integer
+    Sub GetStreamIdentifier(ByRef streamIdentifier As UInteger)
   End Interface
 
   <ComImport, Guid("03cb2711-24d7-4db6-a17f-f3a7a479a536"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -339,7 +341,7 @@ Namespace MediaFoundation
     <PreserveSig> Function GetItemByIndex(index As Integer, ByRef guidKey As Guid, valuePtr As IntPtr) As Integer
     <PreserveSig> Function CopyAllItems(destination As IMFAttributes) As Integer
     <PreserveSig> Function GetStreamDescriptorCount(ByRef descriptorCount As UInteger) As Integer
-    <PreserveSig> Function GetStreamDescriptorByIndex(index As UInteger, <MarshalAs(UnmanagedType.Bool)> ByRef selected As Boolean, ByRef descriptor As IMFStreamDescriptor) As Integer
+    Sub GetStreamDescriptorByIndex(index As UInteger, <MarshalAs(UnmanagedType.Bool)> ByRef selected As Boolean, ByRef descriptor As IMFStreamDescriptor)
   End Interface
 
   <ComImport, Guid("279a808d-aec7-40c8-9c6b-a6b492c78a66"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -349,11 +351,11 @@ Namespace MediaFoundation
     <PreserveSig> Function EndGetEvent(result As IMFAsyncResult, ByRef mediaEvent As IMFMediaEvent) As Integer
     <PreserveSig> Function QueueEvent(eventType As MediaEventType, <[In]> ByRef extendedType As Guid, status As Integer, value As IntPtr) As Integer
     <PreserveSig> Function GetCharacteristics(ByRef characteristics As Integer) As Integer
-    <PreserveSig> Function CreatePresentationDescriptor(ByRef presentationDescriptor As IMFPresentationDescriptor) As Integer
+    Sub CreatePresentationDescriptor(ByRef presentationDescriptor As IMFPresentationDescriptor)
     <PreserveSig> Function Start(presentationDescriptor As IMFPresentationDescriptor, <[In]> ByRef timeFormat As Guid, startPosition As IntPtr) As Integer
     <PreserveSig> Function [Stop]() As Integer
     <PreserveSig> Function Pause() As Integer
-    <PreserveSig> Function Shutdown() As Integer
+    Sub Shutdown()
   End Interface
 
   <ComImport, Guid("F88CFB8C-EF16-4991-B450-CB8C69E51704"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -362,14 +364,14 @@ Namespace MediaFoundation
     <PreserveSig> Function GetLanguage(ByRef rfc1766 As IntPtr) As Integer
     <PreserveSig> Function GetAllLanguages(ByRef languages As PropVariant) As Integer
     <PreserveSig> Function SetProperty(<MarshalAs(UnmanagedType.LPWStr)> name As String, ByRef value As PropVariant) As Integer
-    <PreserveSig> Function GetProperty(<MarshalAs(UnmanagedType.LPWStr)> name As String, ByRef value As PropVariant) As Integer
+    Sub GetProperty(<MarshalAs(UnmanagedType.LPWStr)> name As String, ByRef value As PropVariant)
     <PreserveSig> Function DeleteProperty(<MarshalAs(UnmanagedType.LPWStr)> name As String) As Integer
-    <PreserveSig> Function GetAllPropertyNames(ByRef names As PropVariant) As Integer
+    Sub GetAllPropertyNames(ByRef names As PropVariant)
   End Interface
 
   <ComImport, Guid("56181D2D-E221-4adb-B1C8-3CEE6A53F76F"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IMFMetadataProvider
-    <PreserveSig> Function GetMFMetadata(presentationDescriptor As IMFPresentationDescriptor, streamIdentifier As UInteger, flags As UInteger, ByRef metadata As IMFMetadata) As Integer
+    Sub GetMFMetadata(presentationDescriptor As IMFPresentationDescriptor, streamIdentifier As UInteger, flags As UInteger, ByRef metadata As IMFMetadata)
   End Interface
 
   <ComImport, Guid("ac6b7889-0740-4d51-8619-905994a55cc6"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -388,23 +390,23 @@ Namespace MediaFoundation
   Public Interface IMFSourceResolver
     <PreserveSig> Function CreateObjectFromURL(<MarshalAs(UnmanagedType.LPWStr)> url As String, flags As UInteger, props As IPropertyStore, ByRef objectType As Integer, <MarshalAs(UnmanagedType.IUnknown)> ByRef obj As Object) As Integer
     <PreserveSig> Function CreateObjectFromByteStream(byteStream As IntPtr, <MarshalAs(UnmanagedType.LPWStr)> url As String, flags As UInteger, props As IPropertyStore, ByRef objectType As Integer, <MarshalAs(UnmanagedType.IUnknown)> ByRef obj As Object) As Integer
-    <PreserveSig> Function BeginCreateObjectFromURL(<MarshalAs(UnmanagedType.LPWStr)> url As String, flags As UInteger, props As IPropertyStore, <MarshalAs(UnmanagedType.IUnknown)> ByRef cancelCookie As Object, callback As IntPtr, state As IntPtr) As Integer
+    Sub BeginCreateObjectFromURL(<MarshalAs(UnmanagedType.LPWStr)> url As String, flags As UInteger, props As IPropertyStore, <MarshalAs(UnmanagedType.IUnknown)> ByRef cancelCookie As Object, callback As IntPtr, state As IntPtr)
     <PreserveSig> Function EndCreateObjectFromURL(result As IMFAsyncResult, ByRef objectType As Integer, <MarshalAs(UnmanagedType.IUnknown)> ByRef obj As Object) As Integer
     <PreserveSig> Function BeginCreateObjectFromByteStream(byteStream As IntPtr, <MarshalAs(UnmanagedType.LPWStr)> url As String, flags As UInteger, props As IPropertyStore, <MarshalAs(UnmanagedType.IUnknown)> ByRef cancelCookie As Object, callback As IntPtr, state As IntPtr) As Integer
     <PreserveSig> Function EndCreateObjectFromByteStream(result As IMFAsyncResult, ByRef objectType As Integer, <MarshalAs(UnmanagedType.IUnknown)> ByRef obj As Object) As Integer
-    <PreserveSig> Function CancelObjectCreation(<MarshalAs(UnmanagedType.IUnknown)> cancelCookie As Object) As Integer
+    Sub CancelObjectCreation(<MarshalAs(UnmanagedType.IUnknown)> cancelCookie As Object)
   End Interface
 
   <ComImport, Guid("70ae66f2-c809-4e4f-8915-bdcb406b7993"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IMFSourceReader
     <PreserveSig> Function GetStreamSelection(streamIndex As UInteger, <MarshalAs(UnmanagedType.Bool)> ByRef selected As Boolean) As Integer
-    <PreserveSig> Function SetStreamSelection(streamIndex As UInteger, <MarshalAs(UnmanagedType.Bool)> selected As Boolean) As Integer
+    Sub SetStreamSelection(streamIndex As UInteger, <MarshalAs(UnmanagedType.Bool)> selected As Boolean)
     <PreserveSig> Function GetNativeMediaType(streamIndex As UInteger, mediaTypeIndex As UInteger, ByRef mediaType As IMFMediaType) As Integer
-    <PreserveSig> Function GetCurrentMediaType(streamIndex As UInteger, ByRef mediaType As IMFMediaType) As Integer
-    <PreserveSig> Function SetCurrentMediaType(streamIndex As UInteger, reserved As IntPtr, mediaType As IMFMediaType) As Integer
-    <PreserveSig> Function SetCurrentPosition(<[In]> ByRef timeFormat As Guid, position As IntPtr) As Integer
-    <PreserveSig> Function ReadSample(streamIndex As UInteger, controlFlags As UInteger, actualStreamIndex As IntPtr, streamFlags As IntPtr, timestamp As IntPtr, sample As IntPtr) As Integer
-    <PreserveSig> Function Flush(streamIndex As UInteger) As Integer
+    Sub GetCurrentMediaType(streamIndex As UInteger, ByRef mediaType As IMFMediaType)
+    Sub SetCurrentMediaType(streamIndex As UInteger, reserved As IntPtr, mediaType As IMFMediaType)
+    Sub SetCurrentPosition(<[In]> ByRef timeFormat As Guid, position As IntPtr)
+    Sub ReadSample(streamIndex As UInteger, controlFlags As UInteger, actualStreamIndex As IntPtr, streamFlags As IntPtr, timestamp As IntPtr, sample As IntPtr)
+    Sub Flush(streamIndex As UInteger)
     <PreserveSig> Function GetServiceForStream(streamIndex As UInteger, <[In]> ByRef guidService As Guid, <[In]> ByRef riid As Guid, <MarshalAs(UnmanagedType.IUnknown)> ByRef obj As Object) As Integer
     <PreserveSig> Function GetPresentationAttribute(streamIndex As UInteger, <[In]> ByRef guidAttribute As Guid, ByRef attribute As PropVariant) As Integer
   End Interface

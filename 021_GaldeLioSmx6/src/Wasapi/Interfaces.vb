@@ -3,6 +3,8 @@ Imports System.Runtime.InteropServices
 ' Declarations of the WASAPI interfaces and enumerations the engine calls, as the Windows SDK
 ' defines them (audioclient.h, audiopolicy.h, mmdeviceapi.h). Methods before the last one the
 ' engine calls are declared so that each keeps its place in the interface's table.
+' A method whose HRESULT the engine reads returns it; any other raises a failure as an exception.
+
 Namespace Wasapi
 
   Public Enum AUDCLNT_SHAREMODE As Integer
@@ -62,25 +64,25 @@ Namespace Wasapi
     <PreserveSig> Function GetStreamLatency(ByRef latency As Long) As Integer
     <PreserveSig> Function GetCurrentPadding(ByRef paddingFrames As UInteger) As Integer
     <PreserveSig> Function IsFormatSupported(shareMode As AUDCLNT_SHAREMODE, <[In]> ByRef pFormat As SmxTypes.WAVEFORMATEX, ByRef closestMatch As IntPtr) As Integer
-    <PreserveSig> Function GetMixFormat(ByRef deviceFormat As IntPtr) As Integer
+    Sub GetMixFormat(ByRef deviceFormat As IntPtr)
     <PreserveSig> Function GetDevicePeriod(ByRef defaultPeriod As Long, ByRef minimumPeriod As Long) As Integer
     <PreserveSig> Function Start() As Integer
-    <PreserveSig> Function [Stop]() As Integer
-    <PreserveSig> Function Reset() As Integer
+    Sub [Stop]()
+    Sub Reset()
     <PreserveSig> Function SetEventHandle(eventHandle As IntPtr) As Integer
-    <PreserveSig> Function GetService(<[In]> ByRef interfaceId As Guid, <MarshalAs(UnmanagedType.IUnknown)> ByRef interfacePointer As Object) As Integer
+    Sub GetService(<[In]> ByRef interfaceId As Guid, <MarshalAs(UnmanagedType.IUnknown)> ByRef interfacePointer As Object)
   End Interface
 
   <ComImport, Guid("F294ACFC-3146-4483-A7BF-ADDCA7C260E2"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IAudioRenderClient
     <PreserveSig> Function GetBuffer(numFramesRequested As UInteger, ByRef dataBufferPointer As IntPtr) As Integer
-    <PreserveSig> Function ReleaseBuffer(numFramesWritten As UInteger, bufferFlags As AudioClientBufferFlags) As Integer
+    Sub ReleaseBuffer(numFramesWritten As UInteger, bufferFlags As AudioClientBufferFlags)
   End Interface
 
   <ComImport, Guid("CD63314F-3FBA-4a1b-812C-EF96358728E7"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
   Public Interface IAudioClock
-    <PreserveSig> Function GetFrequency(ByRef frequency As ULong) As Integer
-    <PreserveSig> Function GetPosition(ByRef devicePosition As ULong, ByRef qpcPosition As ULong) As Integer
+    Sub GetFrequency(ByRef frequency As ULong)
+    Sub GetPosition(ByRef devicePosition As ULong, ByRef qpcPosition As ULong)
     <PreserveSig> Function GetCharacteristics(ByRef characteristics As UInteger) As Integer
   End Interface
 
@@ -110,8 +112,8 @@ Namespace Wasapi
     <PreserveSig> Function SetIconPath(<MarshalAs(UnmanagedType.LPWStr)> iconPath As String, <[In]> ByRef eventContext As Guid) As Integer
     <PreserveSig> Function GetGroupingParam(ByRef groupingId As Guid) As Integer
     <PreserveSig> Function SetGroupingParam(<[In]> ByRef groupingId As Guid, <[In]> ByRef eventContext As Guid) As Integer
-    <PreserveSig> Function RegisterAudioSessionNotification(client As IAudioSessionEvents) As Integer
-    <PreserveSig> Function UnregisterAudioSessionNotification(client As IAudioSessionEvents) As Integer
+    Sub RegisterAudioSessionNotification(client As IAudioSessionEvents)
+    Sub UnregisterAudioSessionNotification(client As IAudioSessionEvents)
   End Interface
 
 End Namespace

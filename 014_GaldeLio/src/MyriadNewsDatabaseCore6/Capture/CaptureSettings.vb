@@ -59,6 +59,22 @@ Public Class CaptureSettings
         End Set
     End Property
 
+    Private _WebApiPort As Integer = 9190
+    ''' <summary>
+    ''' The port the program serves its web API on (status, start and stop of sources).
+    ''' </summary>
+    Public Property WebApiPort As Integer
+        Get
+            Return _WebApiPort
+        End Get
+        Set(value As Integer)
+            If _WebApiPort <> value Then
+                _WebApiPort = value
+                NotifyEditedPropertyChanged(NameOf(WebApiPort))
+            End If
+        End Set
+    End Property
+
     Private ReadOnly Property SettingsFilename As String
         Get
             Return $"{___BRGeneral.GetLocalFilesDirectory(ProfileName)}\News Capture v6\Settings.xml"
@@ -77,6 +93,7 @@ Public Class CaptureSettings
             Dim xdoc = XDocument.Load(filename)
             InitialDatabase = XmlFn.ReadSettingFromXml(xdoc, "./initialDatabase", "")
             MinimiseToSystemTray = XmlFn.ReadSettingFromXml(Of Boolean)(xdoc, "./minimiseToSystemTray", False)
+            WebApiPort = XmlFn.ReadSettingFromXml(Of Integer)(xdoc, "./webApiPort", 9190)
             IsEdited = False
             Return True
         Catch ex As Exception
@@ -91,7 +108,8 @@ Public Class CaptureSettings
             Directory.CreateDirectory(Path.GetDirectoryName(filename))
             Dim xdoc As New XDocument(New XElement("settings",
                                                    XmlFn.ToXElement(InitialDatabase, "initialDatabase"),
-                                                   XmlFn.ToXElement(MinimiseToSystemTray, "minimiseToSystemTray")))
+                                                   XmlFn.ToXElement(MinimiseToSystemTray, "minimiseToSystemTray"),
+                                                   XmlFn.ToXElement(WebApiPort, "webApiPort")))
             xdoc.Save(filename)
             IsEdited = False
             Return True
