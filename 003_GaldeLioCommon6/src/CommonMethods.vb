@@ -6,6 +6,7 @@ Public Module CommonMethods
   ''' <summary>
   ''' A missing result counts as failure.
   ''' </summary>
+  <System.Runtime.CompilerServices.Extension()>
   Public Function IsSuccess(boolResult As BooleanResult) As Boolean
     If boolResult Is Nothing Then Return False
     Return boolResult.Result

@@ -2,6 +2,7 @@ Imports System.ComponentModel
 Imports System.Data.Common
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
+Imports System.Runtime.CompilerServices
 Imports System.Text.RegularExpressions
 Imports System.Transactions
 Imports System.Windows.Media
@@ -29,12 +30,16 @@ Public Module DatabaseMethods
         ReadCommittedSnapshotIsOn = 2
         BrokerIsEnabled = 4
         SetAutoCloseToOff = 8
+        remoteAuthentication = 16
+        appRolePresent = 32
+        DbSingleTableQuerySetup = 64
     End Enum
 
     ''' <summary>
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As Object) As Object
         ' Any failure, including a column name the reader does not have, returns defaultValue. A
         ' NULL value does too.
@@ -51,6 +56,7 @@ Public Module DatabaseMethods
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(ByVal reader As DbDataReader, ByVal colField As String, ByVal defaultValue As String) As String
         Try
             Dim result = reader.Item(colField)
@@ -67,6 +73,7 @@ Public Module DatabaseMethods
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(Of T As Structure)(ByVal reader As DbDataReader, ByVal colField As String, ByVal defaultValue As T) As T
         ' Converts by text for the types that need it. A missing column, a NULL value or a failed
         ' conversion all give defaultValue.
@@ -116,17 +123,24 @@ Public Module DatabaseMethods
     ''' A SqlDataReader with a String or value-type default matches both the Object overload above
     ''' and the DbDataReader ones; these take it and hand it to the DbDataReader ones.
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As String) As String
         Return SafeItem(DirectCast(reader, DbDataReader), colField, defaultValue)
     End Function
+    <Extension()>
     Public Function SafeItem(Of T As Structure)(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As T) As T
         Return SafeItem(Of T)(DirectCast(reader, DbDataReader), colField, defaultValue)
+    End Function
+    <Extension()>
+    Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As String) As Object
+        Return SafeItem(reader, colField, CObj(Nothing))
     End Function
 
     ''' <summary>
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As Integer, ByVal defaultValue As Object) As Object
         ' Unlike the name-based overloads there is no Try here, so an index outside the reader's
         ' columns throws to the caller.
@@ -139,6 +153,7 @@ Public Module DatabaseMethods
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(ByVal reader As OleDbDataReader, ByVal colField As String, ByVal defaultValue As Object) As Object
         Try
             Dim result = reader.Item(colField)
@@ -153,6 +168,7 @@ Public Module DatabaseMethods
     ''' Safely reads the item, returning default if not there
     ''' Works with any type of data
     ''' </summary>
+    <Extension()>
     Public Function SafeItem(ByVal dataRow As DataRow, ByVal colField As String, ByVal defaultValue As Object) As Object
         ' No Try here either: a column name missing from the row throws to the caller. Only NULL
         ' maps to defaultValue.
@@ -334,6 +350,7 @@ Public Module DatabaseMethods
     ''' For deadlocks, the wait between tries is the Task.Delay after the Try block, which does not
     ''' block the thread. The InvalidOperationException case sleeps first and then also waits there.
     ''' </summary>
+    <Extension()>
     Public Async Function ExecuteNonQueryRetryAsync(ByVal command As SqlCommand, Optional ByVal retryCount As Integer = 5, Optional ByVal retryIntervalMs As Integer = RETRY_INTERVAL_MS) As Task(Of Integer)
         Do
             Try
@@ -370,6 +387,7 @@ Public Module DatabaseMethods
     ''' Also retries the InvalidOperationException case. Its waits use Thread.Sleep, which blocks
     ''' the calling thread between tries.
     ''' </summary>
+    <Extension()>
     Public Async Function ExecuteScalarRetryAsync(ByVal command As SqlCommand, Optional ByVal retryCount As Integer = 5, Optional ByVal retryIntervalMs As Integer = RETRY_INTERVAL_MS) As Task(Of Object)
         Do
             Try
@@ -393,11 +411,13 @@ Public Module DatabaseMethods
         Return -1
     End Function
 
+    <Extension()>
     Public Async Function ExecuteReaderRetryAsync(ByVal command As SqlCommand, Optional ByVal retryCount As Integer = 5, Optional ByVal retryIntervalMs As Integer = RETRY_INTERVAL_MS) As Task(Of SqlDataReader)
         ' Passing Nothing calls the overload below with no cancellation token.
         Return Await ExecuteReaderRetryAsync(command, Nothing, retryCount, retryIntervalMs)
     End Function
 
+    <Extension()>
     Public Async Function ExecuteReaderRetryAsync(ByVal command As SqlCommand, ByVal cancellationToken As Threading.CancellationToken?, Optional ByVal retryCount As Integer = 5, Optional ByVal retryIntervalMs As Integer = RETRY_INTERVAL_MS) As Task(Of SqlDataReader)
         Do
             Try

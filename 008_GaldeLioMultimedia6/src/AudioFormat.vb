@@ -37,21 +37,22 @@ Public Class AudioFormat
         <System.ComponentModel.Description("48,000Hz")> FQ_48_KHZ = 48000
         <System.ComponentModel.Description("96,000Hz")> FQ_96_KHZ = 96000
         ''' <summary>
-        ''' Other names the callers give the CD rate (44,100Hz) and the 48,000Hz rate.
+        ''' Other names the callers give the CD rate (44,100Hz) and the 48,000Hz rate. Each
+        ''' carries its rate's Description, since ToString may give any name of a value.
         ''' </summary>
-        Rate044100Hz = FQ_44_KHZ
-        Is44Hz = FQ_44_KHZ
-        SR44100 = FQ_44_KHZ
-        _44100 = FQ_44_KHZ
-        SR_CD_44100 = FQ_44_KHZ
-        cdQuality = FQ_44_KHZ
-        SR48000 = FQ_48_KHZ
-        SR_48K = FQ_48_KHZ
-        SR_48KHZ = FQ_48_KHZ
-        _48000Hz = FQ_48_KHZ
-        Rate48000 = FQ_48_KHZ
-        R48000_48kHz = FQ_48_KHZ
-        SampleRate48000 = FQ_48_KHZ
+        <System.ComponentModel.Description("44,100Hz")> Rate044100Hz = FQ_44_KHZ
+        <System.ComponentModel.Description("44,100Hz")> Is44Hz = FQ_44_KHZ
+        <System.ComponentModel.Description("44,100Hz")> SR44100 = FQ_44_KHZ
+        <System.ComponentModel.Description("44,100Hz")> _44100 = FQ_44_KHZ
+        <System.ComponentModel.Description("44,100Hz")> SR_CD_44100 = FQ_44_KHZ
+        <System.ComponentModel.Description("44,100Hz")> cdQuality = FQ_44_KHZ
+        <System.ComponentModel.Description("48,000Hz")> SR48000 = FQ_48_KHZ
+        <System.ComponentModel.Description("48,000Hz")> SR_48K = FQ_48_KHZ
+        <System.ComponentModel.Description("48,000Hz")> SR_48KHZ = FQ_48_KHZ
+        <System.ComponentModel.Description("48,000Hz")> _48000Hz = FQ_48_KHZ
+        <System.ComponentModel.Description("48,000Hz")> Rate48000 = FQ_48_KHZ
+        <System.ComponentModel.Description("48,000Hz")> R48000_48kHz = FQ_48_KHZ
+        <System.ComponentModel.Description("48,000Hz")> SampleRate48000 = FQ_48_KHZ
     End Enum
 
     ''' <summary>
@@ -85,7 +86,7 @@ Public Class AudioFormat
         ''' Same value as None: what GetAudioFormatTypeFromFileExtension returns for a file it can't
         ''' place.
         ''' </summary>
-        Unknown = None
+        <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> Unknown = None
         <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> Wav = 2
         <System.ComponentModel.Description("MPEG Layer 3 (.mp3)")> <EnumFunctions.EnumOrderAttribute(Order:=2)> Mp3 = 4
         <System.ComponentModel.Description("Windows Media Audio (.wma)")> <EnumFunctions.EnumOrderAttribute(Order:=3)> Wma = 16
@@ -100,18 +101,18 @@ Public Class AudioFormat
         ''' Other names the callers give these formats: a broadcast wave is a wave file and PCM
         ''' is linear PCM wave; the file extension alone tells no broadcast MP3 from a plain one.
         ''' </summary>
-        Broadcast_Wav = Wav
-        Pcm = Wav
-        WAVE = Wav
-        _Wav = Wav
-        WAV_PCM16 = Wav
-        Pcm16bit = Wav
-        Standard_Mp3 = Mp3
-        Broadcast_Mp3 = Mp3
-        mp3_MPEG1_Layer3 = Mp3
-        FormatNone = None
-        FormatUnknown = None
-        _Unknown = None
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> Broadcast_Wav = Wav
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> Pcm = Wav
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> WAVE = Wav
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> _Wav = Wav
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> WAV_PCM16 = Wav
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> Pcm16bit = Wav
+        <System.ComponentModel.Description("MPEG Layer 3 (.mp3)")> <EnumFunctions.EnumOrderAttribute(Order:=2)> Standard_Mp3 = Mp3
+        <System.ComponentModel.Description("MPEG Layer 3 (.mp3)")> <EnumFunctions.EnumOrderAttribute(Order:=2)> Broadcast_Mp3 = Mp3
+        <System.ComponentModel.Description("MPEG Layer 3 (.mp3)")> <EnumFunctions.EnumOrderAttribute(Order:=2)> mp3_MPEG1_Layer3 = Mp3
+        <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> FormatNone = None
+        <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> FormatUnknown = None
+        <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> _Unknown = None
     End Enum
 
     ''' <summary>
@@ -156,9 +157,9 @@ Public Class AudioFormat
         <System.ComponentModel.Description("224 Kilobits p/s")> Br224Kbps = 224
         <System.ComponentModel.Description("256 Kilobits p/s")> Br256Kbps = 256
         <System.ComponentModel.Description("320 Kilobits p/s")> Br320Kbps = 320
-        Rate320Kbps = Br320Kbps
-        _320 = Br320Kbps
-        BR_320_kbps_CBR = Br320Kbps
+        <System.ComponentModel.Description("320 Kilobits p/s")> Rate320Kbps = Br320Kbps
+        <System.ComponentModel.Description("320 Kilobits p/s")> _320 = Br320Kbps
+        <System.ComponentModel.Description("320 Kilobits p/s")> BR_320_kbps_CBR = Br320Kbps
     End Enum
 
     ''' <summary>

@@ -71,10 +71,10 @@ Public Enum CopyResultEnum
     <Description("The bits per sample was invalid")> InvalidBitsPerSample = -16
     <Description("Failed to add data to the internal buffer")> FailedToAddBuffer = -17
     ''' <summary>Other names the callers give OK.</summary>
-    Success = OK
-    Succeeded = OK
-    Successful = OK
-    None = OK
+    <Description("No problem")> Success = OK
+    <Description("No problem")> Succeeded = OK
+    <Description("No problem")> Successful = OK
+    <Description("No problem")> None = OK
 End Enum
 
 ''' <summary>

@@ -384,7 +384,7 @@ Public Module MultimediaApi
                 ' All is skipped so the recursion cannot loop. Formats with no name, such as None,
                 ' add nothing. Each part is followed by sepChar, so the result has the form "Name
                 ' (*.ext)|*.ext|Name (*.ext)|*.ext|" and ends with a separator.
-                For Each av As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum))
+                For Each av As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum)).Cast(Of AudioFormat.FormatTypeEnum).Distinct
                     If av <> AudioFormat.FormatTypeEnum.All Then
                         Dim part = GetFormatFilter(av, sepChar)
                         If part <> "" Then val &= part & sepChar
@@ -413,7 +413,7 @@ Public Module MultimediaApi
                 ' All is skipped so the recursion cannot loop. Formats with no name add nothing,
                 ' and every part is followed by sepChar, so the result ends with a trailing
                 ' separator.
-                For Each av As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum))
+                For Each av As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum)).Cast(Of AudioFormat.FormatTypeEnum).Distinct
                     If av <> AudioFormat.FormatTypeEnum.All Then
                         Dim part = GetImportFormatFilter(av, sepChar)
                         If part <> "" Then val &= part & sepChar
@@ -439,7 +439,7 @@ Public Module MultimediaApi
             Case AudioFormat.FormatTypeEnum.None : Return ""
             Case AudioFormat.FormatTypeEnum.All
                 Dim val = ""
-                For Each av As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum))
+                For Each av As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum)).Cast(Of AudioFormat.FormatTypeEnum).Distinct
                     Select Case av
                         ' Skipping these formats applies only when All is requested. A direct call
                         ' with Mp2, Ogg or Flac still returns a filter.

@@ -165,6 +165,14 @@ namespace GaldeLio.MyriadCoreGrpc6 {
         __Marshaller_mediaengine_GBooleanResult);
 
     [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
+    static readonly grpc::Method<global::GaldeLio.MyriadCoreGrpc6.VolumeRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult> __Method_VolumeScaleFactorChanged = new grpc::Method<global::GaldeLio.MyriadCoreGrpc6.VolumeRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(
+        grpc::MethodType.Unary,
+        __ServiceName,
+        "VolumeScaleFactorChanged",
+        __Marshaller_mediaengine_VolumeRequest,
+        __Marshaller_mediaengine_GBooleanResult);
+
+    [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
     static readonly grpc::Method<global::GaldeLio.MyriadCoreGrpc6.PositionLevelsChangedRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult> __Method_PositionLevelsChanged = new grpc::Method<global::GaldeLio.MyriadCoreGrpc6.PositionLevelsChangedRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(
         grpc::MethodType.Unary,
         __ServiceName,
@@ -252,6 +260,12 @@ namespace GaldeLio.MyriadCoreGrpc6 {
 
       [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
       public virtual global::System.Threading.Tasks.Task<global::GaldeLio.MyriadCoreGrpc6.GBooleanResult> DefaultVolumeChanged(global::GaldeLio.MyriadCoreGrpc6.VolumeRequest request, grpc::ServerCallContext context)
+      {
+        throw new grpc::RpcException(new grpc::Status(grpc::StatusCode.Unimplemented, ""));
+      }
+
+      [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
+      public virtual global::System.Threading.Tasks.Task<global::GaldeLio.MyriadCoreGrpc6.GBooleanResult> VolumeScaleFactorChanged(global::GaldeLio.MyriadCoreGrpc6.VolumeRequest request, grpc::ServerCallContext context)
       {
         throw new grpc::RpcException(new grpc::Status(grpc::StatusCode.Unimplemented, ""));
       }
@@ -518,6 +532,26 @@ namespace GaldeLio.MyriadCoreGrpc6 {
         return CallInvoker.AsyncUnaryCall(__Method_DefaultVolumeChanged, null, options, request);
       }
       [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
+      public virtual global::GaldeLio.MyriadCoreGrpc6.GBooleanResult VolumeScaleFactorChanged(global::GaldeLio.MyriadCoreGrpc6.VolumeRequest request, grpc::Metadata headers = null, global::System.DateTime? deadline = null, global::System.Threading.CancellationToken cancellationToken = default(global::System.Threading.CancellationToken))
+      {
+        return VolumeScaleFactorChanged(request, new grpc::CallOptions(headers, deadline, cancellationToken));
+      }
+      [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
+      public virtual global::GaldeLio.MyriadCoreGrpc6.GBooleanResult VolumeScaleFactorChanged(global::GaldeLio.MyriadCoreGrpc6.VolumeRequest request, grpc::CallOptions options)
+      {
+        return CallInvoker.BlockingUnaryCall(__Method_VolumeScaleFactorChanged, null, options, request);
+      }
+      [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
+      public virtual grpc::AsyncUnaryCall<global::GaldeLio.MyriadCoreGrpc6.GBooleanResult> VolumeScaleFactorChangedAsync(global::GaldeLio.MyriadCoreGrpc6.VolumeRequest request, grpc::Metadata headers = null, global::System.DateTime? deadline = null, global::System.Threading.CancellationToken cancellationToken = default(global::System.Threading.CancellationToken))
+      {
+        return VolumeScaleFactorChangedAsync(request, new grpc::CallOptions(headers, deadline, cancellationToken));
+      }
+      [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
+      public virtual grpc::AsyncUnaryCall<global::GaldeLio.MyriadCoreGrpc6.GBooleanResult> VolumeScaleFactorChangedAsync(global::GaldeLio.MyriadCoreGrpc6.VolumeRequest request, grpc::CallOptions options)
+      {
+        return CallInvoker.AsyncUnaryCall(__Method_VolumeScaleFactorChanged, null, options, request);
+      }
+      [global::System.CodeDom.Compiler.GeneratedCode("grpc_csharp_plugin", null)]
       public virtual global::GaldeLio.MyriadCoreGrpc6.GBooleanResult PositionLevelsChanged(global::GaldeLio.MyriadCoreGrpc6.PositionLevelsChangedRequest request, grpc::Metadata headers = null, global::System.DateTime? deadline = null, global::System.Threading.CancellationToken cancellationToken = default(global::System.Threading.CancellationToken))
       {
         return PositionLevelsChanged(request, new grpc::CallOptions(headers, deadline, cancellationToken));
@@ -582,6 +616,7 @@ namespace GaldeLio.MyriadCoreGrpc6 {
           .AddMethod(__Method_Action, serviceImpl.Action)
           .AddMethod(__Method_CurrentVolumeChanged, serviceImpl.CurrentVolumeChanged)
           .AddMethod(__Method_DefaultVolumeChanged, serviceImpl.DefaultVolumeChanged)
+          .AddMethod(__Method_VolumeScaleFactorChanged, serviceImpl.VolumeScaleFactorChanged)
           .AddMethod(__Method_PositionLevelsChanged, serviceImpl.PositionLevelsChanged)
           .AddMethod(__Method_PositionNotification, serviceImpl.PositionNotification).Build();
     }
@@ -604,6 +639,7 @@ namespace GaldeLio.MyriadCoreGrpc6 {
       serviceBinder.AddMethod(__Method_Action, serviceImpl == null ? null : new grpc::UnaryServerMethod<global::GaldeLio.MyriadCoreGrpc6.ActionRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(serviceImpl.Action));
       serviceBinder.AddMethod(__Method_CurrentVolumeChanged, serviceImpl == null ? null : new grpc::UnaryServerMethod<global::GaldeLio.MyriadCoreGrpc6.VolumeRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(serviceImpl.CurrentVolumeChanged));
       serviceBinder.AddMethod(__Method_DefaultVolumeChanged, serviceImpl == null ? null : new grpc::UnaryServerMethod<global::GaldeLio.MyriadCoreGrpc6.VolumeRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(serviceImpl.DefaultVolumeChanged));
+      serviceBinder.AddMethod(__Method_VolumeScaleFactorChanged, serviceImpl == null ? null : new grpc::UnaryServerMethod<global::GaldeLio.MyriadCoreGrpc6.VolumeRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(serviceImpl.VolumeScaleFactorChanged));
       serviceBinder.AddMethod(__Method_PositionLevelsChanged, serviceImpl == null ? null : new grpc::UnaryServerMethod<global::GaldeLio.MyriadCoreGrpc6.PositionLevelsChangedRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(serviceImpl.PositionLevelsChanged));
       serviceBinder.AddMethod(__Method_PositionNotification, serviceImpl == null ? null : new grpc::UnaryServerMethod<global::GaldeLio.MyriadCoreGrpc6.PositionNotificationRequest, global::GaldeLio.MyriadCoreGrpc6.GBooleanResult>(serviceImpl.PositionNotification));
     }

@@ -10,6 +10,8 @@ Public Enum VtPlaceholderDurationModeEnum
     RecommendedDuration = 1
     SpecificDuration = 2
     MatchFirstItemDuration = 3
+    TypicalDuration = RecommendedDuration
+    FixedDuration = SpecificDuration
 End Enum
 
 Public Enum VtPlaceholderMultiStationModeEnum
@@ -20,6 +22,7 @@ End Enum
 Public Enum VtPlaceholderMediaIdModeEnum
     NextAvailableMediaId = 0
     SpecificMediaId = 1
+    FixedMediaId = SpecificMediaId
 End Enum
 
 ''' <summary>

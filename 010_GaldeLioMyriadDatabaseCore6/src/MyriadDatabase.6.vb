@@ -96,7 +96,7 @@ Partial Public Class MyriadDatabase
 
     End Sub
 
-    Public Function LogActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, eventId As Integer, notes As String, status As DirectoryEventStatusEnum) As Boolean
+    Public Overloads Function LogActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, eventId As Integer, notes As String, status As DirectoryEventStatusEnum) As Boolean
 
         Dim historyItem As New Directory6.EventItem(appAreaId, eventId, notes, status)
         historyItem.EventDateUtc = Date.UtcNow
@@ -107,7 +107,7 @@ Partial Public Class MyriadDatabase
 
     End Function
 
-    Public Function LogStationActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, ByRef eventId As Integer, ByRef stationId As Integer, notes As String, ByRef status As DirectoryEventStatusEnum) As Boolean
+    Public Overloads Function LogStationActionToHistory(appAreaId As SecurityLogging.AppAreaIdsEnum, ByRef eventId As Integer, ByRef stationId As Integer, notes As String, ByRef status As DirectoryEventStatusEnum) As Boolean
 
         Dim historyItem As New Directory6.EventItem(appAreaId, eventId, notes, status)
         historyItem.EventDateUtc = Date.UtcNow

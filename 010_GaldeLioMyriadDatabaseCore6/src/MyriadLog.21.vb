@@ -46,7 +46,7 @@ Partial Public Class MyriadLog
 					' The cutoff is in UTC. For example, a 2 hour max age at 14:00 UTC only
 					' reads requests created from 12:00 UTC.
 					Dim minimumCreatedAt As DateTime = DateTime.UtcNow.Subtract(maxRequestAge)
-					Dim allRequests = Await GarnoBexListenerRequest.ReadAllRequestsAsync(apiKey, minimumCreatedAt, False)
+					Dim allRequests = Await BroadcastDotRadioListenerRequest.ReadAllRequestsAsync(apiKey, minimumCreatedAt, False)
 					' ReSharper disable once PossibleNullReferenceException
 					If allRequests Is Nothing OrElse allRequests.Result?.body?.requests Is Nothing OrElse allRequests.Result.body.requests.Count = 0 Then
 						If lockSlotIfNoRequestFound Then
@@ -87,7 +87,7 @@ Partial Public Class MyriadLog
 									' This counts individual requests, not songs, so three
 									' requests for one missing song add 3.
 									rejectedRequests += 1
-									Await GarnoBexListenerRequest.SetRequestStatusAsync(apiKey, request.id, Nothing, GarnoBexListenerRequest.RequestStatusEnum.PlayoutRejected)
+									Await BroadcastDotRadioListenerRequest.SetRequestStatusAsync(apiKey, request.id, Nothing, BroadcastDotRadioListenerRequest.RequestStatusEnum.PlayoutRejected)
 								Next
 								Continue For
 							End If
@@ -168,7 +168,7 @@ Partial Public Class MyriadLog
 								For Each request In childListenerRequest.Value
 									' The slot's estimated start time is sent along with the
 									' accepted status.
-									Await GarnoBexListenerRequest.SetRequestStatusAsync(apiKey, request.id, item.EstimatedStartDateTimeUtc, GarnoBexListenerRequest.RequestStatusEnum.Accepted)
+									Await BroadcastDotRadioListenerRequest.SetRequestStatusAsync(apiKey, request.id, item.EstimatedStartDateTimeUtc, BroadcastDotRadioListenerRequest.RequestStatusEnum.Accepted)
 								Next
 
 								' Only one song fills the slot. Lower-ranked songs are neither

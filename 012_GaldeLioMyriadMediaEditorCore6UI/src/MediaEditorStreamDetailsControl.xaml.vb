@@ -13,12 +13,12 @@ Public Class MediaEditorStreamDetailsControl
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
     End Sub
 
-    Public Property ViewModel() As GaldeLio.MyriadMediaEditorCore6.UI.SmoothEdit.SmoothEditViewModel
+    Public Property ViewModel() As GaldeLio.MyriadPlayoutCore6.UI.SmoothEdit.SmoothEditViewModel
         Get
             ' GetValue returns Object, which is converted implicitly to the view model type.
             Return GetValue(ViewModelProperty)
         End Get
-        Set(ByVal value As GaldeLio.MyriadMediaEditorCore6.UI.SmoothEdit.SmoothEditViewModel)
+        Set(ByVal value As GaldeLio.MyriadPlayoutCore6.UI.SmoothEdit.SmoothEditViewModel)
             ' Bindings and XAML call SetValue directly and skip this setter, so logic added here
             ' would not run.
             SetValue(ViewModelProperty, value)
@@ -30,7 +30,7 @@ Public Class MediaEditorStreamDetailsControl
     ''' is assigned or bound.
     ''' </summary>
     Public Shared ReadOnly ViewModelProperty As DependencyProperty =
-        DependencyProperty.Register("ViewModel", GetType(GaldeLio.MyriadMediaEditorCore6.UI.SmoothEdit.SmoothEditViewModel), GetType(MediaEditorStreamDetailsControl), New PropertyMetadata(Nothing))
+        DependencyProperty.Register("ViewModel", GetType(GaldeLio.MyriadPlayoutCore6.UI.SmoothEdit.SmoothEditViewModel), GetType(MediaEditorStreamDetailsControl), New PropertyMetadata(Nothing))
 
     Public Sub New()
         InitializeComponent()

@@ -21,22 +21,10 @@ Partial Public Class SmoothEditWindow
 
     Private _MetricsWatcher As New ViewWatcher(Me)
 
-    Private _ViewModel As New SmoothEdit.SmoothEditViewModel
-
-    Public ReadOnly Property ViewModel As SmoothEdit.SmoothEditViewModel
-        Get
-            Return _ViewModel
-        End Get
-    End Property
-
 
 
     Private _StationId As Integer = 0
     Private _AttributesStationId As Integer = 0
-    Private _ShowPadFeatures As Boolean = True
-    Private _ShowStandaloneFeatures As Boolean = False
-
-    Private _AudioSettingsCommand As New DelegateCommand(AddressOf ShowAudioSettings)
 
     Public Sub New(database As MyriadDatabase, directoryDatabase As DirectoryDatabase, mediaEngine As MediaEngine, padListPlayer As MediaListPlayer, playoutSettings As PlayoutSettingsCore, sharedSettings As SharedSettings, appCallback As IAppCallback)
         InitializeComponent()

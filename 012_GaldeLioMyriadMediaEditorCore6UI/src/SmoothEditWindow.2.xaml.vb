@@ -249,7 +249,7 @@ Partial Public Class SmoothEditWindow
         }
     End Sub
 
-    Private WithEvents _ViewModel As SmoothEditViewModel
+    Private WithEvents _ViewModel As New SmoothEditViewModel
 
     Public ReadOnly Property ViewModel As SmoothEditViewModel
         Get

@@ -96,7 +96,7 @@ Partial Public Class SmoothEditWindow
 #End Region '(End) IJogable        
 
 #Region "Pad Player"
-    Public ReadOnly Property ShowPadFeatures As Boolean
+    Public ReadOnly Property ShowPadFeatures As Boolean = True
 
     Public ReadOnly Property ShowStandaloneFeatures As Boolean
 
@@ -108,7 +108,7 @@ Partial Public Class SmoothEditWindow
         Dispatcher.BeginInvoke(Sub() AudioEditorActionCommand.RaiseCanExecuteChanged())
     End Sub
 
-    Public ReadOnly Property AudioSettingsCommand As DelegateCommand
+    Public ReadOnly Property AudioSettingsCommand As New DelegateCommand(AddressOf ShowAudioSettings)
 
     Private Sub ShowAudioSettings()
     End Sub

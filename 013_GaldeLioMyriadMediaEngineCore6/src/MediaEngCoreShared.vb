@@ -205,7 +205,7 @@ Public Class MediaEngCoreShared
     ''' <param name="itemType">The type of Myriad item that the name is to be returned for.</param>
     ''' <param name="descriptionType">Determines the name of the Myriad item name returned.</param>
     ''' <returns></returns>
-    Public Shared Function GetItemTypeName(itemType As MyriadItemTypes, descriptionType As ItemDescriptionTypeEnum) As String
+    Public Shared Function GetItemTypeName(itemType As MyriadItemTypes, Optional descriptionType As ItemDescriptionTypeEnum = ItemDescriptionTypeEnum.Long) As String
         ' Choose is 1-based, so the enum value is shifted up by one. Choose returns Nothing
         ' when the index is past its list.
         descriptionType += 1
@@ -284,7 +284,7 @@ Public Class MediaEngCoreShared
     ''' Time and Wait count as playable but not as media or sweepable-over. Split types are
     ''' included only when asked.
     ''' </summary>
-    Public Shared Function IsMyriadTypePlayable(ByVal itemType As MyriadItemTypes, includeSplitItems As Boolean) As Boolean
+    Public Shared Function IsMyriadTypePlayable(ByVal itemType As MyriadItemTypes, Optional includeSplitItems As Boolean = False) As Boolean
         Select Case itemType
             Case MyriadItemTypes.Time, MyriadItemTypes.Wait : Return True
             Case MyriadItemTypes.Cart, MyriadItemTypes.Link, MyriadItemTypes.Ad, MyriadItemTypes.Song, MyriadItemTypes.VoiceTrack, MyriadItemTypes.Hook : Return True

@@ -23,6 +23,9 @@ Imports Prism.Mvvm
 Partial Public Class MediaItem
     Implements System.ComponentModel.INotifyPropertyChanged
 
+    ''' <summary>The debug level of the file read and write methods below.</summary>
+    Private Const debugModeCurrent As DebugMode = DebugMode.Normal
+
 #Region "Read from Media Item Blob / XML"
 
 #Region "Read From File"

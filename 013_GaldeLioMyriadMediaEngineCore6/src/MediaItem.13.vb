@@ -66,6 +66,23 @@ Partial Public Class MediaItem
         BasicOnly = 1
         SimpleMetadata = 8
         AdvancedMetadata = 16
+        ''' <summary>
+        ''' Other names the callers give the levels: a cart chunk gives the full item, the import
+        ''' reads defaults (simple) or a whole media item (advanced); an ingest category alone
+        ''' sits between basic and simple.
+        ''' </summary>
+        FullFromCartChunk = AdvancedMetadata
+        DefaultReadInfo = SimpleMetadata
+        MediaItemReadInfo = AdvancedMetadata
+        IngestCategoryReadOnly = 4
+    End Enum
+
+    ''' <summary>
+    ''' Keys of CustomFields with a fixed use: 1 to 3 are the free custom fields, 4 the online
+    ''' store reference and 5 the artist web link (as the legacy import fills them).
+    ''' </summary>
+    Public Enum CustomMdFieldTypeEnum As Integer
+        ISRC = 6
     End Enum
 
 #End Region

@@ -164,7 +164,7 @@ Partial Public Class MediaItem
 
                                <%= If(ImageLocations IsNot Nothing AndAlso ImageLocations.Count > 0,
                                       <images>
-                                          <%= ImageLocations.Select(Function(i) CreateXElementImage(i)) %>
+                                          <%= ImageLocations.Select(Function(i) i.GetXml(fieldContents)) %>
                                       </images>,
                                       Nothing) %>
                                <%= If(ItemScheduling IsNot Nothing,

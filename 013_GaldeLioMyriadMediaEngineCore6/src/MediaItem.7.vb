@@ -36,7 +36,7 @@ Partial Public Class MediaItem
                     End If
 
                 Case "type"
-                    Me.Description(ItemDescriptionTypeEnum.Remote) = Attribute.Value
+                    Me.ItemTypeDescription(ItemDescriptionTypeEnum.Remote) = Attribute.Value
             End Select
         Next
 

@@ -249,7 +249,7 @@ Public Class MediaListPlayer
                                 ' The first flattened item decides playability. It needs a length,
                                 ' and its content must not be known to be missing, so an unknown
                                 ' content state still counts as playable.
-                                If SelectedMediaItem.HasLength And Not SelectedMediaItem.ContentExists = LogicalEnum.LogicalSetFalse Then
+                                If SelectedMediaItem.HasLength And Not SelectedMediaItem.ContentExists = ContentExistsEnum.No Then
                                     nextItemIndex = I
                                     Return True
                                 End If

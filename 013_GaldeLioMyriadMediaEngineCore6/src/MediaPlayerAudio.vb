@@ -434,7 +434,7 @@ Friend Class MediaPlayerAudio
       Dim change As SmoothStream6.VolumeChange = e.ChangeItem
       ' Only a fade-out that was flagged for notification and reports audio completed closes the
       ' player. Every valid change is still forwarded below.
-      If change.Reference = MediaPlayerState.VolumeChangeReasonEnum.FadeOut Then
+      If change.Reference = MediaPlayerState.VolumeChangeReasonEnum.FadeOutClose Then
         If change.Notified = True Then
           If e.NotifyType = AudioPlayer.VolumeNotifyEventArgs.NotificationTypeEnum.AudioCompleted Then
             Await CloseAsync(True, MediaPlayerState.PlayerEventArgs.ActionSourceEnum.System)

@@ -158,7 +158,7 @@ Public MustInherit Class MediaPlayerBase
             If _MediaSegmentType = SegmentTypeEnum.None Then
                 Return ""
             End If
-            Return EnumFunctions.GetEnumDescription(_MediaSegmentType)
+            Return GaldeLio.Common6.EnumFunctions.GetEnumDescription(_MediaSegmentType)
         End Get
     End Property
 

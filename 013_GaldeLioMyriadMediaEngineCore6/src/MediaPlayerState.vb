@@ -854,6 +854,7 @@ Public Class MediaPlayerState
 		EndingDuckDownBegin = 91
 		FadeOutClose = 95
 		FadeOutDontClose
+		Fade
 	End Enum
 
 	Public Enum PlayModeEnum

@@ -596,7 +596,7 @@ Public Class MediaRecorderAudio
         Try
             Dim retVal As RecordFileReturnEnum = _SmoothRecorder.RecordFile(params)
 
-            If retVal = RecordFileReturnEnum.Success Then
+            If retVal = RecordFileReturnEnum.Ok Then
                 If item.AudioFormat Is Nothing Then
                     item.AudioFormat = params.DestinationFormat
                 End If
@@ -1040,7 +1040,7 @@ Public Class MediaRecorderAudio
 
         Public Overrides Function ToString() As String
             ' The not-applicable text is shown in place of a MediaId when no item is attached.
-            Return String.Format("{0}, MediaId:{1}, Source:{2}", Action.ToString, If(_MediaItem Is Nothing, CObj(Global.GaldeLio.MyriadMediaEngineCore6.Localisation.My.Resources.GeneralResources.NotApplicableInitialsText), _MediaItem.MediaId), _ActionSource.ToString)
+            Return String.Format("{0}, MediaId:{1}, Source:{2}", Action.ToString, If(_MediaItem Is Nothing, CObj(Global.GaldeLio.Localisation.My.Resources.GeneralResources.NotApplicableInitialsText), _MediaItem.MediaId), _ActionSource.ToString)
         End Function
 
         ''' <summary>

@@ -197,7 +197,7 @@ Friend MustInherit Class MediaSinglePlayerBase
 		ElseIf testMediaItem Is Nothing Then
 			Return False
 
-		ElseIf testMediaItem.ContentExists = BooleanExTypesEnum.FalseEx OrElse (testMediaItem.EffectiveContentType <> MyriadCore6.MediaContentTypesEnum.FileContent AndAlso testMediaItem.ContentType <> MyriadCore6.MediaContentTypesEnum.LiveContent) Then
+		ElseIf testMediaItem.ContentExists = ContentExistsEnum.No OrElse (testMediaItem.EffectiveContentType <> MyriadCore6.MediaContentTypesEnum.FileContent AndAlso testMediaItem.ContentType <> MyriadCore6.MediaContentTypesEnum.LiveContent) Then
 			Return False
 
 		Else

@@ -73,7 +73,7 @@ Public Class PlayerOrderSettings
                 Case ItemTypesEnum.AutoHook
                     Return My.Resources.MediaResources.AutoHookPlayItemsHookText
                 Case Else
-                    Return GaldeLio.MyriadCoreGrpc6.MediaEngCoreShared.GetItemTypeName(Me._ItemType)
+                    Return MediaEngCoreShared.GetItemTypeName(Me._ItemType)
             End Select
         End Get
     End Property

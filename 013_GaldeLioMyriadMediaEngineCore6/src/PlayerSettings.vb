@@ -12,6 +12,9 @@ Imports GaldeLio.Common6
 Public Class PlayerSettings
     Implements INotifyPropertyChanged
 
+    ''' <summary>The most players a profile may set up (the engine settings' default maximum).</summary>
+    Public Const MaximumNumberPlayers As Integer = 32
+
 #Region "Xml Settings"
     <IgnoreDataMember()>
     Friend Property Xml() As XElement

@@ -292,7 +292,7 @@ Public Class StationAttribute
             Dim parsedItemType As MediaItemTypes
             ' Enum names match case-sensitively, as ToString wrote them. Numeric strings are
             ' accepted too.
-            If MediaItemTypes.TryParse(attributeX.@itemType, parsedItemType) Then
+            If [Enum].TryParse(attributeX.@itemType, parsedItemType) Then
                 ItemType = parsedItemType
             End If
         Catch ex As Exception

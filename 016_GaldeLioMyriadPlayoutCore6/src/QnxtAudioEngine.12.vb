@@ -24,10 +24,6 @@ Partial Public Class QnxtAudioEngine
 
 #Region "FeedComponent"
 
-	''' <summary>
-	''' Media Engine
-	''' </summary>
-	Public WithEvents MediaEngine As MediaEngine
 
 	''' <summary>
 	''' After a reconnect, each running media item re-adopts its player only if that player still

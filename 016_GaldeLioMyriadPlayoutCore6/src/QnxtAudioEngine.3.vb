@@ -17,7 +17,7 @@ Partial Public Class QnxtAudioEngine
     ''' Async Sub: exceptions after an Await cannot reach the raiser of the event. Each case leaves
     ''' through Exit Select when its preconditions fail.
     ''' </summary>
-    Private Async Sub _ActiveItems_QaeItemStateChangeEvent(sender As QaeBaseItem, e As QaeBaseItem.StateChangeEventArgs)
+    Private Async Sub _ActiveItems_QaeItemStateChangeEvent(sender As QaeBaseItem, e As QaeBaseItem.StateChangeEventArgs) Handles _ActiveItems.QaeItemStateChangeEvent
         Dim DebugString As String
 
         Select Case e.ChangeType

@@ -292,7 +292,7 @@ Partial Public Class QnxtAudioEngine
 
                     ' RemoveAll drops every entry with this reference, so duplicates across or
                     ' within runs are all cleared.
-                    droppableRun.Items.RemoveAll(Function(i) i.ItemRef = logReference)
+                    droppableRun.Items.RemoveAll(Function(i) i.LogReference = logReference)
 
                 Next
 

@@ -22,7 +22,7 @@ Public Class SelectArtistGroupWindow
         EnterMethod2()
 
         If (IsNothing(ArtistGroupInfos)) Then
-            ExitMethod2(ExitMessageIf:="No ArtistGroupInfos supplied")
+            ExitMethod2(appendMessage:="No ArtistGroupInfos supplied")
         End If
 
         'Avoid caller having to supply new SelectArtistGroupParams() just to have defaults
@@ -66,11 +66,11 @@ Public Class SelectArtistGroupWindow
             End Function)
 
         If (selectedArtist) Then
-            ExitMethod2(ExitMessageIf:=$"SelectedArtistGroupName:{params?.SelectedArtistGroupName}")
+            ExitMethod2(appendMessage:=$"SelectedArtistGroupName:{params?.SelectedArtistGroupName}")
             Return params.SelectedArtistGroupName
         End If
 
-        ExitMethod2(ExitMessageIf:="None selected")
+        ExitMethod2(appendMessage:="None selected")
 
         Return Nothing
     End Function
@@ -140,7 +140,7 @@ Public Class SelectArtistGroupWindow
     Private Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' WPF elements default to en-US for binding formatting, so this applies the thread's
         ' culture instead.
-        Me.Language = XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Me.Language = XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
     End Sub
 
     Private Sub CancelButton_Click(sender As Object, e As RoutedEventArgs) Handles CancelButton.Click
@@ -199,7 +199,7 @@ Public Class SelectArtistGroupWindow
         ''' A dialog prompt in the dialog for the Category.  If not supplied the default is:
         ''' </summary>
         ''' <remarks>Default is "Please select the artist group:"</remarks>
-        Public Property PromptText As String = My.Resources.MediaResources.PleaseSelectTheArtistGroupColonText
+        Public Property PromptText As String = MediaResources.PleaseSelectTheArtistGroupColonText
 
     End Class
 

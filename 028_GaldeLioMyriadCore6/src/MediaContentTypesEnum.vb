@@ -218,5 +218,6 @@ Public Enum MediaContentTypesEnum
     Wrapper = 32937
     XiphVorbis = 32938
     _Audio = 32939
+    Social = 32940
 
 End Enum

@@ -91,7 +91,6 @@ Public Enum MediaItemTypes
     Track = MyriadItemTypes.Track
     TrackAudio = MyriadItemTypes.TrackAudio
     Tracks = MyriadItemTypes.Tracks
-    TryParse = MyriadItemTypes.TryParse
     Undefined = MyriadItemTypes.Undefined
     Unknown = MyriadItemTypes.Unknown
     UnsignedMic = MyriadItemTypes.UnsignedMic

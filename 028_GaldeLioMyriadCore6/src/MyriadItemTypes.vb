@@ -444,7 +444,6 @@ Public Enum MyriadItemTypes
     Teaser = 492
     TrackAudio = 493
     Tracks = 494
-    TryParse = 495
     Undefined = 496
     UnsignedMic = 497
     Video = 498

@@ -750,7 +750,7 @@ Partial Public Class Application
                               Select sourceType = sType, sourceCount = Group.Count())
         numericProps.Add($"AudioConfigTypeCount.{sTypeCount.sourceType}", sTypeCount.sourceCount)
       Next
-      Dim enabledRssSources = enabledSources.Where(Function(s) s.Configuration.TextConfigurationType = NewsSourceTextBase.TextSourceTypeEnum.RSS).Select(Function(s) CType(s.Configuration.TextConfiguration, TextSourceRss))
+      Dim enabledRssSources = enabledSources.Where(Function(s) s.Configuration.TextConfigurationType = NewsSourceTextBase.TextSourceTypeEnum.RssFeed).Select(Function(s) CType(s.Configuration.TextConfiguration, TextSourceRss))
       Dim numRssFeeds = enabledRssSources.Select(Function(rss) rss.RssFeeds.Count).Sum
       numericProps.Add("RssFeedsCount", numRssFeeds)
 
@@ -767,7 +767,7 @@ Partial Public Class Application
       Dim filePathList = New List(Of String)
       For Each source As NewsSource In enabledSources
         Select Case source.Configuration.TextConfigurationType
-          Case NewsSourceTextBase.TextSourceTypeEnum.FileUniversal, NewsSourceTextBase.TextSourceTypeEnum.FileBased
+          Case NewsSourceTextBase.TextSourceTypeEnum.Folder
             filePathList.Add(source.Configuration.BasePath)
         End Select
       Next
@@ -1017,7 +1017,7 @@ Partial Public Class Application
 
     Dim currSettingsResult As SharedSettings.LoadSettingsResultEnum
 
-    If Not Common6.SharedMethods.CreateDirectory(MediaEngCoreShared.GetMyriadLocalFilesDirectory(profileName, MediaEngCoreShared.MyriadVersionEnum.Version6), Silent:=CmdLineSilent) Then
+    If Not Common6.SharedMethods.CreateDirectory(MediaEngCoreShared.GetMyriadLocalFilesDirectory(profileName, MediaEngCoreShared.MyriadVersionEnum.Version6), silentMode:=CmdLineSilent) Then
       Dim tmpStr As String = "No profile selected"
       ___BRDebug.ExitMethod(tmpStr)
       Return ExitCodesEnum.UserCancelled
@@ -1113,7 +1113,7 @@ Partial Public Class Application
     CaptureEngine.Settings = CaptureSettings
     CaptureEngine.Dispatcher = Dispatcher.CurrentDispatcher
 
-    CaptureEngine.SharedLogging.SetupLogging(LoggingBasePath, Nothing, AppLog.FileFlags.LocalFile Or AppLog.FileFlags.RemotingService, Silent:=CmdLineSilent)
+    CaptureEngine.SharedLogging.SetupLogging(LoggingBasePath, Nothing, AppLog.FileFlags.LocalFile Or AppLog.FileFlags.RemotingService, silentMode:=CmdLineSilent)
 
     Await CaptureEngine.LoadSettingsAsync(My.Application.NewsDatabase, False)
 

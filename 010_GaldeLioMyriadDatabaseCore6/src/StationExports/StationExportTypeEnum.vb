@@ -33,5 +33,25 @@ Public Enum StationExportTypeEnum
     <Description("Generic CSV (comma separated) log file")> GenericTextCsvFile = 1015
     <Description("Generic TSV (tab separated) log file")> GenericTextTsvFile = 1016
     <Description("Generic Pipe '|' delimited log file")> GenericTextPipeFile = 1017
+
+    ''' <summary>
+    ''' Short names that the settings screens use for the members above.
+    ''' </summary>
+    MyriadDatabase = MyriadDatabaseStation
+    EncoDAD = EncoDADFile
+    mAirListPlaylist = mAirListPlaylistFile
+    WideOrbitAfr = WideOrbitAfrLogFile
+    Nexgen = NexgenLogFile
+    PlayItLive = PlayItLiveFile
+    PlayoutONE = PlayoutONEMusicLogFile
+    PlayoutONETraffic = PlayoutONETrafficLogFile
+    RcsZettaAsciiCon = RcsZettaAsciiConLogFile
+    StationPlaylist = StationPlaylistLogFile
+    GenericText = GenericTextFile
+    GenericTextIxdeLin = GenericTextIxdeLinFile
+    GenericTextMediaFieldOnly = GenericTextMediaFieldOnlyFile
+    GenericTextCsv = GenericTextCsvFile
+    GenericTextTsv = GenericTextTsvFile
+    GenericTextPipe = GenericTextPipeFile
 End Enum
 End Namespace

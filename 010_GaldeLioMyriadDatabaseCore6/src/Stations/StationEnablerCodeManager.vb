@@ -11,7 +11,7 @@ Namespace Stations
     ''' that station's enabler code.
     ''' </summary>
     Friend Class StationEnablerCodeManager
-        Inherits LicenseManager
+        Inherits Licensing6.LicenseManager
 
         ''' <summary>
         ''' Product identifier sent to the licensing service by GetEnablerCodeAsync.
@@ -80,7 +80,7 @@ Namespace Stations
     ''' Provider that identifies the license holder by station id instead of by computer.
     ''' </summary>
     Friend Class StationEnablerCodeProvider
-        Inherits LicenseManager.LicManAuthenticatedProvider
+        Inherits Licensing6.LicenseManager.LicManAuthenticatedProvider
         Implements INotifyPropertyChanged
 
         Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged

@@ -35,6 +35,33 @@ Partial Public Class NewsDbCoreShared
         Return value.PadRight(length, If(padChar = Nothing, " "c, padChar))
     End Function
 
+    Private Shared ReadOnly ExtensionsByMimeType As New Dictionary(Of String, String)(StringComparer.InvariantCultureIgnoreCase) From {
+        {"image/jpeg", ".jpg"}, {"image/pjpeg", ".jpg"}, {"image/png", ".png"}, {"image/gif", ".gif"}, {"image/bmp", ".bmp"},
+        {"image/tiff", ".tif"}, {"image/webp", ".webp"}, {"audio/mpeg", ".mp3"}, {"audio/mp3", ".mp3"}, {"audio/wav", ".wav"},
+        {"audio/x-wav", ".wav"}, {"audio/wave", ".wav"}, {"audio/ogg", ".ogg"}, {"application/ogg", ".ogg"},
+        {"audio/x-ms-wma", ".wma"}, {"audio/mp4", ".m4a"}, {"audio/aac", ".aac"}, {"audio/flac", ".flac"}, {"text/plain", ".txt"},
+        {"text/html", ".htm"}, {"text/xml", ".xml"}, {"application/xml", ".xml"}}
+
+    ''' <summary>
+    ''' The file extension (with its dot) for a MIME type, or "" for a type it doesn't know.
+    ''' </summary>
+    Public Shared Function ExtensionFromMimeType(mimeType As String) As String
+        If String.IsNullOrWhiteSpace(mimeType) Then Return ""
+        Dim ext As String = Nothing
+        Return If(ExtensionsByMimeType.TryGetValue(mimeType.Split(";"c)(0).Trim, ext), ext, "")
+    End Function
+
+    ''' <summary>
+    ''' The MIME type for a file extension (with or without its dot); application/octet-stream for
+    ''' one it doesn't know.
+    ''' </summary>
+    Public Shared Function MimeTypeFromExtension(extension As String) As String
+        If String.IsNullOrWhiteSpace(extension) Then Return "application/octet-stream"
+        Dim ext As String = If(extension.StartsWith("."), extension, "." & extension)
+        Dim known = ExtensionsByMimeType.FirstOrDefault(Function(kv) kv.Value.Equals(ext, StringComparison.InvariantCultureIgnoreCase))
+        Return If(known.Key, "application/octet-stream")
+    End Function
+
 End Class
 
 End Namespace

@@ -249,6 +249,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public Shared ReadOnly Property ValueCategoryKicks() As String
+            Get
+                Return ResourceManager.GetString("ValueCategoryKicks", resourceCulture)
+            End Get
+        End Property
+
         Public Shared ReadOnly Property ValueCategoryKicksShufflesText() As String
             Get
                 Return ResourceManager.GetString("ValueCategoryKicksShufflesText", resourceCulture)

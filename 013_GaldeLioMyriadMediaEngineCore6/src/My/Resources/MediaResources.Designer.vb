@@ -2458,5 +2458,29 @@ Namespace My.Resources
                 Return ResourceManager.GetString("ZoomSelectionStartToolTip", resourceCulture)
             End Get
         End Property
+        
+        Public Shared ReadOnly Property AllocateAudioDevicesAutomaticallyBasedOnTheCurrentSkinText() As String
+            Get
+                Return ResourceManager.GetString("AllocateAudioDevicesAutomaticallyBasedOnTheCurrentSkinText", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property AutoSetupForThisComputerButtonText() As String
+            Get
+                Return ResourceManager.GetString("AutoSetupForThisComputerButtonText", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property NumberPlayersText() As String
+            Get
+                Return ResourceManager.GetString("NumberPlayersText", resourceCulture)
+            End Get
+        End Property
+        
+        Public Shared ReadOnly Property PlaybackDeviceAssignmentsText() As String
+            Get
+                Return ResourceManager.GetString("PlaybackDeviceAssignmentsText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

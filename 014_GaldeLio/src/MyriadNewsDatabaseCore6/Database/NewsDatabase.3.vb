@@ -112,6 +112,44 @@ Partial Public Class NewsDatabase : Implements INotifyPropertyChanged, INewsData
 
     End Function
 
+    ''' <summary>
+    ''' Reads the feeds of one type that a source captures from, as WriteTwitterRssFeedsAsync keeps
+    ''' them. Any failure is reported and gives the feeds read so far, never Nothing.
+    ''' </summary>
+    Public Async Function ReadTwitterRssFeedsAsync(type As TwitterRssInfo.FeedTypeEnum, sourceId As Integer, silentMode As Boolean) As Task(Of List(Of TwitterRssInfo))
+        ___BRDebug.EnterMethod2(DebugMode.Database, $"SourceId:{sourceId}")
+        Dim feeds As New List(Of TwitterRssInfo)
+        Try
+            Using sqlConnection As SqlClient.SqlConnection = Await SharedSettings.FileLocations.SqlConnectionSettings.GetDatabaseConnectionAsync(_DatabaseName, silentMode)
+                Const sql As String = "SELECT [Reference], [Source], [CaptureImages], [Category], [Priority], [LastValue], [LastRetrievalUtc] FROM [TwitterRssFeeds] WHERE [SourceId] = @SourceId AND [FeedType] = @FeedType ORDER BY [Reference]"
+                Using sqlCommand As New SqlClient.SqlCommand(sql, sqlConnection)
+                    sqlCommand.Parameters.AddWithValue("@SourceId", sourceId)
+                    sqlCommand.Parameters.AddWithValue("@FeedType", type)
+                    Using reader = Await sqlCommand.ExecuteReaderAsync()
+                        While Await reader.ReadAsync()
+                            Dim feed As New TwitterRssInfo With {
+                                .Reference = reader.SafeItem(Of Integer)("Reference", 0),
+                                .SourceUri = reader.SafeItem("Source", ""),
+                                .CaptureImages = reader.SafeItem(Of Boolean)("CaptureImages", False),
+                                .Category = reader.SafeItem(Of Integer)("Category", 0),
+                                .Priority = reader.SafeItem(Of Integer)("Priority", 0),
+                                .LastValue = reader.SafeItem("LastValue", "")}
+                            If Not IsDBNull(reader("LastRetrievalUtc")) Then feed.LastRetrievalDateUtc = CDate(reader("LastRetrievalUtc"))
+                            ' As read, the feed has nothing to save.
+                            feed.IsEdited = False
+                            feeds.Add(feed)
+                        End While
+                    End Using
+                End Using
+            End Using
+        Catch ex As Exception
+            ___BRDebug.ReportError("reading the Twitter/RSS feeds of the News Source", ex, silentMode)
+        Finally
+            ___BRDebug.ExitMethod2(DebugMode.Database, "")
+        End Try
+        Return feeds
+    End Function
+
     Public Async Function ReadDestinationsAsync() As Task(Of ObjectResult(Of List(Of Category)))
 
         Return Await ReadCategoriesAsync(CategoryTypeEnum.Destination)

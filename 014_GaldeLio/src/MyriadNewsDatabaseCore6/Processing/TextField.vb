@@ -403,10 +403,10 @@ Namespace MyriadNewsDatabaseCore6.Processing
 
             Dim node As New XElement(name)
 
-            If Me.HtmlCellNumber IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.HtmlCellNumber, "htmlCellNumber"))
-            If Me.LineNumber IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.LineNumber, "line"))
-            If Me.Start IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.Start, "start"))
-            If Me.Length IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.Length, "length"))
+            If Me.HtmlCellNumber IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.HtmlCellNumber.Value, "htmlCellNumber"))
+            If Me.LineNumber IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.LineNumber.Value, "line"))
+            If Me.Start IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.Start.Value, "start"))
+            If Me.Length IsNot Nothing Then node.Add(XmlFn.ToXElement(Me.Length.Value, "length"))
 
             node.Add(XmlFn.ToXElementCData(Me.RawPrefix, "rawPrefix"))
             node.Add(XmlFn.ToXElementCData(Me.RawSuffix, "rawSuffix"))

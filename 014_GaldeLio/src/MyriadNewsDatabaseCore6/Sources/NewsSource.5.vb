@@ -30,7 +30,7 @@ Partial Public Class NewsSource
     Friend Async Function ProcessStoryAsync(storyInfo As NewStoryInfo) As Task(Of Boolean)
         If storyInfo Is Nothing Then Return False
         Dim s As Story
-        If storyInfo.Type = NewStoryInfo.StoryTypeEnum.Plaintext Then
+        If storyInfo.Type = NewStoryInfo.NewStoryTypeEnum.StoryObject Then
             s = storyInfo.StoryObject
         Else
             storyInfo.StoryObject = NewsDatabase.GetNewStory.Result

@@ -26,6 +26,9 @@ Public MustInherit Class NewsSourceTextBase
 
   Enum TextSourceTypeEnum
 
+    <Description("No capture")>
+    None = 0
+
     <Description("Audio only capture from a local or network folder")>
     AudioFolder = 1
 

@@ -452,7 +452,7 @@ Public Class MixcloudUpload
                                                tempFile = IO.Path.Combine(IO.Path.GetTempPath, "MixcloudTemp-" & Guid.NewGuid.ToString & ".mp3") 'Mixcloud doesn't seem to like MP3 files being in a .m4a file, so convert it.
 
                                                'Set destination format
-                                               params.DestinationFormat = New AudioFormat(AudioFormat.FormatTypeEnum.MP3, AudioFormat.SamplerateEnum.FQ_44_KHZ, AudioFormat.ChannelsEnum.Stereo, AudioFormat.BitRateEnum.Br320Kbps)
+                                               params.DestinationFormat = New AudioFormat(AudioFormat.FormatTypeEnum.MP3, AudioFormat.SamplerateEnum.Rate044100Hz, AudioFormat.ChannelsEnum.Stereo, AudioFormat.BitRateEnum.Rate320Kbps)
                                                'Adjust the gain
                                                If CustomAudioGain <> 1 Then cf2.CurrentItemScaleFactor = CustomAudioGain
 
@@ -469,7 +469,7 @@ Public Class MixcloudUpload
                                                ' A non-success code is thrown so that it comes back
                                                ' as a failed BooleanResult, carrying the numeric
                                                ' code and its name.
-                                               If _r <> CopyResultEnum.OK Then
+                                               If _r <> CopyResultEnum.Success Then
                                                    Throw New ArgumentException($"The audio conversion failed with code: {CInt(_r)} ({_r.ToString})")
                                                End If
 

@@ -1,0 +1,64 @@
+Imports GaldeLio.Common6
+
+Partial Public Class MyriadDatabase
+
+    ''' <summary>
+    ''' Which locations ReadLocationInfosAsync returns. No software types means every type.
+    ''' </summary>
+    Public Class ReadLocationParams
+        Public Property SoftwareTypes As List(Of LocationInfo.SoftwareTypeEnum)
+        Public Property SmartTransferMode As LocationInfo.SmartTransferModeFlags?
+        Public Property IncludeHiddenStations As Boolean
+    End Class
+
+    Public Class CreateStationParams
+        Public Property StationInfo As StationInfo
+    End Class
+
+End Class
+
+''' <summary>
+''' What changed, handed to MyriadDatabase.SettingsChanged handlers.
+''' </summary>
+Public Class SettingsChangedBaseEventArgs
+    Inherits EventArgs
+End Class
+
+Partial Public Class MyriadDatabase
+
+    Public Event SettingsChanged As SettingsChangedEventHandler
+
+    ''' <summary>
+    ''' Tells this process's handlers that the settings written were changed.
+    ''' </summary>
+    Public Sub TriggerSettingsChanged(e As SettingsChangedBaseEventArgs)
+        RaiseEvent SettingsChanged(Me, e)
+    End Sub
+
+    Public Class DatabaseSettingsChanged
+        Inherits SettingsChangedBaseEventArgs
+    End Class
+
+    Public Class DatabaseConnectionsChanged
+        Inherits SettingsChangedBaseEventArgs
+    End Class
+
+    Public Class StationSettingsChanged
+        Inherits SettingsChangedBaseEventArgs
+        Public ReadOnly Property StationId As Integer
+        Public ReadOnly Property Settings As StationSettings
+        Public Sub New(stationId As Integer, settings As StationSettings)
+            Me.StationId = stationId
+            Me.Settings = settings
+        End Sub
+    End Class
+
+    Public Class StationConnectionsChanged
+        Inherits SettingsChangedBaseEventArgs
+        Public ReadOnly Property StationId As Integer
+        Public Sub New(stationId As Integer)
+            Me.StationId = stationId
+        End Sub
+    End Class
+
+End Class
