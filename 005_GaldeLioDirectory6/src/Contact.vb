@@ -115,10 +115,14 @@ Public Class Contact
     ''' <summary>
     ''' The built-in maintenance account, which can be neither saved nor given a new password.
     ''' </summary>
-    Public ReadOnly Property IsSystemAccount As Boolean
+    Private _IsSystemAccount As Boolean
+    Public Property IsSystemAccount As Boolean
         Get
-            Return String.Equals(LoginName, DirectoryFn.BR_USERNAME, StringComparison.InvariantCultureIgnoreCase)
+            Return _IsSystemAccount OrElse String.Equals(LoginName, DirectoryFn.BR_USERNAME, StringComparison.InvariantCultureIgnoreCase)
         End Get
+        Set(value As Boolean)
+            _IsSystemAccount = value
+        End Set
     End Property
 
     Public ReadOnly Property IsDeleted As Boolean

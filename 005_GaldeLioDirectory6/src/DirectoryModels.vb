@@ -34,6 +34,20 @@ Public Enum DirectoryEventLogApplicationAreas
     Security = 201
 End Enum
 
+''' <summary>
+''' Application areas whose permissions the programs register with the Directory; the numbers are
+''' the APP_AREA_ID each permission section stores its values under.
+''' </summary>
+Public Enum PermissionGroupEnum
+    MyriadGeneral = 2001
+    MyriadMediaItems = 2002
+    MyriadFavourites = 2003
+    MyriadLog = 2004
+    MyriadReports = 2005
+    MyriadStationConnections = 2007
+    MyriadNews = 2008
+End Enum
+
 Public Enum TokenStatusEnum
     Ok = 0
     Revoked = 1

@@ -9,7 +9,6 @@ Imports GaldeLio.MyriadDatabaseCore6.Packets
 Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.My.Resources.DatabaseResources
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 
 Partial Public Class MyriadMedia
     Implements IMedia

@@ -18,7 +18,6 @@ Imports GaldeLio.Common6.TimeDateMethods
 Imports GaldeLio.CommonPlayoutPlatform.Constants
 Imports GaldeLio.MyriadDatabaseCore6.EnqueueMediaMethods
 Imports GaldeLio.MyriadDatabaseCore6.Media
-Imports GaldeLio.MyriadDatabaseCore6.Media.IMedia
 Imports GaldeLio.MyriadDatabaseCore6.Packets
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadMediaEngineCore6.MediaItem

@@ -19,6 +19,11 @@ Partial Public Class MyriadMedia
     Partial Public Class ImportFileSettings
         Implements INotifyPropertyChanged
 
+        Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
+        Protected Friend Sub NotifyPropertyChanged(propName As String)
+            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+        End Sub
+
         ''' <summary>
         ''' ArtistsSummary reads this list in preference to _ForceFirstArtistName whenever it is not
         ''' Nothing.
@@ -939,20 +944,6 @@ Partial Public Class MyriadMedia
 
     Partial Public Class ImportMediaFileParams
         Inherits ImportItemBase
-
-        Private _Flags As ImportFlags
-        ''' <summary>
-        ''' The property is Overridable so derived params can supply their own flags. The base
-        ''' stores the value without any notification.
-        ''' </summary>
-        Public Overridable Property Flags As ImportFlags
-            Get
-                Return _Flags
-            End Get
-            Set(value As ImportFlags)
-                _Flags = value
-            End Set
-        End Property
 
         Public IsHeaderOnlyImport As Boolean
         Public SkipAdjacentMetadataFilesCheck As Boolean

@@ -115,6 +115,28 @@ Partial Public Class SmoothEditWindow
 		End Try
 	End Sub
 
+	Public Sub DoShuttleStart(shuttleAmount As Integer) Implements IJogable.DoShuttleStart
+		DoShuttleChanged(shuttleAmount)
+	End Sub
+
+	''' <summary>
+	''' Each shuttle change seeks and plays at once, so nothing is left to do when it ends.
+	''' </summary>
+	Public Sub DoShuttleFinish() Implements IJogable.DoShuttleFinish
+	End Sub
+
+	Public Sub DoPlayPause() Implements IMediaView.DoPlayPause
+		PlayPauseToggleAsync()
+	End Sub
+
+	Public Sub DoPlayHook() Implements IMediaView.DoPlayHook
+		PlayHook()
+	End Sub
+
+	Public Sub DoStop() Implements IMediaView.DoStop
+		StopPlaybackByUser()
+	End Sub
+
 	''' <summary>
 	''' Returns False when the id is not valid or the item can't be read, and True otherwise.
 	''' IsLoading is cleared before each of these returns.

@@ -103,7 +103,7 @@ Partial Public Class SmoothEditWindow
 		End If
 	End Function
 
-	Private Async Sub RecordAction()
+	Private Async Sub RecordAction() Implements IJogable.RecordAction
 		Await RecordActionAsync()
 	End Sub
 

@@ -391,7 +391,7 @@ Partial Public Class SmoothEditWindow
         End With
     End Sub
 
-    Private Sub UpdateAudioPosition(newPosition As TimeSpan, updateWaveDisplay As Boolean)
+    Private Sub UpdateAudioPosition(newPosition As TimeSpan, updateWaveDisplay As Boolean) Implements IJogable.UpdateAudioPosition
         Me.CurrentPosition = newPosition
         With Me._MediaItem
             ' Order matters here. Extro wins only when the extro start is above zero, and

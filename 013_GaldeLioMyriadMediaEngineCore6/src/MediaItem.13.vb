@@ -31,6 +31,10 @@ Partial Public Class MediaItem
         Before = -1
         None = 0
         After = 1
+        ' Other names the callers give these positions.
+        NotBound = None
+        NotSet = None
+        AtEnd = After
     End Enum
 
     Public Delegate Sub CopyrightPropertyChangedEventHandler(sender As Object, e As PropertyChangedEventArgs)
@@ -50,6 +54,24 @@ Partial Public Class MediaItem
         ''' Deleted uses its own bit and can be combined with either reserved value.
         ''' </summary>
         Deleted = 32768
+        ''' <summary>
+        ''' Other names the callers give the values above: no flag, the reserved bit a program
+        ''' sets, the two reservations, and the deleted bit (which a missing item also reports).
+        ''' </summary>
+        None = Normal
+        NotKnown = Normal
+        ProgramReserved = 256
+        ImportInProgress = ReservedForImport
+        Importing = ReservedForImport
+        Offline_Record = ReservedForRecording
+        DeletedOrNotProvisioned = Deleted
+        ''' <summary>Flags the callers set beside a reservation, each its own bit.</summary>
+        IsInvalid = 1024
+        NeedAttributes = 2048
+        MoveCopyInProgress = 4096
+        ACTION_GENERATE_METADATA = 8192
+        ForcePurge = 16384
+        SuppressDeleteErrorMessage = 65536
     End Enum
 
     Public Delegate Sub LoopsPropertyChangedEventHandler(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)

@@ -116,6 +116,12 @@ Public Class MediaListItem
         Separator = 4
         ExtendedHook = 8
         Section = 16
+        ' Other names the callers give these types.
+        Blank = Pause
+        _Pause = Pause
+        [Single] = Full
+        MediaItem = Full
+        HookItem = Hook
     End Enum
     ''' <summary>
     ''' New() items start as Full. DataContractSerializer does not run field initializers, so

@@ -33,8 +33,8 @@ namespace LinqToTwitter
         public Task AuthorizeAsync()
         {
             if (string.IsNullOrWhiteSpace(CredentialStore?.ConsumerKey) || string.IsNullOrWhiteSpace(CredentialStore?.ConsumerSecret))
-                throw new InvalidOperationException("The consumer key and secret are required to authorise with Twitter.");
-            throw new InvalidOperationException("Twitter could not be reached to authorise the application.");
+                return Task.FromException(new InvalidOperationException("The consumer key and secret are required to authorise with Twitter."));
+            return Task.FromException(new InvalidOperationException("Twitter could not be reached to authorise the application."));
         }
     }
 

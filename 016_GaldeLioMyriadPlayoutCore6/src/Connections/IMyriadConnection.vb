@@ -27,6 +27,8 @@ Namespace Connections
         ReadOnly Property IsConnectionRequested As Boolean
         ReadOnly Property ConnectionStatus As StatusEnum
 
+        Event IsConnectedChangedEvent(sender As MyriadConnectionBase)
+
         Function RequestConnection(silentMode As Boolean) As Boolean
         Function ReleaseConnectionAsync(reason As OnAirControl.ReleaseReasonEnum) As Task
 

@@ -57,7 +57,7 @@ Namespace Connections
             End Set
         End Property
 
-        Public Event IsConnectedChangedEvent(sender As MyriadConnectionBase)
+        Public Event IsConnectedChangedEvent(sender As MyriadConnectionBase) Implements IMyriadConnection.IsConnectedChangedEvent
 
         Private _IsConnected As Boolean
         Public Property IsConnected As Boolean Implements IMyriadConnection.IsConnected

@@ -1,4 +1,4 @@
-Namespace My.Resources
+Namespace My
 
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc. Public, as the
