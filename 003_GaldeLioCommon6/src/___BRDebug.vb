@@ -1038,12 +1038,13 @@ Public Class ___BRDebug
     ''' Report an error to the user (and return that same message)
     ''' </summary>
     ''' <param name="prompt">The prompt (sentence that follows "There was a problem ").</param>
-    ''' <param name="description">The reason you've given</param>
+    ''' <param name="description">The reason you've given (text). Typed Object so that a call
+    ''' passing Nothing for it takes the exception overload instead of being ambiguous.</param>
     ''' <param name="silentMode"> If FALSE then show a message box, else not</param>
     ''' <returns>The generated prompt</returns>
     ''' ----------------------------------------------------------------------------------------------------
-    Public Shared Function ReportError(ByVal prompt As String, ByVal description As String, Optional ByVal silentMode As Boolean = False) As String
-        Return ___BRDebug.ReportErrorInternal(Nothing, prompt, description, silentMode)
+    Public Shared Function ReportError(ByVal prompt As String, ByVal description As Object, Optional ByVal silentMode As Boolean = False) As String
+        Return ___BRDebug.ReportErrorInternal(Nothing, prompt, CStr(description), silentMode)
     End Function
 
     ''' ----------------------------------------------------------------------------------------------------

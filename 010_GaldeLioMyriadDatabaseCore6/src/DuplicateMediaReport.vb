@@ -2,7 +2,7 @@ Imports System.Collections.Concurrent
 Imports System.ComponentModel
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6
-Imports GaldeLio.MyriadDatabaseCore6.Media.IMedia
+Imports SearchMediaResults = GaldeLio.MyriadDatabaseCore6.Media.IMedia.SearchMediaResults
 Imports GaldeLio.MyriadMediaEngineCore6
 
 ''' <summary>

@@ -1,7 +1,6 @@
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.ImporterGroups
-Imports GaldeLio.MyriadDatabaseCore6.My.Resources
 
 ''' <summary>
 ''' Import source that lists a cloud storage folder, downloads each file and its companion files

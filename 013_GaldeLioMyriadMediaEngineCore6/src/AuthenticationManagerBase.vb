@@ -63,4 +63,5 @@ End Enum
 Public Enum FieldContentsTypeEnum
 	Full
 	DeLocalised
+	Editing
 End Enum

@@ -95,6 +95,13 @@ End Class
         Standard
         SmallThumbNail
         MediumThumbnail
+        ' Other names the callers give these images, then the square crops they ask for.
+        UncroppedImage = Standard
+        Small = SmallThumbNail
+        Medium = MediumThumbnail
+        StretchToFitSquare
+        CropSquare
+        CropThumbnail
     End Enum
 
     Public Function GetXml(fieldContents As FieldContentsTypeEnum) As System.Xml.Linq.XElement
@@ -274,6 +281,16 @@ Public Class MediaItemInfo
         MediaListAllMustBeValid = 2 'StringValue contains comma delimited set of MediaListIDs (or 1|MediaListIDs in infoX) - must be in all of these
         CommandText = &H1001
         NowPlayingUpdate = &H2001
+        ' Other names the callers give these types: the database writes a group's members and
+        ' its must-all-be-valid option, the command text and the now playing items under the
+        ' second names and reads them back under the first.
+        RelatedItem = MediaListMember
+        MediaItemId = MediaListMember
+        GroupContainerOptions = MediaListAllMustBeValid
+        RequireAllMediaItemsValid = MediaListAllMustBeValid
+        CommandExecute = CommandText
+        NowPlaying = NowPlayingUpdate
+        NowPlayingItems = NowPlayingUpdate
     End Enum
 
     Private _InfoType As InfoTypeEnum

@@ -23,6 +23,11 @@ Public Class MediaItemScheduling
     Public Enum SchedulingItemTypeEnum
         Unknown
         Restrictions
+        ' The day and hour restrictions are written and read back under these names.
+        DayHourRestrictions = Restrictions
+        DayHourSchedulingRestrictions = Restrictions
+        Hours
+        Packets
     End Enum
 
 #Region "Properties"

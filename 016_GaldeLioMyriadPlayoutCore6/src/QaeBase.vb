@@ -99,6 +99,11 @@ Partial Public MustInherit Class QaeBase
         End Get
     End Property
 
+    ''' <summary>
+    ''' Tells the engine when the log rows it plays change in the database.
+    ''' </summary>
+    Protected _DatabaseNotification As SqlNotification
+
     Protected WithEvents _OnAirControl As OnAirControl
     Public Property OnAirControl As OnAirControl
         Get
@@ -163,6 +168,38 @@ Partial Public MustInherit Class QaeBase
             Return TryCast(_Log, MyriadLog)
         End Get
     End Property
+
+#End Region
+
+#Region "Mode"
+
+    Public MustOverride Function ChangeModeAsync(params As IQae.ChangeModeParams) As Task(Of Boolean)
+
+    ''' <summary>
+    ''' Changes the engine to the mode given, from the log item given.
+    ''' </summary>
+    Public Function ChangeModeAsync(startSequence As LogItemSequence, newMode As DbCoreShared.QaeModeEnum, reason As IQae.ChangeModeReasonEnum,
+                                    promptStartAfterCurrent As Boolean, forceTakeOnAirControl As Boolean, silentMode As Boolean) As Task(Of Boolean)
+        Return ChangeModeAsync(New IQae.ChangeModeParams With {.StartSequence = startSequence, .NewMode = newMode, .Reason = reason,
+                                                                .PromptStartAfterCurrent = promptStartAfterCurrent,
+                                                                .ForceTakeOnAirControl = forceTakeOnAirControl, .SilentMode = silentMode})
+    End Function
+
+#End Region
+
+#Region "Debug"
+
+    Protected Sub DebugAppend(message As String)
+        ___BRDebug.Append($"{ProcessName}: {message}", DebugMode.QAE)
+    End Sub
+
+    Protected Sub DebugMethodEnter(details As String, <Runtime.CompilerServices.CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.EnterMethod2(DebugMode.QAE, $"{ProcessName}: {details}", memberName)
+    End Sub
+
+    Protected Sub DebugMethodExit(details As String, <Runtime.CompilerServices.CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.ExitMethod2(DebugMode.QAE, $"{ProcessName}: {details}", memberName)
+    End Sub
 
 #End Region
 

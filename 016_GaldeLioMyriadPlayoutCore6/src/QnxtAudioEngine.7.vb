@@ -5,7 +5,7 @@ Imports GaldeLio.MyriadMediaEngineCore6
 Imports System.Threading.Tasks
 Imports GaldeLio.HardCoreClient6
 Imports GaldeLio.Common6.CommonShared
-Imports _Dbg = ___BRDebug
+Imports _Dbg = GaldeLio.Common6.___BRDebug
 
 Partial Public Class QnxtAudioEngine
     Inherits QaeBase

@@ -14,7 +14,7 @@ Imports GaldeLio.MyriadDatabaseCore6.DbCoreShared
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadPlayoutCore6.Common
-Imports GaldeLio.XmlFn
+Imports GaldeLio.Common6.XmlFn
 
 
 Imports Telerik.Windows.Controls

@@ -354,8 +354,6 @@ Partial Public Class MediaLibraryView
 
     Public Property DirectoryDatabase As DirectoryDatabase Implements IViewTileDirectory.DirectoryDatabase
 
-    Private _EventSubscriber As EventSubscriber = New EventSubscriber
-
     ''' <summary>
     ''' Created with the control, so StorePreferences always has an object to write into unless
     ''' it is replaced.
@@ -460,9 +458,5 @@ Partial Public Class MediaLibraryView
     ''' </summary>
     Public Property SaveSearchPresetCommand As Prism.Commands.DelegateCommand(Of String) = New Prism.Commands.DelegateCommand(Of String)(AddressOf SaveSearchPreset)
 
-    ''' <summary>
-    ''' Run this command when the user clicks/taps Delete Preset
-    ''' </summary>
-    Private WithEvents _DeleteSearchPresetCommand As Prism.Commands.DelegateCommand(Of String) = New Prism.Commands.DelegateCommand(Of String)(AddressOf DeleteSearchPreset, AddressOf CanDeleteSearchPreset)
 
 End Class

@@ -14,8 +14,6 @@ Partial Public Class MediaLibraryView
 
 #Region " Search Presets "
 
-    Public Property OpenSearchPresetCommand As DelegateCommand(Of String)
-
     Public Sub OpenSearchPreset(presetName As String)
         MetricsWatcher.TrackEvent("OpenSearchPreset")
 
@@ -50,8 +48,6 @@ Partial Public Class MediaLibraryView
             ReportError(String.Format(PlayoutStringResources.ReadingPresetFromText, fileName), ex, False)
         End Try
     End Sub
-
-    Public Property SaveSearchPresetCommand As DelegateCommand(Of String)
 
     Public Sub SaveSearchPreset(presetName As String)
         MetricsWatcher.TrackEvent("SaveSearchPreset")
@@ -118,7 +114,7 @@ Partial Public Class MediaLibraryView
         Return True
     End Function
 
-    Public ReadOnly Property DeleteSearchPresetCommand As DelegateCommand(Of String)
+    Public ReadOnly Property DeleteSearchPresetCommand As DelegateCommand(Of String) = New DelegateCommand(Of String)(AddressOf DeleteSearchPreset, AddressOf CanDeleteSearchPreset)
 
     Private Function CanDeleteSearchPreset(item As String) As Boolean
         Return True

@@ -67,7 +67,7 @@ Partial Public Class MediaLibraryView
 	Public Event SendEventNotification As IViewTileNotification.SendEventNotificationEventHandler Implements IViewTileNotification.SendEventNotification
 
 	' Preferences
-	Private WithEvents _EventSubscriber As EventSubscriber
+	Private WithEvents _EventSubscriber As EventSubscriber = New EventSubscriber
 
 	' Delete Command
 

@@ -24,9 +24,6 @@ Partial Public Class MediaReportWindow
     Inherits Window
     Implements INotifyPropertyChanged
 
-    Friend WithEvents trRibbonControl As RadRibbonView
-    Public WithEvents MediaLibraryControl As MediaLibraryView
-
     Private _MyriadDatabase As MyriadDatabase
     Private _StationId As Integer
     Private _MoveMediaCommand As DelegateCommand

@@ -62,7 +62,7 @@ Partial Friend Class ChooseAudioFormatWindow
         If _AllowedFormatTypes = 0 Then _AllowedFormatTypes = AudioFormat.FormatTypeEnum.All
 
         Dim formats As New ObservableCollection(Of EnumComboItem)
-        For Each v As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum))
+        For Each v As AudioFormat.FormatTypeEnum In [Enum].GetValues(GetType(AudioFormat.FormatTypeEnum)).Cast(Of AudioFormat.FormatTypeEnum).Distinct
             ' All is a combined mask, not a selectable format, so it is never listed.
             If v <> AudioFormat.FormatTypeEnum.All And (_AllowedFormatTypes And v) <> 0 Then
                 formats.Add(New EnumComboItem(v))

@@ -8,14 +8,14 @@ Namespace Media
 ''' unless set.
 ''' </summary>
 Public Class DeleteItemParams
-    Public Property Flags As GaldeLio.MyriadCore6.MyriadMedia.WriteMediaItemFlags
+    Public Property Flags As MyriadMedia.WriteMediaItemFlags
     ''' <summary>
     ''' We might delete the item only if it has not been modified since the specified datetime (UTC), as it might have been deleted/modified by someone else while the delete form was open
     ''' </summary>
     Public Property LastModifiedDateUtc As Date?
     Public Sub New()
     End Sub
-    Public Sub New(flags As GaldeLio.MyriadCore6.MyriadMedia.WriteMediaItemFlags)
+    Public Sub New(flags As MyriadMedia.WriteMediaItemFlags)
         Me.Flags = flags
     End Sub
 End Class
@@ -26,7 +26,7 @@ Public Class CategoryDeckShifts
     Public Property StationId As Integer
     Public Property ItemType As GaldeLio.MyriadCore6.MediaItemTypes
     Public Property CategoryNumber As Integer
-    Public Property ShiftType As GaldeLio.MyriadCore6.MyriadMedia.ShiftTypeEnum
+    Public Property ShiftType As ShiftTypeEnum
     Public Property DayShifts As List(Of DeckShiftPerDaySettings)
     Public Sub New()
         ' The property is always Nothing while the constructor runs, so this always builds 14 days

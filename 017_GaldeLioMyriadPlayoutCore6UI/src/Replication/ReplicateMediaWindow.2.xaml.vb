@@ -21,11 +21,9 @@ Partial Public Class ReplicateMediaWindow
 #End Region
 
 #Region "Properties"
-    Public Property MediaItems As ObservableCollection(Of ReplicateMediaItemInfo)
-    Public ReadOnly Property SaveMappingsCommand As DelegateCommand
-    Public Property NewAttributes As ObservableCollection(Of StationAttribute)
+    Public ReadOnly Property SaveMappingsCommand As DelegateCommand = New DelegateCommand(AddressOf SaveMappingsAsync, AddressOf CanSaveMappings)
+    Public Property NewAttributes As ObservableCollection(Of StationAttribute) = New ObservableCollection(Of StationAttribute)
     Public Property LocalStationId As Integer
-    Private Property _ReplicationClient As ReplicationClient
 
     Public ReadOnly Property MediaIdMatchingModes As List(Of EnumerationMember)
         Get

@@ -173,5 +173,49 @@ Partial Public Class ReplicateMediaWindow
         LastLogFileName = If(_AppLog?.GetLogFileName(), "")
     End Sub
 
+    Public Property IsBusy As Boolean
+        Get
+            Return _IsBusy
+        End Get
+        Set(value As Boolean)
+            If Not _IsBusy.Equals(value) Then
+                _IsBusy = value
+                NotifyPropertyChanged(NameOf(IsBusy))
+            End If
+        End Set
+    End Property
+
+    Public Property LastLogFileName As String
+        Get
+            Return _LastLogFileName
+        End Get
+        Set(value As String)
+            If _LastLogFileName Is Nothing OrElse Not _LastLogFileName.Equals(value) Then
+                _LastLogFileName = value
+                NotifyPropertyChanged(NameOf(LastLogFileName))
+            End If
+        End Set
+    End Property
+
+    Private Sub LastLogFileHyperlink_Click(sender As Object, e As RoutedEventArgs) Handles LastLogFileHyperlink.Click
+        Try
+            Process.Start(LastLogFileName)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Closing is refused while the download runs; otherwise the remote database is let go.
+    ''' </summary>
+    Private Async Sub ReplicateMediaWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+        If IsBusy Then
+            MessageBox.Show(PlayoutStringResources.YouMustWaitForProcessToCompleteBeforeYouCanCloseThisWindowText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            e.Cancel = True
+            Return
+        End If
+        Await DisconnectFromRemoteAsync()
+    End Sub
+
 End Class
 End Namespace

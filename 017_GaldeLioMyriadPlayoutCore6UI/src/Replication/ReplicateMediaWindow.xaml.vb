@@ -300,10 +300,6 @@ Partial Public Class ReplicateMediaWindow
     ''' Saving mappings and saving attributes each have their own CanExecute, separate from the
     ''' remote and local checks.
     ''' </summary>
-    Private _SaveMappingsCommand As DelegateCommand = New DelegateCommand(AddressOf SaveMappingsAsync, AddressOf CanSaveMappings)
-
-    Private _NewAttributes As ObservableCollection(Of StationAttribute) = New ObservableCollection(Of StationAttribute)
-
     ''' <summary>
     ''' Adding a local attribute depends on the local-side check, not on the remote connection
     ''' check.
@@ -344,55 +340,5 @@ Partial Public Class ReplicateMediaWindow
     ''' Contains the search preferences that are saved after each search.
     ''' </summary>
     Private _RemoteSearchParams As SearchMediaParams
-
-    Friend WithEvents ThisReplicationWindow As ReplicateMediaWindow
-    Friend WithEvents RemoteMediaItemsGridView As RadGridView
-    Friend WithEvents RemoteMediaId As GridViewDataColumn
-    Friend WithEvents RemoteEquivalentItemTypeMediumDescriptionReport As GridViewDataColumn
-    Friend WithEvents RemoteItemTitle As GridViewDataColumn
-    Friend WithEvents RemoteAlbumTitle As GridViewDataColumn
-    Friend WithEvents RemoteItemSubTitle As GridViewDataColumn
-    Friend WithEvents RemoteItemDescription As GridViewDataColumn
-    Friend WithEvents RemoteFirstCategoryAttributeName As GridViewDataColumn
-    Friend WithEvents RemoteSecondCategoryAttributeName As GridViewDataColumn
-    Friend WithEvents RemoteTypes As GridViewDataColumn
-    Friend WithEvents RemoteGenders As GridViewDataColumn
-    Friend WithEvents RemoteEras As GridViewDataColumn
-    Friend WithEvents RemoteTags As GridViewDataColumn
-    Friend WithEvents RemoteEnergy As GridViewDataColumn
-    Friend WithEvents RemoteTempo As GridViewDataColumn
-    Friend WithEvents RemoteTexture As GridViewDataColumn
-    Friend WithEvents RemoteMood As GridViewDataColumn
-    Friend WithEvents RemoteBurnout As GridViewDataColumn
-    Friend WithEvents RemoteIntroEnd As GridViewDataColumn
-    Friend WithEvents RemoteExtro As GridViewDataColumn
-    Friend WithEvents RemoteHookLength As GridViewDataColumn
-    Friend WithEvents RemoteFirstReleaseYearString As GridViewDataColumn
-    Friend WithEvents RemoteMediaLength As GridViewDataColumn
-    Friend WithEvents RemoteExternalReference As GridViewDataColumn
-    Friend WithEvents LocalMediaItemsGridView As RadGridView
-    Friend WithEvents LocalMediaId As GridViewDataColumn
-    Friend WithEvents LocalItemAction As GridViewDataColumn
-    Friend WithEvents LocalItemTitle As GridViewDataColumn
-    Friend WithEvents LocalItemSubTitle As GridViewDataColumn
-    Friend WithEvents LocalFirstCategoryAttributeName As GridViewDataColumn
-    Friend WithEvents LocalSecondCategoryAttributeName As GridViewDataColumn
-    Friend WithEvents LocalTypes As GridViewDataColumn
-    Friend WithEvents LocalGenders As GridViewDataColumn
-    Friend WithEvents LocalEras As GridViewDataColumn
-    Friend WithEvents LocalTags As GridViewDataColumn
-    Friend WithEvents LocalEnergy As GridViewDataColumn
-    Friend WithEvents LocalTempo As GridViewDataColumn
-    Friend WithEvents LocalTexture As GridViewDataColumn
-    Friend WithEvents LocalMood As GridViewDataColumn
-    Friend WithEvents LocalBurnout As GridViewDataColumn
-    Friend WithEvents MatchedAttributesGridView As RadGridView
-    Friend WithEvents MatchedItemTypeColumn As GridViewDataColumn
-    Friend WithEvents RemoteAttributeTypeColumn As GridViewDataColumn
-    Friend WithEvents NewAttributesGridView As RadGridView
-    Friend WithEvents NewAttributeItemTypeColumn As GridViewDataColumn
-    Friend WithEvents NewAttributeTypeColumn As GridViewDataColumn
-    Friend WithEvents LastLogFileHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents StartButton As System.Windows.Controls.Button
 End Class
 End Namespace

@@ -41,6 +41,22 @@ Public Class MassChangeCustomField
         End Set
     End Property
 
+    ''' <summary>
+    ''' Whether a media search filters on this field.
+    ''' </summary>
+    Private _IsSelected As Boolean
+    Public Property IsSelected As Boolean
+        Get
+            Return _IsSelected
+        End Get
+        Set(ByVal value As Boolean)
+            If Not _IsSelected.Equals(value) Then
+                _IsSelected = value
+                NotifyPropertyChanged("IsSelected")
+            End If
+        End Set
+    End Property
+
     Private _Value As String
     Public Property Value As String
         Get

@@ -36,7 +36,7 @@ Namespace StationExports.Nexgen
             Return ret
         End Function
 
-        Protected Overrides Function GenerateTextContentsForGroupedItems(logItems As List(Of GaldeLio.MyriadCore6.LogItem)) As StringResult
+        Protected Overrides Function GenerateTextContentsForGroupedItems(logItems As List(Of LogItem)) As StringResult
             ' The template gets the same UTC choice as the filenames, so item times match the file
             ' they land in.
             Dim template As New GaldeLio.MyriadDatabaseCore6.StationExports.Nexgen.NexgenLogFileTemplate(logItems, _ExportSettings.LogFilesLocation.MediaFieldIsExternalReference, ExportAsUtc())

@@ -1,0 +1,362 @@
+Imports System.Collections.ObjectModel
+Imports System.Threading
+Imports System.Timers
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.DbCoreShared
+Imports GaldeLio.MyriadMediaEngineCore6
+Imports Prism.Commands
+
+' The engine's loop and the members the rest of the engine runs on: mode and main item state,
+' item lookup, marking items done in the log, clearing the lists, Go, and its commands.
+Partial Public Class QnxtAudioEngine
+
+#Region "Mode"
+
+    Public Overrides Async Function ChangeModeAsync(params As IQae.ChangeModeParams) As Task(Of Boolean) Implements IQae.ChangeModeAsync
+        If params Is Nothing Then Return False
+        _IsChangingMode = True
+        Try
+            Return Await ChangeModeInternalAsync(params)
+        Finally
+            _IsChangingMode = False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' A mode the engine takes instead of the one asked for; None leaves the request as it is.
+    ''' </summary>
+    Public Property ForceQaeMode As DbCoreShared.QaeModeEnum
+        Get
+            Return _ForceQaeMode
+        End Get
+        Set(value As DbCoreShared.QaeModeEnum)
+            _ForceQaeMode = value
+            NotifyPropertyChanged(NameOf(ForceQaeMode))
+        End Set
+    End Property
+
+    Private Sub SetStateMode(mode As DbCoreShared.QaeModeEnum)
+        If _QaeState Is Nothing Then Return
+        _QaeState.Mode = mode
+        _QaeState.IsRunning = Not (mode = QaeModeEnum.Standby OrElse mode = QaeModeEnum.Stopped OrElse mode = QaeModeEnum.NotRunning OrElse mode = QaeModeEnum.None)
+        NotifyPropertyChanged(NameOf(QaeState))
+        RecalculateTimingCommand.RaiseCanExecuteChanged()
+    End Sub
+
+    ''' <summary>
+    ''' Runs on the dispatcher after a mode change, for the views bound to the engine's state.
+    ''' </summary>
+    Private Sub CheckOnAirProperty()
+        NotifyPropertyChanged(NameOf(QaeState))
+        NotifyPropertyChanged(NameOf(OnAirControl))
+    End Sub
+
+    Private _HasDatabaseConnectionIssue As Boolean
+    Public Property HasDatabaseConnectionIssue As Boolean
+        Get
+            Return _HasDatabaseConnectionIssue
+        End Get
+        Set(value As Boolean)
+            If _HasDatabaseConnectionIssue <> value Then
+                _HasDatabaseConnectionIssue = value
+                NotifyPropertyChanged(NameOf(HasDatabaseConnectionIssue))
+            End If
+        End Set
+    End Property
+
+#End Region
+
+#Region "Main item"
+
+    Private Sub SetQaeStateMainItem(item As QaeBaseItem)
+        If item Is Nothing OrElse _QaeState Is Nothing Then Return
+        _QaeState.MainItemSequence = item.LogItem?.ItemSequence
+        UpdateQaeStateMainItemTiming(item)
+    End Sub
+
+    Private Sub SetQaeStateMainItem(sequence As LogItemSequence)
+        If _QaeState Is Nothing Then Return
+        _QaeState.MainItemSequence = sequence
+        _QaeState.MainItemTimePlayed = TimeSpan.Zero
+        _QaeState.MainItemTimeRemaining = TimeSpan.Zero
+        _QaeState.MainItemEndDateTimeUtc = Date.UtcNow
+        RaiseEvent QaeStateTimingUpdated(Me, EventArgs.Empty)
+    End Sub
+
+    Private Sub UpdateQaeStateMainItemTiming(item As QaeBaseItem)
+        If item Is Nothing OrElse _QaeState Is Nothing Then Return
+        Dim remaining As TimeSpan = item.EffectiveRemainingTime
+        If remaining.Ticks < 0 Then remaining = TimeSpan.Zero
+        _QaeState.MainItemTimePlayed = item.PlayedTime
+        _QaeState.MainItemTimeRemaining = remaining
+        _QaeState.MainItemEndDateTimeUtc = Date.UtcNow + remaining
+        RaiseEvent QaeStateTimingUpdated(Me, EventArgs.Empty)
+    End Sub
+
+#End Region
+
+#Region "Items"
+
+    ''' <summary>
+    ''' The active item, or the secondary of one, that plays the log reference given.
+    ''' </summary>
+    Private Function GetQaeItem(logReference As Integer) As QaeBaseItem
+        For Each item In _ActiveItems.GetAllItems()
+            If item.LogItem IsNot Nothing AndAlso item.LogItem.Reference = logReference Then Return item
+            Dim secondary = item.SecondaryQaeItem
+            If secondary?.LogItem IsNot Nothing AndAlso secondary.LogItem.Reference = logReference Then Return secondary
+        Next
+        Return Nothing
+    End Function
+
+    Private Function GetQaeItemIndex(logReference As Integer) As Integer
+        Dim items = _ActiveItems.GetAllItems()
+        For index As Integer = 0 To items.Count - 1
+            If items(index).LogItem IsNot Nothing AndAlso items(index).LogItem.Reference = logReference Then Return index
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>
+    ''' A voice track plays as a media item; its placeholder in the log plays as the type given.
+    ''' </summary>
+    Private Function GetNewVtQaeItem(logItem As LogItem, qaeType As QaeBaseItem.QaeItemTypeEnum) As QaeBaseItem
+        If logItem IsNot Nothing AndAlso logItem.MediaItem IsNot Nothing Then
+            Return QaeBaseItem.GetNewQaeItem(logItem, QaeBaseItem.QaeItemTypeEnum.MediaItem, Me)
+        End If
+        Return QaeBaseItem.GetNewQaeItem(logItem, qaeType, Me)
+    End Function
+
+    ''' <summary>
+    ''' Empties the active list. Items that are playing stay (to finish as completing items)
+    ''' unless clearNonRunningItems is False, when only they are kept and nothing is closed.
+    ''' </summary>
+    Private Sub ClearActiveItems(reason As IQae.ChangeModeReasonEnum, startContinuousLoop As Boolean, clearNonRunningItems As Boolean)
+        For Each item In _ActiveItems.GetAllItems()
+            Dim isRunning As Boolean = item.HasStarted <> QaeItemHasStartedEnum.NotStarted AndAlso Not item.IsCompleted
+            If isRunning Then
+                RemoveItemFromActiveItems(item)
+                AddItemToCompletedItems(item)
+            ElseIf clearNonRunningItems Then
+                item.Close(MediaListPlayer.CloseItemLevelEnum.All)
+                RemoveItemFromActiveItems(item)
+            End If
+        Next
+        If startContinuousLoop AndAlso _EngineLoopTask Is Nothing AndAlso _QaeState IsNot Nothing AndAlso _QaeState.IsRunning Then StartEngineLoop()
+    End Sub
+
+    Public Event ActiveItemLogItemUpdatedEvent As EventHandler(Of QaeItemEventArgs)
+
+    Private Sub TriggerActiveItemLogItemUpdatedEvent(sender As QnxtAudioEngine, e As QaeItemEventArgs)
+        RaiseEvent ActiveItemLogItemUpdatedEvent(sender, e)
+    End Sub
+
+    Private Async Function UpdateQaeItemPlayingStateAsync(item As QaeBaseItem, state As LogItemPlayingStateEnum, updateNowPlaying As Boolean) As Task
+        If item?.LogItem Is Nothing Then Return
+        item.LogItem.PlayingState = state
+        If FullLog IsNot Nothing AndAlso item.LogItem.Reference > 0 AndAlso (_OnAirControl Is Nothing OrElse _OnAirControl.IsController) Then
+            Await FullLog.SetItemPlayingStateAsync(item.LogItem.ItemSequence, state, SharedSettings.LocationId)
+        End If
+        If updateNowPlaying Then UpdateNowPlayingInformationAsync(True, False, UpdateReasonEnum.UpdatingActiveItemsList)
+    End Function
+
+#End Region
+
+#Region "Marking items done"
+
+    ''' <summary>
+    ''' Queues an item to be marked done in the log; the queue is written after a short wait, so
+    ''' an item can still be taken back before then.
+    ''' </summary>
+    Private Sub AddToMarkItemsDoneList(item As QaeBaseItem)
+        If item Is Nothing OrElse TypeOf item Is QaeWaitingForGoItem Then Return
+        SyncLock _AddToMarkDoneQueueLock
+            If _MarkDoneQueue.Any(Function(q) q.Item Is item) Then Return
+            _MarkDoneQueue.Enqueue(New QAE_MARK_ITEM_DONE With {.Item = item, .QueuedDateTimeUtc = Date.UtcNow})
+            If _MarkDoneTimer Is Nothing Then
+                _MarkDoneTimer = New Timers.Timer(MARK_DONE_TIMER_DELAY_MSEC) With {.AutoReset = False}
+                AddHandler _MarkDoneTimer.Elapsed, AddressOf MarkDoneTimerElapsed
+            End If
+            _MarkDoneTimer.Start()
+        End SyncLock
+    End Sub
+
+    Private Async Function ProcessMarkDoneQueueAsync() As Task
+        If Not Await _ProcessingMarkedDoneSemaphone.WaitAsync(0) Then Return
+        Try
+            Dim entry As QAE_MARK_ITEM_DONE
+            While _MarkDoneQueue.TryDequeue(entry)
+                Await UpdateQaeItemPlayingStateAsync(entry.Item, LogItemPlayingStateEnum.Completed, False)
+            End While
+        Catch ex As Exception
+            ReportError("marking completed items done in the log", ex, True)
+        Finally
+            _ProcessingMarkedDoneSemaphone.Release()
+        End Try
+    End Function
+
+#End Region
+
+#Region "Engine loop"
+
+    ''' <summary>
+    ''' Starts the loop that does the work the engine's requests ask for, one request at a time,
+    ''' until the engine stops.
+    ''' </summary>
+    Public Sub StartEngineLoop()
+        If _EngineLoopTask IsNot Nothing Then Return
+        _EngineLoopTask = Task.Run(AddressOf EngineLoopAsync)
+    End Sub
+
+    Private Async Function EngineLoopAsync() As Task
+        While _QaeState IsNot Nothing AndAlso _QaeState.Mode <> QaeModeEnum.Stopped
+            _EngineWorkRequested.Wait(ENGINE_LOOP_IDLE_MSEC)
+            _EngineWorkRequested.Reset()
+            Try
+                If _StartNextItemRequested Then
+                    _StartNextItemRequested = False
+                    Await _StartNextItemInProgress.WaitAsync()
+                    Try
+                        Await StartNextItemAsync()
+                    Finally
+                        _StartNextItemInProgress.Release()
+                    End Try
+                End If
+                If _RemoveCompletedItemsRequested Then
+                    _RemoveCompletedItemsRequested = False
+                    For Each item In _CompletingItems.GetAllItems().Where(Function(i) i.IsCompleted)
+                        RemoveItemFromCompletedItems(item)
+                    Next
+                End If
+                If _UpdateActiveItemsRequested Then
+                    Await UpdateActiveItemsListFromDatabaseAsync(_UpdateActiveItemsRequestLogHasChanged)
+                End If
+                If _CheckEnoughMediaItemsFullyCuedRequested Then
+                    _CheckEnoughMediaItemsFullyCuedRequested = False
+                    Await CheckEnoughMediaItemsFullyCuedAsync(_CheckEnoughMediaItemsFullyCuedForceCue)
+                End If
+                If _UpdateLogItemTimingRequested AndAlso _UpdateLogItemTimingRequestParams IsNot Nothing Then
+                    Dim params = _UpdateLogItemTimingRequestParams
+                    Dim runDelayed = _UpdateLogItemTimingRunDelayed
+                    _UpdateLogItemTimingRequested = False
+                    Await UpdateLogItemTimingAsync(params, runDelayed)
+                End If
+            Catch ex As Exception
+                ReportError("running the audio engine loop", ex, True)
+            End Try
+        End While
+    End Function
+
+    Private Const ENGINE_LOOP_IDLE_MSEC As Integer = 100
+
+    ''' <summary>
+    ''' Cues the items ahead of the current one, up to the station's number of items ahead: fully
+    ''' for the next, partly for the rest unless forceCue.
+    ''' </summary>
+    Private Async Function CheckEnoughMediaItemsFullyCuedAsync(forceCue As Boolean) As Task
+        Dim itemsAhead As Integer = 1
+        Dim settings = _Log?.StationSettings?.Qae
+        If settings IsNot Nothing Then itemsAhead = Math.Max(1, settings.GetMaxNumberActiveItemsAhead)
+        Dim items = _ActiveItems.GetAllItems()
+        For index As Integer = 1 To Math.Min(itemsAhead, items.Count - 1)
+            Dim item = items(index)
+            If item.IsCompleted Then Continue For
+            Dim level As QaeBaseItem.CueLevelEnum = If(index = 1 OrElse forceCue, QaeBaseItem.CueLevelEnum.FullyCued, QaeBaseItem.CueLevelEnum.PartCued)
+            If item.CueLevel < level Then
+                If Await item.CueAsync(level) = QaeBaseItem.CueResultEnum.Success AndAlso level = QaeBaseItem.CueLevelEnum.FullyCued Then
+                    Await UpdateQaeItemPlayingStateAsync(item, LogItemPlayingStateEnum.FullyCued, False)
+                End If
+            End If
+        Next
+    End Function
+
+#End Region
+
+#Region "Go"
+
+    ''' <summary>
+    ''' Go: the engine moves on to the next item now.
+    ''' </summary>
+    Private Async Function GoPressedAsync(reason As QaeGoReasonEnum) As Task
+        If _IsHandlingGoPressed Then Return
+        _IsHandlingGoPressed = True
+        Try
+            RaiseEvent GoPressedEvent(Me, EventArgs.Empty)
+            If _QaeState Is Nothing OrElse Not _QaeState.IsRunning Then Return
+            Await _StartNextItemInProgress.WaitAsync()
+            Try
+                Await StartNextItemAsync()
+            Finally
+                _StartNextItemInProgress.Release()
+            End Try
+        Finally
+            _IsHandlingGoPressed = False
+        End Try
+    End Function
+
+#End Region
+
+#Region "Commands"
+
+    Public ReadOnly Property RecalculateTimingCommand As DelegateCommand
+        Get
+            If _RecalculateTimingCommand Is Nothing Then
+                _RecalculateTimingCommand = New DelegateCommand(
+                    Sub() RequestUpdateLogItemTiming(New UpdateLogItemTimingParams(True, True, True) With {.ForceRecalculate = True}, False),
+                    Function() _QaeState IsNot Nothing AndAlso _QaeState.IsRunning AndAlso Not SegEditMode)
+            End If
+            Return _RecalculateTimingCommand
+        End Get
+    End Property
+
+    Public ReadOnly Property PreCueCommand As DelegateCommand
+        Get
+            If _PreCueCommand Is Nothing Then _PreCueCommand = New DelegateCommand(Sub() RequestCheckEnoughMediaItemsFullyCued(True))
+            Return _PreCueCommand
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Switches the current item's chain type between stop and auto.
+    ''' </summary>
+    Public ReadOnly Property ToggleCurrentItemChainTypeCommand As DelegateCommand
+        Get
+            If _ToggleCurrentItemChainTypeCommand Is Nothing Then
+                _ToggleCurrentItemChainTypeCommand = New DelegateCommand(
+                    Sub()
+                        Dim item = _ActiveItems.MainItem
+                        If item?.LogItem Is Nothing OrElse FullLog Is Nothing Then Return
+                        Dim newChainType As LogItemChainTypeEnum = If(item.LogItem.ChainType = LogItemChainTypeEnum.Stop, LogItemChainTypeEnum.Auto, LogItemChainTypeEnum.Stop)
+                        FullLog.ChangeChainType(item.LogItem.ItemSequence, newChainType, SilentMode)
+                    End Sub)
+            End If
+            Return _ToggleCurrentItemChainTypeCommand
+        End Get
+    End Property
+
+#End Region
+
+#Region "Transfers"
+
+    Public ReadOnly Property ActiveQaeTransfersOut As ObservableCollection(Of SmartTransfer)
+        Get
+            Return _ActiveQaeTransfersOut
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Cancels every outgoing transfer of playback.
+    ''' </summary>
+    Public Async Function CancelSmartTransferAsync() As Task
+        For Each transfer In _ActiveQaeTransfersOut.ToList()
+            transfer.Cancel()
+            _ActiveQaeTransfersOut.Remove(transfer)
+        Next
+        _ActiveQaeTransferOut = Nothing
+        Await Task.CompletedTask
+    End Function
+
+#End Region
+
+End Class
