@@ -665,6 +665,13 @@ Public Class ___BRDebug
         AppendException(mode, ex)
     End Sub
 
+    ''' <summary>
+    ''' Append an exception at the current debug level (the form most callers use)
+    ''' </summary>
+    Public Shared Sub AppendException(ByVal ex As Exception)
+        AppendException2(ex)
+    End Sub
+
     ''' ----------------------------------------------------------------------------------------------------
     ''' <summary>
     ''' Append an exception (and up to three inner exceptions) to the log at the given debug level

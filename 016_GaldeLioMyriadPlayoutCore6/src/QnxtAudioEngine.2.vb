@@ -357,7 +357,7 @@ Partial Public Class QnxtAudioEngine
         eventProps("qaeMode") = QaeState.Mode.ToString
         eventProps("requestedMode") = QaeModeEnum.Standby.ToString
         eventProps("changeModeReason") = reason.ToString
-        MetricsWatcher.TrackEvent("ChangeMode", eventProps)
+        MetricsWatcher.TrackEvent("ChangeMode", eventProps, Nothing)
 
         ' Outgoing transfers are cancelled for every reason except a QAE error.
         If reason <> IQae.ChangeModeReasonEnum.QaeError AndAlso Me.ActiveQaeTransfersOut.Count > 0 Then

@@ -45,6 +45,13 @@ namespace Telerik.Windows.Controls
     // A text box that shows WatermarkContent while it is empty.
     public class RadWatermarkTextBox : TextBox
     {
+        // Lets the box take several lines: Enter makes a new line and the text wraps.
+        public bool MultiLine
+        {
+            get => AcceptsReturn;
+            set { AcceptsReturn = value; TextWrapping = value ? TextWrapping.Wrap : TextWrapping.NoWrap; }
+        }
+
         public static readonly DependencyProperty WatermarkContentProperty = DependencyProperty.Register(
             nameof(WatermarkContent), typeof(object), typeof(RadWatermarkTextBox), new PropertyMetadata(null, (d, e) => ((RadWatermarkTextBox)d).UpdateWatermark()));
         public static readonly DependencyProperty AdditionalContentProperty = DependencyProperty.Register(
@@ -132,6 +139,14 @@ namespace Telerik.Windows.Controls
         public string NumberFormat { get; set; }
         public ValueFormat ValueFormat { get; set; }
         public ValueChangeMode ValueChangeMode { get; set; }
+
+        // Selects the text of the template's box.
+        public void SelectAll()
+        {
+            ApplyTemplate();
+            if (VisualTreeHelper.GetChildrenCount(this) > 0 && VisualTreeHelper.GetChild(this, 0) is TextBox box)
+                box.SelectAll();
+        }
     }
 
     // A date picker whose SelectedValue keeps the time of day.

@@ -84,7 +84,7 @@ Namespace Connections
         ReplicateDirSettingsFromRemoteOnly = 2147483648L
         ReplicateDirSettingsToRemoteOnly = 4294967296L
         ReplicateDirectory = 8589934592L
-        ReplicateFromRemoteServerOnly = 17179869184L
+        ReplicateFromRemoteServerOnly = ForceDownload
         ReplicateLog = 34359738368L
         ReplicateLogHour = 68719476736L
         ReplicateMediaItem = 137438953472L
@@ -97,7 +97,7 @@ Namespace Connections
         ReplicateStationSettingsToRemoteOnly = 17592186044416L
         ReplicateStationsFromRemoteServer = 35184372088832L
         ReplicateStationsToRemoteServer = 70368744177664L
-        ReplicateToRemoteServerOnly = 140737488355328L
+        ReplicateToRemoteServerOnly = ForceUpload
         ToRemote = 281474976710656L
         WhereSpecified = 562949953421312L
 
