@@ -122,4 +122,54 @@ Partial Public Class SmoothEditWindow
         ' Raising a change for ItemSubTitle refreshes the preview as the artist is typed.
         ViewModel?.MediaItemPreviewViewModel?.NotifyPropertyChanged(NameOf(MediaItemPreviewViewModel.ItemSubTitle))
     End Sub
+
+    ''' <summary>
+    ''' The title and artist boxes ask for suggestions once enough is typed: the names in the
+    ''' library that contain the text.
+    ''' </summary>
+    Private Async Sub ItemTitleTextBox_RequestPopulateItems(sender As Object, e As EventArgs) Handles ItemTitleTextBox.RequestPopulateItems
+        If _MyriadDatabase Is Nothing Then Return
+        ItemTitleTextBox.ItemsSource = Await _MyriadDatabase.Media.ReadAllItemTitleStringsAsync(ItemTitleTextBox.SearchText)
+    End Sub
+
+    Private Async Sub ArtistTextBox_RequestPopulateItems(sender As Object, e As EventArgs) Handles ArtistTextBox.RequestPopulateItems
+        If _MyriadDatabase Is Nothing Then Return
+        ArtistTextBox.ItemsSource = Await _MyriadDatabase.Media.ReadAllArtistNamesAsync(ArtistTextBox.SearchText)
+    End Sub
+
+    ''' <summary>
+    ''' The artist boxes made from the edit tab's template ask the same way; the box is the sender.
+    ''' </summary>
+    Private Async Sub ArtistBox_RequestPopulateItems(sender As Object, e As EventArgs)
+        Dim box = TryCast(sender, MyriadAutoCompleteBox)
+        If box Is Nothing OrElse _MyriadDatabase Is Nothing Then Return
+        box.ItemsSource = Await _MyriadDatabase.Media.ReadAllArtistNamesAsync(box.SearchText)
+    End Sub
+
+    ''' <summary>
+    ''' Applies the play gain shown to the item's levels.
+    ''' </summary>
+    Private Sub ApplyPlayGainButton_Click(sender As Object, e As RoutedEventArgs) Handles ApplyPlayGainButton.Click
+        ViewModel?.UpdateLevelsFromPlayGain()
+    End Sub
+
+    ''' <summary>
+    ''' Space in the editor tabs plays or stops, before the focused control takes the key.
+    ''' </summary>
+    Private Sub EditorTabControl_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles EditorTabControl.PreviewKeyDown
+        If e.Key = Key.Space AndAlso PlayBySpaceBarCommand IsNot Nothing AndAlso PlayBySpaceBarCommand.CanExecute() Then
+            PlayBySpaceBarCommand.Execute()
+            e.Handled = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A loop added, removed or retimed in the list moves its markers and marks the item edited;
+    ''' filling the list while an item loads does not.
+    ''' </summary>
+    Private Sub _Loops_CollectionChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _Loops.CollectionChanged
+        If _IsLoading OrElse _MediaItem Is Nothing Then Return
+        _MediaItem.UpdateLoopMarkers()
+        IsEdited = True
+    End Sub
 End Class

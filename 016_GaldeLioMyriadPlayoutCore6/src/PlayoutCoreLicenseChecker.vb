@@ -13,8 +13,8 @@ Public Class PlayoutCoreLicenseChecker
     Private Shared _licenseChecked As Boolean
 
     Public Sub New()
-        If LicenseManager.CurrentContext.UsageMode <> LicenseUsageMode.Designtime Then
-            If Not _licenseChecked AndAlso Not LicenseManager.IsLicensed(GetType(PlayoutCoreLicenseChecker)) Then
+        If System.ComponentModel.LicenseManager.CurrentContext.UsageMode <> LicenseUsageMode.Designtime Then
+            If Not _licenseChecked AndAlso Not System.ComponentModel.LicenseManager.IsLicensed(GetType(PlayoutCoreLicenseChecker)) Then
                 MessageBox.Show(My.Resources.GeneralResources.UnlicensedApplicationText, PlayoutCoreLicenseProvider.PRODUCT_NAME, MessageBoxButton.OK, MessageBoxImage.Error)
             End If
         End If

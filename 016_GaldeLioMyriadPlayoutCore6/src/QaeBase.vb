@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6
 
 ''' <summary>
@@ -46,6 +47,8 @@ Partial Public MustInherit Class QaeBase
     End Sub
 
 #End Region
+
+    Protected ReadOnly Property MetricsWatcher As New Metrics.ObjectWatcher(Me)
 
     Protected Sub New()
         _ActiveItems = New QaeItems

@@ -4,6 +4,7 @@ Imports System.Timers
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.DbCoreShared
+Imports GaldeLio.MyriadDatabaseCore6.AutoSchedule
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports Prism.Commands
 
@@ -334,6 +335,128 @@ Partial Public Class QnxtAudioEngine
             Return _ToggleCurrentItemChainTypeCommand
         End Get
     End Property
+
+#End Region
+
+#Region "Log work"
+
+    ''' <summary>
+    ''' Undoes auto-trim in the log from the sequence given on: unplayed items lose their trims,
+    ''' fades and play rates and dropped items come back; auto-filled items go when
+    ''' deleteAutoFilledItems.
+    ''' </summary>
+    Private Async Function RemoveAutoFadeAndRestoreDroppedAsync(fromSequence As LogItemSequence, deleteAutoFilledItems As Boolean, silentMode As Boolean) As Task
+        Dim myrLoc = TryCast(_MyriadDatabase, MyriadDatabase)
+        If myrLoc Is Nothing OrElse FullLog Is Nothing OrElse fromSequence.SequenceBase <= 0 Then Return
+        Const rangeFilter As String = " WHERE (([SequenceBase]=@sequenceBase AND [SequenceIndex]>=@sequenceIndex) OR [SequenceBase]>@sequenceBase) AND ([ItemStatus] & @everPlayed)=0"
+        Try
+            Using connection As SqlClient.SqlConnection = myrLoc.GetNewDbConnection(False)
+                Dim sqlRestore As String = "UPDATE [" & FullLog.TableName & "] SET [AutoTrimMode]=NULL,[AutoTrim]=NULL,[AutoTrimPlayRate]=NULL,[ItemStatus]=[ItemStatus] & ~@dropped" & rangeFilter
+                Using command As New SqlClient.SqlCommand(sqlRestore, connection)
+                    command.Parameters.Add("@sequenceBase", SqlDbType.Int).Value = fromSequence.SequenceBase
+                    command.Parameters.Add("@sequenceIndex", SqlDbType.Int).Value = fromSequence.SequenceIndex
+                    command.Parameters.Add("@everPlayed", SqlDbType.Int).Value = CInt(LogItemStatusEnum.EverPlayed)
+                    command.Parameters.Add("@dropped", SqlDbType.Int).Value = CInt(LogItemStatusEnum.Dropped)
+                    Await command.ExecuteNonQueryAsync()
+                End Using
+                If deleteAutoFilledItems Then
+                    Dim sqlDelete As String = "DELETE FROM [" & FullLog.TableName & "]" & rangeFilter & " AND ([ItemFlags] & @autoGenned)<>0"
+                    Using command As New SqlClient.SqlCommand(sqlDelete, connection)
+                        command.Parameters.Add("@sequenceBase", SqlDbType.Int).Value = fromSequence.SequenceBase
+                        command.Parameters.Add("@sequenceIndex", SqlDbType.Int).Value = fromSequence.SequenceIndex
+                        command.Parameters.Add("@everPlayed", SqlDbType.Int).Value = CInt(LogItemStatusEnum.EverPlayed)
+                        command.Parameters.Add("@autoGenned", SqlDbType.Int).Value = CInt(LogItemFlagsEnum.AutoGenned)
+                        Await command.ExecuteNonQueryAsync()
+                    End Using
+                End If
+            End Using
+            RequestUpdateActiveItems(True)
+        Catch ex As Exception
+            ReportError("removing auto-fades and restoring dropped items", ex, Not silentMode)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Clears the play markers of the hour, from its start.
+    ''' </summary>
+    Private Async Sub RemoveAllPlayMarkersForHour(sequenceBase As Integer)
+        If FullLog Is Nothing Then Return
+        Await FullLog.RemoveItemsPlayMarkersAsync(sequenceBase, 0)
+    End Sub
+
+    ''' <summary>
+    ''' A secondary that sits before its main item in the log (a link into it) plays first.
+    ''' </summary>
+    Private Sub UpdateQaeItemAutomaticOffsets(item As QaeBaseItem, secondary As QaeBaseItem)
+        If item?.LogItem Is Nothing Then Return
+        If secondary?.LogItem Is Nothing Then
+            item.SecondaryPlayFirst = False
+            Return
+        End If
+        item.SecondaryPlayFirst = secondary.LogItem.ItemSequence.IsBefore(item.LogItem.ItemSequence)
+    End Sub
+
+    ''' <summary>
+    ''' Schedules the current hour, or the next one, in the log; one run at a time. With
+    ''' runInBackground the caller gets the task without waiting for it.
+    ''' </summary>
+    Private Function RunAutoScheduleAsync(nextHour As Boolean, isNonDatedAdvert As Boolean, reason As ScheduleReasonEnum, runInBackground As Boolean) As Task(Of AutoScheduleResult)
+        Dim running = _AutoSchedulingTask
+        If running IsNot Nothing AndAlso Not running.IsCompleted Then Return running
+        Dim myrLoc = TryCast(_MyriadDatabase, MyriadDatabase)
+        If myrLoc Is Nothing OrElse _QaeState Is Nothing Then Return Task.FromResult(New AutoScheduleResult(False))
+        Dim hourUtc As Date = _QaeState.CurrentHourDateTimeUtc
+        If nextHour Then hourUtc = hourUtc.AddHours(1)
+        Dim state As QaeState = _QaeState
+        Dim schedulingTask As Task(Of AutoScheduleResult) = Task.Run(
+            Async Function() As Task(Of AutoScheduleResult)
+                Await _AutoSchedulerSemaphore.WaitAsync()
+                Try
+                    Dim scheduler As New AutoSchedule(myrLoc, _StationId, Nothing)
+                    Return scheduler.Schedule(New AutoSchedule.AutoScheduleParams(Me, hourUtc, hourUtc, reason, state, Nothing) With {.SilentMode = True})
+                Catch ex As Exception
+                    ReportError("scheduling the log from the audio engine", ex, False)
+                    Return New AutoScheduleResult(False, ex.Message)
+                Finally
+                    _AutoSchedulerSemaphore.Release()
+                End Try
+            End Function)
+        _AutoSchedulingTask = schedulingTask
+        Return schedulingTask
+    End Function
+
+    ''' <summary>
+    ''' Makes sure an AI voice link has its audio: placed against the items around it and
+    ''' rendered once; a render already running is awaited. With no database log the host is
+    ''' asked to render it.
+    ''' </summary>
+    Private Async Function CheckAndRenderAiVoiceLinkAsync(logItem As LogItem, logItems As LogItems) As Task(Of BooleanResult)
+        If logItem Is Nothing OrElse Not logItem.IsAiVoiceLink Then Return BooleanResult.TrueResult
+        Dim voiceLink As New AiVoiceLinkItem(logItem)
+        If voiceLink.Status <> AiVoiceLinkItemStateEnum.DoesntExist AndAlso voiceLink.MediaId <> 0 Then Return BooleanResult.TrueResult
+        Dim log = FullLog
+        If log Is Nothing Then
+            RaiseEvent RequestAiVoiceLinkGeneration(Me, New QaeItemEventArgs(GetQaeItem(logItem.Reference)))
+            Return New BooleanResult(False)
+        End If
+        Dim render As AiRenderTask = _AiRenderTasks.GetOrAdd(logItem.Reference,
+            Function(reference)
+                Return New AiRenderTask With {.LogReference = reference, .RenderTask = Task.Run(
+                    Async Function() As Task(Of Boolean)
+                        log.AutoPlaceAiVoiceLink(logItem, voiceLink, logItems?.ToList())
+                        Dim generated = Await log.GenerateAiVoiceLinkMediaAsync(logItem, voiceLink, Nothing)
+                        Return generated IsNot Nothing AndAlso generated.IsSuccess
+                    End Function)}
+            End Function)
+        Try
+            Return New BooleanResult(Await render.RenderTask)
+        Catch ex As Exception
+            Return New BooleanResult(ex)
+        Finally
+            Dim removed As AiRenderTask = Nothing
+            If render.RenderTask.IsCompleted Then _AiRenderTasks.TryRemove(logItem.Reference, removed)
+        End Try
+    End Function
 
 #End Region
 

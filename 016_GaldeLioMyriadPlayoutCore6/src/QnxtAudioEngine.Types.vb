@@ -92,6 +92,15 @@ Partial Public Class QnxtAudioEngine
         End Function
     End Class
 
+    ''' <summary>
+    ''' What the timing update undoes on an item.
+    ''' </summary>
+    Private Enum ULITChangeTypeEnum
+        None
+        Dropped
+        Trimmed
+    End Enum
+
     Public Enum UpdatingLogItemTimingStatusEnum
         Inactive
         PreFirstWrite

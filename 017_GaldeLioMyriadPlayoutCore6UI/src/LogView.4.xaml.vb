@@ -27,6 +27,21 @@ Partial Public Class LogView
 
 	Private WithEvents _VisibleLogViewItems As LogViewItems
 
+	''' <summary>
+	''' The items the log list shows; Nothing while no log is displayed.
+	''' </summary>
+	Public Property VisibleLogViewItems As LogViewItems
+		Get
+			Return _VisibleLogViewItems
+		End Get
+		Set(value As LogViewItems)
+			If _VisibleLogViewItems IsNot value Then
+				_VisibleLogViewItems = value
+				NotifyPropertyChanged(NameOf(VisibleLogViewItems))
+			End If
+		End Set
+	End Property
+
 #End Region  'Properties to maintain state
 
 #Region " Event Handlers"

@@ -268,4 +268,18 @@ Partial Public Class LogView
 
 #End Region
 
+    ''' <summary>
+    ''' A click on the trash button removes the highlit item, as dropping it there does.
+    ''' </summary>
+    Private Async Sub TrashCanButton_Click(sender As Object, e As RoutedEventArgs) Handles TrashCanButton.Click
+        Dim item = _VisibleLogViewItems?.HighlitItem
+        If item?.LogItem Is Nothing Then Return
+        Dim itemValue = item.LogItem
+        If Not CanDeleteItem(item) Then
+            MessageBox.Show(My.Resources.PlayoutStringResources.YouDoNotHaveCorrectPermissionsToRemoveThisItemFromLogText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            Return
+        End If
+        If Await Me.DeleteItemAsync(item) Then Me.LastTrashedLogItem = itemValue
+    End Sub
+
 End Class

@@ -9,7 +9,6 @@ Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadPlayoutCore6.Localisation
 Imports Telerik.Windows.Controls
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
 Partial Public Class ManageMediaInfoWindow
     Inherits Window
     Implements INotifyPropertyChanged, IDisposable, IViewTileEditable, System.Windows.Markup.IComponentConnector
@@ -291,32 +290,6 @@ Partial Public Class ManageMediaInfoWindow
 #Region "IDisposable"
 
     Private disposedValue As Boolean
-
-#End Region
-
-#Region "Controls"
-
-    ''' <summary>
-    ''' These fields are filled from the XAML through IComponentConnector when the component is
-    ''' initialised, and they are Nothing until then. WithEvents keeps handlers declared with
-    ''' Handles attached to whatever control is assigned.
-    ''' </summary>
-    Friend WithEvents ThisManageMediaInfoWindow As ManageMediaInfoWindow
-    Friend WithEvents EditingArtistsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents ArtistHistoryGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents EditingArtistGroupsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents ImportExportArtistGroupsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents EditingItemTitlesGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents ArtistsGridView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents ArtistGroupsGridView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents ItemTitlesGridView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents EditMediaItemButton As System.Windows.Controls.Button
-    Friend WithEvents RefreshArtistsMediaItemButton As System.Windows.Controls.Button
-    Friend WithEvents ArtistsArtistsGroupsGridView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents AddSelectedArtistToArtistGroupButton As System.Windows.Controls.Button
-    Friend WithEvents ArtistGroupArtistsListBox As Telerik.Windows.Controls.RadListBox
-    Friend WithEvents AddArtistToGroupButton As System.Windows.Controls.Button
-    Friend WithEvents RefreshItemTitlesMediaItemButton As System.Windows.Controls.Button
 
 #End Region
 

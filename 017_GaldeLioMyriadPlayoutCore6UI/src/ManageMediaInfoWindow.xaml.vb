@@ -17,8 +17,6 @@ Imports Telerik.Windows.Controls
 Partial Public Class ManageMediaInfoWindow
     Inherits Window
 
-    Private _contentLoaded As Boolean
-
     ''' <summary>
     ''' Plan for importing one artist group: whether the group is new, the group itself and the
     ''' artists still to be added to it.

@@ -154,147 +154,55 @@ Partial Public Class MediaLibraryView
 
 	' user defined variables
 
-#Region " Ribbon "
+	Private Sub MediaLibraryView_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+		' Bound dates and numbers follow the thread culture rather than en-US.
+		Language = System.Windows.Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
+	End Sub
 
-	Private WithEvents ThisMediaListView As MediaLibraryView
+	Private Sub MediaLibraryView_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles Me.MouseDown
+		Try
+			Focus()
+		Catch expFocus As Exception
+		End Try
+	End Sub
 
 	''' <summary>
-	''' Friend WithEvents lets Handles clauses in this class attach to these controls' events,
-	''' and reassigning a field moves those handlers to the new control.
+	''' Enter in the search fields runs the search, when it can run.
 	''' </summary>
-	Friend WithEvents trRibbonControl As RadRibbonView
+	Private Sub MediaLibraryView_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles Me.PreviewKeyDown
+		If e.Key = Key.Enter AndAlso _ViewModel?.SearchMediaCommand IsNot Nothing AndAlso _ViewModel.SearchMediaCommand.CanExecute() Then
+			_ViewModel.SearchMediaCommand.Execute()
+			e.Handled = True
+		End If
+	End Sub
 
-	Friend WithEvents trHomeTab As RadRibbonTab
+	''' <summary>
+	''' The title and artist boxes ask for suggestions once enough is typed: the names in the
+	''' library that contain the text.
+	''' </summary>
+	Private Async Sub TitleBox_RequestPopulateItems(sender As Object, e As EventArgs) Handles TitleBox.RequestPopulateItems
+		If MyriadDatabaseBasic Is Nothing Then Return
+		TitleBox.ItemsSource = Await MyriadDatabaseBasic.Media.ReadAllItemTitleStringsAsync(TitleBox.SearchText)
+	End Sub
 
-	Friend WithEvents trPlayGroup As RadRibbonGroup
-	Friend WithEvents trAddToGroup As RadRibbonGroup
-	Friend WithEvents trInformationGroup As RadRibbonGroup
-	Friend WithEvents EditGroup As RadRibbonGroup
-	Friend WithEvents trViewGroup As RadRibbonGroup
+	Private Async Sub ArtistBox_RequestPopulateItems(sender As Object, e As EventArgs) Handles ArtistBox.RequestPopulateItems
+		If MyriadDatabaseBasic Is Nothing Then Return
+		ArtistBox.ItemsSource = Await MyriadDatabaseBasic.Media.ReadAllArtistNamesAsync(ArtistBox.SearchText)
+	End Sub
 
-	Friend WithEvents trPlayTab As RadRibbonTab
+	''' <summary>
+	''' The view shows some of the view model's state as its own (CurrentUser, AttributesStationId),
+	''' so their changes are passed on under the same names.
+	''' </summary>
+	Private Sub _ViewModel_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles _ViewModel.PropertyChanged
+		NotifyPropertyChanged(e.PropertyName)
+	End Sub
 
-	Friend WithEvents trAllGroup As RadRibbonGroup
-	Friend WithEvents trHookGroup As RadRibbonGroup
-	Friend WithEvents trPreviewGroup As RadRibbonGroup
-
-	Friend WithEvents trEditTab As RadRibbonTab
-
-	Friend WithEvents trEditGroup As RadRibbonGroup
-	Friend WithEvents trDeleteGroup As RadRibbonGroup
-
-	Friend WithEvents trViewTab As RadRibbonTab
-
-	Friend WithEvents trFiltersGroup As RadRibbonGroup
-	Friend WithEvents trOptionsGroup As RadRibbonGroup
-
-	Friend WithEvents PresetsTab As RadRibbonTab
-	Friend WithEvents PresetsGroup As RadRibbonGroup
-	Friend WithEvents PresetsGallery As RadRibbonGallery
-	Friend WithEvents EditPresetsGroup As RadRibbonGroup
-
-#End Region
-
-#Region " Search Filters "
-
-	Friend WithEvents trSearchTextCombo As RadComboBox
-
-	Friend WithEvents TitleBox As MyriadAutoCompleteBox
-	Friend WithEvents ArtistBox As MyriadAutoCompleteBox
-	Friend WithEvents DescriptionComboBox As RadComboBox
-	Friend WithEvents YearFromUpDown As RadNumericUpDown
-
-	Friend WithEvents ItemTypeComboBox As RadComboBox
-	Friend WithEvents EndingComboBox As RadComboBox
-
-	Friend WithEvents CRTitleComboBox As RadComboBox
-	Friend WithEvents CRPerformerComboBox As RadComboBox
-	Friend WithEvents CRRecordingNoComboBox As RadComboBox
-	Friend WithEvents CRLabelComboBox As RadComboBox
-	Friend WithEvents CRComposerComboBox As RadComboBox
-	Friend WithEvents CRLyricistComboBox As RadComboBox
-	Friend WithEvents CRPublisherComboBox As RadComboBox
-	Friend WithEvents CRPromoterComboBox As RadComboBox
-	Friend WithEvents CRAddressComboBox As RadComboBox
-	Friend WithEvents CRISRCComboBox As RadComboBox
-	Friend WithEvents CRPRSComboBox As RadComboBox
-	Friend WithEvents CRLicenseComboBox As RadComboBox
-	Friend WithEvents CRCustom1ComboBox As RadComboBox
-	Friend WithEvents CRCustom2ComboBox As RadComboBox
-	Friend WithEvents CRCustom3ComboBox As RadComboBox
-	Friend WithEvents CRCustom4ComboBox As RadComboBox
-
-	Friend WithEvents NotesTextBox As RadWatermarkTextBox
-	Friend WithEvents AlbumTitleComboBox As RadComboBox
-
-	Friend WithEvents FiltersTree As RadTreeView
-
-	Friend WithEvents AllItemsTreeViewItem As RadTreeViewItem
-	Friend WithEvents SearchResultsTreeViewItem As RadTreeViewItem
-
-#End Region
-
-#Region " Data Grid "
-
-	Friend WithEvents SearchResultsRadGrid As RadGridView
-	Friend WithEvents GridContextMenu As RadContextMenu
-	Friend WithEvents EquivalentItemTypeMediumDescriptionReport As GridViewDataColumn
-	Friend WithEvents MediaId As GridViewDataColumn
-	Friend WithEvents ExternalReference As GridViewDataColumn
-	Friend WithEvents MostRecentPlay As GridViewDataColumn
-	Friend WithEvents ItemTitle As GridViewDataColumn
-	Friend WithEvents AlbumTitle As GridViewDataColumn
-	Friend WithEvents ItemSubTitle As GridViewDataColumn
-	Friend WithEvents ItemDescription As GridViewDataColumn
-	Friend WithEvents FirstCategoryAttributeName As GridViewDataColumn
-	Friend WithEvents SecondCategoryAttributeName As GridViewDataColumn
-	Friend WithEvents Types As GridViewDataColumn
-	Friend WithEvents Genders As GridViewDataColumn
-	Friend WithEvents Eras As GridViewDataColumn
-	Friend WithEvents Tags As GridViewDataColumn
-	Friend WithEvents EnergyName As GridViewDataColumn
-	Friend WithEvents Energy As GridViewDataColumn
-	Friend WithEvents TempoName As GridViewDataColumn
-	Friend WithEvents Tempo As GridViewDataColumn
-	Friend WithEvents TextureName As GridViewDataColumn
-	Friend WithEvents Texture As GridViewDataColumn
-	Friend WithEvents MoodName As GridViewDataColumn
-	Friend WithEvents Mood As GridViewDataColumn
-	Friend WithEvents BurnoutName As GridViewDataColumn
-	Friend WithEvents Burnout As GridViewDataColumn
-	Friend WithEvents IntroEnd As GridViewDataColumn
-	Friend WithEvents Extro As GridViewDataColumn
-	Friend WithEvents HookLength As GridViewDataColumn
-	Friend WithEvents FirstReleaseYearString As GridViewDataColumn
-	Friend WithEvents Ending As GridViewDataColumn
-	Friend WithEvents CreatedDateTime As GridViewDataColumn
-	Friend WithEvents LastModifiedDateTime As GridViewDataColumn
-	Friend WithEvents StartDateTime As GridViewDataColumn
-	Friend WithEvents EndDateTime As GridViewDataColumn
-	Friend WithEvents DeleteDateTime As GridViewDataColumn
-	Friend WithEvents OriginalMediaLocation As GridViewDataColumn
-	Friend WithEvents OriginalMediaLocationExtension As GridViewDataColumn
-	Friend WithEvents MediaLength As GridViewDataColumn
-	Friend WithEvents CopyrightTitle As GridViewDataColumn
-	Friend WithEvents CopyrightPerformer As GridViewDataColumn
-	Friend WithEvents CopyrightRecordingNumber As GridViewDataColumn
-	Friend WithEvents CopyrightRecordLabel As GridViewDataColumn
-	Friend WithEvents CopyrightISRC As GridViewDataColumn
-	Friend WithEvents CopyrightLicense As GridViewDataColumn
-	Friend WithEvents CopyrightComposer As GridViewDataColumn
-	Friend WithEvents CopyrightLyricist As GridViewDataColumn
-	Friend WithEvents CopyrightPublisher As GridViewDataColumn
-	Friend WithEvents CopyrightPromoter As GridViewDataColumn
-	Friend WithEvents CopyrightAddress As GridViewDataColumn
-	Friend WithEvents CopyrightPRS As GridViewDataColumn
-	Friend WithEvents CopyrightTotalDuration As GridViewDataColumn
-	Friend WithEvents CopyrightMusicDuration As GridViewDataColumn
-	Friend WithEvents CopyrightCustomField1 As GridViewDataColumn
-	Friend WithEvents CopyrightCustomField2 As GridViewDataColumn
-	Friend WithEvents CopyrightCustomField3 As GridViewDataColumn
-	Friend WithEvents CopyrightCustomField4 As GridViewDataColumn
-
-#End Region
-
+	''' <summary>
+	''' A newly selected item is offered to the host for its item information.
+	''' </summary>
+	Private Sub _ViewModel_SelectedMediaItemChangedEvent(sender As MediaLibraryViewModel, selectedItem As MediaItemViewModel) Handles _ViewModel.SelectedMediaItemChangedEvent
+		RaiseEvent DisplayItemInfo(Me, New IViewTileSmartInfoSource.DisplayInfoItemEventArgs(StationId, selectedItem, Qae, StationRecentInfo))
+	End Sub
 
 End Class

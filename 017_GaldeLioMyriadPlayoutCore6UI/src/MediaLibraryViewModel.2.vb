@@ -6,7 +6,6 @@ Imports GaldeLio.Common6.Image
 Imports GaldeLio.Common6.Services
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.HardCoreClient6
-Imports GaldeLio.SmoothStream6
 Imports Prism.Commands
 Imports GaldeLio.Common6.UI.EnumerationExtension
 Imports GaldeLio.MyriadCore6

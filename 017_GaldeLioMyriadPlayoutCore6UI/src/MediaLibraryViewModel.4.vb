@@ -136,6 +136,7 @@ Partial Public Class MediaLibraryViewModel
 
 #Region "SelectedMediaItem"
 
+  Public Delegate Sub SelectedMediaItemChangedEventEventHandler(sender As MediaLibraryViewModel, selectedItem As MediaItemViewModel)
   Public Event SelectedMediaItemChangedEvent As SelectedMediaItemChangedEventEventHandler
 
   Private Sub _SearchResultsMediaItemsViewModel_SelectedMediaItemChanged(sender As MediaItemsViewModel, selectedItem As MediaItemViewModel) Handles _FilteredDisplayItems.SelectedMediaItemChangedEvent

@@ -262,6 +262,18 @@ Partial Public Class AudioPlayer
     Return _CurrentEngine.SetDeviceUid(value, silentMode)
   End Function
 
+  ''' <summary>
+  ''' The name of the output device set through SetDeviceUid, or "" when none is set.
+  ''' </summary>
+  Public ReadOnly Property DeviceName As String
+    Get
+      Dim deviceId = If(_CurrentEngine.DeviceUid, "").Split("|"c)(0)
+      If deviceId = "" Then Return ""
+      Dim device = Smx6.SmxDeviceEnumerator.RenderDevices.FirstOrDefault(Function(d) d.Id.Equals(deviceId))
+      Return If(device?.Name, "")
+    End Get
+  End Property
+
 #End Region
 
 #Region " Open / Cue / Play / Pause / Seek / Close "

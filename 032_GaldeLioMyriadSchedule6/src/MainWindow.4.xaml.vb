@@ -31,7 +31,7 @@ Partial Class MainWindow
     Implements INotifyPropertyChanged
     Implements IDropTarget
     Implements IMainWindow
-    Implements IComponentConnector
+
 
 
 #Region " Fields "

@@ -281,55 +281,6 @@ Partial Class MainWindow
         End Get
     End Property
 
-    Friend WithEvents ThisWindow As MainWindow
-    Friend WithEvents FileMenu As RadMenuItem
-    Friend WithEvents ImportMediaPackMenuItem As RadMenuItem
-    Friend WithEvents LoginMenuItem As RadMenuItem
-    Friend WithEvents LogoutMenu As RadMenuItem
-    Friend WithEvents ChangeStationMenuItem As RadMenuItem
-    Friend WithEvents FileExitMenu As RadMenuItem
-    Friend WithEvents DisplayMediaBrowserMenu As RadMenuItem
-    Friend WithEvents ManageMediaPacketsMenuItem As RadMenuItem
-    Friend WithEvents LiveReadScriptsMenu As RadMenuItem
-    Friend WithEvents OpenLiveReadScriptsFolderMenuItem As RadMenuItem
-    Friend WithEvents StationInformationReportMenuItem As RadMenuItem
-    Friend WithEvents SoftwareLocationInfoMenuItem As RadMenuItem
-    Friend WithEvents SystemDatabaseStatsMenuItem As RadMenuItem
-    Friend WithEvents SystemDatabaseFilesInfoMenuItem As RadMenuItem
-    Friend WithEvents StationMenuItem As RadMenuItem
-    Friend WithEvents SecurityMenu As RadMenuItem
-    Friend WithEvents UserManagementMenuItem As RadMenuItem
-    Friend WithEvents UserHistoryMenuItem As RadMenuItem
-    Friend WithEvents UserSummaryMenuItem As RadMenuItem
-    Friend WithEvents DirectorySettingsMenuItem As RadMenuItem
-    Friend WithEvents SettingsMenu As RadMenuItem
-    Friend WithEvents MediaEngineSettingsMenu As RadMenuItem
-    Friend WithEvents DatabaseSettingsMenu As RadMenuItem
-    Friend WithEvents StationAttributesMenu As RadMenuItem
-    Friend WithEvents MyriadTasksMenu As RadMenuItem
-    Friend WithEvents SplitGroupsMenu As RadMenuItem
-    Friend WithEvents OpenRecycleBinFolderMenuItem As RadMenuItem
-    Friend WithEvents LicenseDetailsMenu As RadMenuItem
-    Friend WithEvents CheckForUpdatesMenuSeparator As RadMenuSeparatorItem
-    Friend WithEvents CheckForUpdatesMenuItem As RadMenuItem
-    Friend WithEvents VersionHistoryMenuItem As RadMenuItem
-    Friend WithEvents AboutMenu As RadMenuItem
-    Friend WithEvents SupportWarningDropDownButton As RadDropDownButton
-    Friend WithEvents DismissSupportWarning2DaysMenuItem As RadMenuItem
-    Friend WithEvents DismissSupportWarning7DaysMenuItem As RadMenuItem
-    Friend WithEvents DismissSupportWarning14DaysMenuItem As RadMenuItem
-    Friend WithEvents DismissSupportWarningMenuItem As RadMenuItem
-    Friend WithEvents MainGrid As System.Windows.Controls.Grid
-    Friend WithEvents ResearchPaneColumn As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents MainButtonsGrid As System.Windows.Controls.Grid
-    Friend WithEvents FastStationSwitcherComboBox As RadComboBox
-    Friend WithEvents OpenSongPacketsButton As RadButton
-    Friend WithEvents OpenLinkPacketsButton As RadButton
-    Friend WithEvents OpenUpdateWizardButton As RadButton
-    Friend WithEvents OpenAdditionalLogViewButton As RadButton
-    Friend WithEvents SinglePlayer As GaldeLio.MyriadDatabaseCore6.UI.MiniMediaPlayerView
-    Friend WithEvents ExpandResearchPaneButton As System.Windows.Controls.Button
-    Friend WithEvents CollapseResearchPaneButton As System.Windows.Controls.Button
-    Friend WithEvents MediaItemResearchView As GaldeLio.MyriadDatabaseCore6.UI.Research.MediaItemResearchView
+    ' The named elements are declared by MainWindow.xaml.
 
 End Class

@@ -135,7 +135,7 @@ Partial Class ScheduleSettingsWindow
         SelectProfileWindow.Show(Me, ProfileDescription.LocationTypeFlags.Local Or ProfileDescription.LocationTypeFlags.SQL, DatabaseResources.EditProfilesText, params)
     End Sub
 
-    Public Sub New(ByVal profileName As String, ByRef flags As DisplaySettingsFlags)
+    Public Sub New(ByVal profileName As String, Optional ByRef flags As DisplaySettingsFlags = DisplaySettingsFlags.Normal)
         InitializeComponent()
 
         Dim newScheduleSettings As New ScheduleSettings

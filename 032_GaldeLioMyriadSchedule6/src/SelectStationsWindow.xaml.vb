@@ -26,7 +26,7 @@ Class SelectStationsWindow
 
   Private Sub RefreshStationsList()
     Dim stationInfoList As New List(Of StationInfo)
-    stationInfoList = Globals.MyriadDatabase.GetStationList("Name", True)
+    stationInfoList = My.Application.MyriadDatabase.GetStationList("Name", True)
 
     ' Cleared first so a refresh does not add duplicate rows.
     LBStations.Items.Clear()

@@ -21,7 +21,7 @@ Imports ___BRGeneral
 
 Partial Class SetupWizard
     Inherits Window
-    Implements INotifyPropertyChanged, IComponentConnector, IStyleConnector
+    Implements INotifyPropertyChanged
 
     ''' <summary>
     ''' Returns False only when the account, playout settings or database open step fails. Later

@@ -73,57 +73,7 @@ Partial Class SetupWizard
 
 #Region " Controls "
 
-    Friend WithEvents ThisSetupWizardWindow As SetupWizard
-    Friend WithEvents SidePanel As System.Windows.Controls.Border
-    Friend WithEvents HeaderPanel As System.Windows.Controls.Border
-    Friend WithEvents ButtonsPanel As System.Windows.Controls.Border
-    Friend WithEvents HelpButton As System.Windows.Controls.Button
-    Friend WithEvents CancelButton As System.Windows.Controls.Button
-    Friend WithEvents FinishButton As System.Windows.Controls.Button
-    Friend WithEvents NextButton As System.Windows.Controls.Button
-    Friend WithEvents BackButton As System.Windows.Controls.Button
-    Friend WithEvents SetupTypePageBorder As System.Windows.Controls.Border
-    Friend WithEvents ImportSettingsRadioButton As System.Windows.Controls.RadioButton
-    Friend WithEvents QuickSetupRadioButton As System.Windows.Controls.RadioButton
-    Friend WithEvents NormalSetupRadioButton As System.Windows.Controls.RadioButton
-    Friend WithEvents MetricsPolicyHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents EntryPageBorder As System.Windows.Controls.Border
-    Friend WithEvents ImportSettingsPageBorder As System.Windows.Controls.Border
-    Friend WithEvents QuickSetupPageBorder As System.Windows.Controls.Border
-    Friend WithEvents QuickSetupManualLocationCheckbox As System.Windows.Controls.CheckBox
-    Friend WithEvents NormalSetupPageBorder As System.Windows.Controls.Border
-    Friend WithEvents NewsStationInfoPageBorder As System.Windows.Controls.Border
-    Friend WithEvents StationNameTextField As Telerik.Windows.Controls.RadWatermarkTextBox
-    Friend WithEvents ChooseDatabasePageBorder As System.Windows.Controls.Border
-    Friend WithEvents SetupInProgressPageBorder As System.Windows.Controls.Border
-    Friend WithEvents LicensePageBorder As System.Windows.Controls.Border
-    Friend WithEvents InstallLicenseButton As System.Windows.Controls.Button
-    Friend WithEvents UseEvalLicenseButton As System.Windows.Controls.Button
-    Friend WithEvents StationEnablerPageBorder As System.Windows.Controls.Border
-    Friend WithEvents ManageStationEnablerButton As System.Windows.Controls.Button
-    Friend WithEvents ScheduleProPageBorder As System.Windows.Controls.Border
-    Friend WithEvents ScheduleWithPlayoutButton As Telerik.Windows.Controls.RadRadioButton
-    Friend WithEvents ScheduleWithThirdPartyButton As Telerik.Windows.Controls.RadRadioButton
-    Friend WithEvents ScheduleProStationExportsPageBorder As System.Windows.Controls.Border
-    Friend WithEvents FilePathPicker As Telerik.Windows.Controls.RadFilePathPicker
-    Friend WithEvents OptionsPageBorder As System.Windows.Controls.Border
-    Friend WithEvents CategorisationPageBorder As System.Windows.Controls.Border
-    Friend WithEvents CategoriseByRotationButton As Telerik.Windows.Controls.RadRadioButton
-    Friend WithEvents CategoriseByGenreButton As Telerik.Windows.Controls.RadRadioButton
-    Friend WithEvents ImportCategoriesFromMusic1Button As Telerik.Windows.Controls.RadRadioButton
-    Friend WithEvents ImportCategoriesFromIxdeLinButton As Telerik.Windows.Controls.RadRadioButton
-    Friend WithEvents FinalOptionsPageBorder As System.Windows.Controls.Border
-    Friend WithEvents LastPagePlayoutBorder As System.Windows.Controls.Border
-    Friend WithEvents MediaWallHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents MediaLibraryHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents SmartInfoHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents ScheduleHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents AIVoiceLinksHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents LastPageScheduleBorder As System.Windows.Controls.Border
-    Friend WithEvents ScheduleMediaWallHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents ScheduleMediaLibraryHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents ScheduleSmartInfoHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents ScheduleAnalysisHyperlink As System.Windows.Documents.Hyperlink
+    ' The named elements are declared by SetupWizard.xaml.
 
 #End Region
 

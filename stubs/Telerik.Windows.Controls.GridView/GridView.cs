@@ -1,6 +1,7 @@
 // Stands in for the grid of Telerik UI for WPF (RadGridView, its columns, rows and event arguments),
 // which the package registry does not serve. RadGridView derives from WPF's DataGrid; its columns show
 // DataMemberBinding or their CellTemplate; sort and group descriptors go to the items' view.
+using System.Collections.Specialized;
 using System;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -93,8 +94,36 @@ namespace Telerik.Windows.Controls
         }
     }
 
+    // The grid's items with a public CollectionChanged, as the code listens to it; the rest is
+    // WPF's item collection.
+    public class DataItemCollection : System.Collections.IEnumerable
+    {
+        private readonly ItemCollection _items;
+
+        internal DataItemCollection(ItemCollection items) { _items = items; }
+
+        public event NotifyCollectionChangedEventHandler CollectionChanged
+        {
+            add { ((INotifyCollectionChanged)_items).CollectionChanged += value; }
+            remove { ((INotifyCollectionChanged)_items).CollectionChanged -= value; }
+        }
+
+        public int Count => _items.Count;
+        public object this[int index] => _items[index];
+        public int IndexOf(object item) => _items.IndexOf(item);
+        public bool Contains(object item) => _items.Contains(item);
+        public void Refresh() => _items.Refresh();
+        public SortDescriptionCollection SortDescriptions => _items.SortDescriptions;
+        public Predicate<object> Filter { get => _items.Filter; set => _items.Filter = value; }
+        public System.Collections.IEnumerator GetEnumerator() => ((System.Collections.IEnumerable)_items).GetEnumerator();
+    }
+
     public class RadGridView : DataGrid
     {
+        private DataItemCollection _dataItems;
+
+        public new DataItemCollection Items => _dataItems ?? (_dataItems = new DataItemCollection(base.Items));
+
         public static readonly DependencyProperty IsBusyProperty = DependencyProperty.Register(
             nameof(IsBusy), typeof(bool), typeof(RadGridView), new PropertyMetadata(false, (d, e) => ((FrameworkElement)d).Cursor = (bool)e.NewValue ? System.Windows.Input.Cursors.Wait : null));
         public static readonly DependencyProperty ShowGroupPanelProperty = DependencyProperty.Register(
@@ -240,7 +269,7 @@ namespace Telerik.Windows.Controls
         // The descriptors become the sort and group descriptions of the items' view.
         private void ApplyDescriptors()
         {
-            var view = Items;
+            var view = base.Items;
             using (view.DeferRefresh())
             {
                 view.SortDescriptions.Clear();

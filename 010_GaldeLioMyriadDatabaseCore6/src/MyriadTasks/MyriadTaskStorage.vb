@@ -5,7 +5,6 @@ Imports System.Xml
 Imports GaldeLio.Common6
 Imports GaldeLio.Common6.BooleanResult
 Imports GaldeLio.Common6.IntegerResult
-Imports GaldeLio.Common6.ObjectResult
 Imports GaldeLio.MyriadCore6.CoreClasses
 Imports GaldeLio.MyriadCore6.Connections
 Imports GaldeLio.MyriadDatabaseCore6.Connections

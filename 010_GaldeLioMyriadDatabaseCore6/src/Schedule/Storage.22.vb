@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports GaldeLio.Common6
 Imports System.ComponentModel
 Imports GaldeLio.Directory6
-Imports Scheduler
+Imports GaldeLio.MyriadDatabaseCore6.Schedule.Scheduler
 Imports GaldeLio.Multimedia6
 Imports GaldeLio.Multimedia6.Imaging6
 Imports System.Transactions

@@ -141,7 +141,7 @@ Namespace Hardware
 #Region "UI"
 
         Public Overrides Function ToString() As String
-            Return String.Format(My.Resources.FavouritesResources.Favourite01Text,
+            Return String.Format(MyriadDatabaseCore6.My.Resources.FavouritesResources.Favourite01Text,
                                  Me.FavouriteIndex,
                                  EnumDescription(Me.Display))
         End Function

@@ -441,6 +441,22 @@ Public MustInherit Class SplitPlayerBase
 
   Public MustOverride Function DumpAllSplitGroupsAsync() As Task(Of Boolean)
 
+  ''' <summary>
+  ''' Runs the group action the params name: cue, play or dump.
+  ''' </summary>
+  Public Function QueueSplitGroupAsync(params As SplitGroupActionEventArgs) As Task(Of Boolean)
+    Select Case params.ActionType
+      Case SplitActionEventArgsBase.ActionTypeEnum.Cue
+        Return CueSplitGroupAsync(params)
+      Case SplitActionEventArgsBase.ActionTypeEnum.Play
+        Return PlaySplitGroupAsync(params)
+      Case SplitActionEventArgsBase.ActionTypeEnum.Dump
+        Return DumpSplitGroupAsync(params)
+      Case Else
+        Return DumpAllSplitGroupsAsync()
+    End Select
+  End Function
+
   Public MustOverride Function PlaySplitBreakAsync(breakDateUtc As Date, reference As Integer) As Task(Of Boolean)
   Public MustOverride Function CueSplitBreakAsync(breakDateUtc As Date, reference As Integer) As Task(Of Boolean)
   Public MustOverride Function DumpSplitBreakAsync(breakDateUtc As Date, reference As Integer) As Task(Of Boolean)

@@ -91,4 +91,13 @@ Namespace My
             End Set
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.GaldeLio.MyriadSchedule6.My.MySettings
+            Get
+                Return Global.GaldeLio.MyriadSchedule6.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -45,6 +45,10 @@ Namespace Global.GaldeLio.Licensing6
         Public Property LicenseType As LicenseTypeEnum = LicenseTypeEnum.None
         Public Property PSQUID As String
         Public Property SuppressSupportExpiredWarningUntilUtc As DateTime?
+        ''' <summary>
+        ''' The evaluation period, as the evaluation dialog shows it.
+        ''' </summary>
+        Public Property TrialDays As Integer = 30
 
         Public ReadOnly Property HasAuthenticatedLicense As Boolean
             Get
@@ -102,7 +106,7 @@ Namespace Global.GaldeLio.Licensing6
                 End If
 
                 Dim monitor = GetEvaluationLicense(silentMode)
-                If monitor IsNot Nothing AndAlso Not monitor.Invalid Then
+                If monitor IsNot Nothing AndAlso Not monitor.Invalid AndAlso monitor.DaysInUse <= TrialDays Then
                     LicenseType = LicenseTypeEnum.EvaluationLicense
                     Return True
                 End If

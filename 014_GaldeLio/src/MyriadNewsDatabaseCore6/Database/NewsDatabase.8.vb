@@ -45,7 +45,7 @@ Namespace MyriadNewsDatabaseCore6.Database
 
 #Region " RSS/Twitter "
 
-		Public Async Function WriteTwitterRssLastUpdatesAsync(items As List(Of TwitterRssInfo)) As Task Implements INewsDatabase.WriteTwitterRssLastUpdatesAsync
+		Public Async Function WriteTwitterRssLastUpdatesAsync(items As List(Of TwitterRssInfo)) As Task
 #If DEBUG Then
 			BRDebug.EnterMethod()
 #End If

@@ -5,6 +5,7 @@ Imports System.Xml.Linq
 Imports GaldeLio.Common6
 Imports GaldeLio.Common6.Metrics
 Imports GaldeLio.Directory6
+Imports Category = GaldeLio.MyriadDatabaseCore6.News.Database.Category
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.News.Database
 Imports GaldeLio.MyriadDatabaseCore6.News.Enums
@@ -19,6 +20,7 @@ Namespace MyriadNewsDatabaseCore6.Database
    Partial Public Class NewsDatabase
       Implements INotifyPropertyChanged
       Implements INewsDatabase
+      Implements IDatabaseConnection
 
       Private Const ROOT_CATEGORY_DESC As String = "##!##CATROOT##!##"
 
@@ -144,7 +146,7 @@ Namespace MyriadNewsDatabaseCore6.Database
       ''' <summary>
       ''' Gets a new unique category reference number based on the category being placed either at the root level or under an existing category
       ''' </summary>
-      Public Function GetNewCategoryReference(catType As CategoryTypeEnum, newCategory As Category, rootCategories As List(Of Category)) As Integer Implements INewsDatabase.GetNewCategoryReference
+      Public Function GetNewCategoryReference(catType As CategoryTypeEnum, newCategory As Category, rootCategories As List(Of Category)) As Integer
          Dim newRef As Integer
          Dim allReferences As New List(Of Integer)
          If catType = CategoryTypeEnum.Story Then

@@ -17,7 +17,7 @@ Public Class AudioSourceFiles
         Await Task.CompletedTask
     End Function
 
-    Public Overrides Async Function GetNewAudioFilesAsync(source As NewsSource, stories As List(Of Stories.Story), cancellationToken As Threading.CancellationToken) As Task
+    Public Overrides Async Function GetNewAudioFilesAsync(source As NewsSource, stories As List(Of MyriadDatabaseCore6.News.Stories.Story), cancellationToken As Threading.CancellationToken) As Task
         ' Completes immediately and does not touch stories.
         Await Task.CompletedTask
     End Function

@@ -102,7 +102,7 @@ Partial Public Class PlayoutManagerClient
         End If
 
         Try
-            BooleanResult = Await _HubProxy.Invoke(Of BooleanResult)(NameOf(IPlayoutManagerHub.SetCurrentAndNextLogItems), currentItems, True)
+            BooleanResult = Await _HubProxy.Invoke(Of BooleanResult)(NameOf(IPlayoutManager.SetCurrentAndNextLogItems), currentItems, True)
             Return BooleanResult
         Catch ex As Exception
             ' Hub errors are reported and returned as a failed result, so this method does not
@@ -123,7 +123,7 @@ Partial Public Class PlayoutManagerClient
         End If
 
         Try
-            BooleanResult = Await _HubProxy.Invoke(Of BooleanResult)(NameOf(IPlayoutManagerHub.SetCurrentShowInformation), info)
+            BooleanResult = Await _HubProxy.Invoke(Of BooleanResult)(NameOf(IPlayoutManager.SetCurrentShowInformation), info)
             Return BooleanResult
         Catch ex As Exception
             Dim FailMessage As String = ___BRDebug.ReportError("Sending show information", ex, True, False)
@@ -145,7 +145,7 @@ Partial Public Class PlayoutManagerClient
         End If
 
         Try
-            BooleanResult = Await _HubProxy.Invoke(Of BooleanResult)(NameOf(IPlayoutManagerHub.SendSocialMessage), reference, message, source)
+            BooleanResult = Await _HubProxy.Invoke(Of BooleanResult)(NameOf(IPlayoutManager.SendSocialMessage), reference, message, source)
             Return BooleanResult
         Catch ex As Exception
             Dim FailMessage As String = ___BRDebug.ReportError("Sending Social Media Message", ex, True, False)
