@@ -224,6 +224,18 @@ Public Class DirectoryPermissions
     Public Property CanEditUsersAnywhere As Boolean
     Public Property CanViewUserHistory As Boolean
 
+    ''' <summary>
+    ''' What the contact list's menus ask: anyone who sees the list may open, print and export a
+    ''' contact; copying one into a new contact needs the right to edit contacts.
+    ''' </summary>
+    Public ReadOnly Property CanOpenContact As Boolean = True
+    Public ReadOnly Property CanPrintContacts As Boolean = True
+    Public ReadOnly Property CanAddContacts As Boolean
+        Get
+            Return CanEditContacts
+        End Get
+    End Property
+
     Public Sub SyncFromPermissions(permissions As PermissionsList)
         If permissions Is Nothing Then Exit Sub
         CanEditDirectorySettings = permissions.GetPermissionData(Of Boolean)(APP_AREA_ID, PermissionIdsEnum.CanEditDirectorySettings, False)

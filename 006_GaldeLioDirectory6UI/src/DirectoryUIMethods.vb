@@ -6,7 +6,7 @@ Imports GaldeLio.Directory6.UI.SecurityUi
 ''' The Directory's dialogs as the programs call them: login, change of password, one-time PIN
 ''' and history.
 ''' </summary>
-Public Class DirectoryUIMethods
+Partial Public Class DirectoryUIMethods
 
     ''' <summary>
     ''' Logs a user in: the Windows user without a password when automatic login is allowed for

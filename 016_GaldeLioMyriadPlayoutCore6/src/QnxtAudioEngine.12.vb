@@ -1,6 +1,5 @@
 Imports GaldeLio.Common6.ProcessApplication
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadDatabaseCore6.ILog
 Imports GaldeLio.MyriadDatabaseCore6.ILog.LogRefs
 Imports GaldeLio.MyriadDatabaseCore6.SimpleLogVersionCollectionScheduler
 Imports GaldeLio.MyriadDatabaseCore6.SimpleMindscapeScheduler

@@ -83,12 +83,10 @@ Partial Class MainWindow
         Return True
     End Function
 
-    Public Property PlayoutSettingsCommand As DelegateCommand(Of MainWindow)
 
 #End Region
 
 #Region " Media Engine Settings "
-    Public Property MediaEngineSettingsCommand As DelegateCommand(Of MainWindow)
 
     Private Function CanExecuteEditMediaEngineSettings() As Boolean
         Dim b As Boolean = True

@@ -66,9 +66,12 @@ Partial Friend Class MainWindow
     ''' different windows.
     ''' </summary>
     Public ReadOnly Property CheckForUpdatesCommand As Prism.Commands.DelegateCommand
+        Get
+            Return _CheckForUpdatesCommand
+        End Get
+    End Property
 
     ' Temporary store of services playing tasks
-    Public ReadOnly Property ActiveTasks As ActiveTasks
 
     Public Property IsDemoPackBarVisible As Boolean
         Get
@@ -85,12 +88,20 @@ Partial Friend Class MainWindow
     End Property
 
     Public ReadOnly Property HideDemoPackBarCommand As Prism.Commands.DelegateCommand
+        Get
+            Return _HideDemoPackBarCommand
+        End Get
+    End Property
 
     Private Sub HideDemoPackBar()
         IsDemoPackBarVisible = False
     End Sub
 
     Public ReadOnly Property NeverShowDemoBarCommand As Prism.Commands.DelegateCommand
+        Get
+            Return _NeverShowDemoBarCommand
+        End Get
+    End Property
 
     Private Sub NeverShowDemoBar()
         ' The message is shown first so the user learns where the download remains available
@@ -108,6 +119,10 @@ Partial Friend Class MainWindow
     End Sub
 
     Public ReadOnly Property DownloadDemoPackCommand As Prism.Commands.DelegateCommand
+        Get
+            Return _DownloadDemoPackCommand
+        End Get
+    End Property
 
     Public Property LiveReadScripts As List(Of MyriadDatabaseBase.LiveReadScriptInfo)
         Get
@@ -151,6 +166,10 @@ Partial Friend Class MainWindow
     End Sub
 
     Public ReadOnly Property ShowLiveReadScriptCommand As Prism.Commands.DelegateCommand(Of MyriadDatabaseBase.LiveReadScriptInfo)
+        Get
+            Return _ShowLiveReadScriptCommand
+        End Get
+    End Property
 
     Private Sub ExecuteShowLiveReadScript(arg As MyriadDatabaseBase.LiveReadScriptInfo)
         If arg IsNot Nothing Then
@@ -213,6 +232,10 @@ Partial Friend Class MainWindow
     End Sub
 
     Public ReadOnly Property AddNewSongCommand As Prism.Commands.DelegateCommand(Of ActiveStationInfo)
+        Get
+            Return _AddNewSongCommand
+        End Get
+    End Property
 
     ''' <summary>
     ''' The add commands stay disabled until a station is passed as the command parameter.
@@ -223,10 +246,22 @@ Partial Friend Class MainWindow
     End Function
 
     Public ReadOnly Property AddNewLinkCommand As Prism.Commands.DelegateCommand(Of ActiveStationInfo)
+        Get
+            Return _AddNewLinkCommand
+        End Get
+    End Property
 
     Public ReadOnly Property AddNewAdvertCommand As Prism.Commands.DelegateCommand(Of ActiveStationInfo)
+        Get
+            Return _AddNewAdvertCommand
+        End Get
+    End Property
 
     Public ReadOnly Property ShowSongCategoryDecksCommand As Prism.Commands.DelegateCommand(Of ActiveStationInfo)
+        Get
+            Return _ShowSongCategoryDecksCommand
+        End Get
+    End Property
 
     Private Function CanShowCategoryDecks(station As ActiveStationInfo) As Boolean
         Return StationManagement.CanShowCategoryDecks(station)
@@ -248,6 +283,10 @@ Partial Friend Class MainWindow
     End Sub
 
     Public ReadOnly Property ShowLinkCategoryDecksCommand As Prism.Commands.DelegateCommand(Of ActiveStationInfo)
+        Get
+            Return _ShowLinkCategoryDecksCommand
+        End Get
+    End Property
 
     Private Sub ShowLinkCategoryDecks(station As ActiveStationInfo)
         Dim callerType = GetDelegateCommandCallerType(New StackTrace)

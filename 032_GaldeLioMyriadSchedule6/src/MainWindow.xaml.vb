@@ -35,6 +35,10 @@ Partial Class MainWindow
     Implements IMainWindow
 
     Public ReadOnly Property WindowWatcher As WindowWatcher Implements IMainWindow.WindowWatcher
+        Get
+            Return _WindowWatcher
+        End Get
+    End Property
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
@@ -273,11 +277,6 @@ Partial Class MainWindow
         Get
             ' This is the one application-wide directory database, not a per-window copy.
             Return My.Application.DirectoryDatabase
-        End Get
-    End Property
-    Public ReadOnly Property CurrentUser As MyriadUser Implements IMainWindow.CurrentUser
-        Get
-            Return _CurrentUser
         End Get
     End Property
 

@@ -499,7 +499,7 @@ Partial Class ScheduleSettingsWindow
     ''' These numbers are written to the registry as they stand. Renumbering them changes the
     ''' meaning of values already stored.
     ''' </summary>
-    Friend Enum DebugModeEnum
+    Public Enum DebugModeEnum
         Off = 0
         Normal = 5
         Maximum = 10

@@ -65,7 +65,7 @@ Class SelectStationsWindow
   End Sub
 End Class
 
-Friend Class SelectedStationInfo
+Public Class SelectedStationInfo
 
 
   Public Property StationInfo As StationInfo

@@ -50,7 +50,7 @@ namespace Dropbox.Api
         public Files.Routes.FilesUserRoutes Files { get; }
 
         /// <summary>The path root the client resolves paths against (Nothing: the user's own space).</summary>
-        public PathRoot PathRoot { get; private set; }
+        internal PathRoot PathRoot { get; private set; }
 
         /// <summary>A client like this one whose paths resolve against the given root.</summary>
         public DropboxClient WithPathRoot(PathRoot pathRoot)

@@ -22,7 +22,7 @@ namespace ElevenLabs
             TextToSpeechEndpoint = new TextToSpeechEndpoint(this);
         }
 
-        public string ApiKey { get; }
+        internal string ApiKey { get; }
 
         public ModelsEndpoint ModelsEndpoint { get; }
 

@@ -69,7 +69,7 @@ Public Class ContactCollectionView
     Private Sub ContactCollectionView_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' Without this, WPF formats bound dates and numbers as en-US whatever the thread culture
         ' is.
-        Language = System.Windows.Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Language = System.Windows.Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
         ' Values set from XAML or a binding go through SetValue directly and skip the ViewDocking
         ' setter. The layout is therefore also applied here, once the control has loaded.
         UpdateDockingLayout()

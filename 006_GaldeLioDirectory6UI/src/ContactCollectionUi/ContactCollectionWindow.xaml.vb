@@ -118,7 +118,7 @@ Partial Public Class ContactCollectionWindow
 	''' <summary>
 	''' Passes on the view's sender unchanged, so the host sees the view as the source.
 	''' </summary>
-	Private Sub ContactsView_ContactDoubleClicked(ByVal sender As Object, ByVal e As DirectoryEventArgs)
+	Private Sub ContactsView_ContactDoubleClicked(ByVal sender As Object, ByVal e As DirectoryEventArgs) Handles TheContactCollectionView.ContactDoubleClicked
 		RaiseEvent ContactDoubleClicked(sender, e)
 	End Sub
 
@@ -130,11 +130,11 @@ Partial Public Class ContactCollectionWindow
 		End If
 	End Sub
 
-	Private Sub ContactCollectionView_OpenContact(sender As Object, e As DirectoryEventArgs)
+	Private Sub ContactCollectionView_OpenContact(sender As Object, e As DirectoryEventArgs) Handles TheContactCollectionView.OpenContact
 		RaiseEvent OpenContact(sender, e)
 	End Sub
 
-	Private Sub ContactCollectionView_OpenNewContact(ByVal sender As System.Object, ByVal e As GaldeLio.Directory6.UI.DirectoryEventArgs)
+	Private Sub ContactCollectionView_OpenNewContact(ByVal sender As System.Object, ByVal e As GaldeLio.Directory6.UI.DirectoryEventArgs) Handles TheContactCollectionView.OpenNewContact
 		RaiseEvent OpenNewContact(sender, e)
 	End Sub
 

@@ -5,7 +5,6 @@ Imports GaldeLio.MyriadCore6.CoreClasses
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.Adverts
 Imports GaldeLio.MyriadDatabaseCore6.FutureMoves
-Imports GaldeLio.MyriadDatabaseCore6.ILog
 Imports GaldeLio.MyriadDatabaseCore6.Media
 Imports GaldeLio.MyriadDatabaseCore6.Schedule
 Imports GaldeLio.MyriadDatabaseCore6.Schedule.Rules
@@ -306,7 +305,7 @@ Namespace Replication
         ''' <summary>
         ''' Both bounds are hour dates passed as UTC, going by the parameter names.
         ''' </summary>
-        Function ReadLogHourStartItemsAsync(stationId As Integer, startHourUtc As Date, endHourUtc As Date) As Task(Of ObjectResult(Of List(Of HourStartItem)))
+        Function ReadLogHourStartItemsAsync(stationId As Integer, startHourUtc As Date, endHourUtc As Date) As Task(Of ObjectResult(Of List(Of ILog.HourStartItem)))
 
         '02/02/2014 - add an extra parameter, additionalWhereSQL so we can select certain column values
         Function ReadLogItemsFromSequenceAsync(stationId As Integer, startSequence As LogItemSequence, endSequence As LogItemSequence, additionalInfo As LogItemAdditionalInfoEnum, additionalWhereSQL As String) As Task(Of ObjectResult(Of LogItems))

@@ -1,7 +1,6 @@
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadDatabaseCore6.ILog
 Imports GaldeLio.MyriadDatabaseCore6.MyriadLog
 Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports GaldeLio.MyriadPlayoutCore6.Connections.RES
@@ -30,9 +29,9 @@ Partial Public Class MyriadDatabaseReplicationPartner
         ' Nothing means the station has no shared playout log, which is reported as a failure
         ' naming the station id.
         Dim log = Me.MyriadDatabase.GetSharedPlayoutLog(stationId, True)
-        If log Is Nothing Then Return New ObjectResult(Of List(Of HourStartItem)) With {.FailMessage = String.Format(PlayoutStringResources.Station0CouldNotBeFoundText, stationId)}
+        If log Is Nothing Then Return New ObjectResult(Of List(Of ILog.HourStartItem)) With {.FailMessage = String.Format(PlayoutStringResources.Station0CouldNotBeFoundText, stationId)}
         Dim result = Await log.ReadHourStartItemsAsync(startHourUtc, endHourUtc, CancellationToken.None, True)
-        Return New ObjectResult(Of List(Of HourStartItem))(result)
+        Return New ObjectResult(Of List(Of ILog.HourStartItem))(result)
     End Function
 
     Public Async Function ReadLogItemsFromSequenceAsync(stationId As Integer, startSequence As LogItemSequence, endSequence As LogItemSequence, additionalInfo As LogItemAdditionalInfoEnum, additionalWhereSQL As String) As Task(Of ObjectResult(Of LogItems)) Implements IReplicationPartner.ReadLogItemsFromSequenceAsync

@@ -3,7 +3,6 @@ Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.Schedule
 Imports GaldeLio.MyriadDatabaseCore6.Schedule.Storage
-Imports GaldeLio.MyriadDatabaseCore6.ILog
 
 Namespace Replication
 Partial Public Class ResReplicationPartner
@@ -38,7 +37,7 @@ Partial Public Class ResReplicationPartner
     ''' The hour bounds are passed on as given. This method does not convert them to UTC or check
     ''' that the start comes before the end.
     ''' </summary>
-    Public Async Function ReadLogHourStartItemsAsync(stationId As Integer, startHourUtc As Date, endHourUtc As Date) As Task(Of ObjectResult(Of List(Of HourStartItem))) Implements IReplicationPartner.ReadLogHourStartItemsAsync
+    Public Async Function ReadLogHourStartItemsAsync(stationId As Integer, startHourUtc As Date, endHourUtc As Date) As Task(Of ObjectResult(Of List(Of ILog.HourStartItem))) Implements IReplicationPartner.ReadLogHourStartItemsAsync
         Return Await _ResClient.ReadLogHourStartItemsAsync(stationId, startHourUtc, endHourUtc)
     End Function
 

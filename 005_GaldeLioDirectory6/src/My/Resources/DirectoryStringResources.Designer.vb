@@ -1764,6 +1764,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Public Shared ReadOnly Property PromptMenuText() As String
+            Get
+                Return ResourceManager.GetString("PromptMenuText", resourceCulture)
+            End Get
+        End Property
+
         Public Shared ReadOnly Property OTPIsRequiredText() As String
             Get
                 Return ResourceManager.GetString("OTPIsRequiredText", resourceCulture)

@@ -17,7 +17,7 @@ Namespace MyriadNewsDatabaseCore6.Database
         ''' Saves the categories under the bulletin category type and passes the result back
         ''' unchanged.
         ''' </summary>
-        Public Async Function WriteBulletinCategoriesAsync(categories As List(Of Category)) As Task(Of BooleanResult)
+        Public Async Function WriteBulletinCategoriesAsync(categories As List(Of Category)) As Task(Of BooleanResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.WriteBulletinCategoriesAsync
             Return Await WriteCategoriesAsync(CategoryTypeEnum.Bulletin, categories)
         End Function
 

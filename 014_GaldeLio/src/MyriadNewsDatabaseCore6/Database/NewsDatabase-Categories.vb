@@ -72,7 +72,7 @@ Partial Public Class NewsDatabase : Implements INotifyPropertyChanged, INewsData
     ''' <summary>
     ''' Get a dictionary of the category icons
     ''' </summary>
-    Public Async Function GetCategoryIcons() As Task(Of ObjectResult(Of Dictionary(Of String, Byte())))
+    Public Async Function GetCategoryIcons() As Task(Of ObjectResult(Of Dictionary(Of String, Byte()))) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.GetCategoryIcons
 
         ' Completes synchronously; this only satisfies the Async signature.
         Await Task.CompletedTask

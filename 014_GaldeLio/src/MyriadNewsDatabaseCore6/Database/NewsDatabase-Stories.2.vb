@@ -15,7 +15,7 @@ Imports HtmlAgilityPack
 Namespace MyriadNewsDatabaseCore6.Database
   Partial Public Class NewsDatabase
 
-    Public Async Function WriteStoryAsync(ByVal story As Story, ByVal updateMediaItems As Boolean) As Task(Of IntegerResult)
+    Public Async Function WriteStoryAsync(ByVal story As Story, ByVal updateMediaItems As Boolean) As Task(Of IntegerResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.WriteStoryAsync
       EnterMethod2()
 
       Try

@@ -5,6 +5,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.ServiceModel.Channels
 Imports GaldeLio.Common6
+Imports DebugMode = GaldeLio.Common6.___BRDebug
 Imports GaldeLio.Common6.MediaDirectoryMethods
 Imports GaldeLio.Common6.StringManipulation
 Imports GaldeLio.MyriadDatabaseCore6.Media

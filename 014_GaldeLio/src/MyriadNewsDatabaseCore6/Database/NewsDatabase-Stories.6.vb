@@ -18,7 +18,7 @@ Namespace MyriadNewsDatabaseCore6.Database
 
 #Region "Methods"
 
-        Public Async Function DeleteStoryAsync(reference As Integer) As Task(Of BooleanResult)
+        Public Async Function DeleteStoryAsync(reference As Integer) As Task(Of BooleanResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.DeleteStoryAsync
 
             Dbg.EnterMethod($"Reference: {reference}")
 
@@ -145,7 +145,7 @@ Namespace MyriadNewsDatabaseCore6.Database
 
         End Function
 
-        Public Async Function ReadTotalNumberStoriesAsync() As Task(Of IntegerResult)
+        Public Async Function ReadTotalNumberStoriesAsync() As Task(Of IntegerResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.ReadTotalNumberStoriesAsync
 
             Dbg.EnterMethod()
 

@@ -24,7 +24,7 @@ Partial Public Class NewsDatabase
     Implements INotifyPropertyChanged, INewsDatabase
 
 
-    Public Async Function PublishNewsStoryToSendToAsync(storyReference As Integer, sendToLocationId As Integer, params As SendToParams) As Task(Of BooleanResult)
+    Public Async Function PublishNewsStoryToSendToAsync(storyReference As Integer, sendToLocationId As Integer, params As SendToParams) As Task(Of BooleanResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.PublishNewsStoryToSendToAsync
         ' A missing params object becomes defaults so the logging and the Publish section can read
         ' its members without a null check.
         If params Is Nothing Then params = New SendToParams
@@ -154,7 +154,7 @@ Partial Public Class NewsDatabase
         End Select
     End Function
 
-    Public Async Function ReadSendToLocationImageAsync(sendToLocationId As Integer) As Task(Of ObjectResult(Of Byte()))
+    Public Async Function ReadSendToLocationImageAsync(sendToLocationId As Integer) As Task(Of ObjectResult(Of Byte())) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.ReadSendToLocationImageAsync
         ' A missing location list gives the same "not found" result as an unknown id.
         Dim location = DatabaseSettings.SendToLocations?.Where(Function(x) x.LocationId = sendToLocationId).FirstOrDefault
         If location Is Nothing Then

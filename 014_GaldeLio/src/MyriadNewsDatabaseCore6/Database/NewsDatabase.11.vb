@@ -15,7 +15,7 @@ Partial Public Class NewsDatabase
 
 #Region " Write "
 
-    Public Async Function WriteBulletinAsync(bulletin As MyriadDatabaseCore6.News.Bulletins.Bulletin) As Task(Of IntegerResult)
+    Public Async Function WriteBulletinAsync(bulletin As MyriadDatabaseCore6.News.Bulletins.Bulletin) As Task(Of IntegerResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.WriteBulletinAsync
         ' A null bulletin is reported through the result with value 0 rather than thrown.
         If bulletin Is Nothing Then Return New IntegerResult(0, New ArgumentNullException(NameOf(bulletin)))
 

@@ -150,7 +150,7 @@ Partial Public Class NewsDatabase : Implements INotifyPropertyChanged, INewsData
         Return feeds
     End Function
 
-    Public Async Function ReadDestinationsAsync() As Task(Of ObjectResult(Of List(Of Category)))
+    Public Async Function ReadDestinationsAsync() As Task(Of ObjectResult(Of List(Of Category))) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.ReadDestinationsAsync
 
         Return Await ReadCategoriesAsync(CategoryTypeEnum.Destination)
 

@@ -14,7 +14,7 @@ Partial Public Class NewsDatabase
 
 #Region "Public Methods"
 
-	Public Async Function GetNewDbConnectionAsync() As Task(Of SqlConnection)
+	Public Async Function GetNewDbConnectionAsync() As Task(Of SqlConnection) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.GetNewDbConnectionAsync
 		Try
 			Dim conn As New SqlConnection(_DatabaseConnectionString)
 

@@ -2,6 +2,7 @@
 
 Imports System.Data.SqlClient
 Imports GaldeLio.Common6
+Imports DebugMode = GaldeLio.Common6.___BRDebug
 
 #End Region 'Imports
 
@@ -24,7 +25,7 @@ Namespace MyriadNewsDatabaseCore6.Database
         ''' <returns>
         '''     <see cref="BooleanResult"/>
         ''' </returns>
-        Public Async Function WriteStoryPrioritiesAsync(priorities As List(Of MyriadDatabaseCore6.News.Database.Category)) As Task(Of BooleanResult)
+        Public Async Function WriteStoryPrioritiesAsync(priorities As List(Of MyriadDatabaseCore6.News.Database.Category)) As Task(Of BooleanResult) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.WriteStoryPrioritiesAsync
 
             ' Only priorities flagged as edited are written. A Reference of 0 marks a new row,
             ' which is inserted and then given the key that SCOPE_IDENTITY returns.

@@ -47,7 +47,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 								Dim result As FluentFTP.FtpStatus = Await FtpClient.DownloadFileAsync(tempFilename, location, token:=CheckForNewStoriesCts.Token)
 
 								If result = FluentFTP.FtpStatus.Failed Then
-									Throw New FluentFTP.FtpException(FtpClient.LastReply.ErrorMessage)
+									Throw New FluentFTP.Exceptions.FtpException(FtpClient.LastReply.ErrorMessage)
 								End If
 
 							ElseIf location.StartsWith("http://", StringComparison.InvariantCultureIgnoreCase) OrElse location.StartsWith("https://", StringComparison.InvariantCultureIgnoreCase) Then
@@ -109,13 +109,13 @@ Namespace MyriadNewsDatabaseCore6.Sources
 						End Using
 					End Using
 				ElseIf {"ftp", "sftp"}.Contains(uri.Scheme) Then
-					If Await EnsureFtpClientAsync() = False Then Throw New FluentFTP.FtpException($"Could not download file '{remoteFile.RemoteLocation}'")
+					If Await EnsureFtpClientAsync() = False Then Throw New FluentFTP.Exceptions.FtpException($"Could not download file '{remoteFile.RemoteLocation}'")
 					Progress.MultiLineCaption = $"Downloading audio {IO.Path.GetFileName(remoteFile.RemoteLocation)}..."
 					' Only the path of the URI is passed, so the file is fetched from the host the
 					' client was created with.
 					Dim res As FluentFTP.FtpStatus = Await _FtpClient.DownloadFileAsync(tempFilename, uri.AbsolutePath, progress:=Me, token:=CheckForNewStoriesCts.Token)
 					If res = FluentFTP.FtpStatus.Failed Then
-						Throw New FluentFTP.FtpException(_FtpClient.LastReply.ErrorMessage)
+						Throw New FluentFTP.Exceptions.FtpException(_FtpClient.LastReply.ErrorMessage)
 					End If
 				ElseIf uri.Scheme = "file" Then
 					Progress.MultiLineCaption = $"Copying audio {remoteFile.RemoteLocation}..."
@@ -142,7 +142,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 		Friend Async Function EnsureFtpClientAsync() As Task(Of Boolean)
 			Dim result As Boolean
 
-			If _FtpClient Is Nothing Then _FtpClient = New FluentFTP.FtpClient(Configuration.BasePath)
+			If _FtpClient Is Nothing Then _FtpClient = New FluentFTP.AsyncFtpClient(Configuration.BasePath)
 			If Configuration.RequireCredentials = True Then
 				_FtpClient.Credentials = Configuration.Credentials
 			Else

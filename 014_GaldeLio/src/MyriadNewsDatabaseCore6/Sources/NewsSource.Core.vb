@@ -130,12 +130,12 @@ Partial Public Class NewsSource
     Private ReadOnly _CanStopEvent As New ManualResetEvent(True)
     Private ReadOnly _TempFiles As New List(Of String)
     Private ReadOnly _HtmlHelper As New HtmlHelper
-    Private _FtpClient As FtpClient
+    Private _FtpClient As AsyncFtpClient
     Private _Started As Boolean
     Private _NextCheckUtc As Date
     Private WithEvents _CheckTimer As Timers.Timer
 
-    Friend ReadOnly Property FtpClient As FtpClient
+    Friend ReadOnly Property FtpClient As AsyncFtpClient
         Get
             Return _FtpClient
         End Get

@@ -2,7 +2,6 @@ Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadCore6.Connections.Database.Log
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadDatabaseCore6.ILog
 Imports GaldeLio.MyriadDatabaseCore6.InvalidatedQueryTypes
 Imports GaldeLio.MyriadMediaEngineCore6
 
@@ -31,15 +30,15 @@ Public Interface ILogSr
     Function ReadLogNextItem(stationId As Integer, reference As Integer, additionalInfo As LogItemAdditionalInfoEnum) As ObjectResult(Of LogItem)
 
     'Reads log items for the given station and specified sequence bases.
-    Function ReadLogHourStartItemFromSequence(stationId As Integer, sequenceBase As Integer) As ObjectResult(Of HourStartItem)
+    Function ReadLogHourStartItemFromSequence(stationId As Integer, sequenceBase As Integer) As ObjectResult(Of ILog.HourStartItem)
 
     'Reads log items for the given station and specified sequence bases.
-    Function ReadLogHourStartItemFromDate(stationId As Integer, hourDateTime As Date) As ObjectResult(Of HourStartItem)
+    Function ReadLogHourStartItemFromDate(stationId As Integer, hourDateTime As Date) As ObjectResult(Of ILog.HourStartItem)
 
     'Reads log hour start items between the given dates for the given station.
-    Function ReadLogHourStartItems(stationId As Integer, startHourUtc As Date, endHourUtc As Date) As Threading.Tasks.Task(Of ObjectResult(Of List(Of HourStartItem)))
+    Function ReadLogHourStartItems(stationId As Integer, startHourUtc As Date, endHourUtc As Date) As Threading.Tasks.Task(Of ObjectResult(Of List(Of ILog.HourStartItem)))
 
-    Function ReadLogDisplayItems(stationId As Integer, startSequence As LogItemSequence, endSequence As LogItemSequence) As Task(Of ObjectResult(Of ReadDisplayItemsResult))
+    Function ReadLogDisplayItems(stationId As Integer, startSequence As LogItemSequence, endSequence As LogItemSequence) As Task(Of ObjectResult(Of ILog.ReadDisplayItemsResult))
 
     ''' <summary>
     ''' Takes sequence bases as plain integers covering a range of hours, unlike

@@ -2,7 +2,6 @@ Imports GaldeLio.MyriadCore6.Connections
 Imports GaldeLio.MyriadCore6.Connections.RES
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.DbCoreShared
-Imports GaldeLio.MyriadDatabaseCore6.ILog
 Imports GaldeLio.MyriadDatabaseCore6.OnAirControl
 Imports GaldeLio.MyriadDatabaseCore6.SmartInfo
 Imports GaldeLio.MyriadDatabaseCore6.SmartInfo.SmartInfoEngine
@@ -53,7 +52,7 @@ Public Interface IPlayoutManagerCallback
     ''' The item arrives as a JSON string, not as a LogItem, and changeType gives the kind of
     ''' change.
     ''' </summary>
-    Sub LogItemChanged(reference As Integer, changeType As ItemChangeTypeEnum, jsonValue As String)
+    Sub LogItemChanged(reference As Integer, changeType As ILog.ItemChangeTypeEnum, jsonValue As String)
 #End Region
 
 #Region " Smartinfo "
