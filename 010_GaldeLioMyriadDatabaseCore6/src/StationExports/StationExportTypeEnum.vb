@@ -53,5 +53,17 @@ Public Enum StationExportTypeEnum
     GenericTextCsv = GenericTextCsvFile
     GenericTextTsv = GenericTextTsvFile
     GenericTextPipe = GenericTextPipeFile
+    MyriadDb = MyriadDatabaseStation
+    EncoDadTxt = EncoDADFile
+    NexGenCsv = NexgenLogFile
+    PlayoutOneOnHourNow = PlayoutONETrafficLogFile
+    RcsAsciiCon = RcsZettaAsciiConLogFile
+    StationPlaylistEveryHourAdif314StationExport = StationPlaylistLogFile
+    GenericTextEveryHour = GenericTextFile
+    GenericTextOnHourNow = GenericTextFile
+    GenericTextOnItemStart = GenericTextFile
+    PlaylistTextEveryHour = GenericTextFile
+    PlaylistTextOnHourNow = GenericTextFile
+    PlaylistTextOnItemStart = GenericTextFile
 End Enum
 End Namespace

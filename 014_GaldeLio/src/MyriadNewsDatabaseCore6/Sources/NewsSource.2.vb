@@ -44,7 +44,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 
 								Dim filename As String = IO.Path.GetFileName(location).Replace("  ", " ")
 
-								Dim result As FluentFTP.FtpStatus = Await FtpClient.DownloadFileAsync(tempFilename, location, token:=CheckForNewStoriesCts.Token)
+								Dim result As FluentFTP.FtpStatus = Await FtpClient.DownloadFile(tempFilename, location, token:=CheckForNewStoriesCts.Token)
 
 								If result = FluentFTP.FtpStatus.Failed Then
 									Throw New FluentFTP.Exceptions.FtpException(FtpClient.LastReply.ErrorMessage)
@@ -113,7 +113,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 					Progress.MultiLineCaption = $"Downloading audio {IO.Path.GetFileName(remoteFile.RemoteLocation)}..."
 					' Only the path of the URI is passed, so the file is fetched from the host the
 					' client was created with.
-					Dim res As FluentFTP.FtpStatus = Await _FtpClient.DownloadFileAsync(tempFilename, uri.AbsolutePath, progress:=Me, token:=CheckForNewStoriesCts.Token)
+					Dim res As FluentFTP.FtpStatus = Await _FtpClient.DownloadFile(tempFilename, uri.AbsolutePath, progress:=Me, token:=CheckForNewStoriesCts.Token)
 					If res = FluentFTP.FtpStatus.Failed Then
 						Throw New FluentFTP.Exceptions.FtpException(_FtpClient.LastReply.ErrorMessage)
 					End If
@@ -152,7 +152,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 				Progress.MultiLineCaption = "Connecting..."
 				Try
 					If CheckForNewStoriesCts.IsCancellationRequested = False Then
-						Await _FtpClient.ConnectAsync(CheckForNewStoriesCts.Token)
+						Await _FtpClient.Connect(CheckForNewStoriesCts.Token)
 						result = True
 					End If
 				Catch ex As Exception

@@ -116,7 +116,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
                         If NewStoryInfo.Type = NewStoryInfo.NewStoryTypeEnum.StoryLink Then
                             Try
                                 Using SourceStream As New MemoryStream
-                                    Await _FtpClient.DownloadStreamAsync(SourceStream, NewStoryInfo.SourceItem.Replace(Me.FtpClient.Host, ""), , , Me.CheckForNewStoriesCts.Token)
+                                    Await _FtpClient.DownloadStream(SourceStream, NewStoryInfo.SourceItem.Replace(Me.FtpClient.Host, ""), , , Me.CheckForNewStoriesCts.Token)
                                     ' Rewind after the download, or the reader starts at the end
                                     ' of the stream and returns an empty story.
                                     SourceStream.Seek(0, SeekOrigin.Begin)

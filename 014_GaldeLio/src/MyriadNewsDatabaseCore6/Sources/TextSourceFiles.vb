@@ -74,7 +74,7 @@ Public Class TextSourceFiles
         Dim client = source.FtpClient
         Dim remoteFolder As String = If(New Uri(source.Configuration.FullTextPath).AbsolutePath, "/")
 
-        For Each item In Await client.GetListingAsync(remoteFolder, FtpListOption.Recursive, cancellationToken)
+        For Each item In Await client.GetListing(remoteFolder, FtpListOption.Recursive, cancellationToken)
             If cancellationToken.IsCancellationRequested Then Exit For
             If item.Type <> FtpObjectType.File Then Continue For
             If MaximumStorySize > 0 AndAlso item.Size > MaximumStorySize Then Continue For
@@ -99,7 +99,7 @@ Public Class TextSourceFiles
     Friend Overrides Async Function DeleteSourceItemAsync(path As String) As Task
         Try
             If Source IsNot Nothing AndAlso Source.Configuration.RequiresFtp Then
-                Await Source.FtpClient.DeleteFileAsync(path.Replace(Source.FtpClient.Host, ""), _cancellationToken)
+                Await Source.FtpClient.DeleteFile(path.Replace(Source.FtpClient.Host, ""), _cancellationToken)
             ElseIf File.Exists(path) Then
                 File.Delete(path)
             End If
