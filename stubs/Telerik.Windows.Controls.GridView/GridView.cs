@@ -118,6 +118,7 @@ namespace Telerik.Windows.Controls
         public System.Collections.IEnumerator GetEnumerator() => ((System.Collections.IEnumerable)_items).GetEnumerator();
     }
 
+    [System.Windows.Markup.ContentProperty("Columns")]
     public class RadGridView : DataGrid
     {
         private DataItemCollection _dataItems;
