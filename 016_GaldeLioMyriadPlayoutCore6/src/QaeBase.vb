@@ -192,8 +192,8 @@ Partial Public MustInherit Class QaeBase
 
 #Region "Debug"
 
-    Protected Sub DebugAppend(message As String)
-        ___BRDebug.Append($"{ProcessName}: {message}", DebugMode.QAE)
+    Protected Sub DebugAppend(message As String, Optional indent As DebugIndent = DebugIndent.DefaultIndent)
+        ___BRDebug.Append($"{ProcessName}: {message}", DebugMode.QAE, indent)
     End Sub
 
     Protected Sub DebugMethodEnter(details As String, <Runtime.CompilerServices.CallerMemberName> Optional memberName As String = Nothing)

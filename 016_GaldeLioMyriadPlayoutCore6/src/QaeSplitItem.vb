@@ -40,7 +40,7 @@ Public Class QaeSplitItem
 
 		' QNXT 7005
 		_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
-				MyriadNetworkStatus.NetworkFault, HardwareLineStateEnum.Off, TimeSpan.FromSeconds(1), "FromQAE")
+				MyriadNetworkStatus.DisplayEnum.NetworkFault, HardwareLineStateEnum.Off, TimeSpan.FromSeconds(1), "FromQAE")
 
 		' Stops further ticks and detaches the handler before the split manager reference is
 		' cleared.
@@ -439,7 +439,7 @@ Public Class QaeSplitItem
 				If result Then
 					' QNXT 7005
 					_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
-						MyriadNetworkStatus.NetworkFault, HardwareLineStateEnum.On, TimeSpan.FromSeconds(1), "FromQAE")
+						MyriadNetworkStatus.DisplayEnum.NetworkFault, HardwareLineStateEnum.On, TimeSpan.FromSeconds(1), "FromQAE")
 
 					' When the station does not wait for completion, the next item starts straight
 					' away while the split carries on.
@@ -519,11 +519,11 @@ Public Class QaeSplitItem
 		If _LogItem.ItemType = MyriadItemTypes.SplitBreak Then
 			' QNXT 7005
 			_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
-				MyriadNetworkStatus.NetworkFault, HardwareLineStateEnum.Off, TimeSpan.FromSeconds(1), "FromQAE")
+				MyriadNetworkStatus.DisplayEnum.NetworkFault, HardwareLineStateEnum.Off, TimeSpan.FromSeconds(1), "FromQAE")
 			' The SplitDumped pulse is sent only when the item is closed with Dump.
 			If closeLevel = MediaListPlayer.CloseItemLevelEnum.Dump Then
 				_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
-					MyriadNetworkStatus.SplitDumped, HardwareLineStateEnum.Pulse, TimeSpan.FromSeconds(1), "FromQAE")
+					MyriadNetworkStatus.DisplayEnum.SplitDumped, HardwareLineStateEnum.Pulse, TimeSpan.FromSeconds(1), "FromQAE")
 			End If
 		End If
 

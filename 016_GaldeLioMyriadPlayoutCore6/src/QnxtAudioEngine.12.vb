@@ -103,7 +103,7 @@ Partial Public Class QnxtAudioEngine
 
 #End Region
 
-	Private Async Sub _OnAirControl_IsControllerChangedEvent(sender As OnAirControl)
+	Private Async Sub _OnAirControl_IsControllerChangedEvent(sender As OnAirControl) Handles _OnAirControl.IsControllerChangedEvent
 
 		Dim control As OnAirControl = CType(sender, OnAirControl)
 		If FullLog IsNot Nothing Then

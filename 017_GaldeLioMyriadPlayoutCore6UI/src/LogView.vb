@@ -133,6 +133,18 @@ Partial Public Class LogView
 
 #Region "Property _Qae"
    Friend WithEvents _Qae As QnxtAudioEngine
+
+   Public Property Qae As QnxtAudioEngine Implements IViewTileQae.Qae
+      Get
+         Return _Qae
+      End Get
+      Set(value As QnxtAudioEngine)
+         If _Qae IsNot value Then
+            _Qae = value
+            NotifyPropertyChanged(NameOf(Qae))
+         End If
+      End Set
+   End Property
 #End Region
 
 #Region "Property _QaeAutoTrimInProgress"

@@ -17,7 +17,6 @@ Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadDatabaseCore6.UI.Reports
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadMediaEngineCore6.UI
-Imports GaldeLio.MyriadPlayoutCore6.UI.My.Resources
 Imports System.Windows.Controls
 
 Partial Public Class LogView

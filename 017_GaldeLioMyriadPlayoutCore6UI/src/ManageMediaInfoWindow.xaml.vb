@@ -10,7 +10,6 @@ Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadMediaEngineCore6.UI
-Imports GaldeLio.MyriadPlayoutCore6.UI.My.Resources
 Imports GongSolutions.Wpf.DragDrop
 Imports Telerik.Windows.Controls
 

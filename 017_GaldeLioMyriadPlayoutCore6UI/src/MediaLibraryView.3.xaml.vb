@@ -1,7 +1,6 @@
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadPlayoutCore6.UI.My.Resources
-Imports GaldeLio.MyriadPlayoutCore6.UI.My.Resources
 Imports Newtonsoft.Json
 Imports Prism.Commands
 Imports System.IO

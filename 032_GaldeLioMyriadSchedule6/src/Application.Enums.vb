@@ -1,11 +1,66 @@
 Imports System.ComponentModel
+Imports GaldeLio.Common6
+Imports GaldeLio.Directory6
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.SmartInfo
+Imports GaldeLio.MyriadMediaEngineCore6
 
 ''' <summary>
-''' Members of the program's Application that its pieces use and none declares: the change
-''' notification its bindings read, and why the program logs a user in, logs out or closes a
-''' station (passed on to the metrics and to the steps that differ by reason).
+''' Members of the program's Application that its pieces use and none declares: the state that
+''' startup fills in (switches, splash, profile, licence, settings, media engine, databases, open
+''' stations and tiles), the change notification its bindings read, and why the program logs a
+''' user in, logs out or closes a station (passed on to the metrics and to the steps that differ
+''' by reason).
 ''' </summary>
 Partial Public Class Application
+
+    Private Const SCHEDULE6_RAYGUN_APIKEY As String = "<RAYGUN-API-KEY>"
+    ' The product this program registers with the Directory and the licence service (the setup
+    ' wizard names the same product and number).
+    Friend Const MYRIAD_DIRECTORY_APPNAME As String = "Myriad Schedule v6"
+    Friend Const LICENSE_PRODUCTID As Integer = 10105
+
+    Friend CmdLineSilent As Boolean = False
+    Friend MainSplash As Common6.UI.SplashScreen
+    Private SplashIsTopMost As Boolean
+    Friend IsStarting As Boolean = True
+    Friend IsFirstRun As Boolean
+    Friend ExitInProgress As Boolean
+    Friend IsLoginProcessActive As Boolean
+    Friend SuppressApplicationMessageBoxes As Boolean
+    Private _AppTimer As Timers.Timer
+
+    Friend Shared Property ProfileName As String
+    Friend Property ProfileDescription As ProfileDescription
+    Friend Property SharedSettings As SharedSettings
+    Friend Property ScheduleSettings As ScheduleSettings
+    Friend Property MediaEngine As MediaEngine
+    Friend Property MyriadDatabase As MyriadDatabase
+    Friend Property DirectoryDatabase As DirectoryDatabase
+    Friend Property SmartInfoEngines As SmartInfoEngines
+    Friend Property PadMediaListPlayer As MediaListPlayer
+    Friend ReadOnly Property AllowedFeatures As New AllowedFeaturesClass
+    Friend ReadOnly Property EventNotifier As New EventNotifier
+    Friend EventSubscriber As EventSubscriber
+
+    Private _LicenseManager As Licensing6.LicenseManager
+    Friend ReadOnly Property LicenseManager As Licensing6.LicenseManager
+        Get
+            Return _LicenseManager
+        End Get
+    End Property
+
+    Friend ReadOnly Property CurrentUser As MyriadUser
+        Get
+            Return _CurrentUser
+        End Get
+    End Property
+
+    ''' <summary>The open stations by station id.</summary>
+    Friend ReadOnly Property ActiveStations As New Dictionary(Of Integer, ActiveStationInfo)
+
+    ''' <summary>The view tiles SetupViewTile has joined up and TeardownViewTile not yet let go.</summary>
+    Friend ReadOnly Property ActiveTiles As New List(Of IViewTile)
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 

@@ -29,7 +29,7 @@ Partial Public Class Application
     Inherits System.Windows.Application
     Implements INotifyPropertyChanged, IAppCallback
 
-    Friend AppMetrics As GaldeLio.Common6.Metrics
+    Friend AppMetrics As New GaldeLio.Common6.Metrics(Me, False)
     Private _CurrentUser As MyriadUser
 
 #Region "SparkleHandler"
@@ -75,7 +75,7 @@ Partial Public Class Application
             End If
         End Set
     End Property
-    Private ReadOnly _AllMainWindows As List(Of IMainWindowBasic)
+    Private ReadOnly _AllMainWindows As New List(Of IMainWindowBasic)
     Friend ReadOnly Property AllMainWindows As List(Of IMainWindowBasic)
         Get
             Return _AllMainWindows

@@ -23,6 +23,8 @@ Partial Class SetupWizard
     Inherits Window
     Implements INotifyPropertyChanged
 
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
     ''' <summary>
     ''' Returns False only when the account, playout settings or database open step fails. Later
     ''' failures show a warning or error report, and the wizard still counts as finished.

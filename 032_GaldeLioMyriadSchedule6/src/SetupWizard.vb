@@ -5,8 +5,6 @@ Option Infer Off
 Partial Friend Class SetupWizard
     Inherits System.Windows.Window
 
-    Public Event PropertyChanged As Global.System.ComponentModel.PropertyChangedEventHandler Implements Global.System.ComponentModel.INotifyPropertyChanged.PropertyChanged
-
     ''' <summary>
     ''' Members have no explicit values, so an unset field reads Checking (0).
     ''' </summary>

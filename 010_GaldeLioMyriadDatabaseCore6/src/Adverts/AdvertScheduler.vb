@@ -374,7 +374,7 @@ Namespace Adverts
                         ' reads hours 14 to 23 on that day.
                         Dim lastHourToRead As Integer = If(day = _Params.LastHourToScheduleLocal.Date, _Params.LastHourToScheduleLocal.Hour, 23)
 
-                        For hour = firstHourToRead To lastHourToRead
+                        For hour As Integer = firstHourToRead To lastHourToRead
 
                             If ct.IsCancellationRequested Then
                                 Dim cancelText = Localisation.My.Resources.GeneralResources.CancelledText
@@ -1940,7 +1940,7 @@ SkipPass3:
             Dim firstHour = dayAdvertBreaks.Keys.First
             Dim lastHour = dayAdvertBreaks.Keys.Last
 
-            For hour = firstHour To lastHour
+            For hour As Integer = firstHour To lastHour
 
                 If Not HasItems(advertsToSchedule) Then
                     AddToAppLog(-1, "", Localisation.My.Resources.GeneralResources.CancelledText)
@@ -2121,7 +2121,7 @@ SkipPass3:
                         ' AdjustPlayCountsForDay plus those placed today, including any placed by
                         ' the Force stage in an hour with a range allotment.
                         Dim alreadyScheduledCount = 0
-                        For Each hour In hours
+                        For Each hour As AdvertLineHourAssignment In hours
                             alreadyScheduledCount += adinfo.AlreadyScheduledInfo(hour.Hour) + adinfo.NumberPlaysScheduled(hour.Hour)
                         Next
 

@@ -80,7 +80,7 @@ Partial Public Class Scheduler
                 ' next checks find nothing to reject.
                 Dim minDay = Max(sepRule.Settings.StartNumberOfDays, 1)
                 Dim maxDay = Max(sepRule.Settings.EndNumberOfDays, 1)
-                For day = minDay To maxDay
+                For day As Integer = minDay To maxDay
                     Dim nextDate = schedulingTestTimeUtc.AddDays(-1 * day)
                     adjacentDateUtc.Add(nextDate)
                     Dim followingDate = schedulingTestTimeUtc.AddDays(day)

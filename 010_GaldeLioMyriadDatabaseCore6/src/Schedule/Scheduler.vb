@@ -217,8 +217,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
             Dim currentEveningEndLocal = schedulingTestTimeLocal.Date.AddHours(lastElement.Item2).AddSeconds(3599)
 
             'Add in our current evening range, covers the current time frame in the current day.
-            retList.Add((sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(currentEveningStartLocal.ToUniversalTime()),
-                             sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(currentEveningEndLocal.ToUniversalTime())))
+            retList.Add((sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(currentEveningStartLocal.ToUniversalTime()),
+                             sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(currentEveningEndLocal.ToUniversalTime())))
 
             Dim previousEveningStartLocal, previousEveningEndLocal As DateTime
 
@@ -237,8 +237,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
                     'Add in the previous evening's range. This covers the time frame from last evening.
                     retList.Add((
-                        sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningStartLocal.ToUniversalTime()),
-                        sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningEndLocal.ToUniversalTime())))
+                        sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningStartLocal.ToUniversalTime()),
+                        sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningEndLocal.ToUniversalTime())))
 
                 Case RuleBase.RuleNumberEnum.SongDriveTimeWeekendHourProtection, RuleBase.RuleNumberEnum.SongTitleDriveTimeWeekendHourProtection,
                      RuleBase.RuleNumberEnum.SongArtistDriveTimeWeekendHourProtection, RuleBase.RuleNumberEnum.SongArtistGroupDriveTimeWeekendHourProtection,
@@ -250,8 +250,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
                     'Add in the previous evening's range.
                     retList.Add((
-                        sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningStartLocal.ToUniversalTime()),
-                        sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningEndLocal.ToUniversalTime())))
+                        sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningStartLocal.ToUniversalTime()),
+                        sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningEndLocal.ToUniversalTime())))
                 ' AddDays works on the local clock value, so the hours stay the same across a
                 ' daylight-saving change. ToUniversalTime then shifts the UTC sequence bases by
                 ' the offset that applies on that day.
@@ -263,8 +263,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
                     'Add in the previous evening's range. This covers the time frame from last evening.
                     retList.Add((
-                        sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningStartLocal.ToUniversalTime()),
-                        sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningEndLocal.ToUniversalTime())))
+                        sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningStartLocal.ToUniversalTime()),
+                        sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(previousEveningEndLocal.ToUniversalTime())))
 
             End Select
         Else
@@ -277,8 +277,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
             Dim currentMorningEndLocal = schedulingTestTimeLocal.Date.AddHours(firstElement.Item2).AddSeconds(3599)
 
             'Add in our current morning range, covers the current time frame in the current day.
-            retList.Add((sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(currentMorningStartLocal.ToUniversalTime()),
-                             sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(currentMorningEndLocal.ToUniversalTime())))
+            retList.Add((sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(currentMorningStartLocal.ToUniversalTime()),
+                             sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(currentMorningEndLocal.ToUniversalTime())))
 
             Dim nextMorningStartLocal, nextMorningEndLocal As DateTime
             Select Case protectionRule.RuleNumber
@@ -293,8 +293,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
                     'Add in the next morning's range. This covers the time frame of the next morning.
                     retList.Add((
-                        sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningStartLocal.ToUniversalTime()),
-                        sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningEndLocal.ToUniversalTime())))
+                        sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningStartLocal.ToUniversalTime()),
+                        sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningEndLocal.ToUniversalTime())))
 
                 Case RuleBase.RuleNumberEnum.SongDriveTimeWeekendHourProtection, RuleBase.RuleNumberEnum.SongTitleDriveTimeWeekendHourProtection,
                      RuleBase.RuleNumberEnum.SongArtistDriveTimeWeekendHourProtection, RuleBase.RuleNumberEnum.SongArtistGroupDriveTimeWeekendHourProtection,
@@ -306,8 +306,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
                     'Add in the next morning's range. This covers the time frame of the next morning.
                     retList.Add((
-                        sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningStartLocal.ToUniversalTime()),
-                        sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningEndLocal.ToUniversalTime())))
+                        sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningStartLocal.ToUniversalTime()),
+                        sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningEndLocal.ToUniversalTime())))
                 Case Else
 
                     'Now we have to find what the next day's time frame would be.
@@ -316,8 +316,8 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
                     'Add in the next morning's range. This covers the time frame of the next morning.
                     retList.Add((
-                        sequenceStart:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningStartLocal.ToUniversalTime()),
-                        sequenceEnd:=Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningEndLocal.ToUniversalTime())))
+                        sequenceStart:=LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningStartLocal.ToUniversalTime()),
+                        sequenceEnd:=LogItemSequence.GetSequenceBaseFromUtcDateTime(nextMorningEndLocal.ToUniversalTime())))
             End Select
 
         End If
@@ -415,8 +415,8 @@ $"WHERE {If(params.ItemType.HasValue, " [Log].ItemType=@itemType AND ", "")} [Lo
             ' 08:00 and 12:00 UTC.
             sqlParameters.AddRange({
                 New SqlParameter(testDateParamName, SqlDbType.DateTime2) With {.Value = testDateTimeUtc},
-                New SqlParameter(testDateStartParamName, SqlDbType.Int) With {.Value = Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(testDateTimeUtc.Subtract(params.Separation))},
-                New SqlParameter(testDateEndParamName, SqlDbType.Int) With {.Value = Logging.LogItemSequence.GetSequenceBaseFromUtcDateTime(testDateTimeUtc.Add(params.Separation))}
+                New SqlParameter(testDateStartParamName, SqlDbType.Int) With {.Value = LogItemSequence.GetSequenceBaseFromUtcDateTime(testDateTimeUtc.Subtract(params.Separation))},
+                New SqlParameter(testDateEndParamName, SqlDbType.Int) With {.Value = LogItemSequence.GetSequenceBaseFromUtcDateTime(testDateTimeUtc.Add(params.Separation))}
                 }
                 )
         Next

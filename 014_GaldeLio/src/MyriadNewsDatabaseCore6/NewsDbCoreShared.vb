@@ -62,6 +62,37 @@ Partial Public Class NewsDbCoreShared
         Return If(known.Key, "application/octet-stream")
     End Function
 
+    ''' <summary>
+    ''' A news setting kept as text in the database's settings; False when it can't be written.
+    ''' </summary>
+    Public Shared Function WriteStringSettingToDatabase(connection As Data.SqlClient.SqlConnection, itemName As String, itemValue As String, defaultValue As String, silentMode As Boolean) As Boolean
+        Return DatabaseMethods.WriteSettingToDatabase(connection, itemName, itemValue, defaultValue, silentMode)
+    End Function
+
+    ''' <summary>
+    ''' A news setting kept as a number in the database's settings; False when it can't be written.
+    ''' </summary>
+    Public Shared Function WriteNumericSettingToDatabase(connection As Data.SqlClient.SqlConnection, itemName As String, itemValue As Double, defaultValue As Double, silentMode As Boolean) As Boolean
+        Return DatabaseMethods.WriteNumericSettingToDatabase(connection, itemName, itemValue, defaultValue, silentMode)
+    End Function
+
+    ''' <summary>
+    ''' A new image of source's size times scaleFactor, drawn with high-quality resampling; Nothing
+    ''' for no source or a size that comes to less than one pixel.
+    ''' </summary>
+    Public Shared Function ScaleImage(source As Drawing.Image, scaleFactor As Double) As Drawing.Image
+        If source Is Nothing Then Return Nothing
+        Dim width = CInt(Math.Round(source.Width * scaleFactor))
+        Dim height = CInt(Math.Round(source.Height * scaleFactor))
+        If width < 1 OrElse height < 1 Then Return Nothing
+        Dim scaled As New Drawing.Bitmap(width, height)
+        Using g = Drawing.Graphics.FromImage(scaled)
+            g.InterpolationMode = Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
+            g.DrawImage(source, 0, 0, width, height)
+        End Using
+        Return scaled
+    End Function
+
 End Class
 
 End Namespace

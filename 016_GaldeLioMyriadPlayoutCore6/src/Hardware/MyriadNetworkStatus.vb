@@ -14,6 +14,8 @@ Public Class MyriadNetworkStatus
         <Description("Connection requested")> IsConnectionRequested = &H10
         <Description("Split Break playing")> SplitBreakPlaying = &H1000
         <Description("Dump Split Break")> DumpSplitBreak = &H2000
+        <Description("Network fault")> NetworkFault = &H4000
+        <Description("Split dumped")> SplitDumped = &H8000
     End Enum
 
 #End Region

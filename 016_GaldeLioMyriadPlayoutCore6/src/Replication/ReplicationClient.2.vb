@@ -100,7 +100,7 @@ Namespace Replication
                         changeNeeded = GetChangeNeeded(localArtistGroup.LastModifiedDateTimeUtc, remoteArtistGroup.LastModifiedDateTimeUtc)
                         localId = localArtistGroup.ArtistGroupId
                         remoteId = remoteArtistGroup.ArtistGroupId
-                    ElseIf (Not localArtistGroup.IsDeleted) AndAlso (Me.ReplicationActions And ReplicationActionsEnum.CreateLocalArtistGroup) = 0 Then
+                    ElseIf (Not localArtistGroup.IsDeleted) AndAlso (Me.ReplicationActions And ReplicationActionsFlags.CreateLocalArtistGroup) = 0 Then
                         changeNeeded = ChangeNeededEnum.LocalNewerChange
                     End If
 
@@ -192,7 +192,7 @@ Namespace Replication
                         changeNeeded = GetChangeNeeded(localArtistGroup.LastModifiedDateTimeUtc, remoteArtistGroup.LastModifiedDateTimeUtc)
                         localId = localArtistGroup.ArtistGroupId
                         remoteId = remoteArtistGroup.ArtistGroupId
-                    ElseIf (Not remoteArtistGroup.IsDeleted) AndAlso (Me.ReplicationActions And ReplicationActionsEnum.CreateRemoteArtistGroup) = 0 Then
+                    ElseIf (Not remoteArtistGroup.IsDeleted) AndAlso (Me.ReplicationActions And ReplicationActionsFlags.CreateRemoteArtistGroup) = 0 Then
                         changeNeeded = ChangeNeededEnum.RemoteNewerChange
                     End If
 

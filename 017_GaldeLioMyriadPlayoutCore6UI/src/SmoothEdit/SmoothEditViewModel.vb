@@ -111,6 +111,19 @@ Namespace SmoothEdit
 
         Event IsEditedChanged(ByVal sender As SmoothEditViewModel, ByVal isEdited As Boolean)
 
+        Event ExternalAudioFileChanged(ByVal sender As SmoothEditViewModel, ByVal newInfo As MyriadMediaEngineCore6.MediaItem)
+
+        ''' <summary>
+        ''' Points the item at another audio file outside the library, or at none with an empty
+        ''' name, and tells the views; a change the user makes also marks the item edited.
+        ''' </summary>
+        Public Sub SetNewExternalAudioFile(ByVal fileName As String, ByVal markEdited As Boolean)
+            If Me._MediaItem Is Nothing Then Return
+            Me._MediaItem.MediaLocation = If(fileName, "")
+            If markEdited Then Me.IsEdited = True
+            RaiseEvent ExternalAudioFileChanged(Me, Me._MediaItem)
+        End Sub
+
         Private _IsNewItem As Boolean
         ''' <summary>
         ''' True = This is a new item that has not yet been committed

@@ -30,7 +30,7 @@ Namespace Schedule.Rules
             Me.SecondarySettingCaption = RuleBase.GetSecondarySettingCaption(ruleNumber)
         End Sub
 
-        Public Sub New(ruleNumber As RuleBase.RuleNumberEnum, isEnabled As Boolean, isSchedulePlusRule As Boolean)
+        Public Sub New(ruleNumber As RuleBase.RuleNumberEnum, isEnabled As Boolean, Optional isSchedulePlusRule As Boolean = True)
             Me.New(ruleNumber)
             Me.IsEnabled = isEnabled
             Me.IsSchedulePlusRule = isSchedulePlusRule

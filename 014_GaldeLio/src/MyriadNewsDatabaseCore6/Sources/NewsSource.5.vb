@@ -168,7 +168,7 @@ Partial Public Class NewsSource
                             Next 'foreach Image file
                         End If 'has Image files
 
-                    ElseIf Configuration.TextFormat = TextSourceFormatEnum.Text Then
+                    ElseIf Configuration.TextFormat = TextSourceFormatEnum.Plain Then
 
                         ' This is the default creation time. A Time field later in the list
                         ' replaces it.

@@ -155,6 +155,7 @@ Partial Public Class NewsSource
         Configuration.LoadProcessedStoryList(Configuration.ProcessedStoryListFilename)
         Configuration.LoadProcessedAudioList(Configuration.ProcessedAudioListFileName)
         Await Configuration.TextConfiguration.InitialiseAsync(Me)
+        If Configuration.ForceNormalFont Then _HtmlHelper.InitialiseViaDispatcher()
         If Configuration.AudioConfiguration IsNot Nothing Then Await Configuration.AudioConfiguration.InitialiseAsync(Me)
         _Started = True
         If IsEnabled Then StartChecking()

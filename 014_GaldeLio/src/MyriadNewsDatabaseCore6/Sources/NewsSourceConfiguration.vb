@@ -640,7 +640,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
           Credentials.UserName = XmlFn.ReadSettingFromXml(pwElement, "username", "")
           ' Must be decrypted with the same key arguments that Encrypt uses at 723. If the two
           ' differ, saved passwords cannot be read back.
-          Credentials.Password = CryptoAES.Decrypt(XmlFn.ReadSettingFromXml(pwElement, "passwordAes", ""), "<CRYPTO_PASSWORD>", "<CRYPTO_SALT>", "<CRYPTO_IV>")
+          Credentials.Password = MyriadDatabaseCore6.CryptoAES.Decrypt(XmlFn.ReadSettingFromXml(pwElement, "passwordAes", ""), "<CRYPTO_PASSWORD>", "<CRYPTO_SALT>", "<CRYPTO_IV>")
         End If
 
         Dim categoryCodeElements As IEnumerable(Of XElement) = cfg.Descendants("categoryCodes").Descendants("categoryCode")
@@ -790,7 +790,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
         If RequireCredentials Then
           Dim credentialsConfig As New XElement("credentials") With {.Value = ""}
           credentialsConfig.Add(XmlFn.ToXElement(Credentials.UserName, "username"))
-          credentialsConfig.Add(XmlFn.ToXElementCData(CryptoAES.Encrypt(Credentials.Password, "<CRYPTO_PASSWORD>", "<CRYPTO_SALT>", "<CRYPTO_IV>"), "passwordAes"))
+          credentialsConfig.Add(XmlFn.ToXElementCData(MyriadDatabaseCore6.CryptoAES.Encrypt(Credentials.Password, "<CRYPTO_PASSWORD>", "<CRYPTO_SALT>", "<CRYPTO_IV>"), "passwordAes"))
           config.Add(credentialsConfig)
         End If
 

@@ -277,10 +277,10 @@ Public MustInherit Class NewsSourceTextBase
   Public Function CanScanFolder(folderName As String) As Boolean
     Dim ok As Boolean = False
     If folderName <> "" Then
-      If ExcludeFolders.Any AndAlso ExcludeFolders.Contains(folderName, StringComparison.InvariantCultureIgnoreCase) Then
+      If ExcludeFolders.Any AndAlso Contains(ExcludeFolders, folderName, StringComparison.InvariantCultureIgnoreCase) Then
         ok = False
       ElseIf IncludeFolders.Any Then
-        ok = IncludeFolders.Contains(folderName, StringComparison.InvariantCultureIgnoreCase)
+        ok = Contains(IncludeFolders, folderName, StringComparison.InvariantCultureIgnoreCase)
       End If
     End If
     Return ok
