@@ -2,6 +2,7 @@ Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadMediaEngineCore6
 
 ''' <summary>
 ''' One node of the filter trees of the media library, the clock editor and the rules editor.

@@ -329,4 +329,43 @@ Partial Public Class MyriadLog
 
 #End Region
 
+#Region "Locks and timing after edits"
+
+    ''' <summary>
+    ''' An item is locked while it is cued or playing somewhere, or while it carries the Locked
+    ''' flag (unless ignoreLockedFlag).
+    ''' </summary>
+    Public Shared Function IsItemLocked(itemFlags As LogItemFlagsEnum, playingLocation As Integer, playingState As LogItemPlayingStateEnum, ignoreLockedFlag As Boolean, silentMode As Boolean) As Boolean
+        If playingLocation <> 0 AndAlso playingState <> LogItemPlayingStateEnum.None Then Return True
+        If Not ignoreLockedFlag AndAlso (itemFlags And LogItemFlagsEnum.Locked) = LogItemFlagsEnum.Locked Then Return True
+        Return False
+    End Function
+
+    Public Shared Function IsItemLocked(item As LogItem, ignoreLockedFlag As Boolean, silentMode As Boolean) As Boolean
+        If item Is Nothing Then Return False
+        Return IsItemLocked(item.ItemFlags, item.PlayingLocation, item.PlayingState, ignoreLockedFlag, silentMode)
+    End Function
+
+    ''' <summary>
+    ''' Recalculates the start times of the hour from the edited item on (or the whole hour) and
+    ''' writes the changes.
+    ''' </summary>
+    Private Sub ItemEditedUpdateTimes(sequenceBase As Integer, sequenceIndex As Integer, itemType As MyriadItemTypes, silentMode As Boolean)
+        ItemEditedUpdateTimes(New LogItemSequence(sequenceBase, sequenceIndex), itemType, False, False, silentMode)
+    End Sub
+
+    Private Sub ItemEditedUpdateTimes(itemSequence As LogItemSequence, itemType As MyriadItemTypes, forceUpdate As Boolean, recalculateEntireHour As Boolean, silentMode As Boolean)
+        If itemSequence.SequenceBase <= 0 Then Return
+        Dim params As New ILog.UpdateStartTimesStructure With {
+            .StartSequenceBase = itemSequence.SequenceBase,
+            .StartSequenceIndex = If(recalculateEntireHour, 0, itemSequence.SequenceIndex),
+            .BaseStartDateTimeUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(itemSequence.SequenceBase),
+            .UseAutoFadeInfo = True,
+            .RecalculateEntireHourDuration = recalculateEntireHour OrElse forceUpdate,
+            .WriteTimingChanges = True}
+        UpdateHourStartTimes(params, silentMode)
+    End Sub
+
+#End Region
+
 End Class

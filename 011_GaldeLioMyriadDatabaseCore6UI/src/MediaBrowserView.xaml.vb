@@ -24,7 +24,7 @@ Partial Public Class MediaBrowserView
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
     End Sub
 
-    Public Property CurrentUser As MyriadUser Implements IViewTileBase.CurrentUser
+    Public Property CurrentUser As MyriadUser Implements IViewTile.CurrentUser
         Get
             Return _CurrentUser
         End Get
@@ -43,10 +43,10 @@ Partial Public Class MediaBrowserView
     ''' Set to False if this View provides it's own method of any Tile Header Menu.
     ''' When True, the host Tile will not show a Menu icon in it's Header
     ''' </summary>
-    Public ReadOnly Property HasRibbon As Boolean = False Implements IViewTileBase.HasRibbon
-    Public Property IsRibbonMinimised As Boolean Implements IViewTileBase.IsRibbonMinimised
-    Public ReadOnly Property TileTitle As String = My.Resources.DatabaseResources.MediaBrowserText Implements IViewTileBase.TileTitle
-    Public Property SharedSettings As SharedSettings Implements IViewTileBase.SharedSettings
+    Public ReadOnly Property HasRibbon As Boolean = False Implements IViewTile.HasRibbon
+    Public Property IsRibbonMinimised As Boolean Implements IViewTile.IsRibbonMinimised
+    Public ReadOnly Property TileTitle As String = My.Resources.DatabaseResources.MediaBrowserText Implements IViewTile.TileTitle
+    Public Property SharedSettings As SharedSettings Implements IViewTile.SharedSettings
 
 
 #End Region
@@ -155,9 +155,9 @@ Partial Public Class MediaBrowserView
 #Region " IViewTileNavigatable "
 
 
-    Public Property AppCallback As IAppCallback     Implements IViewTileBase.AppCallback
+    Public Property AppCallback As IAppCallback     Implements IViewTileDatabaseBasic.AppCallback
 
-    Public ReadOnly Property MetricsWatcher As ViewWatcher Implements IViewTileBase.MetricsWatcher
+    Public ReadOnly Property MetricsWatcher As ViewWatcher Implements IViewTile.MetricsWatcher
         Get
             Return _MetricsWatcher
         End Get
@@ -168,23 +168,23 @@ Partial Public Class MediaBrowserView
 
 #Region " IViewTileBase "
 
-    Public Sub ProcessUserLoggingOut() Implements IViewTileBase.ProcessUserLoggingOut
+    Public Sub ProcessUserLoggingOut() Implements IViewTile.ProcessUserLoggingOut
 
     End Sub
 
-    Public Sub StartTile() Implements IViewTileBase.StartTile
+    Public Sub StartTile() Implements IViewTile.StartTile
 
     End Sub
 
-    Public Sub RestartTile() Implements IViewTileBase.RestartTile
+    Public Sub RestartTile() Implements IViewTile.RestartTile
 
     End Sub
 
-    Public Sub StopTile(ByVal unloading As Boolean) Implements IViewTileBase.StopTile
+    Public Sub StopTile(ByVal unloading As Boolean) Implements IViewTile.StopTile
 
     End Sub
 
-    Public Function SetXml(ByVal x As XElement, ByVal layoutBasePath As String) As Boolean Implements IViewTileBase.SetXml
+    Public Function SetXml(ByVal x As XElement, ByVal layoutBasePath As String) As Boolean Implements IViewTile.SetXml
         ' A missing settings element unlocks the tile. Loading always reports success.
         If x Is Nothing Then
             LockToStationId = -1
@@ -197,7 +197,7 @@ Partial Public Class MediaBrowserView
     ''' <summary>
     ''' The element name must match the one read back in SetXml.
     ''' </summary>
-    Public Function GetXml() As XElement Implements IViewTileBase.GetXml
+    Public Function GetXml() As XElement Implements IViewTile.GetXml
         Dim x As New XElement(XName.Get("mediaBrowserViewSettings"))
         x.Add(LockToStationId.ToXElement(XName.Get("lockToStationId")))
         Return x

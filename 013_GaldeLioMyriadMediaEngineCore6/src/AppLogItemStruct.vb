@@ -28,6 +28,7 @@ Public Structure AppLogItemStruct
         Tunnel = 12
 
         ResREST = 13
+        GeneralApplication
     End Enum
 
     Sub New(sourceType As SourceTypeEnum, sourceInfo As String, details As String)

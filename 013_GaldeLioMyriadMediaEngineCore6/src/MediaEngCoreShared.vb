@@ -63,6 +63,10 @@ Public Class MediaEngCoreShared
     Public Enum MyriadVersionEnum
         v5 = 5
         v6 = 6
+        Version6 = v6
+        Six = v6
+        MyriadPlayout6 = v6
+        Current = v6
     End Enum
 
     ''' <summary>
@@ -108,6 +112,7 @@ Public Class MediaEngCoreShared
     Public Enum LoggingLevelEnum
         Basic = 0
         Full = 10
+        Off
     End Enum
 
     ''' <summary>
@@ -388,10 +393,10 @@ Public Class MediaEngCoreShared
     End Function
 
     ''' <summary>
-    ''' version.ToString gives the enum name, so v6 produces "...\Myriad v6".
+    ''' The folder is named from the version number, so v6 (or any of its synonyms) produces "...\Myriad v6".
     ''' </summary>
     Public Shared Function GetMyriadLocalFilesDirectory(profileName As String, version As MyriadVersionEnum) As String
-        Dim myriadFolder As String = version.ToString
+        Dim myriadFolder As String = "v" & CInt(version).ToString
         Return GetLocalFilesDirectory(profileName) & "\Myriad " & myriadFolder
     End Function
 

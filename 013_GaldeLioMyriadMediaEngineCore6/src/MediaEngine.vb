@@ -196,6 +196,11 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
     Public Enum PlayerTypeEnum
         <Description("Local")> Local = 1
         <Description("Remote Engine")> RemoteEngine = 2
+        ''' <summary>Local players play through SmoothStream.</summary>
+        SmoothStream = Local
+        ForSmoothStreamPreview = Local
+        Remote = RemoteEngine
+        RemoteMediaEngineClient = RemoteEngine
     End Enum
 
     Private _PlayersType As PlayerTypeEnum

@@ -1263,6 +1263,12 @@ Public Class MediaListPlayer
         DontStop = 0
         CloseIfCued = 1
         CloseAll = 255
+        ''' <summary>Stops the item at once, without its fade.</summary>
+        ForcedStopNoFade = 2
+        ''' <summary>Closes the item and dumps what it stands for (a split break or group).</summary>
+        Dump = 3
+        All = CloseAll
+        None = DontStop
     End Enum
 
     Public Async Function StopListAsync(closeLevel As CloseItemLevelEnum, Optional actionSource As MediaPlayerState.PlayerEventArgs.ActionSourceEnum = MediaPlayerState.PlayerEventArgs.ActionSourceEnum.System) As Task(Of Boolean)

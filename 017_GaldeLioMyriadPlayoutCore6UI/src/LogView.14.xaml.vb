@@ -14,6 +14,22 @@ Partial Public Class LogView
 
 #Region " QAE Log Things "
 
+  ''' <summary>
+  ''' Same rule as cutting: with no item passed the check uses the current selection, and an item
+  ''' can go only when its part of the log is editable. Silent, as CanExecute queries are.
+  ''' </summary>
+  Private Function CanDeleteItem(ByVal item As QaeLogItemViewModel) As Boolean
+    If item Is Nothing Then
+      If HasMultipleSelection Then
+        If IsSelectionFullyEditable("delete", True) Is Nothing Then Return False
+        Return True
+      End If
+      item = _VisibleLogViewItems?.HighlitItem
+    End If
+    If item?.LogItem Is Nothing Then Return False
+    Return IsLogItemEditable(item.LogItem, _Log, True, True)
+  End Function
+
   Public Async Function DeleteItemAsync(ByVal item As QaeLogItemViewModel) As Task(Of Boolean)
     ' The caller type is read from a stack trace taken inside this method, so this call must
     ' stay here.

@@ -411,6 +411,21 @@ Partial Public Class LogView
 
 #Region "Property _LastTrashedLogItem"
    Private _LastTrashedLogItem As LogItem
+
+   ''' <summary>
+   ''' The item last removed by the trash button, Nothing once the log changes.
+   ''' </summary>
+   Public Property LastTrashedLogItem As LogItem
+      Get
+         Return _LastTrashedLogItem
+      End Get
+      Set(value As LogItem)
+         If _LastTrashedLogItem IsNot value Then
+            _LastTrashedLogItem = value
+            NotifyPropertyChanged(NameOf(LastTrashedLogItem))
+         End If
+      End Set
+   End Property
 #End Region
 
 #Region "Property _DeleteItemCommand"

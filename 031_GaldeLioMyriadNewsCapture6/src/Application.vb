@@ -522,7 +522,7 @@ Partial Public Class Application
     newsDatabase4.CurrentUser = DirectoryDatabase.CurrentUser
     newsDatabase4.MyriadDatabase = NewsDatabase.MyriadDatabase
 
-    Dim openResult = Await newsDatabase4.OpenDatabaseAsync(database4Name, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, MyriadDatabaseCore6.News.Enums.NewsApplicationTypeEnum.NewsCapture, useEventLog:=False)
+    Dim openResult = Await newsDatabase4.OpenDatabaseAsync(database4Name, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, MyriadDatabaseCore6.News.Enums.NewsApplicationTypeEnum.Capture, useEventLog:=False)
     If Not openResult?.IsSuccess Then
       ___BRDebug.ExitMethod2(DebugMode.Visible, "Failed to open News SE database")
       Return New IntegerResult(openResult)
@@ -661,7 +661,7 @@ Partial Public Class Application
     newsDatabase4.CurrentUser = DirectoryDatabase.CurrentUser
     newsDatabase4.MyriadDatabase = NewsDatabase.MyriadDatabase
 
-    Dim openResult = Await newsDatabase4.OpenDatabaseAsync(database4Name, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, MyriadDatabaseCore6.News.Enums.NewsApplicationTypeEnum.NewsCapture, useEventLog:=False)
+    Dim openResult = Await newsDatabase4.OpenDatabaseAsync(database4Name, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, MyriadDatabaseCore6.News.Enums.NewsApplicationTypeEnum.Capture, useEventLog:=False)
     If Not openResult?.IsSuccess Then
       ___BRDebug.ExitMethod2(DebugMode.Visible, "Failed to open News SE database")
       Return New BooleanResult(openResult)
@@ -975,7 +975,7 @@ Partial Public Class Application
       .SharedSettings = SharedSettings
 
       SetMainSplashAction($"Opening database '{_newsDatabaseName}'...")
-      Dim openResult = Await .OpenDatabaseAsync(_newsDatabaseName, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, MyriadDatabaseCore6.News.Enums.NewsApplicationTypeEnum.NewsCapture, CmdLineSilent)
+      Dim openResult = Await .OpenDatabaseAsync(_newsDatabaseName, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, MyriadDatabaseCore6.News.Enums.NewsApplicationTypeEnum.Capture, CmdLineSilent)
       If openResult Is Nothing OrElse Not openResult.Result Then
         Dim tmpStr = $"Failed to Open {NameOf(NewsDatabase)}"
         ___BRDebug.ExitMethod(tmpStr)

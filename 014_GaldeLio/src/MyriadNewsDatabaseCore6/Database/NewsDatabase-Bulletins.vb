@@ -15,6 +15,7 @@ Partial Public Class NewsDatabase
     ''' it holds the bulletin with its items appended in ascending Position order.
     ''' </summary>
     Async Function ReadBulletinAsync(ByVal reference As Integer) As Task(Of ObjectResult(Of Bulletin)) Implements INewsDatabase.ReadBulletinAsync
+        Dim result As ObjectResult(Of Bulletin)
 
         Using con As SqlConnection = Await GetNewDbConnectionAsync()
 
@@ -29,7 +30,7 @@ Partial Public Class NewsDatabase
 
                     ' The function's own return variable holds the result, so it survives the
                     ' Using blocks and the item loop below can append to it.
-                    ReadBulletinAsync = New ObjectResult(Of Bulletin)
+                    result = New ObjectResult(Of Bulletin)
 
                     ' Reference comes from the argument, not the row. Val takes only the leading
                     ' number of RecordMediaId, e.g. "12" gives 12 and non-numeric text gives 0.
@@ -52,7 +53,7 @@ Partial Public Class NewsDatabase
                         .IsLocked = rd.SafeItem("Locked", False)
                     }
 
-                    ReadBulletinAsync.Result = bulletin
+                    result.Result = bulletin
 
                 End Using
 
@@ -78,7 +79,7 @@ Partial Public Class NewsDatabase
                             .Reference = rd.SafeItem("ItemReference", 0)
                         }
 
-                        ReadBulletinAsync.Result.AppendItem(item)
+                        result.Result.AppendItem(item)
 
                         Select Case rd("ItemType")
 
@@ -102,6 +103,8 @@ Partial Public Class NewsDatabase
             End Using
 
         End Using
+
+        Return result
 
     End Function
 

@@ -115,7 +115,7 @@ Partial Public Class NewsDatabase
                                 .Title = DatabaseMethods.SafeItem(reader, "Title", Nothing),
                                 .CreatedDateUtc = DatabaseMethods.SafeItem(reader, "CreatedUtc", Nothing),
                                 .LastModifiedDateUtc = DatabaseMethods.SafeItem(reader, "LastModifiedUtc", Nothing),
-                                .IsLocked = DatabaseMethods.SafeItem(Of Boolean)(reader, "Locked", 0)
+                                .IsLocked = DatabaseMethods.SafeItem(Of Boolean)(reader, "Locked", False)
                             }
 
                             results.Result.Add(item)

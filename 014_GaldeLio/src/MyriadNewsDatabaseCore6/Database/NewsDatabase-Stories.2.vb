@@ -316,7 +316,7 @@ Namespace MyriadNewsDatabaseCore6.Database
           End If
 
           Dim lstMediaIds As List(Of String) = (From item In story.MediaAttachments
-                                                Select item.Reference.ToString).ToList
+                                                Select s = item.Reference.ToString).ToList
           ' Adding "0" means the NOT IN list is never empty, which SQL Server would reject. With
           ' no attachments, every media row for the story is deleted.
           If Not lstMediaIds.Any Then lstMediaIds.Add(CStr(0)) 'Add a dummy item in case all media array is clear
@@ -406,7 +406,7 @@ Namespace MyriadNewsDatabaseCore6.Database
           Await AddToEditHistoryAsync(NewsItemTypeEnum.Story, story.Reference, endSave.ToUniversalTime, String.Format("Story {0}, body length {1}", IIf(capture, "captured", "saved"), FormatNumber(story.Body.Length, 0, , , True)))
           Await SetLastItemFiledAsync(NewsItemTypeEnum.Story, endSave)
 
-          Dim thisUser As User = CurrentUser
+          Dim thisUser As MyriadUser = CurrentUser
           RaiseEvent StoryWritten(Me, New UnitaryEventArgs(Of NewsItemBase)(story))
 
           Return New IntegerResult(story.Reference)

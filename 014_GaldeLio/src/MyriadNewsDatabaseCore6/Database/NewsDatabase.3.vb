@@ -162,7 +162,7 @@ Partial Public Class NewsDatabase : Implements INotifyPropertyChanged, INewsData
 
 #Region " Database Maintenance "
 
-    Private Async Sub _HouseKeepingTimer_Elapsed(sender As Object, e As ElapsedEventArgs)
+    Private Async Sub _HouseKeepingTimer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles _HouseKeepingTimer.Elapsed
 
         ' do not do a lot in this event handler as the timer is waiting on this function to return before tickling again!
         If String.IsNullOrWhiteSpace(_DatabaseConnectionString) = False Then

@@ -69,7 +69,7 @@ Namespace MyriadNewsDatabaseCore6.Database
 					End Using
 				End Using
 			Catch ex As Exception
-				BRDebug.Append(Common.Importance.Medium, $"Error updating Twitter/RSS feeds last checked: {ex.Message}")
+				BRDebug.Append2(DebugMode.Warning, $"Error updating Twitter/RSS feeds last checked: {ex.Message}")
 			Finally
 #If DEBUG Then
 				BRDebug.ExitMethod()

@@ -82,6 +82,24 @@ Partial Public Class NewsDatabase
     End Property
 #End Region
 
+    ''' <summary>
+    ''' Turns a story's body into plain text for its notes and script files.
+    ''' </summary>
+    Private ReadOnly HtmlHelper As New HtmlHelper
+
+    ''' <summary>
+    ''' The story's plain-text fields with HTML entities (as feeds send them) turned into their
+    ''' characters; the HTML fields are left as they are.
+    ''' </summary>
+    Private Shared Sub HtmlDecodeStory(story As Story)
+        story.Title = Net.WebUtility.HtmlDecode(story.Title)
+        story.Author = Net.WebUtility.HtmlDecode(story.Author)
+        story.WebTitle = Net.WebUtility.HtmlDecode(story.WebTitle)
+        story.WebSubTitle = Net.WebUtility.HtmlDecode(story.WebSubTitle)
+        story.Cut = Net.WebUtility.HtmlDecode(story.Cut)
+        story.OutCue = Net.WebUtility.HtmlDecode(story.OutCue)
+    End Sub
+
 #Region "Open and close"
     ''' <summary>
     ''' Opens the named news database on the server: it must exist; its description, settings and
@@ -110,8 +128,13 @@ Partial Public Class NewsDatabase
             If settings.Result Is Nothing Then Return New BooleanResult With {.FailMessage = ExitMethod2(DebugMode.News, $"Could not read the settings of '{databaseName}': {settings.FailOrExceptionMessage}")}
 
             If FileLocations IsNot Nothing Then CacheCategoryIcons(IO.Path.Combine(FileLocations.News, "Images"), False)
+            Try
+                HtmlHelper.InitialiseViaDispatcher()
+            Catch ex As Exception
+                AppendException2(ex)
+            End Try
 
-            If appType = NewsApplicationTypeEnum.NewsCapture Then
+            If appType = NewsApplicationTypeEnum.Capture Then
                 _HouseKeepingTimer = New Timers.Timer(UPDATE_LASTACCESSED_INTERVALSECS * 1000) With {.AutoReset = True}
                 _HouseKeepingTimer.Start()
             End If
@@ -243,7 +266,7 @@ Partial Public Class NewsDatabase
     Private Async Function ReadCategoriesAsync(catType As CategoryTypeEnum) As Task(Of ObjectResult(Of List(Of Category)))
         Try
             Dim all As New List(Of Category)
-            Using cn = Await GetNewDbConnectionAsync(), cmd As New SqlCommand($"SELECT * FROM {EnumToDescription(catType)} ORDER BY [SortKey], [Reference]", cn)
+            Using cn = Await GetNewDbConnectionAsync(), cmd As New SqlCommand($"SELECT * FROM {EnumFunctions.GetEnumDescription(catType)} ORDER BY [SortKey], [Reference]", cn)
                 Using reader = Await DatabaseMethods.ExecuteReaderRetryAsync(cmd, 5, 250)
                     Do While Await reader.ReadAsync
                         all.Add(New Category With {
@@ -294,7 +317,7 @@ Partial Public Class NewsDatabase
     ''' adding each reference written to written.
     ''' </summary>
     Private Async Function WriteCategoryAsync(cn As SqlConnection, catType As CategoryTypeEnum, category As Category, written As List(Of Integer)) As Task
-        Dim table = EnumToDescription(catType)
+        Dim table = EnumFunctions.GetEnumDescription(catType)
         Using cmd As New SqlCommand($"IF EXISTS(SELECT [Reference] FROM {table} WHERE [Reference] = @Reference)
                 UPDATE {table} SET [ParentReference] = @ParentReference, [SortKey] = @SortKey, [Description] = @Description, [BackColour] = @BackColour, [ForeColour] = @ForeColour,
                     [KillHours] = @KillHours, [ArchiveHours] = @ArchiveHours, [UserLong] = @UserLong, [DefaultCategoryKey] = @DefaultCategoryKey, [IconReference] = @IconReference
@@ -327,7 +350,7 @@ Partial Public Class NewsDatabase
 
     Private Async Function DeleteCategoriesAsync(cn As SqlConnection, catType As CategoryTypeEnum, keep As List(Of Integer)) As Task(Of BooleanResult)
         Try
-            Dim sql = $"DELETE FROM {EnumToDescription(catType)}"
+            Dim sql = $"DELETE FROM {EnumFunctions.GetEnumDescription(catType)}"
             If keep.Any Then sql &= $" WHERE [Reference] NOT IN ({String.Join(",", keep.Select(Function(k) k.ToInvariantString))})"
             Using cmd As New SqlCommand(sql, cn)
                 Await DatabaseMethods.ExecuteNonQueryRetryAsync(cmd, 5, 250)
@@ -411,7 +434,7 @@ Partial Public Class NewsDatabase
                             .Description = reader.SafeItem("Description", ""),
                             .ItemType = reader.SafeItem(Of Integer)("ItemType", 0),
                             .FileType = reader.SafeItem(Of Integer)("FileType", 0),
-                            .AudioFormatSerialisation = reader.SafeItem("FormatString", ""),
+                            .AudioFormat = New Multimedia6.AudioFormat With {.LegacySerialisation = reader.SafeItem("FormatString", "")},
                             .FilePath = reader.SafeItem("FilePath", ""),
                             .FilenamePrefix = reader.SafeItem("FilenamePrefix", ""),
                             .FilenameFormat = reader.SafeItem("FilenameFormat", ""),

@@ -13,7 +13,7 @@ Imports System.Data.SqlTypes
 
 Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
 Partial Public Class MyriadNewsDatabase4
-    Inherits INewsDatabase
+    Implements INewsDatabase
     Implements INewsSr6, System.ComponentModel.INotifyPropertyChanged
 
     Public Event StoryWritten As StoryWrittenEventHandler

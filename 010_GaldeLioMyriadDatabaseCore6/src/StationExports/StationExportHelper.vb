@@ -1,0 +1,62 @@
+Imports GaldeLio.Common6
+Imports GaldeLio.MyriadCore6
+
+Namespace StationExports
+
+    ''' <summary>
+    ''' What the station exporters read from a log item in the same way, and the fixed-width
+    ''' columns they write.
+    ''' </summary>
+    Public Module StationExportHelper
+
+        ''' <summary>
+        ''' The media item's time stretch setting; Default leaves stretching to the playout system.
+        ''' </summary>
+        Public Enum ItemStretchOptionTypes
+            [Default] = 0
+        End Enum
+
+        ''' <summary>
+        ''' Cuts the text to the width, or pads it with spaces on the right to the width.
+        ''' </summary>
+        Public Function FixedWidthTruncatePad(input As String, width As Integer) As String
+            Return StringLeft(If(input, ""), width).PadRight(width)
+        End Function
+
+        ''' <summary>
+        ''' Cuts the text to the width, or pads it with spaces on the left to the width.
+        ''' </summary>
+        Public Function FixedWidthTruncatePadRight(input As String, width As Integer) As String
+            Return StringLeft(If(input, ""), width).PadLeft(width)
+        End Function
+
+        Public Function GetEffectiveItemType(logItem As LogItem) As MyriadItemTypes
+            Return logItem.EffectiveItemType
+        End Function
+
+        ''' <summary>
+        ''' The text of a command or script item, kept on its media item.
+        ''' </summary>
+        Public Function GetCommandOrScriptString(logItem As LogItem) As String
+            Return If(logItem.MediaItem?.CommandText, "")
+        End Function
+
+        ''' <summary>
+        ''' The external reference read with the log item, else the one on its media item.
+        ''' </summary>
+        Public Function GetMediaExternalReference(logItem As LogItem) As String
+            If logItem.MediaExternalReference > "" Then Return logItem.MediaExternalReference
+            Return If(logItem.MediaItem?.ExternalReference, "")
+        End Function
+
+        ''' <summary>
+        ''' The media field of an export: the external reference, or the media id.
+        ''' </summary>
+        Public Function GetMediaIdString(logItem As LogItem, mediaAsExtRef As Boolean) As String
+            If mediaAsExtRef Then Return GetMediaExternalReference(logItem)
+            Return ToInvariantString(logItem.MediaId)
+        End Function
+
+    End Module
+
+End Namespace
