@@ -213,7 +213,7 @@ Partial Public Class StationSettings
 
                     ' Legacy item types go through the single-pair colour reader, which turns
                     ' custom light colours off.
-                    For Each Item In _MyriadItemTypeDetails
+                    For Each Item As MyriadItemTypeDetailsClass In _MyriadItemTypeDetails
                         ReadMyriadItemTypeDetailsFromLegacyDatatable(SettingsDatatable, Item)
                     Next
 

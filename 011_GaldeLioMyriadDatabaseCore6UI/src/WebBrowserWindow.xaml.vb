@@ -308,3 +308,17 @@ Public Class WebBrowserWindowParams
 		}
 	End Function
 End Class
+
+Public Enum WebBrowserWindowNavigationTypes
+	Uri
+	Html
+End Enum
+
+''' <summary>
+''' What Navigate shows: the page at NavigationUri, or the NavigationHtml text when the type is Html.
+''' </summary>
+Public Class WebBrowserWindowNavigationParams
+	Public Property NavigationType As WebBrowserWindowNavigationTypes = WebBrowserWindowNavigationTypes.Uri
+	Public Property NavigationUri As Uri
+	Public Property NavigationHtml As String
+End Class

@@ -11,7 +11,6 @@ Imports GaldeLio.Multimedia6
 Imports GaldeLio.MyriadPlayoutCore6
 Imports GaldeLio.MyriadPlayoutCore6.UI
 Imports GaldeLio.MyriadMediaEditorCore6.UI.My.Resources
-Imports GaldeLio.MyriadMediaEditorCore6.UI.My.Resources
 Imports GaldeLio.Smx6
 Imports Telerik.Windows.Controls
 Imports Telerik.Windows.Controls.DragDrop

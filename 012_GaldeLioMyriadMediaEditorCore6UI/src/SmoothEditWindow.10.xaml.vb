@@ -14,7 +14,6 @@ Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadMediaEngineCore6.UI
 Imports GaldeLio.MyriadPlayoutCore6
 Imports GaldeLio.MyriadPlayoutCore6.UI
-Imports GaldeLio.MyriadMediaEditorCore6.UI.My.Resources
 
 Partial Public Class SmoothEditWindow
     Inherits Window

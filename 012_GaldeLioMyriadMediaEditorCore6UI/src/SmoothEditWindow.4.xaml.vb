@@ -11,7 +11,6 @@ Imports GaldeLio.MyriadDatabaseCore6.Adverts
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadMediaEditorCore6.UI.SmoothEdit
-Imports GaldeLio.MyriadMediaEditorCore6.UI.My.Resources
 Imports GaldeLio.MyriadPlayoutCore6.UI
 Imports Microsoft.Win32
 Imports Prism.Commands

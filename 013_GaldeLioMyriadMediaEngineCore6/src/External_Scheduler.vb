@@ -220,6 +220,16 @@ Public Class ArtistGroupInfo
     End Property
 
     ''' <summary>
+    ''' The group's identity across stations and databases: its Guid.
+    ''' </summary>
+    <JsonIgnore>
+    Public ReadOnly Property StationGuid As Guid
+        Get
+            Return Me.Guid
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Set at construction time in UTC. Nothing in this class updates it when other properties
     ''' change.
     ''' </summary>

@@ -720,6 +720,8 @@ Public Class MediaPlayerState
 		Public Enum ActionSourceEnum
 			System
 			User
+			''' <summary>Started by the application itself.</summary>
+			APP = System
 		End Enum
 
 		''' <summary>

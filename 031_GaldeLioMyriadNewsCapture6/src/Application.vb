@@ -22,6 +22,7 @@ Imports GaldeLio.MyriadDatabaseCore6.News
 Imports GaldeLio.MyriadDatabaseCore6.News.Stories
 Imports GaldeLio.MyriadDatabaseCore6.SharedSettings
 Imports GaldeLio.MyriadNewsDatabaseCore6.Database.NewsDatabase
+Imports DebugMode = GaldeLio.Common6.DebugMode
 
 Partial Public Class Application
 
@@ -57,13 +58,13 @@ Partial Public Class Application
     Try
       Dim sol As New System.Windows.Media.Color
       Common6.HelperWpf.SetToOaColor(sol, v4Cat.BackColour)
-      v6Cat.BackColour = sol.ToArgb
+      v6Cat.BackColour = Common6.HelperWpf.ToArgb(sol)
     Catch ex As Exception
     End Try
     Try
       Dim sol As New System.Windows.Media.Color
       Common6.HelperWpf.SetToOaColor(sol, v4Cat.ForeColour)
-      v6Cat.ForeColour = sol.ToArgb
+      v6Cat.ForeColour = Common6.HelperWpf.ToArgb(sol)
     Catch ex As Exception
     End Try
 
@@ -1017,7 +1018,7 @@ Partial Public Class Application
 
     Dim currSettingsResult As SharedSettings.LoadSettingsResultEnum
 
-    If Not Common6.SharedMethods.CreateDirectory(MediaEngCoreShared.GetMyriadLocalFilesDirectory(profileName, MediaEngCoreShared.MyriadVersionEnum.Version6), silentMode:=CmdLineSilent) Then
+    If Not SharedMethods.CreateDirectory(MediaEngCoreShared.GetMyriadLocalFilesDirectory(profileName, MediaEngCoreShared.MyriadVersionEnum.Version6), silentMode:=CmdLineSilent) Then
       Dim tmpStr As String = "No profile selected"
       ___BRDebug.ExitMethod(tmpStr)
       Return ExitCodesEnum.UserCancelled
@@ -1186,8 +1187,8 @@ Partial Public Class Application
     Directory6.DirectoryShared.SetDebugMode(___BRDebug.SharedConfig)
     NewsDbCoreShared.SetDebugMode(___BRDebug.SharedConfig)
 
-    AppMetrics.InitializeApplication(New Common6.Metrics.InitMetricsParams(NEWS_CAPTURE6_APPCENTER_APPID, NEWS_CAPTURE6_APPINSIGHTS_CONNSTR), "News Capture")
-    Common6.Metrics.SetAppCenterUserId(My.Computer.Name)
+    AppMetrics.InitializeApplication(New Common6.Metrics.InitMetricsParams(NEWS_CAPTURE6_APPINSIGHTS_CONNSTR), "News Capture")
+    Common6.Metrics.SetRaygunUserId(My.Computer.Name)
 
     Dim splashInfo As Common6.UI.SplashScreen.SplashInfoClass = Common6.UI.SplashScreen.SplashInfoClass.GetFromVbAssembly(Info)
     splashInfo.ProductColorHigh = Colors.LightGreen

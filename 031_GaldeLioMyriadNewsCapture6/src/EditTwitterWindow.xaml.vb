@@ -212,7 +212,7 @@ Implements INotifyPropertyChanged
   End Sub
 
   Private Async Function CheckTwitterUserValid(cts As CancellationTokenSource) As Task
-    Using Debug.EnterMethod()
+    Debug.EnterMethod()
       Using _WaitCursor = New WaitCursor()
         Try
           ' Make sure that we've successfully authorised the app to access Twitter
@@ -255,7 +255,7 @@ Implements INotifyPropertyChanged
           Throw
         End Try
       End Using
-    End Using
+    Debug.ExitMethod()
   End Function
 
 

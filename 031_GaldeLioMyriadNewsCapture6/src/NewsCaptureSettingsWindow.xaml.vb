@@ -40,7 +40,7 @@ Public Class NewsCaptureSettingsWindow
     Private Sub NewsCaptureSettingsWindow_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         ' WPF formats bound values as en-US by default, so the window uses the current culture
         ' instead.
-        Language = Windows.Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Language = Windows.Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
         Call HelperWpf.RemoveWindowControlBoxes(Me)
 
         ' These handlers are added here because the view's SharedSettings comes from the binding.

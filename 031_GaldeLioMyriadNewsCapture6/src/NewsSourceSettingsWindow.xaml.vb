@@ -71,7 +71,7 @@ Public Class NewsSourceSettingsWindow
 
     Private Sub NewsSourceSettingsWindow_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
         ' Without this, WPF formats bound values with en-US rather than the current culture.
-        Language = Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Language = Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
         HelperWpf.RemoveWindowControlBoxes(Me)
         ' This is not awaited, so the suggested IDs may arrive after the file check below. Filling
         ' them raises Source.PropertyChanged, which sets IsEdited even if the user changes

@@ -163,6 +163,27 @@ Public Class Connection
         Return HardwareReturnCodeEnum.OK
     End Function
 
+    ''' <summary>
+    ''' The state of a device's line as the service reads it; Invalid when it can't be read.
+    ''' </summary>
+    Public Async Function ReadLineStateAsync(deviceReference As Integer, lineIndex As Integer) As Task(Of HardwareLineStateEnum)
+        If _HubProxy Is Nothing Then Return HardwareLineStateEnum.Invalid
+        Dim state = Await _HubProxy.Invoke(Of Common6.ObjectResult(Of HardwareLineStateEnum))("ReadLineState", ClientReference, deviceReference, lineIndex)
+        If state Is Nothing OrElse state.Exception IsNot Nothing OrElse Not String.IsNullOrEmpty(state.FailMessage) Then Return HardwareLineStateEnum.Invalid
+        Return state.Result
+    End Function
+
+    ''' <summary>
+    ''' Sets a device's line; a Pulse state lasts pulseDuration. Returns the service's code, or
+    ''' NotRegistered or CommunicationError.
+    ''' </summary>
+    Public Async Function WriteLineStateAsync(deviceReference As Integer, lineIndex As Integer, newState As HardwareLineStateEnum, pulseDuration As TimeSpan) As Task(Of HardwareReturnCodeEnum)
+        If _HubProxy Is Nothing Then Return HardwareReturnCodeEnum.NotRegistered
+        Dim result = Await _HubProxy.Invoke(Of Common6.ObjectResult(Of HardwareReturnCodeEnum))("WriteLineState", ClientReference, deviceReference, lineIndex, newState, pulseDuration)
+        If result Is Nothing Then Return HardwareReturnCodeEnum.CommunicationError
+        Return result.Result
+    End Function
+
     Public Sub HardwareEvents(ClientKey As String, Events As List(Of HardwareEvent)) Implements IHardwareCallbackHttp.HardwareEvents
         RaiseEvent HardwareEventsReceived(Me, New HardwareEventArgs(ClientKey, Events))
     End Sub

@@ -449,6 +449,8 @@ Public Class AdvertLine
         FirstInBreak = 11
         <Description("Last in break ('Tail')")>
         LastInBreak = 99
+        Top = FirstInBreak
+        Tail = LastInBreak
     End Enum
 #End Region
 

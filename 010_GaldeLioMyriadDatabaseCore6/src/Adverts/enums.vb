@@ -15,6 +15,10 @@ Public Enum RangeEnum
     <ComponentModel.Description("D")> D = 4
     <ComponentModel.Description("E")> E = 5
     <ComponentModel.Description("F")> F = 6
+    ''' <summary>
+    ''' A fixed count for the hour rather than a lettered range.
+    ''' </summary>
+    Individual = None
 End Enum
 
 ''' <summary>

@@ -15,6 +15,17 @@ Namespace Schedule
 
 #Region " Properties "
 
+    ''' <summary>
+    ''' Why an attribute criteria rule rejected the item, stored in RuleReason. The first three
+    ''' share the numbers of RuleBase.MinMaxRuleReasonFlags.
+    ''' </summary>
+    Public Enum RuleReasonEnum
+      AttributeCriteriaMinInARow = 1
+      AttributeCriteriaMaxInARow = 2
+      AttributeCriteriaMinInSeparation = 4
+      AttributeCriteriaAllMilestonesWithNoWeight = 8
+    End Enum
+
     Public Property Reference As Integer
 
     Public Property StationId As Integer

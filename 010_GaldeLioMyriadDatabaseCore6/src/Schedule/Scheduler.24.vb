@@ -30,6 +30,11 @@ Partial Public Class Scheduler
         ''' </summary>
         FromArtistGroupCache = 4
 
+        ''' <summary>
+        ''' No history was looked at, so the check is left out of the metrics.
+        ''' </summary>
+        NotChecked = 5
+
 
     End Enum
     ''' <summary>

@@ -16,6 +16,7 @@ Namespace Schedule
         Public Enum ReadDeckItemsOrderEnum
             ItemTitle
             Position
+            Name = ItemTitle
         End Enum
 
         ''' <summary>

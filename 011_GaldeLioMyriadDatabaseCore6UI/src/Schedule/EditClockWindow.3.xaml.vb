@@ -283,7 +283,7 @@ Namespace Schedule
 		End Function
 
 
-		Public Sub Dropped(dropInfo As GongSolutions.Wpf.DragDrop.IDropInfo) Implements GongSolutions.Wpf.DragDrop.IDropTarget.Dropped
+		Public Sub Dropped(dropInfo As GongSolutions.Wpf.DragDrop.IDropInfo) Implements GongSolutions.Wpf.DragDrop.IDragSource.Dropped
 		End Sub
 
 		Public Sub DragCancelled() Implements GongSolutions.Wpf.DragDrop.IDragSource.DragCancelled
@@ -292,7 +292,7 @@ Namespace Schedule
 		''' <summary>
 		''' Returning True tells GongSolutions the exception was handled, so it is not rethrown.
 		''' </summary>
-		Public Function TryCatchOccurredException(exception As Exception) As Boolean Implements GongSolutions.Wpf.DragDrop.IDragSource.TryCatchOccurredException, GongSolutions.Wpf.DragDrop.IDropTarget.TryCatchOccurredException
+		Public Function TryCatchOccurredException(exception As Exception) As Boolean Implements GongSolutions.Wpf.DragDrop.IDragSource.TryCatchOccurredException
 			Return True
 		End Function
 

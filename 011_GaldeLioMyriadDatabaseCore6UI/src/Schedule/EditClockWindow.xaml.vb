@@ -117,26 +117,6 @@ Partial Public Class EditClockWindow
 
 #Region "Controls"
 
-	Friend WithEvents ThisEditClockWindow As EditClockWindow
-	Friend WithEvents ShowTitleComboBox As Telerik.Windows.Controls.RadComboBox
-	Friend WithEvents ShowPresenterComboBox As Telerik.Windows.Controls.RadComboBox
-	Friend WithEvents EditSimulcastSettingsButton As System.Windows.Controls.Button
-	Friend WithEvents StationRulesComboBox As Telerik.Windows.Controls.RadComboBox
-	Friend WithEvents EditStartAutoHook As System.Windows.Controls.Button
-	Friend WithEvents UseAutoAddLinkIntervalCheckBox As System.Windows.Controls.CheckBox
-	Friend WithEvents MainTabControl As Telerik.Windows.Controls.RadTabControl
-	Friend WithEvents ClockItemsTabItem As Telerik.Windows.Controls.RadTabItem
-	Friend WithEvents FiltersTree As Telerik.Windows.Controls.RadTreeView
-	Friend WithEvents ClockItemsListView As System.Windows.Controls.ListView
-	Friend WithEvents SongGoalsTabItem As Telerik.Windows.Controls.RadTabItem
-	Friend WithEvents SongsListView As Telerik.Windows.Controls.RadGridView
-	Friend WithEvents SongCategorySeries As Xceed.Wpf.Toolkit.Chart.Series
-	Friend WithEvents LinkGoalsTabItem As Telerik.Windows.Controls.RadTabItem
-	Friend WithEvents LinksListView As Telerik.Windows.Controls.RadGridView
-	Friend WithEvents LinkCategorySeries As Xceed.Wpf.Toolkit.Chart.Series
-	Friend WithEvents OkButton As System.Windows.Controls.Button
-	Friend WithEvents CancelButton As System.Windows.Controls.Button
-
 #End Region
 
 #Region "Properties"

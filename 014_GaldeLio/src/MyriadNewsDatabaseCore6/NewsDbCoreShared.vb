@@ -93,6 +93,18 @@ Partial Public Class NewsDbCoreShared
         Return scaled
     End Function
 
+    ''' <summary>
+    ''' The one HTML helper of the news core (stories' text and fonts), set up by InitHtmlHelper.
+    ''' </summary>
+    Public Shared ReadOnly Property HtmlHelper As New MyriadDatabaseCore6.HtmlHelper
+
+    ''' <summary>
+    ''' Sets up the HTML helper on the program's thread; the program calls it once at start-up.
+    ''' </summary>
+    Public Shared Sub InitHtmlHelper()
+        HtmlHelper.InitialiseViaDispatcher()
+    End Sub
+
 End Class
 
 End Namespace

@@ -100,6 +100,8 @@ Namespace Connections
         ReplicateToRemoteServerOnly = ForceUpload
         ToRemote = 281474976710656L
         WhereSpecified = 562949953421312L
+        CreateLocalArtistGroup = 1125899906842624L
+        CreateRemoteArtistGroup = 2251799813685248L
 
     End Enum
 

@@ -436,6 +436,18 @@ Namespace Schedule.Rules
             ''' </summary>
             <Description("Link Tag Max in a row")> LinkTagMax = LINK_ATTRIBUTE_RULES_TAG_BASE + 12
 
+            ''' <summary>
+            ''' Bases of the per-attribute rule numbers: the scheduler adds the attribute type times 100
+            ''' and the rule's own offset, e.g. CutsCharacteristicFollow + 2 * 100 + 14 = SongTypeFollow.
+            ''' </summary>
+            CutsCharacteristicFollow = SONG_ATTRIBUTE_RULES_BASE
+            CutsRequiredCharacteristic = SONG_ATTRIBUTE_RULES_BASE
+            CutsRemoveCharacteristic = SONG_ATTRIBUTE_RULES_BASE
+            LinksCharacteristicFollow = LINK_ATTRIBUTE_RULES_BASE
+            LinksRequiredCharacteristic = LINK_ATTRIBUTE_RULES_BASE
+            LinksRemoveCharacteristic = LINK_ATTRIBUTE_RULES_BASE
+            <Description("Song Min Frequency")> SongMinFrequency = SONG_RULES_BASE + 31
+            <Description("Song Max Frequency")> SongMaxFrequency = SONG_RULES_BASE + 32
         End Enum
 
         ''' <summary>
@@ -459,6 +471,27 @@ Namespace Schedule.Rules
         ''' rule without knowing its concrete type.
         ''' </summary>
         Public MustOverride Function GetCopy() As RuleBase
+
+        ''' <summary>
+        ''' The area of the rule number and the number within that area. With the music type filter
+        ''' they say which rule of a set a clock's own rule replaces.
+        ''' </summary>
+        Public ReadOnly Property RuleCategory As RuleAreaEnum
+            Get
+                Return GetRuleArea(RuleNumber)
+            End Get
+        End Property
+
+        Public ReadOnly Property RuleType As RuleTypeEnum
+            Get
+                Return CType(RuleNumber - RuleCategory, RuleTypeEnum)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The music type a rule is limited to; 0 is every type.
+        ''' </summary>
+        Public Property MusicTypeFilterCode As Integer
 
         Protected Sub New()
         End Sub

@@ -202,6 +202,13 @@ Namespace Schedule.Rules
             StationRules = 100
             LegacyCategoryDefault = 1001
             ClockCategory = 2001
+            ''' <summary>
+            ''' The names the station rules and clock screens use: a station attribute's rule set is one of
+            ''' the station rules, a clock category's is the clock's.
+            ''' </summary>
+            OnlyIfAtLeastOneMatch = StationRules
+            Attribute = StationRules
+            CategorySettings = ClockCategory
         End Enum
 
         ''' <summary>

@@ -55,13 +55,13 @@ Partial Public Class NewsDatabase
         End Set
     End Property
 
-    Public Property DatabaseDescription As DatabaseDescription Implements INewsDatabase.DatabaseDescription
+    Private Property NewsDatabaseDescription As DatabaseDescription Implements INewsDatabase.DatabaseDescription
         Get
             Return _DatabaseDescription
         End Get
         Set(value As DatabaseDescription)
             _DatabaseDescription = value
-            NotifyPropertyChanged(NameOf(DatabaseDescription))
+            NotifyPropertyChanged(NameOf(NewsDatabaseDescription))
         End Set
     End Property
 
@@ -85,7 +85,11 @@ Partial Public Class NewsDatabase
     ''' <summary>
     ''' Turns a story's body into plain text for its notes and script files.
     ''' </summary>
-    Private ReadOnly HtmlHelper As New HtmlHelper
+    Private ReadOnly Property HtmlHelper As HtmlHelper
+        Get
+            Return NewsDbCoreShared.HtmlHelper
+        End Get
+    End Property
 
     ''' <summary>
     ''' The story's plain-text fields with HTML entities (as feeds send them) turned into their
@@ -128,11 +132,6 @@ Partial Public Class NewsDatabase
             If settings.Result Is Nothing Then Return New BooleanResult With {.FailMessage = ExitMethod2(DebugMode.News, $"Could not read the settings of '{databaseName}': {settings.FailOrExceptionMessage}")}
 
             If FileLocations IsNot Nothing Then CacheCategoryIcons(IO.Path.Combine(FileLocations.News, "Images"), False)
-            Try
-                HtmlHelper.InitialiseViaDispatcher()
-            Catch ex As Exception
-                AppendException2(ex)
-            End Try
 
             If appType = NewsApplicationTypeEnum.Capture Then
                 _HouseKeepingTimer = New Timers.Timer(UPDATE_LASTACCESSED_INTERVALSECS * 1000) With {.AutoReset = True}
@@ -459,6 +458,93 @@ Partial Public Class NewsDatabase
     End Function
 
     ''' <summary>
+    ''' Stories by date, text (in the fields the flags name; the title when none), category (with
+    ''' the categories under it) and priority, in the order asked for, a page at a time. Errors come
+    ''' back inside the result.
+    ''' </summary>
+    Public Async Function SearchStoriesAsync(params As SearchStoriesParams) As Task(Of INewsDatabase.SearchNewsStoriesResults) Implements INewsDatabase.SearchStoriesAsync
+        Try
+            Dim results As New INewsDatabase.SearchNewsStoriesResults With {.Result = New List(Of StoryInfo)}
+            Using connection = Await GetNewDbConnectionAsync(), cmd As SqlCommand = connection.CreateCommand
+                Dim conditions As New List(Of String)
+                If params.StartDateUtc IsNot Nothing Then
+                    conditions.Add("([CreateDateUtc] >= @StartDate)")
+                    cmd.Parameters.AddWithValue("@StartDate", params.StartDateUtc.Value.ToUniversalTime)
+                End If
+                If params.EndDateUtc IsNot Nothing Then
+                    conditions.Add("([CreateDateUtc] <= @EndDate)")
+                    cmd.Parameters.AddWithValue("@EndDate", params.EndDateUtc.Value.ToUniversalTime)
+                End If
+                If Not String.IsNullOrWhiteSpace(params.SearchQuery) Then
+                    Dim fields As New List(Of String)
+                    If params.SearchFlags.HasFlag(SearchFlagsEnum.Title) OrElse params.SearchFlags = 0 Then fields.Add("[Title] LIKE @Query")
+                    If params.SearchFlags.HasFlag(SearchFlagsEnum.Body) Then fields.Add("[Body] LIKE @Query")
+                    If params.SearchFlags.HasFlag(SearchFlagsEnum.Author) Then fields.Add("[Author] LIKE @Query")
+                    If params.SearchFlags.HasFlag(SearchFlagsEnum.ApprovedBy) Then fields.Add("[ApprovedBy] LIKE @Query")
+                    conditions.Add($"({String.Join(" OR ", fields)})")
+                    cmd.Parameters.AddWithValue("@Query", "%" & params.SearchQuery & "%")
+                End If
+                If params.Category > 0 Then
+                    Dim ids As New List(Of Integer)
+                    Dim found As Category = Nothing
+                    Dim root As New Category
+                    root.Categories.AddRange(If(DatabaseSettings?.StoryCategories, New List(Of Category)))
+                    FindCategory(params.Category, root, found)
+                    If found IsNot Nothing Then GetDescendantCategories(found, ids)
+                    If ids.Count = 0 Then ids.Add(params.Category)
+                    conditions.Add($"([Category] IN ({String.Join(",", ids.Select(Function(c) c.ToInvariantString))}))")
+                End If
+                If params.Priority > 0 Then
+                    conditions.Add("([Priority] = @Priority)")
+                    cmd.Parameters.AddWithValue("@Priority", params.Priority)
+                End If
+
+                cmd.CommandText = "SELECT [Reference],[GUID],[Author],[ApprovedBy],[Used],[Title],[Category],[CreateDateUtc],[LastModifiedUtc] FROM [Stories]"
+                If conditions.Any Then cmd.CommandText &= " WHERE " & String.Join(" AND ", conditions)
+                Select Case params.SortOrder
+                    Case SortOrderEnum.CreatedAscending : cmd.CommandText &= " ORDER BY [CreateDateUtc] ASC"
+                    Case SortOrderEnum.TitleAscending : cmd.CommandText &= " ORDER BY [Title] ASC"
+                    Case SortOrderEnum.LastModifiedAscending : cmd.CommandText &= " ORDER BY [LastModifiedUtc] ASC"
+                    Case SortOrderEnum.LastModifiedDescending : cmd.CommandText &= " ORDER BY [LastModifiedUtc] DESC"
+                    Case SortOrderEnum.PriorityThenCreatedDescending : cmd.CommandText &= " ORDER BY [Priority] ASC, [CreateDateUtc] DESC"
+                    Case Else : cmd.CommandText &= " ORDER BY [CreateDateUtc] DESC"
+                End Select
+                If params.MaxResults > 0 Then
+                    ' One row more than a page is fetched, to tell whether another page follows.
+                    cmd.CommandText &= " OFFSET @Offset ROWS FETCH NEXT (@MaxResults+1) ROWS ONLY"
+                    cmd.Parameters.AddWithValue("@MaxResults", params.MaxResults)
+                    cmd.Parameters.AddWithValue("@Offset", params.ResultsStartOffset)
+                End If
+
+                Using dr = Await DatabaseMethods.ExecuteReaderRetryAsync(cmd, 5, 250)
+                    Do While Await dr.ReadAsync
+                        results.Result.Add(New StoryInfo With {
+                            .Reference = DatabaseMethods.SafeItem(Of Integer)(dr, "Reference", 0),
+                            .GUID = DatabaseMethods.SafeItem(Of Guid)(dr, "GUID", Guid.Empty),
+                            .Author = DatabaseMethods.SafeItem(dr, "Author", Nothing),
+                            .ApprovedBy = DatabaseMethods.SafeItem(dr, "ApprovedBy", Nothing),
+                            .Used = DatabaseMethods.SafeItem(dr, "Used", Nothing),
+                            .Title = DatabaseMethods.SafeItem(dr, "Title", Nothing),
+                            .Category = DatabaseMethods.SafeItem(Of Integer)(dr, "Category", 1),
+                            .CreatedDateUtc = DatabaseMethods.SafeItem(Of Date)(dr, "CreateDateUtc", Date.MinValue),
+                            .LastModifiedDateUtc = DatabaseMethods.SafeItem(Of Date)(dr, "LastModifiedUtc", Date.MinValue)})
+                    Loop
+                End Using
+            End Using
+            If params.MaxResults > 0 Then
+                results.ResultsStartOffset = params.ResultsStartOffset
+                If results.Result.Count > params.MaxResults Then
+                    results.Result.RemoveAt(results.Result.Count - 1)
+                    results.MoreResultsAvailable = True
+                End If
+            End If
+            Return results
+        Catch ex As Exception
+            Return New INewsDatabase.SearchNewsStoriesResults(Nothing, ex.Message)
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The story a source captured that names this audio file as its original, or Nothing.
     ''' </summary>
     Public Async Function ReadStoryFromOriginalAudioFileAsync(sourceReference As Integer, audioFilename As String) As Task(Of ObjectResult(Of Story))
@@ -576,6 +662,21 @@ Partial Public Class NewsDatabase
             If Not silentMode Then AppendException2(ex)
             Return New BooleanResult(ex)
         End Try
+    End Function
+    ''' <summary>
+    ''' The media ID ranges the other sources capture into: name, first and last ID.
+    ''' </summary>
+    Public Async Function ReadNewsSourceRangesAsync(excludeReference As Integer) As Task(Of List(Of Tuple(Of String, Integer, Integer)))
+        Dim ranges As New List(Of Tuple(Of String, Integer, Integer))
+        Using cn = Await GetNewDbConnectionAsync(), cmd As New SqlCommand("SELECT [SourceName], [CaptureRangeStart], [CaptureRangeEnd] FROM [Sources] WHERE [Reference] > 0 AND [Reference] <> @Exclude ORDER BY [CaptureRangeStart]", cn)
+            cmd.Parameters.AddWithValue("@Exclude", excludeReference)
+            Using reader = Await DatabaseMethods.ExecuteReaderRetryAsync(cmd, 5, 250)
+                Do While Await reader.ReadAsync
+                    ranges.Add(Tuple.Create(reader.SafeItem("SourceName", ""), reader.SafeItem(Of Integer)("CaptureRangeStart", 0), reader.SafeItem(Of Integer)("CaptureRangeEnd", 0)))
+                Loop
+            End Using
+        End Using
+        Return ranges
     End Function
 #End Region
 

@@ -129,7 +129,11 @@ Partial Public Class NewsSource
     ''' </summary>
     Private ReadOnly _CanStopEvent As New ManualResetEvent(True)
     Private ReadOnly _TempFiles As New List(Of String)
-    Private ReadOnly _HtmlHelper As New HtmlHelper
+    Private ReadOnly Property _HtmlHelper As HtmlHelper
+        Get
+            Return NewsDbCoreShared.HtmlHelper
+        End Get
+    End Property
     Private _FtpClient As AsyncFtpClient
     Private _Started As Boolean
     Private _NextCheckUtc As Date
@@ -155,7 +159,6 @@ Partial Public Class NewsSource
         Configuration.LoadProcessedStoryList(Configuration.ProcessedStoryListFilename)
         Configuration.LoadProcessedAudioList(Configuration.ProcessedAudioListFileName)
         Await Configuration.TextConfiguration.InitialiseAsync(Me)
-        If Configuration.ForceNormalFont Then _HtmlHelper.InitialiseViaDispatcher()
         If Configuration.AudioConfiguration IsNot Nothing Then Await Configuration.AudioConfiguration.InitialiseAsync(Me)
         _Started = True
         If IsEnabled Then StartChecking()
