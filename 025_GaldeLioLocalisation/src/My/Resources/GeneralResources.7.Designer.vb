@@ -500,5 +500,17 @@ Namespace My.Resources
                 Return ResourceManager.GetString("OK", resourceCulture)
             End Get
         End Property
+
+        Public Shared ReadOnly Property Cancel() As String
+            Get
+                Return ResourceManager.GetString("Cancel", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property CancelButtonText() As String
+            Get
+                Return ResourceManager.GetString("CancelButtonText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

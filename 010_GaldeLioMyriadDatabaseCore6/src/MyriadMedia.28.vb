@@ -1,0 +1,138 @@
+Imports System.Data.Common
+Imports System.Data.SqlClient
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.DatabaseMethods
+Imports GaldeLio.Directory6
+Imports GaldeLio.MyriadDatabaseCore6.Packets
+
+Partial Public Class MyriadMedia
+
+#Region "Search SQL"
+
+    ''' <summary>
+    ''' Adds a condition to a list of conditions: the first stands alone, each later one is
+    ''' joined with joiner ("And", "Or").
+    ''' </summary>
+    Private Shared Sub ConcatSQL(ByRef sql As String, joiner As String, condition As String)
+        If String.IsNullOrWhiteSpace(sql) Then
+            sql = condition
+        Else
+            sql &= " " & joiner & " " & condition.TrimStart
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' When used, adds a condition on a text field after prefix: with no value, the field must be
+    ''' empty (NULL or ''); with a value, it must be LIKE it (the value is a parameter; params
+    ''' Nothing reuses a parameter already added).
+    ''' </summary>
+    Private Shared Sub AddParamSqlWithNullNVarchar(used As Boolean, ByRef query As String, fieldName As String, paramName As String, value As String, params As List(Of SqlParameter), prefix As String)
+        If Not used Then Return
+        If String.IsNullOrEmpty(value) Then
+            query &= $"{prefix}({fieldName} IS NULL OR {fieldName}='')"
+        Else
+            query &= $"{prefix}({fieldName} LIKE {paramName})"
+            params?.Add(New SqlParameter(paramName, SqlDbType.NVarChar) With {.Value = value})
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' When used, adds a condition on a date field: between the two dates (inclusive), before the
+    ''' first or after the second. Items with no date never match.
+    ''' </summary>
+    Private Shared Sub AddDateSearchSQL(used As Boolean, ByRef query As String, searchType As SearchMediaParams.DateSearchTypeEnum, fieldName As String, startUtc As Date, endUtc As Date, params As List(Of SqlParameter))
+        If Not used Then Return
+        Dim startName = $"@{fieldName}Start"
+        Dim endName = $"@{fieldName}End"
+        Select Case searchType
+            Case SearchMediaParams.DateSearchTypeEnum.Before
+                ConcatSQL(query, "AND", $" (Media.{fieldName} < {startName})")
+                params.Add(New SqlParameter(startName, SqlDbType.DateTime) With {.Value = startUtc})
+            Case SearchMediaParams.DateSearchTypeEnum.After
+                ConcatSQL(query, "AND", $" (Media.{fieldName} > {endName})")
+                params.Add(New SqlParameter(endName, SqlDbType.DateTime) With {.Value = endUtc})
+            Case Else
+                ConcatSQL(query, "AND", $" (Media.{fieldName} BETWEEN {startName} AND {endName})")
+                params.Add(New SqlParameter(startName, SqlDbType.DateTime) With {.Value = startUtc})
+                params.Add(New SqlParameter(endName, SqlDbType.DateTime) With {.Value = endUtc})
+        End Select
+    End Sub
+
+#End Region
+
+#Region "Packets"
+
+    ''' <summary>
+    ''' Fills a packet from a row of MediaPackets columns.
+    ''' </summary>
+    Public Shared Sub FillMediaPacketInfoFromReader(reader As DbDataReader, packet As MediaPacketInfo)
+        If reader Is Nothing OrElse packet Is Nothing Then Return
+        With packet
+            .PacketReference = SafeItem(Of Integer)(reader, "PacketReference", 0)
+            .StationId = SafeItem(Of Integer)(reader, "StationId", 0)
+            .PacketName = SafeItem(reader, "PacketName", "")
+            .ItemType = SafeItem(Of Integer)(reader, "ItemType", 0)
+            .CategoryNumber = SafeItem(Of Integer)(reader, "CategoryNumber", 0)
+            .Flags = SafeItem(Of Integer)(reader, "Flags", 0)
+            Dim nextIndex = reader("NextItemToScheduleIndex")
+            .NextItemToScheduleIndex = If(nextIndex Is DBNull.Value OrElse nextIndex Is Nothing, CType(Nothing, Integer?), CInt(nextIndex))
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' A packet item from a row of MediaPacketItems columns.
+    ''' </summary>
+    Public Shared Function FillMediaPacketItemFromReader(reader As DbDataReader) As MediaPacketItem
+        If reader Is Nothing Then Return Nothing
+        Return New MediaPacketItem With {
+            .Reference = SafeItem(Of Integer)(reader, "Reference", 0),
+            .PacketReference = SafeItem(Of Integer)(reader, "PacketReference", 0),
+            .MediaId = SafeItem(Of Integer)(reader, "MediaId", 0),
+            .PlayTarget = SafeItem(Of Integer)(reader, "PlayTarget", 0),
+            .PlayTargetCount = SafeItem(Of Integer)(reader, "PlayTargetCount", 0),
+            .CurTimesPlayed = SafeItem(Of Integer)(reader, "CurTimesPlayed", 0)}
+    End Function
+
+    ''' <summary>
+    ''' The packets of every station that hold the item, one entry per packet item row; Nothing
+    ''' when they can't be read.
+    ''' </summary>
+    Public Async Function ReadAllMediaPacketsForItem(mediaId As Integer) As Task(Of List(Of ReadMediaPacketsForItemResult))
+        If mediaId <= 0 Then Return Nothing
+        Try
+            Using conn = Await MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using cmd As New SqlCommand("SELECT MP.StationId,MPI.PacketReference,MP.CategoryNumber FROM MediaPackets MP INNER JOIN MediaPacketItems MPI ON MP.PacketReference = MPI.PacketReference WHERE MPI.MediaId=@MediaId", conn)
+                    cmd.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaId
+                    Dim results As New List(Of ReadMediaPacketsForItemResult)
+                    Using reader = Await cmd.ExecuteReaderAsync()
+                        Do While Await reader.ReadAsync
+                            results.Add(New ReadMediaPacketsForItemResult With {
+                                .StationId = SafeItem(Of Integer)(reader, "StationId", 0),
+                                .PacketReference = SafeItem(Of Integer)(reader, "PacketReference", 0),
+                                .CategoryNumber = SafeItem(Of Integer)(reader, "CategoryNumber", 0)})
+                        Loop
+                    End Using
+                    Return results
+                End Using
+            End Using
+        Catch ex As Exception
+            ReportError(String.Format(My.Resources.DatabaseResources.CheckingItemValueInPacketsForStationValueText, mediaId, 0), ex, True, False)
+            Return Nothing
+        End Try
+    End Function
+
+#End Region
+
+#Region "History"
+
+    ''' <summary>
+    ''' Records a media library action (import, write, copy...) against the item in the history.
+    ''' </summary>
+    Public Sub LogActionToHistory(eventId As SecurityLogging.MediaWallEventIdsEnum, mediaId As Integer, secondReference As String, notes As String, status As DirectoryEventStatusEnum)
+        If _MyriadDatabase Is Nothing Then Return
+        _MyriadDatabase.LogActionToHistory(SecurityLogging.AppAreaIdsEnum.MediaWall, eventId, "", mediaId.ToString, secondReference, notes, status)
+    End Sub
+
+#End Region
+
+End Class
