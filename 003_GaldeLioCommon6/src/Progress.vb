@@ -327,6 +327,15 @@ Public Class ProgressClass
     End Property
 
 
+    ''' <summary>
+    ''' Takes a file stream's read or write progress (a percentage) as the current action's
+    ''' progress.
+    ''' </summary>
+    Public Sub AddFileProgress(sender As Object, args As System.ComponentModel.ProgressChangedEventArgs)
+        If args Is Nothing Then Return
+        CurrentActionProgress = args.ProgressPercentage
+    End Sub
+
     Public Class ProgressChangedEventArgs
         Inherits EventArgs
         Public Property OldValue As Double

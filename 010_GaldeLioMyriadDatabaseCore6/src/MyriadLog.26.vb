@@ -323,7 +323,7 @@ Partial Public Class MyriadLog
                                            If(logItemsToSend, New List(Of LogItem)).Where(Function(i) i IsNot Nothing).Select(Function(i) i.Xml))
             Await Task.Run(Sub() billboardX.Save(filename))
         Catch ex As Exception
-            ReportError(String.Format(My.Resources.DatabaseResources.WritingFileText, filename), ex, True)
+            ReportError($"writing the billboard file {filename}", ex, True)
         End Try
     End Sub
 

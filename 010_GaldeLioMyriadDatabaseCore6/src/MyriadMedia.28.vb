@@ -128,9 +128,9 @@ Partial Public Class MyriadMedia
     ''' <summary>
     ''' Records a media library action (import, write, copy...) against the item in the history.
     ''' </summary>
-    Public Sub LogActionToHistory(eventId As SecurityLogging.MediaWallEventIdsEnum, mediaId As Integer, secondReference As String, notes As String, status As DirectoryEventStatusEnum)
+    Public Sub LogActionToHistory(eventId As SecurityLogging.MediaWallEventIdsEnum, mediaId As Integer, secondReference As String, notes As String, Optional status As DirectoryEventStatusEnum = 0)
         If _MyriadDatabase Is Nothing Then Return
-        _MyriadDatabase.LogActionToHistory(SecurityLogging.AppAreaIdsEnum.MediaWall, eventId, "", mediaId.ToString, secondReference, notes, status)
+        _MyriadDatabase.LogActionToHistory(SecurityLogging.AppAreaIdsEnum.MediaWall, eventId, -1, "", mediaId.ToString, secondReference, notes, status)
     End Sub
 
 #End Region

@@ -14,6 +14,119 @@ Public Class AttributeTypeInfo
         Mood = 27
         Burnout = 29
         Tag = 99
+
+        ''' <summary>
+        ''' Any attribute type, as the readers' filters take it (-1).
+        ''' </summary>
+        All = -1
+        [Nothing] = All
+        ''' <summary>No attribute type; a rule number whose type part is 0.</summary>
+        Undefined = 0
+
+        ' Names other parts of the program use for the members above. Types 1 to 4 are also the
+        ' positional attributes that LogItem mirrors into Information(1 + type).
+        Categories = Category
+        Base = Category
+        Main = Category
+        MainCategory = Category
+        GeneralCategory = Category
+        General = Category
+        Media = Category
+        MediaType = Category
+        [String] = Category
+        Rotation = Category
+        Attribute = Category
+        Attribute1 = Category
+        Attribute4 = Era
+        Band = Era
+        Produced = Era
+        MusicEra = Era
+        Tags = Tag
+        ItemTag = Tag
+        TagCategory = Tag
+        ''' <summary>The five characteristics, two apart from Energy (21) to Burnout (29).</summary>
+        Characteristic1 = Energy
+        Characteristic2 = Tempo
+        Characteristic3 = Texture
+        Characteristic4 = Mood
+        Characteristic5 = Burnout
+
+        ' Further types, numbered on below 99: rule numbers carry the type in two digits.
+        Genre = 30
+        Filter = 31
+        TitularGenre = 32
+        ShowCategory = 33
+        Style = 34
+        Language = 35
+        Region = 36
+        ThemeCategory = 37
+        GenreSubcategory = 38
+        Standard = 39
+        Location = 40
+        Timeslot = 41
+        Demographic = 42
+        CustomHandling1 = 43
+        CustomHandling2 = 44
+        CustomHandling3 = 45
+        CustomHandling4 = 46
+        CustomHandling5 = 47
+        CustomHandling6 = 48
+        CustomHandling7 = 49
+        LinkCategory = 50
+        NewsCategory = 51
+        AdCategory = 52
+        FeatureCategory = 53
+        Promotion = 54
+        MixMinus = 55
+        FirstArtist = 56
+        SecondArtist = 57
+        ThirdArtist = 58
+        FourthArtist = 59
+        FifthArtist = 60
+        Orchestra = 61
+        Custom = 62
+        AllowsExactHour = 63
+        AllowsExactTimeOfDay = 64
+        AllowsExactDayOfWeek = 65
+        ArtistGroupNonFU = 66
+        ArtistNonFU = 67
+        AlbumNonFU = 68
+        ItemTitleNonFU = 69
+        MediaItemNonFU = 70
+        ArtistGroup = 71
+        Artist = 72
+        Album = 73
+        DaysOfWeek = 74
+        ExplicitLanguage = 75
+        MiscCharacteristic = 76
+        DjCompatibility = 77
+        Sentiment = 78
+        Adult = 79
+        LocalInternational = 80
+        Intensity = 81
+
+        ' Types that only imports and the item's own records use.
+        MusicTemplate = 100
+        PacketItemType = 101
+        CollisionsDetail = 102
+        Other = 103
+        Artists = Artist
+        Talent = 104
+        Feature = 105
+        TrackCategory1 = 106
+        TrackCategory2 = 107
+        MarkerCategory = 108
+        Advertiser = 109
+        HourProfile = 110
+        ImageColorType = 111
+        AttributeCategory = 112
+        CategoryLink = 113
+        MyriadKeyedAttribute = 114
+        StationStages = 115
+        Toggle = 116
+        FullText = 117
+        versionInfo = 118
+        UserDefined = 119
     End Enum
 
     Public Property AttributeType As AttributesTypeEnum

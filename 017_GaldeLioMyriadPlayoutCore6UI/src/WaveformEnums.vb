@@ -75,6 +75,12 @@ Public Enum SmoothEditTransportStatusEnum
   Playing
   Paused
   Recording
+  Cued
+  NoAudioDevice
+  PlayingList
+  PlayingMediaItem
+  StatusRecording
+  StopIt
 End Enum
 
 ''' <summary>

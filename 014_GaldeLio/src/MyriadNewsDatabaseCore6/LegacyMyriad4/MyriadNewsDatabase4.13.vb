@@ -5,7 +5,8 @@ Imports GaldeLio.MyriadNewsDatabaseCore6.LegacyMyriad4
 Imports GaldeLio.MyriadDatabaseCore6.News
 Imports GaldeLio.MyriadDatabaseCore6.News.Stories
 Imports GaldeLio.MyriadDatabaseCore6.News.Database
-Imports GaldeLio.MyriadDatabaseCore6.News.Database.INewsDatabase
+Imports SearchNewsStoriesResults = GaldeLio.MyriadDatabaseCore6.News.Database.INewsDatabase.SearchNewsStoriesResults
+Imports SearchNewsBulletinsResults = GaldeLio.MyriadDatabaseCore6.News.Database.INewsDatabase.SearchNewsBulletinsResults
 Imports System.ComponentModel
 Imports System.Data.Common
 Imports System.Data.SqlClient

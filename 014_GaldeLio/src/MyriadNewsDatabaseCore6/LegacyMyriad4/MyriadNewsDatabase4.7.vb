@@ -22,7 +22,7 @@ Partial Public Class MyriadNewsDatabase4
     ''' <summary>
     ''' Get the total number of stories in the database
     ''' </summary>
-    Public Async Function ReadTotalNumberStoriesAsync(createdSinceUtc As Date) As Task(Of IntegerResult) Implements INewsDatabase.ReadTotalNumberStoriesAsync
+    Public Async Function ReadTotalNumberStoriesAsync(createdSinceUtc As Date) As Task(Of IntegerResult)
 
         Const pn As String = NameOf(ReadTotalNumberStoriesAsync)
 

@@ -1,0 +1,208 @@
+Imports System.Data.SqlClient
+Imports System.Threading
+Imports GaldeLio.Common6
+Imports GaldeLio.Directory6
+Imports GaldeLio.MyriadDatabaseCore6.Stations
+Imports GaldeLio.MyriadMediaEngineCore6
+
+Partial Public Class MyriadDatabase
+
+#Region "Where the database is and who uses it"
+
+    Public Property MediaEngineSettings As MediaEngineSettings
+    Public Property FileLocations As SharedSettings.FileLocationsClass
+    Public Property DirectoryDatabase As DirectoryDatabase
+    Public Property CurrentUser As MyriadUser
+
+    ''' <summary>
+    ''' The name of the open database; empty until OpenDatabaseAsync succeeds.
+    ''' </summary>
+    Public ReadOnly Property DatabaseName As String = ""
+
+    Public ReadOnly Property DatabaseDescription As New DatabaseDescription With {.DatabaseType = DatabaseDescription.DatabaseTypeEnum.MyriadDB5}
+
+    ''' <summary>
+    ''' True when the server is an Azure SQL server (its address ends database.windows.net).
+    ''' </summary>
+    Public ReadOnly Property IsDatabaseInAzure As Boolean
+
+    Public ReadOnly Property IsDatabaseOpen As Boolean
+
+    ''' <summary>
+    ''' The connection string of the open database, with its catalogue set.
+    ''' </summary>
+    Public Function GetDatabaseConnectionString() As String
+        Return _DatabaseConnectionString
+    End Function
+
+    ''' <summary>
+    ''' A command on the connection (and transaction) with the given timeout in seconds; 0 keeps
+    ''' the default.
+    ''' </summary>
+    Public Function CreateDatabaseCommand(sql As String, connection As SqlConnection, transaction As SqlTransaction, timeoutSeconds As Integer) As SqlCommand
+        Dim command As New SqlCommand(sql, connection, transaction)
+        If timeoutSeconds > 0 Then command.CommandTimeout = timeoutSeconds
+        Return command
+    End Function
+
+#End Region
+
+#Region "Column names"
+
+    ''' <summary>
+    ''' The Stations columns read into a StationInfo; each name is the column's.
+    ''' </summary>
+    Public Enum StationInfoProperties
+        StationId
+        StationName
+        CallSign
+        Tagline
+        BRApiKey
+        StationType
+        StationReference
+        IsEnabled
+        IsVisible
+        IsTrainingStation
+        ParentStationId
+        UseParentStationSettings
+    End Enum
+
+    ''' <summary>
+    ''' The StationAttributes columns read into a StationAttribute; each name is the column's.
+    ''' </summary>
+    Public Enum StationAttributeProperties
+        StationId
+        ItemType
+        AttributeType
+        AttributeNumber
+        Description
+        Aliases
+        BackColor
+    End Enum
+
+#End Region
+
+#Region "Storage"
+
+    Private _AdvertsStorage As Adverts.Storage
+    Public ReadOnly Property AdvertsStorage As Adverts.Storage
+        Get
+            ' Created on first read, so a non-Nothing value is always returned.
+            If _AdvertsStorage Is Nothing Then _AdvertsStorage = New Adverts.Storage(Me)
+            Return _AdvertsStorage
+        End Get
+    End Property
+
+    Private _OcpStorage As OCP.Storage
+    Public ReadOnly Property OcpStorage As OCP.Storage
+        Get
+            If _OcpStorage Is Nothing Then _OcpStorage = New OCP.Storage(Me)
+            Return _OcpStorage
+        End Get
+    End Property
+
+#End Region
+
+#Region "Opening and closing"
+
+    ''' <summary>
+    ''' Opens databaseName on the server: checks the connection, brings the lookup tables up to
+    ''' date, reads the database settings and the stations, and makes the media library and the
+    ''' play log. A full open also checks the item guids and starts housekeeping. False (after
+    ''' reporting the error unless silent) when the database can't be opened.
+    ''' </summary>
+    Public Async Function OpenDatabaseAsync(databaseName As String, serverConnectionString As String, params As OpenDatabaseParams) As Task(Of Boolean)
+        If params Is Nothing Then params = New OpenDatabaseParams(True, False)
+        Dim silentMode = params.SilentMode
+        EnterMethod2(Debug5, databaseName)
+
+        If String.IsNullOrWhiteSpace(databaseName) OrElse String.IsNullOrWhiteSpace(serverConnectionString) Then
+            ExitMethod2(Debug5, "No database or server")
+            Return False
+        End If
+
+        Try
+            Dim builder As New SqlConnectionStringBuilder(serverConnectionString) With {.InitialCatalog = databaseName}
+            _ServerConnectionString = serverConnectionString
+            ' GetNewDbConnection appends further keywords, so the string ends with ";".
+            _DatabaseConnectionString = builder.ConnectionString.TrimEnd(";"c) & ";"
+            _IsDatabaseInAzure = If(builder.DataSource, "").ToLowerInvariant.Contains("database.windows.net")
+
+            Using connection = Await GetNewDbConnectionAsync(False)
+                CheckExternalInfoTypesTable(connection, silentMode)
+                CheckNoteTypesTable(connection, silentMode)
+                CheckAttributeTypesTable(connection, silentMode)
+                CheckMediaCustomFieldTypesTable(connection, silentMode)
+                Await CheckStationsTableAsync(connection, silentMode)
+                If params.FullOpen Then Await CheckTableGuidsAsync(connection, silentMode)
+
+                Me.DatabaseSettings = New DatabaseSettings(Me)
+                Me.DatabaseSettings.LoadSettings(connection)
+            End Using
+        Catch ex As Exception
+            ReportError($"opening the database {databaseName}", ex, silentMode)
+            _DatabaseConnectionString = ""
+            ExitMethod2(Debug5, "Failed")
+            Return False
+        End Try
+
+        _DatabaseName = databaseName
+        DatabaseDescription.DBName = databaseName
+        DatabaseDescription.DBConnect = _ServerConnectionString
+
+        FillStations(silentMode)
+        If Me.Media Is Nothing Then Me.Media = New MyriadMedia
+        If Me.PlayLog Is Nothing Then Me.PlayLog = New MyriadPlayLog
+
+        If params.FullOpen Then
+            Await CheckMediaIdGuidsAsync(silentMode)
+            StartHousekeepingTimer()
+        End If
+
+        _IsDatabaseOpen = True
+        ExitMethod2(Debug5, "Success")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Stops housekeeping and forgets the connection; what was read stays until the next open.
+    ''' </summary>
+    Public Sub CloseDatabase()
+        _HousekeepingTimer?.Dispose()
+        _HousekeepingTimer = Nothing
+        _IsDatabaseOpen = False
+        _DatabaseConnectionString = ""
+    End Sub
+
+    Private _HousekeepingTimer As Timer
+
+    ''' <summary>
+    ''' Every hour, clears rejected scheduling items that are older than the stations keep them.
+    ''' </summary>
+    Public Sub StartHousekeepingTimer()
+        If _HousekeepingTimer IsNot Nothing Then Return
+        _HousekeepingTimer = New Timer(Async Sub(state)
+                                           Try
+                                               Await PurgeRejectedItemsAsync(True)
+                                           Catch ex As Exception
+                                               ReportError("clearing old rejected items from the database", ex, True)
+                                           End Try
+                                       End Sub, Nothing, TimeSpan.FromMinutes(5), TimeSpan.FromHours(1))
+    End Sub
+
+#End Region
+
+#Region "Station features"
+
+    ''' <summary>
+    ''' True when the station's enabler code has all the features; a station whose code can't be
+    ''' read has none.
+    ''' </summary>
+    Public Async Function IsStationFeatureEnabledAsync(stationId As Integer, features As EnablerCodeFeaturesFlags) As Task(Of Boolean)
+        Dim info = Await ReadStationEnablerCodeAsync(stationId, False, False, True)
+        Return info IsNot Nothing AndAlso Not info.HasExpired AndAlso info.HasAllFeaturesEnabled(features)
+    End Function
+
+#End Region
+
+End Class
