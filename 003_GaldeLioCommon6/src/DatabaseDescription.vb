@@ -29,6 +29,8 @@ Public Class DatabaseDescription
     News = MyriadNews6
     MyriadVersion4SE = StationDB4
     MyriadV4SeDatabase = StationDB4
+    V4SeSponsorCredits = StationDB4
+    AnyMyriadDatabase = Any
   End Enum
 
   Public Property DatabaseType As DatabaseTypeEnum

@@ -18,6 +18,11 @@ Public Class ___BRGeneral
         Success = 0
         ValidButMissing = 1
         InvalidPath = 2
+        ''' <summary>No path was given.</summary>
+        IsEmpty = 3
+        ' Names callers give success.
+        IsValid = Success
+        DirectoryExists = Success
     End Enum
 
     ''' <summary>
@@ -121,21 +126,29 @@ Public Class ___BRGeneral
     End Function
 
     ''' <summary>
-    ''' Checks a folder path: Success when it exists, ValidButMissing when it is a well-formed path
-    ''' that is not there (created when createIfMissing, then Success), else InvalidPath.
+    ''' Checks a folder path without creating it: Success when it exists, ValidButMissing when it is
+    ''' a well-formed rooted path (drive letter or network share) that is not there, else
+    ''' InvalidPath. Callers create a missing folder themselves, after asking where they may.
     ''' </summary>
-    Public Shared Function CheckDirectoryIsValid(folderPath As String, createIfMissing As Boolean) As CheckDirectoryResultsEnum
+    Public Shared Function CheckDirectoryIsValid(folderPath As String, silentMode As Boolean) As CheckDirectoryResultsEnum
         If String.IsNullOrWhiteSpace(folderPath) Then Return CheckDirectoryResultsEnum.InvalidPath
         Try
             If folderPath.IndexOfAny(Path.GetInvalidPathChars()) >= 0 OrElse Not Path.IsPathRooted(folderPath) Then Return CheckDirectoryResultsEnum.InvalidPath
             Dim fullPath As String = Path.GetFullPath(folderPath)
             If Directory.Exists(fullPath) Then Return CheckDirectoryResultsEnum.Success
-            If Not createIfMissing Then Return CheckDirectoryResultsEnum.ValidButMissing
-            Directory.CreateDirectory(fullPath)
-            Return CheckDirectoryResultsEnum.Success
+            Return CheckDirectoryResultsEnum.ValidButMissing
         Catch ex As Exception
             Return CheckDirectoryResultsEnum.InvalidPath
         End Try
+    End Function
+
+    ''' <summary>
+    ''' As above; with reportEmpty an empty path gives IsEmpty rather than InvalidPath, so a
+    ''' settings screen can ask for a location before judging one.
+    ''' </summary>
+    Public Shared Function CheckDirectoryIsValid(folderPath As String, silentMode As Boolean, reportEmpty As Boolean) As CheckDirectoryResultsEnum
+        If reportEmpty AndAlso String.IsNullOrWhiteSpace(folderPath) Then Return CheckDirectoryResultsEnum.IsEmpty
+        Return CheckDirectoryIsValid(folderPath, silentMode)
     End Function
 
     ''' <summary>

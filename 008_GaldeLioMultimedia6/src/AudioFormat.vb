@@ -113,6 +113,16 @@ Public Class AudioFormat
         <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> FormatNone = None
         <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> FormatUnknown = None
         <System.ComponentModel.Description("None")> <EnumFunctions.EnumOrderAttribute(Order:=0)> _Unknown = None
+        ' The formats as the Media Foundation encoders write them, and Opus as the web uses it.
+        <System.ComponentModel.Description("Windows Media Audio (.wma)")> <EnumFunctions.EnumOrderAttribute(Order:=3)> MediaFoundationWma = Wma
+        <System.ComponentModel.Description("MPEG Layer 3 (.mp3)")> <EnumFunctions.EnumOrderAttribute(Order:=2)> MediaFoundationMp3 = Mp3
+        <System.ComponentModel.Description("Opus Audio")> <EnumFunctions.EnumOrderAttribute(Order:=5)> OPUS_WEB = Opus
+        ' Further formats, on the next free bits.
+        <System.ComponentModel.Description("AAC Audio")> <EnumFunctions.EnumOrderAttribute(Order:=7)> AAC = 512
+        ''' <summary>
+        ''' The "Comfort broadcast" entry of a transport file.
+        ''' </summary>
+        <System.ComponentModel.Description("Comfort broadcast audio")> <EnumFunctions.EnumOrderAttribute(Order:=8)> ComfortAudio = 1024
     End Enum
 
     ''' <summary>
@@ -160,6 +170,11 @@ Public Class AudioFormat
         <System.ComponentModel.Description("320 Kilobits p/s")> Rate320Kbps = Br320Kbps
         <System.ComponentModel.Description("320 Kilobits p/s")> _320 = Br320Kbps
         <System.ComponentModel.Description("320 Kilobits p/s")> BR_320_kbps_CBR = Br320Kbps
+        ''' <summary>
+        ''' The rates the database settings name: Low for previews, Standard for full quality.
+        ''' </summary>
+        <System.ComponentModel.Description("64 Kilobits p/s")> Low = Br64Kbps
+        <System.ComponentModel.Description("128 Kilobits p/s")> Standard = Br128Kbps
     End Enum
 
     ''' <summary>

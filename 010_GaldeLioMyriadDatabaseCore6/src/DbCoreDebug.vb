@@ -39,6 +39,13 @@ End Class
 ''' <summary>
 ''' Enter and Leave trace a method at the verbose level.
 ''' </summary>
+Friend NotInheritable Class ___DortaNex
+    Inherits ___BRDebug
+End Class
+
+''' <summary>
+''' Enter and Leave trace a method at the verbose level.
+''' </summary>
 Friend NotInheritable Class BRDebug2
 
     Public Shared Sub Enter(Optional message As String = "",
@@ -148,6 +155,31 @@ Friend Module DbCoreDebug
         End Get
     End Property
 
+    Friend Sub Dbg(message As String)
+        ___BRDebug.Append(message, DebugMode.Verbose)
+    End Sub
+
+    Friend Sub BrErrorDebug(message As String)
+        ___BRDebug.Append(message, DebugMode.Error)
+    End Sub
+
+    ''' <summary>
+    ''' The level the media library's housekeeping traces at.
+    ''' </summary>
+    Friend Const _DebugMode As DebugMode = DebugMode.Database
+
+    ''' <summary>
+    ''' The last trace text a read path built; kept for the debugger to show.
+    ''' </summary>
+    Friend __DebugText As String
+
+    ''' <summary>
+    ''' Levels named by area; each is the DebugMode level it traces at.
+    ''' </summary>
+    Friend Enum DebugModes
+        DataAccess = DebugMode.Database
+    End Enum
+
     Friend Sub BrTrace(message As String)
         ___BRDebug.Append(message, DebugMode.Verbose)
     End Sub
@@ -187,6 +219,21 @@ Namespace Tracing
     <Extension>
     Friend Sub EnterMethod(mode As DebugMode, message As String, ParamArray args() As Object)
         ___BRDebug.EnterMethod(mode, If(args Is Nothing OrElse args.Length = 0, message, String.Format(message, args)))
+    End Sub
+
+    ''' <summary>
+    ''' Enter and exit lines of a method named by the caller, at an area's level.
+    ''' </summary>
+    Friend Sub EnterMethod(methodName As String, message As String, mode As DbCoreDebug.DebugModes)
+        ___BRDebug.EnterMethod2(CType(mode, DebugMode), message, methodName)
+    End Sub
+
+    Friend Sub ExitMethod(methodName As String, message As String, mode As DbCoreDebug.DebugModes)
+        ___BRDebug.ExitMethod2(CType(mode, DebugMode), message, methodName)
+    End Sub
+
+    Friend Sub ExitMethod(methodName As String, mode As DbCoreDebug.DebugModes)
+        ___BRDebug.ExitMethod2(CType(mode, DebugMode), "", methodName)
     End Sub
 
     <Extension>

@@ -53,7 +53,7 @@ Public Class LogItemViewModel
     ''' </summary>
     Public ReadOnly Property CategoryNumber As Integer
         Get
-            Return If(_LogItem?.CategoryNumber, 0)
+            Return If(_LogItem?.SchedulerSettings.GetFirstScheduledAttribute(AttributeTypeInfo.AttributesTypeEnum.Category), 0)
         End Get
     End Property
 

@@ -6,6 +6,13 @@ Imports GaldeLio.MyriadDatabaseCore6.Stations
 Imports GaldeLio.MyriadMediaEngineCore6
 
 Partial Public Class MyriadDatabase
+    Implements ComponentModel.INotifyPropertyChanged
+
+    Public Event PropertyChanged As ComponentModel.PropertyChangedEventHandler Implements ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+    Protected Sub NotifyPropertyChanged(propName As String)
+        RaiseEvent PropertyChanged(Me, New ComponentModel.PropertyChangedEventArgs(propName))
+    End Sub
 
 #Region "Where the database is and who uses it"
 
@@ -79,6 +86,19 @@ Partial Public Class MyriadDatabase
         Aliases
         BackColor
     End Enum
+
+#End Region
+
+#Region "Attribute lists"
+
+    ''' <summary>
+    ''' Sort key of an attribute in a list: its description without leading spaces and punctuation,
+    ''' ignoring case, so "(Gold)" sorts with "Gold".
+    ''' </summary>
+    Public Shared Function CleanOrderBy(attribute As StationAttribute) As String
+        Dim description = If(attribute?.Description, "")
+        Return New String(description.SkipWhile(Function(c) Not Char.IsLetterOrDigit(c)).ToArray).ToLowerInvariant
+    End Function
 
 #End Region
 
@@ -177,13 +197,18 @@ Partial Public Class MyriadDatabase
     Private _HousekeepingTimer As Timer
 
     ''' <summary>
-    ''' Every hour, clears rejected scheduling items that are older than the stations keep them.
+    ''' Every hour, clears each station's rejected scheduling items older than the station keeps
+    ''' its log entries (Scheduling.RemoveLogEntriesAfterDays).
     ''' </summary>
     Public Sub StartHousekeepingTimer()
         If _HousekeepingTimer IsNot Nothing Then Return
         _HousekeepingTimer = New Timer(Async Sub(state)
                                            Try
-                                               Await PurgeRejectedItemsAsync(True)
+                                               For Each stationId In Stations.Keys.ToList
+                                                   Dim settings = GetStationSettings(stationId, True)
+                                                   If settings?.Scheduling Is Nothing OrElse Not settings.Scheduling.RemoveLogEntriesIsEnabled Then Continue For
+                                                   Await PurgeRejectedItemsAsync(stationId, settings.Scheduling.RemoveLogEntriesAfterDays, Nothing)
+                                               Next
                                            Catch ex As Exception
                                                ReportError("clearing old rejected items from the database", ex, True)
                                            End Try
@@ -205,4 +230,23 @@ Partial Public Class MyriadDatabase
 
 #End Region
 
+End Class
+
+''' <summary>
+''' The station attribute types of the media library by the names the library screens use; each
+''' has the number of its attribute type.
+''' </summary>
+Public Class StationAttributesDB
+    Public Enum AttributeTypesEnum
+        LibraryCategory = AttributeTypeInfo.AttributesTypeEnum.Category
+        LibraryType = AttributeTypeInfo.AttributesTypeEnum.Type
+        LibraryGender = AttributeTypeInfo.AttributesTypeEnum.Gender
+        LibraryEra = AttributeTypeInfo.AttributesTypeEnum.Era
+        LibraryEnergy = AttributeTypeInfo.AttributesTypeEnum.Energy
+        LibraryTempo = AttributeTypeInfo.AttributesTypeEnum.Tempo
+        LibraryTexture = AttributeTypeInfo.AttributesTypeEnum.Texture
+        LibraryMood = AttributeTypeInfo.AttributesTypeEnum.Mood
+        LibraryBurnout = AttributeTypeInfo.AttributesTypeEnum.Burnout
+        LibraryTags = AttributeTypeInfo.AttributesTypeEnum.Tag
+    End Enum
 End Class

@@ -13,6 +13,10 @@ Partial Public Class MyriadDatabase
 
     Public Class CreateStationParams
         Public Property StationInfo As StationInfo
+        ''' <summary>The new station's settings; Nothing takes them from the station's own id.</summary>
+        Public Property StationSettings As StationSettings
+        ''' <summary>A station whose attributes the new station starts with, if any.</summary>
+        Public Property CopyAttributesFromStationId As Integer?
     End Class
 
 End Class

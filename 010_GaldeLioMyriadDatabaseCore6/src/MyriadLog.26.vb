@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Threading
 Imports GaldeLio.Common6
 Imports GaldeLio.Common6.DatabaseMethods
+Imports GaldeLio.Directory6
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports Newtonsoft.Json
@@ -87,9 +88,13 @@ Partial Public Class MyriadLog
     Public Async Function ReadDisplayItemsForHoursAsync(startSequenceBase As Integer, endSequenceBase As Integer, populateMissingSequences As Boolean, info As ReadDisplayItemsInfoEnum, ct As CancellationToken, silentMode As Boolean) As Task(Of List(Of LogItem)) Implements ILog.ReadDisplayItemsForHoursAsync
         Dim startSequence As New LogItemSequence(startSequenceBase, 0)
         Dim endSequence As New LogItemSequence(endSequenceBase, Integer.MaxValue)
-        Dim result = Await ReadDisplayItemsAsync(startSequence, endSequence, ct, silentMode)
-        If result Is Nothing Then Return Nothing
-        Dim items As List(Of LogItem) = If(result.LogItems, New List(Of LogItem))
+        Dim additionalInfo = If(info = ReadDisplayItemsInfoEnum.MediaAttributes, LogItemAdditionalInfoEnum.MediaItem Or LogItemAdditionalInfoEnum.MediaScheduling, LogItemAdditionalInfoEnum.MediaItem)
+        Dim read = Await Task.Run(Function()
+                                      Dim endReached As Boolean
+                                      Return PrvReadItems(startSequence, endSequence, 0, additionalInfo, "", endReached, silentMode)
+                                  End Function, ct)
+        If read Is Nothing OrElse ct.IsCancellationRequested Then Return Nothing
+        Dim items As List(Of LogItem) = read.ToList
 
         If populateMissingSequences Then
             Dim hourUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(startSequenceBase)
@@ -109,16 +114,6 @@ Partial Public Class MyriadLog
             End While
         End If
 
-        If info = ReadDisplayItemsInfoEnum.MediaAttributes AndAlso items.Count > 0 Then
-            Dim attributes = Await ReadLogItemsMediaAttributesForHoursAsync(New ReadLogItemsMediaAttributesParams With {
-                .StartSequenceBase = startSequenceBase, .EndSequenceBase = endSequenceBase}, ct)
-            If CommonMethods.IsSuccess(attributes) Then
-                For Each item In items
-                    Dim found = attributes.Result.FirstOrDefault(Function(a) a.Reference = item.Reference)
-                    If found IsNot Nothing Then item.MediaAttributes = found
-                Next
-            End If
-        End If
         Return items
     End Function
 
@@ -166,7 +161,7 @@ Partial Public Class MyriadLog
                     If deleteItemParams.SoftDelete Then
                         command.Parameters.Add("@ItemStatus", SqlDbType.Int).Value = item.ItemStatus Or LogItemStatusEnum.SoftDeleted
                         command.Parameters.Add("@LastEditLocationId", SqlDbType.Int).Value = _MyriadDatabase.LocationId
-                        command.Parameters.Add("@LastMajorEditAction", SqlDbType.Int).Value = LogItem.LastMajorEditActionEnum.Deleted
+                        command.Parameters.Add("@LastMajorEditAction", SqlDbType.Int).Value = LogItem.LastMajorEditActionEnum.SoftDeleted
                     End If
                     Await ExecuteNonQueryRetryAsync(command, 5, 10)
                 End Using
@@ -206,8 +201,8 @@ Partial Public Class MyriadLog
     ''' sequence when the item can't be read, is locked or can't be written.
     ''' </summary>
     Public Function MoveLogItem(itemSequence As LogItemSequence, moveToBeforeSequence As LogItemSequence, allowEmptyHourCreation As Boolean, silentMode As Boolean) As LogItemSequence Implements ILog.MoveLogItem
-        Dim reference = If(itemSequence.Reference <> 0, itemSequence.Reference, ReadItemSequence(itemSequence.SequenceBase, itemSequence.SequenceIndex).Reference)
-        Dim item = ReadItem(reference, LogItemAdditionalInfoEnum.All)
+        Dim item = If(itemSequence.Reference <> 0, ReadItem(itemSequence.Reference, LogItemAdditionalInfoEnum.All),
+                      ReadItems(itemSequence, itemSequence, LogItemAdditionalInfoEnum.All, "", silentMode)?.FirstOrDefault)
         If item Is Nothing Then Return Nothing
         If IsItemLocked(item.ItemFlags, item.PlayingLocation, item.PlayingState, False, silentMode) Then Return Nothing
         Dim oldSequence = item.ItemSequence
@@ -224,14 +219,25 @@ Partial Public Class MyriadLog
         Return newSequence
     End Function
 
+    ''' <summary>
+    ''' The hour's mode is kept in the first information field of its hour start row.
+    ''' </summary>
     Public Function ChangeHourMode(sequenceBase As Integer, newHourMode As DbCoreShared.QaeModeEnum, silentMode As Boolean) As Boolean Implements ILog.ChangeHourMode
-        Dim hourStart = ReadHourStartItem(sequenceBase, silentMode)
-        If hourStart Is Nothing Then Return False
-        If hourStart.HourMode = newHourMode Then Return True
-        Dim item = ReadItem(hourStart.Reference, LogItemAdditionalInfoEnum.None)
-        If item Is Nothing Then Return False
-        item.HourMode = newHourMode
-        If Not WriteItem(item, silentMode) Then Return False
+        If sequenceBase <= 0 Then Return False
+        Try
+            Using connection = _MyriadDatabase.GetNewDbConnection(False)
+                Using command As New SqlClient.SqlCommand($"UPDATE [{_TableName}] SET Information1=@HourMode, LastEditLocationId=@LastEditLocationId, LastModifiedDateUtc=GETUTCDATE() WHERE [SequenceBase]=@SequenceBase AND [SequenceIndex]=@SequenceIndex", connection)
+                    command.Parameters.Add("@HourMode", SqlDbType.Int).Value = CInt(newHourMode)
+                    command.Parameters.Add("@LastEditLocationId", SqlDbType.Int).Value = _MyriadDatabase.LocationId
+                    command.Parameters.Add("@SequenceBase", SqlDbType.Int).Value = sequenceBase
+                    command.Parameters.Add("@SequenceIndex", SqlDbType.Int).Value = HourStartIndex()
+                    If ExecuteNonQueryRetry(command, 5, 250) = 0 Then Return False
+                End Using
+            End Using
+        Catch ex As Exception
+            ReportError(String.Format(My.Resources.DatabaseResources.OpeningConnectionToDatabaseToReadLogHourModeForHourReference0Text, LogItemSequence.GetUtcDateTimeFromSequenceBase(sequenceBase).ToLocalTime), ex, silentMode)
+            Return False
+        End Try
         RaiseEvent HoursChangedEvent(Me, New ILog.LogHoursChangedEventArgs(LogItemSequence.GetUtcDateTimeFromSequenceBase(sequenceBase), LogItemSequence.GetUtcDateTimeFromSequenceBase(sequenceBase), ILog.HoursChangeTypeEnum.BulkTimingUpdate))
         Return True
     End Function
@@ -325,6 +331,17 @@ Partial Public Class MyriadLog
         Catch ex As Exception
             ReportError($"writing the billboard file {filename}", ex, True)
         End Try
+    End Sub
+
+#End Region
+
+#Region "History"
+
+    ''' <summary>
+    ''' An action over a range of hours that succeeded.
+    ''' </summary>
+    Public Sub LogActionWithDatesToHistory(eventId As SecurityLogging.ScheduledLogEventIdsEnum, dateTime1Utc As DateTime, dateTime2Utc As DateTime, notes As String)
+        LogActionWithDatesToHistory(eventId, dateTime1Utc, dateTime2Utc, notes, DirectoryEventStatusEnum.Success)
     End Sub
 
 #End Region

@@ -7,6 +7,38 @@ Imports GaldeLio.MyriadDatabaseCore6.Packets
 
 Partial Public Class MyriadMedia
 
+    Private Function IsMediaIdValid(mediaId As Integer) As Boolean
+        Return _MyriadDatabase IsNot Nothing AndAlso _MyriadDatabase.IsMediaIdValid(mediaId)
+    End Function
+
+#Region "Media file paths"
+
+    ''' <summary>
+    ''' The file name (without extension) of an item's media file: its id.
+    ''' </summary>
+    Public Shared Function GetMediaItemFileTitle(mediaId As Integer) As String
+        Return mediaId.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' The folder an item's media lives in: the additional media location whose id range holds
+    ''' the item, else the media folder; the local cache for the local kinds when it is on.
+    ''' </summary>
+    Public Function GetMediaItemBasePath(mediaId As Integer, Optional locationType As DataLocations.LocationTypeEnum = DataLocations.LocationTypeEnum.Primary) As String
+        Dim locations = _MyriadDatabase?.FileLocations
+        If locations Is Nothing Then Return ""
+        Select Case locationType
+            Case DataLocations.LocationTypeEnum.Local, DataLocations.LocationTypeEnum.LocalCache, DataLocations.LocationTypeEnum.Cached
+                Return If(locations.LocalCache, "").TrimEnd("\"c)
+            Case DataLocations.LocationTypeEnum.LocalPrimary
+                If locations.IsLocalCacheEnabled AndAlso Not String.IsNullOrEmpty(locations.LocalCache) Then Return locations.LocalCache.TrimEnd("\"c)
+        End Select
+        Dim range = locations.AdditionalMediaLocations?.FirstOrDefault(Function(l) mediaId >= l.StartMediaId AndAlso mediaId <= l.EndMediaId)
+        Return If(range?.Path, If(locations.Media, "")).TrimEnd("\"c)
+    End Function
+
+#End Region
+
 #Region "Search SQL"
 
     ''' <summary>

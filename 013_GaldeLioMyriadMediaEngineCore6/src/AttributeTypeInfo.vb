@@ -19,37 +19,37 @@ Public Class AttributeTypeInfo
         ''' Any attribute type, as the readers' filters take it (-1).
         ''' </summary>
         All = -1
-        [Nothing] = All
+        <ComponentModel.Description("All")> [Nothing] = All
         ''' <summary>No attribute type; a rule number whose type part is 0.</summary>
         Undefined = 0
 
         ' Names other parts of the program use for the members above. Types 1 to 4 are also the
         ' positional attributes that LogItem mirrors into Information(1 + type).
-        Categories = Category
-        Base = Category
-        Main = Category
-        MainCategory = Category
-        GeneralCategory = Category
-        General = Category
-        Media = Category
-        MediaType = Category
-        [String] = Category
-        Rotation = Category
-        Attribute = Category
-        Attribute1 = Category
-        Attribute4 = Era
-        Band = Era
-        Produced = Era
-        MusicEra = Era
-        Tags = Tag
-        ItemTag = Tag
-        TagCategory = Tag
+        <ComponentModel.Description("Category")> Categories = Category
+        <ComponentModel.Description("Category")> Base = Category
+        <ComponentModel.Description("Category")> Main = Category
+        <ComponentModel.Description("Category")> MainCategory = Category
+        <ComponentModel.Description("Category")> GeneralCategory = Category
+        <ComponentModel.Description("Category")> General = Category
+        <ComponentModel.Description("Category")> Media = Category
+        <ComponentModel.Description("Category")> MediaType = Category
+        <ComponentModel.Description("Category")> [String] = Category
+        <ComponentModel.Description("Category")> Rotation = Category
+        <ComponentModel.Description("Category")> Attribute = Category
+        <ComponentModel.Description("Category")> Attribute1 = Category
+        <ComponentModel.Description("Era")> Attribute4 = Era
+        <ComponentModel.Description("Era")> Band = Era
+        <ComponentModel.Description("Era")> Produced = Era
+        <ComponentModel.Description("Era")> MusicEra = Era
+        <ComponentModel.Description("Tag")> Tags = Tag
+        <ComponentModel.Description("Tag")> ItemTag = Tag
+        <ComponentModel.Description("Tag")> TagCategory = Tag
         ''' <summary>The five characteristics, two apart from Energy (21) to Burnout (29).</summary>
-        Characteristic1 = Energy
-        Characteristic2 = Tempo
-        Characteristic3 = Texture
-        Characteristic4 = Mood
-        Characteristic5 = Burnout
+        <ComponentModel.Description("Energy")> Characteristic1 = Energy
+        <ComponentModel.Description("Tempo")> Characteristic2 = Tempo
+        <ComponentModel.Description("Texture")> Characteristic3 = Texture
+        <ComponentModel.Description("Mood")> Characteristic4 = Mood
+        <ComponentModel.Description("Burnout")> Characteristic5 = Burnout
 
         ' Further types, numbered on below 99: rule numbers carry the type in two digits.
         Genre = 30
@@ -110,7 +110,7 @@ Public Class AttributeTypeInfo
         PacketItemType = 101
         CollisionsDetail = 102
         Other = 103
-        Artists = Artist
+        <ComponentModel.Description("Artist")> Artists = Artist
         Talent = 104
         Feature = 105
         TrackCategory1 = 106

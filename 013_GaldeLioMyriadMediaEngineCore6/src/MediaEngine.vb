@@ -197,10 +197,10 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
         <Description("Local")> Local = 1
         <Description("Remote Engine")> RemoteEngine = 2
         ''' <summary>Local players play through SmoothStream.</summary>
-        SmoothStream = Local
-        ForSmoothStreamPreview = Local
-        Remote = RemoteEngine
-        RemoteMediaEngineClient = RemoteEngine
+        <Description("Local")> SmoothStream = Local
+        <Description("Local")> ForSmoothStreamPreview = Local
+        <Description("Remote Engine")> Remote = RemoteEngine
+        <Description("Remote Engine")> RemoteMediaEngineClient = RemoteEngine
     End Enum
 
     Private _PlayersType As PlayerTypeEnum

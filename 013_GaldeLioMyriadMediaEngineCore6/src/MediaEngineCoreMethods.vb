@@ -88,6 +88,7 @@ Public Module MediaEngineCoreMethods
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function MediaItemTypePluralEnumDescription(ByVal value As MediaItemTypes) As Object
         If value = MediaItemTypes.Advert Then
             Return My.Resources.ItemTypeResources.AdvertsText

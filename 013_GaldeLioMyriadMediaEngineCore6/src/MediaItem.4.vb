@@ -331,6 +331,13 @@ Partial Public Class MediaItem
 		End Get
 	End Property
 
+	''' <summary>
+	''' The first note of the type given that is valid now, or Nothing.
+	''' </summary>
+	Public Function GetFirstAvailableNote(noteType As NoteType.NotesTypeEnum) As MediaNote
+		Return Notes.FirstOrDefault(Function(n) n.NoteType = noteType AndAlso n.IsValidNow)
+	End Function
+
 
 	<DataMember(Name:="Notes", EmitDefaultValue:=False)>
 	Private Property NotesSerializer As ObservableCollection(Of MediaNote)

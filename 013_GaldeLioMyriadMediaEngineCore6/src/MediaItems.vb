@@ -44,6 +44,22 @@ Public Class MediaItems
         Return item
     End Function
 
+    ''' <summary>
+    ''' The items in a random order, as a new list; this collection is left as it is.
+    ''' </summary>
+    Public Function RandomizeList() As IList(Of MediaItem)
+        Dim result As New List(Of MediaItem)(Me.Items)
+        Dim generator As New Random()
+        ' Fisher-Yates: each position takes a random item from those not yet placed.
+        For i As Integer = result.Count - 1 To 1 Step -1
+            Dim j As Integer = generator.Next(0, i + 1)
+            Dim swap As MediaItem = result(i)
+            result(i) = result(j)
+            result(j) = swap
+        Next
+        Return result
+    End Function
+
     Public Property SelectedListItemIndex As Integer?
 
 End Class

@@ -38,6 +38,35 @@ Public Class NoteType
         <Description("Listener Request")>
         ListenerRequest = 501
         Technical = 1001
+
+        ''' <summary>No note type, as a missing stored value reads.</summary>
+        None = 0
+
+        ' Names other parts of the program use for the members above.
+        <Description("Digital Radio")> Dab = DigitalRadio
+        <Description("Digital Radio")> DabText = DigitalRadio
+        <Description("Technical")> TechnicalNote = Technical
+
+        ' Further types, numbered on.
+        General = 1002
+        ProgramDetailNote = 1003
+        Description = 1004
+        Text = 1005
+        Studio = 1006
+        Reminder = 1007
+        JsonTextArray = 1008
+        Internal = 1009
+        CalendarNote = 1010
+        ioLookup = 1011
+        ioAnnounce = 1012
+        Trivia = 1013
+        Song = 1014
+        Reader = 1015
+        Note = 1016
+        NonMatchingMedia = 1017
+        Music = 1018
+        AiVoiceLinkSsmlText = 1019
+        AiVoiceLinkUserInstructions = 1020
     End Enum
     Private _NoteType As NotesTypeEnum
     Public Property NotesType() As NotesTypeEnum
@@ -51,6 +80,18 @@ Public Class NoteType
         End Set
     End Property
 
+
+    ''' <summary>
+    ''' The same value as NotesType, under the name the database readers use.
+    ''' </summary>
+    Public Property NoteType As NotesTypeEnum
+        Get
+            Return NotesType
+        End Get
+        Set(value As NotesTypeEnum)
+            NotesType = value
+        End Set
+    End Property
 
     Private _Description As String
     Public Property Description() As String

@@ -36,6 +36,31 @@ Public Class SimpleItemAttribute
     <DataMember(EmitDefaultValue:=False, Name:="Number", Order:=3)>
     Public Property AttributeNumber As Integer
 
+    ''' <summary>
+    ''' The category an attribute of type Category stands for: its number.
+    ''' </summary>
+    Public ReadOnly Property ItemCategoryId As Integer
+        Get
+            Return AttributeNumber
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True for an entry that tests presence rather than one number: 0 stands for "none of this
+    ''' type" and -1 for "any of this type".
+    ''' </summary>
+    Public ReadOnly Property IsPresence As Boolean
+        Get
+            Return AttributeNumber <= 0
+        End Get
+    End Property
+
+    Public ReadOnly Property IsCategoryAttribute As Boolean
+        Get
+            Return AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category
+        End Get
+    End Property
+
     Sub New()
 
     End Sub

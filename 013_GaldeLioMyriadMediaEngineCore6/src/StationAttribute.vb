@@ -88,7 +88,7 @@ Public Class StationAttribute
                 Case AttributeTypeInfo.AttributesTypeEnum.Category
                     Return GeneralResources.CategoriesText
                 Case Else
-                    Return String.Format("{0}s", _AttributeType.ToString)
+                    Return String.Format("{0}s", GetEnumDescription(_AttributeType))
             End Select
         End Get
     End Property

@@ -6,6 +6,11 @@ Imports GaldeLio.MyriadMediaEngineCore6
 Partial Public Class MediaLibraryViewModel
     Implements INotifyPropertyChanged
 
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+    Protected Friend Sub NotifyPropertyChanged(ByVal propName As String)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+    End Sub
+
 #Region "Properties"
 
     Private _MyriadDatabaseBasic As IMyriadDatabaseBase

@@ -15,4 +15,7 @@ Public Enum NormaliseModeEnum
     DatabaseLevels = 2
     Off = 3
 
+    ' Names callers give the members above.
+    <Description("No normalisation")> <EnumOrder(Order:=0)> None = Disabled
+
 End Enum
