@@ -50,10 +50,16 @@ Partial Public Class Application
         End Get
     End Property
 
-    Friend ReadOnly Property CurrentUser As MyriadUser
+    Friend Property CurrentUser As MyriadUser
         Get
             Return _CurrentUser
         End Get
+        Set(value As MyriadUser)
+            If _CurrentUser IsNot value Then
+                _CurrentUser = value
+                NotifyPropertyChanged(NameOf(CurrentUser))
+            End If
+        End Set
     End Property
 
     ''' <summary>The open stations by station id.</summary>

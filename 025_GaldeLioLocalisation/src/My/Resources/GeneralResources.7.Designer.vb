@@ -512,5 +512,35 @@ Namespace My.Resources
                 Return ResourceManager.GetString("CancelButtonText", resourceCulture)
             End Get
         End Property
+
+        Public Shared ReadOnly Property OpenMenuText() As String
+            Get
+                Return ResourceManager.GetString("OpenMenuText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DeleteMenuText() As String
+            Get
+                Return ResourceManager.GetString("DeleteMenuText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PrintMenuText() As String
+            Get
+                Return ResourceManager.GetString("PrintMenuText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property RestoreMenuText() As String
+            Get
+                Return ResourceManager.GetString("RestoreMenuText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property FilterTextColon() As String
+            Get
+                Return ResourceManager.GetString("FilterTextColon", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace
