@@ -32,11 +32,11 @@ Partial Public Class SmoothEditWindow
 			With _AxEditor.Editor
 				' The playing state is read before the position moves, so playback can be resumed
 				' afterwards.
-				Dim isPlaying As Boolean = (.Status = AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY)
+				Dim isPlaying As Boolean = (.Status = PSQAudioEditorAx.PSQAudioEditorStatus.Play)
 
 				' Jogging only happens when idle (0), playing (1) or about to stop. Any other
 				' state, such as recording, ignores the seek.
-				If .Status <= AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY Or .Status = AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY_ABOUT_TO_STOP Then
+				If .Status <= PSQAudioEditorAx.PSQAudioEditorStatus.Play Or .Status = AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY_ABOUT_TO_STOP Then
 					'.Status = 0 = ES_PSQAUDIOEDITOR_IDLE; .Status = 1 ES_PSQAUDIOEDITOR_PLAY
 					.Position.Selected = False
 					ToRange(.Position.CurrentPosition + _AxEditor.GetSamplesFromTime(seekAmount), 0, .Position.TotalSamples)
@@ -80,8 +80,8 @@ Partial Public Class SmoothEditWindow
 
 		If _OpenEditorMode = EditMediaTypeEnum.MinidiscDevice Then
 			With _AxEditor
-				Dim isPlaying As Boolean = (.Status = AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY)
-				If .Status <= AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY Or .Status = AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY_ABOUT_TO_STOP Then
+				Dim isPlaying As Boolean = (.Status = PSQAudioEditorAx.PSQAudioEditorStatus.Play)
+				If .Status <= PSQAudioEditorAx.PSQAudioEditorStatus.Play Or .Status = AudioEditorStatusES.ES_PSQAUDIOEDITOR_PLAY_ABOUT_TO_STOP Then
 					With .Editor.Position
 						.Selected = False
 						.CurrentPosition = ToRange(.CurrentPosition - _AxEditor.GetSamplesFromTime(seekAmount), 0, .TotalSamples)
@@ -146,7 +146,7 @@ Partial Public Class SmoothEditWindow
 		' change nothing, but the buttons are still refreshed below.
 		Select Case _AxEditor.Status
 
-			Case AudioEditorStatusES.ES_PSQAUDIOEDITOR_IDLE
+			Case PSQAudioEditorAx.PSQAudioEditorStatus.None
 				_MediaItem.ContentExists = ContentExistsEnum.[New]
 				Dim threshold As Short = 0
 				If threshold > 0 Then
@@ -174,7 +174,7 @@ Partial Public Class SmoothEditWindow
 					ReportError(PlayoutStringResources.StartingRecordingBecauseOfAProblemWithSoundcardErrorText, ex, False, False)
 				End Try
 
-			Case AudioEditorStatusES.ES_PSQAUDIOEDITOR_RECORD
+			Case PSQAudioEditorAx.PSQAudioEditorStatus.Record
 				Try
 					' A failed stop is ignored. The status still becomes Stopped and the times are
 					' rechecked.

@@ -75,7 +75,7 @@ Partial Public Class SmoothEditWindow
             Case EditMediaTypeEnum.PlayoutMediaItem
 
                 'With PSQAE mode, puts limitation on which action can happen at which editor mode!
-                If _AxEditor.Status = QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_PLAY Then
+                If _AxEditor.Status = PSQAudioEditorAx.PSQAudioEditorStatus.Play Then
 
                     Select Case CInt(action)
 
@@ -171,11 +171,11 @@ Partial Public Class SmoothEditWindow
 
 #End Region
 
-    Public Property PlayMode As QUARERAAudioEditorAx.PlayModeEnum
+    Public Property PlayMode As PSQAudioEditorAx.PlayModeEnum
         Get
             Return _PlayMode
         End Get
-        Set(ByVal value As QUARERAAudioEditorAx.PlayModeEnum)
+        Set(ByVal value As PSQAudioEditorAx.PlayModeEnum)
             If _PlayMode.Equals(value) = False Then
                 ' Any running playback is stopped before the new mode is stored, so the mode
                 ' never changes while playing.
@@ -224,7 +224,7 @@ Partial Public Class SmoothEditWindow
         If _MediaItem.ContentExists = MediaContentExistsEnum.DoesNotExist Then Return False
 
         If _OpenEditorMode = EditMediaTypeEnum.PlayoutMediaItem AndAlso
-                _AxEditor.Status = QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_RECORD Then
+                _AxEditor.Status = PSQAudioEditorAx.PSQAudioEditorStatus.Record Then
             Return False
 
         Else
@@ -318,7 +318,7 @@ Partial Public Class SmoothEditWindow
 
                         Return True
 
-                    Case QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_RECORD
+                    Case PSQAudioEditorAx.PSQAudioEditorStatus.Record
                         Return True
                     Case Else
                         Return False
@@ -397,7 +397,7 @@ Partial Public Class SmoothEditWindow
 
         'Not for PSQAE RECORD
         If _OpenEditorMode = EditMediaTypeEnum.PlayoutMediaItem AndAlso
-            _AxEditor.Status = QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_RECORD Then
+            _AxEditor.Status = PSQAudioEditorAx.PSQAudioEditorStatus.Record Then
             Return False
 
         End If
@@ -436,7 +436,7 @@ Partial Public Class SmoothEditWindow
                 Select Case _AxEditor.Status
                     Case QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_CUE, QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_FULLEDIT
                         Return False
-                    Case QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_RECORD
+                    Case PSQAudioEditorAx.PSQAudioEditorStatus.Record
                         Return True
                     Case Else
                         Return _MediaItem.MediaId > 0

@@ -44,6 +44,7 @@ Public Class AttributeTypeInfo
         <ComponentModel.Description("Tag")> Tags = Tag
         <ComponentModel.Description("Tag")> ItemTag = Tag
         <ComponentModel.Description("Tag")> TagCategory = Tag
+        <ComponentModel.Description("Tag")> Special = Tag
         ''' <summary>The five characteristics, two apart from Energy (21) to Burnout (29).</summary>
         <ComponentModel.Description("Energy")> Characteristic1 = Energy
         <ComponentModel.Description("Tempo")> Characteristic2 = Tempo

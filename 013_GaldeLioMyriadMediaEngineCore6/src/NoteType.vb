@@ -67,6 +67,8 @@ Public Class NoteType
         Music = 1018
         AiVoiceLinkSsmlText = 1019
         AiVoiceLinkUserInstructions = 1020
+        MedleyNoteType = 1021
+        MessageNoteType = 1022
     End Enum
     Private _NoteType As NotesTypeEnum
     Public Property NotesType() As NotesTypeEnum

@@ -29,8 +29,8 @@ Partial Public Class Application
     End Sub
 
     ''' <summary>
-    ''' Opens the one station this program works on, unless one is open already: the station
-    ''' used last, else the only station, else the one the user picks. Returns False when no
+    ''' Opens the one station this program works on, unless one is open already: at startup the
+    ''' station used last, else the only station, else the one the user picks. Returns False when no
     ''' station was opened.
     ''' </summary>
     Friend Async Function PromptOpenSingleStationAsync(reason As LoginReasonEnum, silentMode As Boolean) As Task(Of Boolean)
@@ -38,7 +38,8 @@ Partial Public Class Application
         If ActiveStations.Count > 0 Then Return True
 
         Dim stations As List(Of StationInfo) = MyriadDatabase.GetStationList("Name", True)
-        Dim station As StationInfo = stations.FirstOrDefault(Function(s) s.StationId = ScheduleSettings.LastStationId)
+        Dim station As StationInfo = Nothing
+        If reason = LoginReasonEnum.Startup Then station = stations.FirstOrDefault(Function(s) s.StationId = ScheduleSettings.LastStationId)
         If station Is Nothing AndAlso stations.Count = 1 Then station = stations(0)
         If station Is Nothing Then
             If silentMode OrElse stations.Count = 0 Then Return False

@@ -201,6 +201,7 @@ Partial Class MainWindow
         ' A null station is ignored, and the title is not updated.
         If stationInfo IsNot Nothing Then
             DispatchService.Invoke(Sub()
+                                       ActiveStation = stationInfo
                                    End Sub)
             DesktopAppShared.UpdateWindowTitleAsync(Me)
         End If
@@ -215,6 +216,7 @@ Partial Class MainWindow
 
     Public Sub ProcessStationClosed(stationId As Integer) Implements IMainWindow.ProcessStationClosed
         DispatchService.Invoke(Sub()
+                                   If ActiveStation?.StationInfo?.StationId = stationId Then ActiveStation = Nothing
                                End Sub)
         DesktopAppShared.UpdateWindowTitleAsync(Me)
     End Sub

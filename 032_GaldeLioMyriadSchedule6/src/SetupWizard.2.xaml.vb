@@ -8,7 +8,7 @@ Partial Friend Class SetupWizard
 
     Private Async Function GetStationInfoAsync() As Task(Of Boolean)
 
-        Dim _Result = Await GarnoBex.ReadStationInformationAsync(BRAPIKey)
+        Dim _Result = Await BroadcastDotRadio.ReadStationInformationAsync(BRAPIKey)
         ' A Nothing result counts as failure but shows no error; only a non-empty failure message
         ' is reported.
         If _Result Is Nothing Then Return False

@@ -1,4 +1,3 @@
-#If MYRIAD_PLAYOUT_MODE Then
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadCore6.Plugins
 Imports GaldeLio.Common6
@@ -383,4 +382,3 @@ Namespace MyriadTasks
 	End Class
 
 End Namespace
-#End If

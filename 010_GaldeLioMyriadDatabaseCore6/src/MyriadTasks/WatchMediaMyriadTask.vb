@@ -219,10 +219,10 @@ Public Class WatchMediaMyriadTask
                 Dim getIdsResult = Await MyriadDatabase.Media.ReadItemsModifiedAsync(mediaIdNoRanges.ToList())
                 ' A failed read aborts the task before any notification is sent.
                 If Not String.IsNullOrWhiteSpace(getIdsResult.FailOrExceptionMessage) Then
-                    Const DebugLevel As Integer = DebugLevels.DebugErrorLevel
+                    Const DebugLevel As DebugMode = DebugMode.Error
                     Dim errorMessage = $"Failed to read Media Last Modified dates: {getIdsResult.FailOrExceptionMessage}"
 
-                    Append(DebugMethod, DebugLevel, errorMessage)
+                    Append(errorMessage, DebugLevel)
 
                     TaskResult = New BooleanResult(False, getIdsResult.FailOrExceptionMessage)
                     SetStatus(TaskStatusEnum.Faulted)
@@ -329,8 +329,8 @@ Public Class WatchMediaMyriadTask
                 ' The first send failure stops the loop. Notifications already sent for earlier
                 ' items stay sent.
                 If Not String.IsNullOrWhiteSpace(sendNotificationResult.FailOrExceptionMessage) Then
-                    Const DebugLevel As Integer = DebugLevels.DebugErrorLevel
-                    Append(DebugMethod, DebugLevel, sendNotificationResult.FailOrExceptionMessage)
+                    Const DebugLevel As DebugMode = DebugMode.Error
+                    Append(sendNotificationResult.FailOrExceptionMessage, DebugLevel)
                     TaskResult = New BooleanResult(False,
                                                String.Format(My.Resources.TaskResources.FailedToSendNotificationsStaleMediaColon0Text, sendNotificationResult.FailOrExceptionMessage))
                     SetStatus(TaskStatusEnum.Faulted)

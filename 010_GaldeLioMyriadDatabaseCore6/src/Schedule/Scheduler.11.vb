@@ -249,7 +249,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
             ' A failed artist group read returns False, although the packets and rules above have
             ' already been loaded. The message box appears only when not in silent mode.
             If result?.FailOrExceptionMessage > "" Then
-                If Not silentMode Then MessageBox.Show($"{result.FailOrExceptionMessage()}", _BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                If Not silentMode Then MessageBox.Show($"{result.FailOrExceptionMessage()}", GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                 _BRDebug.ExitMethod2()
                 Return False
             End If

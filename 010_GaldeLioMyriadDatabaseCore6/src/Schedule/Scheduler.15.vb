@@ -142,7 +142,7 @@ Partial Public Class Scheduler
                                 }
 
                     Dim allItemIds As New List(Of Integer)
-                    Dim relatedItemFinder As ChooseItemsParams.RelatedItemFinder = Nothing
+                    Dim relatedItemFinder As Func(Of LogItem, Integer, Boolean) = Nothing
 
                     ' Secondary hours are the default only when the rule has them. The fixed-hour
                     ' and drive-time cases below replace them with the primary hours.
@@ -153,20 +153,20 @@ Partial Public Class Scheduler
                     Select Case RuleBase.GetRuleArea(protectionRule.RuleNumber)
                         Case RuleBase.RuleAreaEnum.LinkRules, RuleBase.RuleAreaEnum.SongRules
                             allItemIds.Add(mediaId)
-                            relatedItemFinder = AddressOf chooseItemParams.UsedItems.GetRelatedMediaIds
+                            relatedItemFinder = Function(play, id) play.MediaId = id
                         Case RuleBase.RuleAreaEnum.SongTitleRules
                             allItemIds.Add(itemTitleId)
-                            relatedItemFinder = AddressOf chooseItemParams.UsedItems.GetRelatedSongTitleIds
+                            relatedItemFinder = Function(play, id) play.ItemTitleId = id
                         Case RuleBase.RuleAreaEnum.SongAlbumRules
                             ' An album id of 0 means the song has no album, so album rules cannot
                             ' reject it.
                             If albumId = 0 Then Return True
                             allItemIds.Add(albumId)
-                            relatedItemFinder = AddressOf chooseItemParams.UsedItems.GetRelatedSongAlbumIds
+                            relatedItemFinder = Function(play, id) If(play.MediaItem?.AlbumId, 0) = id
                         Case RuleBase.RuleAreaEnum.SongArtistRules, RuleBase.RuleAreaEnum.SongArtistGroupRules
                             ' An item with several artists has each artist checked separately.
                             allItemIds = artistIds
-                            relatedItemFinder = AddressOf chooseItemParams.UsedItems.GetRelatedSongArtistIds
+                            relatedItemFinder = Function(play, id) play.HasArtist(id)
                     End Select
 
                     Select Case protectionRule.RuleNumber
@@ -280,7 +280,7 @@ Partial Public Class Scheduler
                     ' reported ahead of a next play, and Date.MinValue on both means no conflict
                     ' was found for that id.
                     For Each relatedId In allItemIds
-                        Dim historyItem = Await Me.CheckItemHourProtectionAsync(protectionRule, relatedId, itemType, chooseItemParams, schedulingTestTimeUtc, checkDateTimesUtcList, targetDateTimesUtcList, hourProtectionHoursInRangeArray, relatedItemFinder)
+                        Dim historyItem = Await Me.CheckItemHourProtectionAsync(protectionRule, relatedId, itemType, chooseItemParams, schedulingTestTimeUtc, checkDateTimesUtcList, targetDateTimesUtcList, hourProtectionHoursInRangeArray, Function(play) relatedItemFinder(play, relatedId))
                         ' Metrics are counted for every id checked, including ones that end up not
                         ' rejecting.
                         Me.SchedulingMetrics.AddCheckedItemHourProtectionToMetrics(protectionRule.RuleNumber, historyItem.HistorySource)

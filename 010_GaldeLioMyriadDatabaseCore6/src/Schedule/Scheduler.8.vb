@@ -288,19 +288,19 @@ Namespace Schedule
                         readNearestParams.MediaId = selectedItemHistoryId
                         ' The finder also requires a matching ItemType, so plays of another item
                         ' type with the same id never count against this item.
-                        relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemMediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                        relatedItemFinder = Function(itemPlay) itemPlay.MediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
                         hasSchedulingHoursChecks = True
 
                     Case Rules.RuleBase.RuleNumberEnum.SongTitleSeparation
                         readNearestParams.HistoryType = HistoryTypeEnum.ItemTitleHistory
                         readNearestParams.ItemTitleId = selectedItemHistoryId
-                        relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemTitleId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                        relatedItemFinder = Function(itemPlay) itemPlay.ItemTitleId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
                         hasSchedulingHoursChecks = True
 
                     Case Rules.RuleBase.RuleNumberEnum.SongAlbumSeparation
                         readNearestParams.HistoryType = HistoryTypeEnum.ItemAlbumHistory
                         readNearestParams.ItemAlbumId = selectedItemHistoryId
-                        relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemAlbumId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                        relatedItemFinder = Function(itemPlay) If(itemPlay.MediaItem?.AlbumId, 0) = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
                         hasSchedulingHoursChecks = True
 
                     Case Rules.RuleBase.RuleNumberEnum.LinkAdjacentDaySeparation,
@@ -322,14 +322,14 @@ Namespace Schedule
                                 Rules.RuleBase.RuleNumberEnum.SongTitleLastNextWeekendSeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.ItemTitleAdjacentDayHistory
                                 readNearestParams.ItemTitleId = selectedItemHistoryId
-                                relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemTitleId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                                relatedItemFinder = Function(itemPlay) itemPlay.ItemTitleId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
 
                             Case Rules.RuleBase.RuleNumberEnum.SongAlbumAdjacentDaySeparation,
                                 Rules.RuleBase.RuleNumberEnum.SongAlbumLastNextWeekdaySeparation,
                                 Rules.RuleBase.RuleNumberEnum.SongAlbumLastNextWeekendSeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.ItemAlbumAdjacentDayHistory
                                 readNearestParams.ItemAlbumId = selectedItemHistoryId
-                                relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemAlbumId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                                relatedItemFinder = Function(itemPlay) If(itemPlay.MediaItem?.AlbumId, 0) = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
 
                             Case Rules.RuleBase.RuleNumberEnum.LinkAdjacentDaySeparation,
                                 Rules.RuleBase.RuleNumberEnum.LinkLastNextWeekdaySeparation,
@@ -339,7 +339,7 @@ Namespace Schedule
                                 Rules.RuleBase.RuleNumberEnum.SongLastNextWeekendSeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.MediaItemAdjacentDayHistory
                                 readNearestParams.MediaId = selectedItemHistoryId
-                                relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemMediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                                relatedItemFinder = Function(itemPlay) itemPlay.MediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
                         End Select
 
                         ' Day-based rules pass every previous and next check date to the database
@@ -358,17 +358,17 @@ Namespace Schedule
                             Case Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.MediaItemNearestPlayHistory
                                 readNearestParams.MediaId = selectedItemHistoryId
-                                relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemMediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                                relatedItemFinder = Function(itemPlay) itemPlay.MediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
 
                             Case Rules.RuleBase.RuleNumberEnum.SongTitleNearestPlaySeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.ItemTitleNearestPlayHistory
                                 readNearestParams.ItemTitleId = selectedItemHistoryId
-                                relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemTitleId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                                relatedItemFinder = Function(itemPlay) itemPlay.ItemTitleId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
 
                             Case Rules.RuleBase.RuleNumberEnum.SongAlbumNearestPlaySeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.ItemAlbumNearestPlayHistory
                                 readNearestParams.ItemAlbumId = selectedItemHistoryId
-                                relatedItemFinder = Function(itemPlay, itemStartTimeUtc, secondsDifference, daysDifference, playItemType) itemPlay.ItemAlbumId = selectedItemHistoryId AndAlso itemPlay.ItemType = playItemType
+                                relatedItemFinder = Function(itemPlay) If(itemPlay.MediaItem?.AlbumId, 0) = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
                         End Select
 
                         readNearestParams.NearestCount = ModGeneral.Max(sepRule.Settings.NearestPlayCount, 1)

@@ -21,20 +21,20 @@ Partial Public Class Storage
    Friend Function WriteClockInternal(clock As Clock, flags As WriteFlags) As BooleanResult
       ' Every failure path returns a BooleanResult with a FailMessage rather than throwing to the
       ' caller.
-      DebugMethod(DebugMode.Database, $"Writing Clock '{clock?.ClockName}'", True)
+      EnterMethod(DebugMode.Database, $"Writing Clock '{clock?.ClockName}'")
 
       If _MyriadDatabase Is Nothing Then
-         Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.NoDatabaseObjectText}, "No database object")
+         ExitMethod(DebugMode.Database, "No database object") : Return New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.NoDatabaseObjectText}
       End If
 
       If clock Is Nothing Then
-         Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.NoClockObjectText}, "No Clock object")
+         ExitMethod(DebugMode.Database, "No Clock object") : Return New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.NoClockObjectText}
       End If
 
       With clock
          Try
             If String.IsNullOrWhiteSpace(.ClockName) Then
-               Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.ClockHasNoNameSpecifiedText}, "Clock has no Name")
+               ExitMethod(DebugMode.Database, "Clock has no Name") : Return New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.ClockHasNoNameSpecifiedText}
             End If
 
             'Convert named rules to refs for database writing
@@ -93,7 +93,7 @@ ELSE
    END
 </sql>
 
-               DebugAppend(DebugMode.Database, $"Trying to update Clock '{ .ClockName}'")
+               Append($"Trying to update Clock '{ .ClockName}'", DebugMode.Database)
 
                ' The timestamp is stamped on the clock itself, before binding, so the caller's
                ' object and the row agree. With InhibitAutoUpdateLastModified set, the existing
@@ -154,10 +154,10 @@ ELSE
                      ' A zero result means neither the insert nor the update produced a reference,
                      ' so nothing further is written.
                      If newClockReference = 0 Then
-                        DebugAppend(DebugMode.Database, "failed to update/insert Clock somehow")
+                        Append("failed to update/insert Clock somehow", DebugMode.Database)
                         Dim failText = ReportError(String.Format(My.Resources.DatabaseResources.AddingNewClock0ToDatabaseText,
                                                                  .ClockName))
-                        Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(False) With {.FailMessage = failText}, "Failed to write")
+                        ExitMethod(DebugMode.Database, "Failed to write") : Return New BooleanResult(False) With {.FailMessage = failText}
                      End If
 
                      ' The new identity is adopted only when the caller had no reference. It must
@@ -188,7 +188,7 @@ ELSE
 
                               Dim removed = DatabaseMethods.ExecuteNonQueryRetry(cmdRemoveRules, 5, 250) <> 0
                            Catch ex As Exception
-                              DebugReportError($"removing the existing Clock Category Rules for Clock {.ClockReference}", ex,)
+                              ReportError($"removing the existing Clock Category Rules for Clock {.ClockReference}", ex)
                            End Try
                         End Using
 
@@ -208,7 +208,7 @@ ELSE
                            ' Returning here leaves the clock row and any earlier rule type already
                            ' saved, with the old lines still in place. Each statement commits on
                            ' its own.
-                           Return DebugExitBooleanResultMethod(DebugMode.Database, result, "Failed to write Rule Sets")
+                           ExitMethod(DebugMode.Database, "Failed to write Rule Sets") : Return result
                         End If
                      Next
 
@@ -222,7 +222,7 @@ ELSE
                            Dim errorText = ReportError(String.Format("removing the existing Clock lines for '{0}'", clock.ClockName),
                                                        ex)
 
-                           Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(ex) With {.FailMessage = errorText}, "Failed")
+                           ExitMethod(DebugMode.Database, "Failed") : Return New BooleanResult(ex) With {.FailMessage = errorText}
                         End Try
                      End Using
 
@@ -371,7 +371,7 @@ ELSE
                                     ' return.
                                     Dim added = DatabaseMethods.ExecuteNonQueryRetry(cmdAddLine, 5, 250) <> 0
                                  Catch ex As Exception
-                                    DebugReportError($"adding Clock line {lineNumber} for '{clock.ClockName}'", ex,)
+                                    ReportError($"adding Clock line {lineNumber} for '{clock.ClockName}'", ex)
                                  End Try
                               End With
                            Next
@@ -379,13 +379,13 @@ ELSE
                         End Using
                      End If
 
-                     Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(True), "Success")
+                     ExitMethod(DebugMode.Database, "Success") : Return New BooleanResult(True)
 
                   Catch ex As Exception
                      Dim errorText = ReportError(String.Format(My.Resources.DatabaseResources.AddingNewClock0ToDatabaseText,
                                                                .ClockName),
                                                  ex)
-                     Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(ex) With {.FailMessage = errorText}, "Failed to write (with exception)")
+                     ExitMethod(DebugMode.Database, "Failed to write (with exception)") : Return New BooleanResult(ex) With {.FailMessage = errorText}
                   End Try
 
                End Using
@@ -396,7 +396,7 @@ ELSE
             Dim errorText = ReportError(String.Format(My.Resources.DatabaseResources.GettingConnectionToDatabaseToSaveClock0Text,
                                                       .ClockName),
                                         ex)
-            Return DebugExitBooleanResultMethod(DebugMode.Database, New BooleanResult(ex) With {.FailMessage = errorText}, "Failed to connect (with exception)")
+            ExitMethod(DebugMode.Database, "Failed to connect (with exception)") : Return New BooleanResult(ex) With {.FailMessage = errorText}
          End Try
       End With
    End Function

@@ -108,5 +108,96 @@ Namespace SmartInfo
 
         Public Delegate Sub StationChangedEventHandler(sender As SmartInfoEngine, e As System.EventArgs)
 
+        ''' <summary>
+        ''' Event data carrying the item whose information changed.
+        ''' </summary>
+        Public Class SmartInfoChangedEventArgs
+            Inherits EventArgs
+            Public SmartInfo As SmartInfoItem
+
+            Public Sub New(info As SmartInfoItem)
+                SmartInfo = info
+            End Sub
+        End Class
+
+        ''' <summary>
+        ''' Event data carrying the latest weather report.
+        ''' </summary>
+        Public Class SmartInfoWeatherChangedEventArgs
+            Inherits EventArgs
+            Public SmartInfoWeatherReport As Weather.WeatherReport
+
+            Public Sub New(info As Weather.WeatherReport)
+                SmartInfoWeatherReport = info
+            End Sub
+        End Class
+
+        ''' <summary>
+        ''' Event data carrying the latest traffic report.
+        ''' </summary>
+        Public Class SmartInfoTrafficChangedEventArgs
+            Inherits EventArgs
+            Public TrafficReport As Traffic.TrafficReport
+
+            Public Sub New(info As Traffic.TrafficReport)
+                TrafficReport = info
+            End Sub
+        End Class
+
+        ''' <summary>
+        ''' Event data carrying a custom tab's number and its latest report.
+        ''' </summary>
+        Public Class CustomTabReportUpdatedEventArgs
+            Inherits EventArgs
+            Public Property TabNumber As Integer
+            Public Property Report As Custom.CustomTabReport
+
+            Public Sub New(tabNumber As Integer, report As Custom.CustomTabReport)
+                Me.TabNumber = tabNumber
+                Me.Report = report
+            End Sub
+        End Class
+
+        Private Async Sub _CustomTab1Timer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles _CustomTab1Timer.Elapsed
+            Try
+                Await ReadLatestCustomTab1Async(True)
+
+                If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices Is Nothing Then Exit Sub
+
+                ' As for traffic, the timer is restarted only after the read completes.
+                _CustomTab1Timer?.Start()
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        Protected Overridable Sub Dispose(disposing As Boolean)
+            If Not disposedValue Then
+                If disposing Then
+                    ' The timers stop first, so no weather, traffic or custom tab reads start later.
+                    _WeatherTimer?.Stop()
+                    _WeatherTimer = Nothing
+                    _TrafficTimer?.Stop()
+                    _TrafficTimer = Nothing
+                    _CustomTab1Timer?.Stop()
+                    _CustomTab1Timer = Nothing
+                    _DisplayCancellationSource?.Cancel()
+                End If
+                disposedValue = True
+            End If
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Dispose(True)
+            GC.SuppressFinalize(Me)
+        End Sub
+
+    End Class
+
+    ''' <summary>
+    ''' What to read for an item from the internet: the kind of facts and the artist chosen.
+    ''' </summary>
+    Public Class ReadSmartInfoParams
+        Public Property SongfactsType As Songfacts.FactsTypeEnum = Songfacts.FactsTypeEnum.Songfacts
+        Public Property ArtistIndex As Integer
     End Class
 End Namespace

@@ -724,7 +724,7 @@ Namespace Replication
                 ' upper-cased computer name.
                 Me._AppLog.SetupLogging(System.IO.Path.Combine(MyriadDatabase.FileLocations.Logs, "Replication"), My.Computer.Name.ToUpper, AppLog.FileFlags.EventLog Or AppLog.FileFlags.LogFile, True)
 
-                Me.Progress = New Common6.ProgressClass(GeneralResources.ConnectingEllipsisText) With {.MultiLine = True, .MultiLineCaption = My.Resources.PlayoutStringResources.ReplicatingWithRemoteDatabaseText, .ShowCancel = True, .CancellationTokenSource = cts}
+                Me.Progress = New Common6.ProgressClass(My.Resources.GeneralResources.ConnectingEllipsisText) With {.MultiLine = True, .MultiLineCaption = My.Resources.PlayoutStringResources.ReplicatingWithRemoteDatabaseText, .ShowCancel = True, .CancellationTokenSource = cts}
                 Me._ProgressBarWindow = New ProgressBarWindow(Me.Progress) With {.Owner = Me, .ShowEventLog = True}
                 HelperWpf.CenterOverElement(_ProgressBarWindow, Me)
                 Me._ProgressBarWindow.Show()

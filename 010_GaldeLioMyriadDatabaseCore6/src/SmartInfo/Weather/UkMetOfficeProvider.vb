@@ -35,9 +35,14 @@ Public Class UkMetOfficeProvider
             Return _ProviderLongCaption
         End Get
     End Property
-    Public ReadOnly Property ProviderShortCaption As String Implements IWeatherProvider.ProviderShortCaption
+    Public ReadOnly Property ProviderShortCaption As String
         Get
             Return _ProviderShortCaption
+        End Get
+    End Property
+    Public ReadOnly Property RefreshInterval As TimeSpan Implements IWeatherProvider.RefreshInterval
+        Get
+            Return TimeSpan.FromMinutes(60)
         End Get
     End Property
 

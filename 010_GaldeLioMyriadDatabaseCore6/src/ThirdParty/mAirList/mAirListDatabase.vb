@@ -3,6 +3,7 @@ Imports System.Data.SQLite
 
 Namespace ThirdParty.mAirList
     Partial Public Class mAirListDatabase
+        Implements IThirdPartyDatabase
 
 
 #Region "Constructors"
