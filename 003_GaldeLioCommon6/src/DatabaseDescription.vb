@@ -31,6 +31,7 @@ Public Class DatabaseDescription
     MyriadV4SeDatabase = StationDB4
     V4SeSponsorCredits = StationDB4
     AnyMyriadDatabase = Any
+    MyriadAutoTrack4 = StationDB4
   End Enum
 
   Public Property DatabaseType As DatabaseTypeEnum

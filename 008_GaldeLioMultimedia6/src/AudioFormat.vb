@@ -137,6 +137,7 @@ Public Class AudioFormat
         ''' </summary>
         <System.ComponentModel.Description("Linear WAV (PCM)")> PCM = &H1
         <System.ComponentModel.Description("IMA ADPCM Compressed")> IMA_ADPCM = &H11
+        <System.ComponentModel.Description("Linear WAV (PCM)")> LinearPCM = PCM
     End Enum
 
     ''' <summary>
@@ -208,6 +209,8 @@ Public Class AudioFormat
         FF_PROFILESELECTION = &H10
         FF_BITRATESELECTION = &H20
         FF_ALL = &H7FFF
+        All = FF_ALL
+        _All = FF_ALL
     End Enum
 
     ''' <summary>

@@ -161,6 +161,8 @@ Public MustInherit Class CopyAudioFileBase
         ''' This uses <see cref="CopyAudioFileBase.NormalisePercentage"/> (or <see cref="CopyAudioFileBase.NormalisationdB"/>) and performs <see cref="MultimediaApi.DoWaveNormaliseLUFS(System.TimeSpan, Messaging.NormaliseLUFSControl, ComProgressCallback, ProgressCancelEventArgs)"/>
         ''' </summary>
         LUFS
+        ''' <summary>The name some callers give RMS.</summary>
+        RMSNormalisation = RMS
     End Enum
 
     ''' <summary>

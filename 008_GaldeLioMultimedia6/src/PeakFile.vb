@@ -438,6 +438,7 @@ Public Class PeakFile
         OpenAudioFileFail = -5
         OpenDestFileFail = -10
         Cancelled = -255
+        FileNoError = Ok
     End Enum
 
     Private _LastErrorCode As PeakFileErrorEnum

@@ -155,6 +155,33 @@ Friend Module DbCoreDebug
         End Get
     End Property
 
+    ''' <summary>
+    ''' A trace line at the given event's weight: errors and critical events at the error level,
+    ''' the rest at the verbose level.
+    ''' </summary>
+    Friend Sub Debug(eventType As TraceEventType, message As String)
+        ___BRDebug.Append(message, If(eventType <= TraceEventType.Error, DebugMode.Error, DebugMode.Verbose))
+    End Sub
+
+    ''' <summary>
+    ''' A verbose trace line, formatted with its arguments when there are any.
+    ''' </summary>
+    Friend Sub Debug(message As String, ParamArray args() As Object)
+        ___BRDebug.Append(If(args Is Nothing OrElse args.Length = 0, message, String.Format(message, args)), DebugMode.Verbose)
+    End Sub
+
+    ''' <summary>
+    ''' The enter (entering True) or exit line of the named method, written only when enabled.
+    ''' </summary>
+    Friend Sub Debug(enabled As Boolean, entering As Boolean, methodName As String, Optional message As String = "")
+        If Not enabled Then Return
+        If entering Then
+            ___BRDebug.EnterMethod2(DebugMode.Verbose, message, methodName)
+        Else
+            ___BRDebug.ExitMethod2(DebugMode.Verbose, message, methodName)
+        End If
+    End Sub
+
     Friend Sub Dbg(message As String)
         ___BRDebug.Append(message, DebugMode.Verbose)
     End Sub

@@ -105,7 +105,7 @@ Partial Public Class MyriadDatabase
                             END
                         </sql>
     Dim splitItem = splitGroup
-    Debug("Trying to update SplitGroup '{0}'", splitItem.ToString)
+    DbCoreDebug.Debug("Trying to update SplitGroup '{0}'", splitItem.ToString)
     Using cm2 As New SqlCommand(s.Value, cn)
       With cm2.Parameters
         .Add("@StationId", SqlDbType.Int).Value = stationId
@@ -125,7 +125,7 @@ Partial Public Class MyriadDatabase
         ' Zero rows means neither the insert nor the update touched a row, and returning False
         ' makes the caller roll back the batch.
         If numRows = 0 Then
-          Debug("failed to update/insert split group somehow")
+          DbCoreDebug.Debug("failed to update/insert split group somehow")
           ReportError(String.Format(My.Resources.DatabaseResources.AddingNewSplitGroup0ToDatabaseText, splitItem.GroupId), Nothing, silentMode)
           Return False
         Else

@@ -171,7 +171,7 @@ Partial Public Class MyriadDatabase
         DatabaseDescription.DBConnect = _ServerConnectionString
 
         FillStations(silentMode)
-        If Me.Media Is Nothing Then Me.Media = New MyriadMedia
+        If Me.Media Is Nothing Then Me.Media = New MyriadMedia(Me)
         If Me.PlayLog Is Nothing Then Me.PlayLog = New MyriadPlayLog
 
         If params.FullOpen Then

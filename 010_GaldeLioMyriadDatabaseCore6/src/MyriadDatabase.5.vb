@@ -383,10 +383,10 @@ Partial Public Class MyriadDatabase
 
     Public Sub New()
         'designer started
-        If LicenseManager.CurrentContext.UsageMode = LicenseUsageMode.Designtime Then
-            If Not LicenseManager.IsLicensed(GetType(MyriadDatabase)) Then
+        If ComponentModel.LicenseManager.CurrentContext.UsageMode = LicenseUsageMode.Designtime Then
+            If Not ComponentModel.LicenseManager.IsLicensed(GetType(MyriadDatabase)) Then
                 'only prompt once for each design context (so if it is the same context, do not ask again)
-                If LicenseManager.CurrentContext IsNot _lastDesignContext Then
+                If ComponentModel.LicenseManager.CurrentContext IsNot _lastDesignContext Then
                     Dim license As EncryptedLicense = Nothing
                     While license Is Nothing
                         Dim monitor As EvaluationMonitor = New RegistryEvaluationMonitor("MDB6CoreEvaluationPassword")
@@ -398,13 +398,13 @@ Partial Public Class MyriadDatabase
                             license = installForm.ShowDialog(New DBCoreLicenseProvider(), license, PRODUCT_NAME)
                         End If
                     End While
-                    _lastDesignContext = LicenseManager.CurrentContext
+                    _lastDesignContext = ComponentModel.LicenseManager.CurrentContext
                 End If
             End If
         Else 'runtime
             ' _licenseChecked is Shared and set below on every path, so the runtime warning shows
             ' at most once per process. Construction continues after it is dismissed.
-            If Not _licenseChecked AndAlso Not LicenseManager.IsLicensed(GetType(MyriadDatabase)) Then
+            If Not _licenseChecked AndAlso Not ComponentModel.LicenseManager.IsLicensed(GetType(MyriadDatabase)) Then
                 MessageBox.Show(My.Resources.GeneralResources.UnlicensedApplicationText, My.Resources.DatabaseResources.UnlicensedMyriadDatabaseComponentErrorText, MessageBoxButton.OK, MessageBoxImage.Error)
             End If
         End If

@@ -11,7 +11,7 @@ Partial Public Class MyriadMedia
     Implements IMedia
 
     Public Async Function ReadMediaPacketViewModelAsync(packetReference As Integer) As Task(Of ObjectResult(Of MediaPacketViewModel))
-        Debug(TraceEventType.Verbose, $"PacketReference: {packetReference}")
+        DbCoreDebug.Debug(TraceEventType.Verbose, $"PacketReference: {packetReference}")
         Try
             Using connection As SqlConnection = Await MyriadDatabase.GetNewDbConnectionAsync(False)
                 ' LEFT OUTER JOINs keep the packet row even when it has no items, or when an
@@ -61,13 +61,13 @@ Partial Public Class MyriadMedia
                         Loop
                         ' No rows means no packet with this reference exists.
                         If tempPacketViewModel Is Nothing Then
-                            Debug(TraceEventType.Verbose, "Packet not found")
+                            DbCoreDebug.Debug(TraceEventType.Verbose, "Packet not found")
                             Return New ObjectResult(Of MediaPacketViewModel)(CType(Nothing, MediaPacketViewModel), DatabaseResources.PacketNotFoundText)
                         Else
                             ' Marked unedited after loading so the packet just read counts as
                             ' unchanged.
                             tempPacketViewModel.IsEdited = False
-                            Debug(TraceEventType.Verbose, $"Returning packet with {tempPacketViewModel.Items.Count} items")
+                            DbCoreDebug.Debug(TraceEventType.Verbose, $"Returning packet with {tempPacketViewModel.Items.Count} items")
                             Return New ObjectResult(Of MediaPacketViewModel)(tempPacketViewModel)
                         End If
                     End Using

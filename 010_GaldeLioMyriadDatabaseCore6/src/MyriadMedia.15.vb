@@ -16,7 +16,7 @@ Partial Public Class MyriadMedia
     ''' </summary>
     Public Async Function ReadItemsByArtistAsync(artistId As Integer) As Task(Of ObjectResult(Of MediaItems))
         Const DebugThis = True
-        Debug(DebugThis, True, "ReadItemsByArtistAsync")
+        DbCoreDebug.Debug(DebugThis, True, "ReadItemsByArtistAsync")
         Try
             Using conn = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
                 Dim sqlString As String = "SELECT MediaArtists.MediaId FROM [MediaArtists]  Where ArtistId=@ArtistId"
@@ -52,7 +52,7 @@ Partial Public Class MyriadMedia
         Finally
             ' The Finally pairs the exit Debug call with the entry call on every path, including
             ' the error returns.
-            Debug(DebugThis, False, "ReadItemsByArtistAsync")
+            DbCoreDebug.Debug(DebugThis, False, "ReadItemsByArtistAsync")
         End Try
     End Function
 
@@ -63,11 +63,11 @@ Partial Public Class MyriadMedia
     ''' <returns>List of External Discoverable Information</returns>
     Public Async Function ReadArtistExternalInfoAsync(artistId As Integer, ct As System.Threading.CancellationToken) As Task(Of ObjectResult(Of List(Of ArtistExternalInfo)))
         Const DebugThis = True
-        Debug(DebugThis, True, "ReadArtistExternalInfoAsync")
+        DbCoreDebug.Debug(DebugThis, True, "ReadArtistExternalInfoAsync")
         ' This check sits before the Try, so the Finally never runs for it and the exit Debug call
         ' must be made here.
         If artistId = 0 Then
-            Debug(DebugThis, False, "ReadArtistExternalInfoAsync", "No Artist Group ID")
+            DbCoreDebug.Debug(DebugThis, False, "ReadArtistExternalInfoAsync", "No Artist Group ID")
             Return New ObjectResult(Of List(Of ArtistExternalInfo)) With {.FailMessage = My.Resources.DatabaseResources.NoArtistGroupIdText}
         End If
         Try
@@ -106,7 +106,7 @@ Partial Public Class MyriadMedia
             Dim errMessage = ReportError("getting a connection to the database to read Artist external information", ex)
             Return New ObjectResult(Of List(Of ArtistExternalInfo))(ex) With {.FailMessage = errMessage}
         Finally
-            Debug(DebugThis, False, "ReadArtistExternalInfoAsync")
+            DbCoreDebug.Debug(DebugThis, False, "ReadArtistExternalInfoAsync")
         End Try
     End Function
 

@@ -122,7 +122,7 @@ Partial Public Class MyriadMedia
                         ' only @MediaId and @NotItemStatus.
                         .Add("@StationId", SqlDbType.Int).Value = stationId
                         .Add("@AttributesStationID", SqlDbType.Int).Value = attributesStationId
-                        .Add("@NotItemStatus", SqlDbType.Int).Value = CInt(MediaItemStatus.SoftDeletedMediaItem)
+                        .Add("@NotItemStatus", SqlDbType.Int).Value = CInt(MediaItem.ItemStatusFlags.Deleted)
                     End With
 
                     Try

@@ -347,7 +347,21 @@ Partial Public Class MyriadMedia
         Return stack
     End Function
 
-    ' ReadMediaPacketsForItemResult: MyriadMedia-DecksPackets.2.vb holds the one the readers fill.
+    ''' <summary>
+    ''' Holds one stored packet as a Document. Its constructor sets the current media schema
+    ''' version.
+    ''' </summary>
+    Public Class ReadMediaPacketsForItemResult
+        Inherits Document
+
+        Public Sub New()
+            MyBase.New(MediaItem.CurrentMediaSchemaVersion)
+        End Sub
+
+        Public StationId As Integer
+        Public MediaId As Integer
+        Public CategoryNumber As Integer
+    End Class
 
 #End Region
 

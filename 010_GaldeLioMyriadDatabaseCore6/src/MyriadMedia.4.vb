@@ -1231,6 +1231,7 @@ VALUES
                             Dim vSqlString = _sqlString2.Value
 
                             Using vSqlCommand1 As SqlCommand = New SqlClient.SqlCommand(vSqlString, SqlConnection, vSqlTransaction)
+                                vSqlCommand1.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaItem.MediaId
                                 AddCopyrightCommandParameters(mediaItem.Copyright, vSqlCommand1, False)
 
                                 Try
@@ -1263,6 +1264,7 @@ VALUES
                                         Dim vSqlString1a = _sqlString3.Value
 
                                         Using vSqlCommand2 As SqlCommand = New SqlClient.SqlCommand(vSqlString1a.Trim, SqlConnection, vSqlTransaction)
+                                            vSqlCommand2.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaItem.MediaId
                                             AddCopyrightCommandParameters(mediaItem.Copyright, vSqlCommand2, True)
 
                                             Try

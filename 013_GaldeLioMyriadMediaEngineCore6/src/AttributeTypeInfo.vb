@@ -105,6 +105,17 @@ Public Class AttributeTypeInfo
         Adult = 79
         LocalInternational = 80
         Intensity = 81
+        SegmentStation = 82
+        CarrierAttribute = 83
+        ProducerAttribute = 84
+        GenreAttribute = 85
+        InstrumentalVocalSound = 86
+        SubjectAttribute = 87
+        DayPart = 88
+        ActiveVoice = 89
+        Model = 90
+        Station = 91
+        <ComponentModel.Description("Region")> Regions = Region
 
         ' Types that only imports and the item's own records use.
         MusicTemplate = 100
@@ -128,6 +139,7 @@ Public Class AttributeTypeInfo
         FullText = 117
         versionInfo = 118
         UserDefined = 119
+        util = 120
     End Enum
 
     Public Property AttributeType As AttributesTypeEnum

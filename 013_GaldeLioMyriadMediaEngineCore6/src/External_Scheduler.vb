@@ -160,6 +160,8 @@ Public Class ArtistExternalInfo
 
         Bluesky = 25
 
+        <ComponentModel.Description("Bluesky")> BlueskyHandle = Bluesky
+
         Instagram = 31
 
         Homepage = 91
@@ -216,6 +218,19 @@ Public Class ArtistGroupInfo
                 _Guid = value
                 NotifyPropertyChanged("Guid")
             End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The group's name, under the shorter name some callers use.
+    ''' </summary>
+    <JsonIgnore>
+    Public Property Name As String
+        Get
+            Return ArtistGroupName
+        End Get
+        Set(value As String)
+            ArtistGroupName = value
         End Set
     End Property
 

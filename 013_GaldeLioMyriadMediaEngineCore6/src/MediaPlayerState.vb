@@ -722,6 +722,11 @@ Public Class MediaPlayerState
 			User
 			''' <summary>Started by the application itself.</summary>
 			APP = System
+			Internal = System
+			UI = User
+			''' <summary>No particular source.</summary>
+			None = 2
+			Unknown = None
 		End Enum
 
 		''' <summary>
@@ -834,6 +839,12 @@ Public Class MediaPlayerState
 		Extro = 7
 		Fade = 8
 		Unload = 9
+		' Names callers give the members above.
+		None = Empty
+		<Description("Approaching extro")>
+		PreExtroFirst = PreExtroFirstStage
+		<Description("Near extro")>
+		PreExtroSecond = PreExtroSecondStage
 	End Enum
 
 	Public Enum StatusEnum

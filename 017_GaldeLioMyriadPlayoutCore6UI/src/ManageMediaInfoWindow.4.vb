@@ -27,6 +27,7 @@ Partial Public Class ManageMediaInfoWindow
         InUseInSongs
         InUseInGroup
         NotInUse
+        InGroup
     End Enum
 
 #End Region

@@ -150,7 +150,7 @@ Partial Public Class ManageMediaInfoWindow
 
            End Select
 
-           DispatchService.Invoke(Sub() Me._ItemTitles = New ObservableCollection(Of ItemTitleInfo)(localRefreshedCollection))
+           DispatchService.Invoke(Sub() Me.VisibleItemTitles = New ObservableCollection(Of ItemTitleInfo)(localRefreshedCollection))
 
            Me.DeleteUnusedItemTitlesCommand.RaiseCanExecuteChanged()
 

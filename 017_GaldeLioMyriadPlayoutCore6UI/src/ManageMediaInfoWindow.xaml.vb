@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
@@ -69,6 +70,7 @@ Partial Public Class ManageMediaInfoWindow
 
             DispatchService.Invoke(
                 Sub()
+                    Me.VisibleArtists = New ObservableCollection(Of ArtistInfo)(visibleArtistsList)
                 End Sub)
         Catch ex As Exception
         Finally

@@ -44,7 +44,7 @@ Partial Public Class MediaLibraryViewModel
                                                                    Where CheckAttributePlayoutTypeVisibility(attr, itemType)
                                                                    Order By If(_MyriadDatabaseBasic.DatabaseSettings.Media.SortAttributesAlphabetically, attr.Description, CType(attr.AttributeNumber, Object)))
 
-        Dim heldAttribute = MediaEngCoreShared.GetHeldAttribute(AttributeTypeEnum.Category, itemType)
+        Dim heldAttribute = MediaEngCoreShared.GetHeldAttribute(_AttributesStationId, itemType)
 
         ' The held attribute is inserted after sorting so it always stays first, whichever sort
         ' key is used.

@@ -306,4 +306,293 @@ Partial Public Class MediaLibraryViewModel
 
 #End Region
 
+#Region "Database and station"
+
+    Public Sub New()
+        _AllItemsTree = New FilterTreeRoot()
+        _SearchResultsTree = New FilterTreeRoot()
+        _ReloadDatabaseInformationCommand = New DelegateCommand(AddressOf ReloadDatabaseInformation, AddressOf CanReloadDatabaseInformation)
+        SearchMediaCommand = New DelegateCommand(AddressOf SearchMediaAsync, AddressOf CanSearchMedia)
+        _AdvancedSearchCommand = New DelegateCommand(AddressOf SearchMediaAsync, Function() Not _IsBusy AndAlso MyriadDatabaseBasic IsNot Nothing AndAlso SearchMediaParams IsNot Nothing)
+        ResetMediaIdsCommand = New DelegateCommand(AddressOf ResetMediaIds, Function() SearchMediaParams IsNot Nothing)
+        _SearchSimilarCommand = New DelegateCommand(Of MediaSimilarViewSearchTypeEnum?)(AddressOf SearchSimilarMedia, AddressOf CanSearchSimilarMedia)
+        _ClearSearchCommand = New DelegateCommand(AddressOf ClearSearch)
+        _RefreshDisplayCommand = New DelegateCommand(AddressOf RefreshDisplay, AddressOf CanRefreshDisplay)
+        SearchMediaParams = New SearchMediaParams()
+    End Sub
+
+    ''' <summary>
+    ''' The database searched and whose attributes and settings are shown. A new database reloads
+    ''' the attributes and the station's licence information.
+    ''' </summary>
+    Public Property MyriadDatabaseBasic As IMyriadDatabaseBase
+        Get
+            Return _MyriadDatabaseBasic
+        End Get
+        Set(value As IMyriadDatabaseBase)
+            If Not Equals(_MyriadDatabaseBasic, value) Then
+                _MyriadDatabaseBasic = value
+                NotifyPropertyChanged("MyriadDatabaseBasic")
+                NotifyPropertyChanged("MyriadMedia")
+                _ReloadDatabaseInformationCommand.RaiseCanExecuteChanged()
+                SearchMediaCommand.RaiseCanExecuteChanged()
+                _AdvancedSearchCommand.RaiseCanExecuteChanged()
+                ReloadDatabaseInformation()
+            End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The media interface of the current database, or Nothing without one.
+    ''' </summary>
+    Public ReadOnly Property MyriadMedia As Media.IMedia
+        Get
+            Return _MyriadDatabaseBasic?.MediaBasic
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' When set, the view follows media change events of the database.
+    ''' </summary>
+    Public Property AttachToMediaEvents As Boolean
+
+    Public Property ShowMostRecentPlay As Boolean
+    Public Property ShowCopyright As Boolean
+
+    Private _StationId As Integer
+    Public Property StationId As Integer
+        Get
+            Return _StationId
+        End Get
+        Set(value As Integer)
+            If Not _StationId.Equals(value) Then
+                _StationId = value
+                NotifyPropertyChanged("StationId")
+                If _SearchMediaParams IsNot Nothing Then _SearchMediaParams.StationId = value
+            End If
+        End Set
+    End Property
+
+    Public Property AttributesStationId As Integer
+        Get
+            Return _AttributesStationId
+        End Get
+        Set(value As Integer)
+            If Not _AttributesStationId.Equals(value) Then
+                _AttributesStationId = value
+                NotifyPropertyChanged("AttributesStationId")
+                If _SearchMediaParams IsNot Nothing Then _SearchMediaParams.AttributesStationId = Max(value, 0)
+                ReloadDatabaseInformation()
+            End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The category whose node is selected when search results are shown; Nothing selects the tree root.
+    ''' </summary>
+    Public Property DefaultSelectedStationAttribute As StationAttribute
+
+    Private _StationEnablerCode As Stations.StationEnablerCodeInfo
+    ''' <summary>
+    ''' The licence information of the station, read with the database information.
+    ''' </summary>
+    Public Property StationEnablerCode As Stations.StationEnablerCodeInfo
+        Get
+            Return _StationEnablerCode
+        End Get
+        Set(value As Stations.StationEnablerCodeInfo)
+            If Not Equals(_StationEnablerCode, value) Then
+                _StationEnablerCode = value
+                _AvailableContentTypes = Nothing
+                NotifyPropertyChanged("StationEnablerCode")
+                NotifyPropertyChanged("AvailableContentTypes")
+            End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Reads the station's attributes and licence information from the database again.
+    ''' </summary>
+    Private Async Sub ReloadDatabaseInformation()
+        If _MyriadDatabaseBasic Is Nothing Then
+            AllAttributes = Nothing
+            StationEnablerCode = Nothing
+            Return
+        End If
+        Try
+            AllAttributes = New ObjectModel.ObservableCollection(Of StationAttribute)(If(_MyriadDatabaseBasic.GetAllStationAttributes(Max(_AttributesStationId, 0), True), New List(Of StationAttribute)))
+            NotifyShowFieldsChanged()
+            StationEnablerCode = Await _MyriadDatabaseBasic.ReadStationEnablerCodeAsync(Max(_StationId, 0), False, False, True)
+        Catch ex As Exception
+            ReportError(My.Resources.PlayoutStringResources.ReadingListAvailableDatabasesText, ex, False)
+        End Try
+    End Sub
+
+    Private Sub NotifyShowFieldsChanged()
+        For Each name In {"Type", "Gender", "Era", "Energy", "Tempo", "Texture", "Mood", "Burnout", "Tag"}
+            NotifyPropertyChanged("Show" & name & "Fields")
+            NotifyPropertyChanged("Show" & name & "SearchFields")
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' True when the station has attributes of the given type.
+    ''' </summary>
+    Private Function StationHasAttributeType(attributeType As AttributeTypeInfo.AttributesTypeEnum) As Boolean
+        If _MyriadDatabaseBasic?.StationsAttributes Is Nothing Then Return False
+        If Not _MyriadDatabaseBasic.StationsAttributes.ContainsKey(_AttributesStationId) Then Return False
+        Return _MyriadDatabaseBasic.StationsAttributes(_AttributesStationId).Any(Function(a) a.AttributeType = attributeType)
+    End Function
+
+    Public ReadOnly Property ShowTypeFields As Boolean
+        Get
+            Return StationHasAttributeType(AttributeTypeInfo.AttributesTypeEnum.Type)
+        End Get
+    End Property
+
+    Public ReadOnly Property ShowGenderFields As Boolean
+        Get
+            Return StationHasAttributeType(AttributeTypeInfo.AttributesTypeEnum.Gender)
+        End Get
+    End Property
+
+    Public ReadOnly Property ShowEraFields As Boolean
+        Get
+            Return StationHasAttributeType(AttributeTypeInfo.AttributesTypeEnum.Era)
+        End Get
+    End Property
+
+    Public ReadOnly Property ShowEnergyFields As Boolean
+        Get
+            Return StationHasAttributeType(AttributeTypeInfo.AttributesTypeEnum.Energy)
+        End Get
+    End Property
+
+    Public ReadOnly Property ShowTempoFields As Boolean
+        Get
+            Return StationHasAttributeType(AttributeTypeInfo.AttributesTypeEnum.Tempo)
+        End Get
+    End Property
+
+    Public ReadOnly Property ShowTextureFields As Boolean
+        Get
+            Return StationHasAttributeType(AttributeTypeInfo.AttributesTypeEnum.Texture)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The categories listed for an item type: the station's category attributes of that type.
+    ''' </summary>
+    Private Function CheckAttributePlayoutTypeVisibility(attr As StationAttribute, itemType As MediaItemTypes) As Boolean
+        Return attr IsNot Nothing AndAlso attr.ItemType = itemType AndAlso attr.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category
+    End Function
+
+#End Region
+
+#Region "Search"
+
+    Private _AllSearchResults As List(Of MediaItemViewModel)
+
+    ''' <summary>
+    ''' Runs the search with the current parameters and shows its results.
+    ''' </summary>
+    Private Async Sub SearchMediaAsync()
+        If _MyriadDatabaseBasic?.MediaBasic Is Nothing OrElse SearchMediaParams Is Nothing Then Return
+        IsBusy = True
+        Try
+            UpdateSearchParamsFromAttributes(SearchMediaParams)
+            Dim results = Await _MyriadDatabaseBasic.MediaBasic.SearchMediaAsync(SearchMediaParams)
+            If results?.FailOrExceptionMessage() > "" Then
+                MessageBox.Show(results.FailOrExceptionMessage(), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            End If
+            SetSearchResults(results)
+            HasDoneFirstSearch = True
+        Catch ex As Exception
+            ReportError(My.Resources.GeneralResources.SearchText, ex, False)
+        Finally
+            IsBusy = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the search results that fall under the selected filter nodes; the tree root, an
+    ''' item-type node or an attribute group shows all results of its kind.
+    ''' </summary>
+    Private Sub _SelectedFilters_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _SelectedFilters.CollectionChanged
+        Dim shown As New MediaItemsViewModel()
+        If _AllSearchResults IsNot Nothing AndAlso _SelectedFilters IsNot Nothing Then
+            For Each item In _AllSearchResults.Where(Function(i) _SelectedFilters.Any(Function(f) IsInFilter(i, f)))
+                shown.Add(item)
+            Next
+        End If
+        FilteredDisplayItems = shown
+    End Sub
+
+    Private Shared Function IsInFilter(item As MediaItemViewModel, filter As Object) As Boolean
+        Select Case True
+            Case TypeOf filter Is FilterStationAttribute
+                Dim attribute = CType(filter, FilterStationAttribute).Attribute
+                If attribute Is Nothing Then Return False
+                Return item.MediaItem.ItemType = attribute.ItemType AndAlso
+                       item.MediaItem.Attributes IsNot Nothing AndAlso
+                       item.MediaItem.Attributes.Any(Function(a) a.AttributeType = attribute.AttributeType AndAlso a.AttributeNumber = attribute.AttributeNumber)
+            Case TypeOf filter Is MediaFilterYear
+                Dim yearFilter = CType(filter, MediaFilterYear)
+                If item.MediaItem.ItemType <> yearFilter.ItemType Then Return False
+                Return yearFilter.Year = 0 OrElse item.MediaItem.FirstReleaseYear = yearFilter.Year
+            Case TypeOf filter Is FilterAttributeType
+                Return item.MediaItem.ItemType = CType(filter, FilterAttributeType).ItemType
+            Case TypeOf filter Is FilterItemBase AndAlso TypeOf CType(filter, FilterItemBase).Tag Is MediaItemTypes
+                Return item.MediaItem.ItemType = CType(CType(filter, FilterItemBase).Tag, MediaItemTypes)
+            Case Else
+                Return True
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' Sets the attribute selections from search parameters, the reverse of
+    ''' UpdateSearchParamsFromAttributes: each group of alternative attributes selects its numbers
+    ''' in the category list or the attribute list of its type, for the parameters' item type.
+    ''' </summary>
+    Public Sub UpdateAttributesFromSearchParams(params As SearchMediaParams)
+        If params?.AlternativeAttributes Is Nothing Then Return
+        For Each group In params.AlternativeAttributes
+            If group Is Nothing OrElse Not group.Any Then Continue For
+            Dim numbers = group.Select(Function(a) a.AttributeNumber).ToList()
+            Select Case group(0).AttributeType
+                Case AttributeTypeInfo.AttributesTypeEnum.MediaTypes
+                    Dim selected = Function(categories As ObservableCollection(Of StationAttribute)) New ObservableCollection(Of StationAttribute)(If(categories, New ObservableCollection(Of StationAttribute)).Where(Function(c) numbers.Contains(c.AttributeNumber)))
+                    Select Case params.ItemType
+                        Case MediaItemTypes.Song : SelectedSongCategories = selected(SongCategories)
+                        Case MediaItemTypes.Link : SelectedLinkCategories = selected(LinkCategories)
+                        Case MediaItemTypes.Advert : SelectedAdvertCategories = selected(AdvertCategories)
+                        Case MediaItemTypes.News : SelectedNewsMediaCategories = selected(NewsMediaCategories)
+                    End Select
+                Case AttributeTypeInfo.AttributesTypeEnum.Types : SelectAttributes(TypeAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Genders : SelectAttributes(GenderAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Eras : SelectAttributes(EraAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Energy : SelectAttributes(EnergyAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Tempo : SelectAttributes(TempoAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Texture : SelectAttributes(TextureAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Mood : SelectAttributes(MoodAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Burnout : SelectAttributes(BurnoutAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Tags : SelectAttributes(TagAttributes, params.ItemType, numbers)
+            End Select
+        Next
+    End Sub
+
+    Private Shared Sub SelectAttributes(target As SearchMediaParamsAttribute, itemType As MediaItemTypes, numbers As List(Of Integer))
+        If target Is Nothing Then Return
+        target.UseAttribute = True
+        Dim selected = Function(attributes As List(Of StationAttribute)) New ObservableCollection(Of StationAttribute)(If(attributes, New List(Of StationAttribute)).Where(Function(a) numbers.Contains(a.AttributeNumber)))
+        Select Case itemType
+            Case MediaItemTypes.Song : target.SelectedSongAttributes = selected(target.SongAttributes)
+            Case MediaItemTypes.Link : target.SelectedLinkAttributes = selected(target.LinkAttributes)
+            Case MediaItemTypes.Advert : target.SelectedAdvertAttributes = selected(target.AdvertAttributes)
+            Case MediaItemTypes.News : target.SelectedNewsMediaAttributes = selected(target.NewsMediaAttributes)
+        End Select
+    End Sub
+
+#End Region
+
 End Class

@@ -17,5 +17,7 @@ Public Enum NormaliseModeEnum
 
     ' Names callers give the members above.
     <Description("No normalisation")> <EnumOrder(Order:=0)> None = Disabled
+    <Description("Peak normalise")> <EnumOrder(Order:=1)> PeakLevelNormalisation = Peak
+    <Description("RMS normalise")> <EnumOrder(Order:=2)> RMSNormalisation = RMS
 
 End Enum

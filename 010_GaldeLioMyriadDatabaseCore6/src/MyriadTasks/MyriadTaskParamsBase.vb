@@ -15,7 +15,7 @@ Namespace MyriadTasks
         ''' <summary>
         ''' Protected Friend lets derived parameter classes and the same assembly raise the event.
         ''' </summary>
-        Protected Friend Sub NotifyPropertyChanged(ByVal propName As String)
+        Protected Friend Sub NotifyPropertyChanged(<System.Runtime.CompilerServices.CallerMemberName> Optional ByVal propName As String = Nothing)
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
         End Sub
 

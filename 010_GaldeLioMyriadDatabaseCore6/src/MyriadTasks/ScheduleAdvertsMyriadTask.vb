@@ -92,7 +92,7 @@ Namespace MyriadTasks
       Set(value As MyriadTaskParamsBase)
         If Me._Params Is Nothing OrElse Not Me._Params.Equals(value) Then
           Me._Params = CType(value, ScheduleAdvertsTaskParams)
-          NotifyPropertyChanged()
+          NotifyPropertyChanged(NameOf(Params))
           ' StationId is read from the params, so binders of StationId are told it may have
           ' changed too.
           NotifyPropertyChanged(NameOf(StationId)) 'Parrot the value

@@ -86,8 +86,8 @@ ORDER BY indexstats.avg_fragmentation_in_percent desc", conn)
                                         End If
                                         Dim resultitem As New DatabaseFileStatsReportItem
                                         With resultitem
-                                            .TableName = SafeItem(Of String)(r, "TableName", "")
-                                            .IndexName = SafeItem(Of String)(r, "IndexName", "")
+                                            .TableName = SafeItem(r, "TableName", "")
+                                            .IndexName = SafeItem(r, "IndexName", "")
                                             .Fragmentation = SafeItem(Of Double)(r, "Fragmentation", 0)
                                             ' The page count is read as Double and converted with
                                             ' CInt, which rounds to the nearest whole number.
@@ -191,7 +191,7 @@ ORDER BY    sys.databases.name ", conn)
                                         End If
                                         Dim resultitem As New DatabaseFilesInformationReportItem
                                         With resultitem
-                                            .DatabaseName = SafeItem(Of String)(r, "DatabaseName", "")
+                                            .DatabaseName = SafeItem(r, "DatabaseName", "")
                                             .DatabaseFileType = SafeItem(Of Integer)(r, "FileType", 0)
                                             ' sys.master_files reports size in 8 KB pages, so
                                             ' times 8 and divided by 1024 gives MB, e.g. 1280

@@ -196,8 +196,8 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
         _BRDebug.Append($"SchedulePlusEnabled: '{Me.IsSchedulePlusEnabled}'")
 
         Dim R As New Random
-        Dim mediaItemTypes As MediaItemTypes() = {MediaItemTypes.Song, MediaItemTypes.Link}
-        For Each mediaItemType In mediaItemTypes
+        Dim itemTypesToRead As MediaItemTypes() = {MediaItemTypes.Song, MediaItemTypes.Link}
+        For Each mediaItemType In itemTypesToRead
             Dim itemType As MyriadItemTypes = mediaItemType
             InitialiseAdjacentInformation(If(mediaItemType = MediaItemTypes.Song,
                                             _PreviousSongInformation,

@@ -103,7 +103,7 @@ Partial Public Class Scheduler
 
             ' *********** (DOESN'T DO ANY READING OR ADDING - DEALS WITH HOUR START ITEM ************
 
-            If params.ExpectedUse = HoursToBeUsedEnum.InstantTrack Then ' for use with rebuilding an individual hour in the desktop LogUtil (ie: when user clicks rebuild after right clicking hour)
+            If params.ExpectedUse = ChooseItemsParams.ExpectedUseEnum.InstantTrack Then ' for use with rebuilding an individual hour in the desktop LogUtil (ie: when user clicks rebuild after right clicking hour)
 
                Dim li As New ILog.HourStartItem
                With li

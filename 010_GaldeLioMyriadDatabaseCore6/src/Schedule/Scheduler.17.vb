@@ -310,7 +310,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
 
 										For Each packetType In MediaPackets.Keys
 											If HasItems(MediaPackets(packetType)) Then
-												Dim packet = MediaPackets(packetType).FirstOrDefault(Function(p2) p2.PacketId = packetId)
+												Dim packet = MediaPackets(packetType).FirstOrDefault(Function(p2) p2.PacketReference = packetId)
 												If packet IsNot Nothing Then
 													Dim nextIndex = packet.GetNextPacketItemIndex
 
@@ -424,7 +424,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
 								If boundItem IsNot Nothing Then
 									boundItem.SaveNeeded = True
 									Dim posIndex = p.LogItems.IndexOf(clockItem)
-									If clockItem.MediaItem.BoundItemPosition = StringIndexPosition.Front Then
+									If clockItem.MediaItem.BoundItemPosition = MediaItem.BoundItemPositionEnum.Before Then
 										p.LogItems.Insert(posIndex, boundItem)
 									Else
 										p.LogItems.Insert(posIndex + 1, boundItem)

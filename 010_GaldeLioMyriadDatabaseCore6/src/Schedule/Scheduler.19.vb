@@ -482,7 +482,7 @@ Pass:
               If mediaItemInfo.Ending <> item.SchedulerSettings.EndingType Then
                 catItem.AlreadyHardRejected = True
                 AddToRejectedItems(pRejectedItemsList,
-                                   New RejectedItem(chooseItemParams.StationId, itemType, mediaItemInfo.MediaId, CType(If(itemType = MyriadItemTypes.Song, 70009, 30009), RuleBase.RuleNumberEnum), passNumber, mediaItemInfo.Ending, item.SchedulerSettings.EndingType))
+                                   New RejectedItem(chooseItemParams.StationId, itemType, mediaItemInfo.MediaId, CType(If(itemType = MyriadItemTypes.Song, 70009, 30009), RuleBase.RuleNumberEnum), passNumber, mediaItemInfo.Ending, item.SchedulerSettings.EndingType, Nothing))
                 If ___BRDebug.DebugMode >= Common6.DebugMode.All Then
                   ___BRDebug.Append2(Common6.DebugMode.All, $"Rejected {catItem.ToString} as doesn't match Clock Ending type ({item.SchedulerSettings.EndingType}")
                 End If

@@ -267,7 +267,7 @@ Namespace Schedule
 			For Each checkAttribute In attributesToCheck
 
 				Dim requiredAttributes = item.SchedulerSettings.GetScheduledAttributes(checkAttribute)
-				If Not requiredAttributes Is Nothing AndAlso requiredAttributes.Count > 0 AndAlso Not selectedCatItemMediaInfo.HasAttribute(_AttributesStationId, checkAttribute, requiredAttributes) Then
+				If Not requiredAttributes Is Nothing AndAlso requiredAttributes.Count > 0 AndAlso Not selectedCatItemMediaInfo.HasAttribute(_AttributesStationId, checkAttribute, requiredAttributes.Select(Function(a) a.AttributeNumber).ToList) Then
 					selectedCatItem.AlreadyHardRejected = True
 					' The deck item's test count only rises when this check rejects.
 					selectedCatItem.MediaDeckItem?.IncrementCurrentTimesTested()
@@ -293,7 +293,7 @@ Namespace Schedule
 				End If
 
 				Dim preventedAttributes = item.SchedulerSettings.GetPreventedAttributes(checkAttribute)
-				If Not preventedAttributes Is Nothing AndAlso preventedAttributes.Count > 0 AndAlso selectedCatItemMediaInfo.HasAttribute(_AttributesStationId, checkAttribute, preventedAttributes) Then
+				If Not preventedAttributes Is Nothing AndAlso preventedAttributes.Count > 0 AndAlso selectedCatItemMediaInfo.HasAttribute(_AttributesStationId, checkAttribute, preventedAttributes.Select(Function(a) a.AttributeNumber).ToList) Then
 					selectedCatItem.AlreadyHardRejected = True
 					selectedCatItem.MediaDeckItem?.IncrementCurrentTimesTested()
 

@@ -103,6 +103,7 @@ Namespace Schedule
             Public Enum ExpectedUseEnum
                 Log
                 MediaList
+                InstantTrack
             End Enum
 
             Public ExpectedUse As ExpectedUseEnum = ExpectedUseEnum.Log

@@ -180,5 +180,39 @@ Partial Public Class Scheduler
         End Sub
     End Class
 
+    ''' <summary>
+    ''' The columns of the Log, MediaList and ArtistHistory rows that the history queries name
+    ''' (NameOf gives the column name).
+    ''' </summary>
+    Friend Class LogRecord
+        Public MediaId As Integer
+        Public ItemTitleId As Integer
+        Public AlbumId As Integer
+    End Class
+
+    Friend Class MediaListRecord
+        Public ItemTitleId As Integer
+    End Class
+
+    Friend Class ArtistHistoryRecord
+        Public ArtistId As Integer
+    End Class
+
+    ''' <summary>
+    ''' A clock line that carries the clock it came from: an announcer line switches the rules to
+    ''' those of that clock.
+    ''' </summary>
+    ''' <summary>
+    ''' The StartYear of a clock line that takes the release year from the item's attributes.
+    ''' </summary>
+    Friend Enum ClockReleaseYearType
+        UseItemAttribute = 0
+    End Enum
+
+    Friend Class LogItemWithClockInfo
+        Inherits LogItem
+        Public OriginalClock As Clock
+    End Class
+
 End Class
 End Namespace

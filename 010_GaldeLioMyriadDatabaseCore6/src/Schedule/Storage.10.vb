@@ -94,8 +94,8 @@ ORDER BY
                                 While Await oReader.ReadAsync(ct)
                                     Dim attributeList As List(Of StationAttribute) = stationAttributes
 
-                                    Dim attributeNumber As Integer = SafeItem(Of Integer)(oReader, "secondaryAttributeNumber")
-                                    Dim mediaItemMediaCount As Integer = SafeItem(Of Integer)(oReader, "MediaCount")
+                                    Dim attributeNumber As Integer = SafeItem(Of Integer)(oReader, "secondaryAttributeNumber", 0)
+                                    Dim mediaItemMediaCount As Integer = SafeItem(Of Integer)(oReader, "MediaCount", 0)
                                     Dim attributeStructure As StationAttribute = attributeList.FirstOrDefault(Function(x) x.AttributeNumber = attributeNumber)
 
                                     If attributeStructure Is Nothing Then
@@ -176,7 +176,7 @@ ORDER BY
             End If
             ' The default rules may be missing. In that case the null-conditional reads leave
             ' every criteria list as Nothing.
-            Dim stationDefaultRules As StationRules = Await ReadDefaultStationRulesAsync(clock.StationId)
+            Dim stationDefaultRules As StationRules = Await ReadDefaultStationRulesAsync(clock.StationId, True)
 
 
             Dim criteria As New AllItemTypeCategoryCriteria

@@ -25,7 +25,7 @@ Partial Public Class Storage
     ''' <param name="defaultStationRulesCriteria">Default station rules used to update AverageLength (by helpers) and estimated advert break duration</param>
     ''' <param name="runningInfo"></param>
     ''' <remarks></remarks>
-    Public Async Function UpdateClockItemsStartTimesAsync(clock As Clock, defaultStationRulesCriteria As AllItemTypeCategoryCriteria, runningInfo As UpdateClockRunningInfo) As Task(Of TimeSpan)
+    Public Async Function UpdateClockItemsStartTimesAsync(clock As Clock, defaultStationRulesCriteria As AllItemTypeCategoryCriteria, Optional runningInfo As UpdateClockRunningInfo = Nothing) As Task(Of TimeSpan)
         ' A missing clock has no duration, and nothing is updated.
         If clock Is Nothing Then
             Return TimeSpan.Zero

@@ -53,7 +53,7 @@ Namespace Schedule
 								' to a rule set that isn't in the list shows an empty string,
 								' because FirstOrDefault gives Nothing and the inner If turns that
 								' into "".
-								thisClock.SecondaryInformation = If(thisClock.StationRulesReference > 0, If(stationRules.Where(Function(r) r.RulesId = thisClock.StationRulesReference).Select(Function(r) r.RulesName).FirstOrDefault(), ""), "(Default)")
+								thisClock.SecondaryInformation = If(thisClock.StationRulesReference > 0, If(stationRules.Where(Function(r) r.RulesReference = thisClock.StationRulesReference).Select(Function(r) r.RulesName).FirstOrDefault(), ""), "(Default)")
 							End If
 							Dim presentersText As New List(Of String)
 							If directoryDatabase Is Nothing = False Then
@@ -144,7 +144,7 @@ WHERE        (MediaDeck.StationId = @StationId) AND (MediaDeck.ItemType = @itemT
 								'StationID, MediaID, ItemType, CategoryNumber 
 								Dim newItem As New MediaDeckItemExtended
 								With newItem
-									.MediaId = SafeItem(Of Integer)(myReader, "MediaID")
+									.MediaId = SafeItem(Of Integer)(myReader, "MediaID", 0)
 									If .MediaId > 0 Then
 										.ItemTitle = SafeItem(myReader, "ItemTitle")
 										Dim itemSubTitle As String = SafeItem(myReader, "ItemSubTitle")
@@ -157,12 +157,12 @@ WHERE        (MediaDeck.StationId = @StationId) AND (MediaDeck.ItemType = @itemT
 										.ItemSubTitle = itemSubTitle
 									Else
 										.ItemTitle = SafeItem(myReader, "PacketName")
-										Dim itemCount As Integer = SafeItem(Of Integer)(myReader, "ItemCount")
+										Dim itemCount As Integer = SafeItem(Of Integer)(myReader, "ItemCount", 0)
 										.ItemSubTitle = String.Format(My.Resources.DatabaseResources.ValueItemsWithBracketsText, itemCount)
 									End If
 									' The stored value is in seconds, so 12.5 becomes
 									' 00:00:12.500.
-									.ExtroStart = TimeSpan.FromSeconds(SafeItem(Of Double)(myReader, "ExtroStart"))
+									.ExtroStart = TimeSpan.FromSeconds(SafeItem(Of Double)(myReader, "ExtroStart", 0))
 									.StationId = stationId
 									.ItemType = itemType
 									FillMediaDeckItemFromReader(myReader, newItem)

@@ -42,7 +42,7 @@ Namespace Schedule
                     Dim sqlString As String
                     Dim logMessage As String
 
-                    Log.Append("Removing any incorrect items")
+                    Append("Removing any incorrect items")
                     ' Deletes positive (media) deck rows that have no category attribute
                     ' (AttributeType 1) with the same index and number for this station. It also
                     ' deletes rows whose scheduling type 1 value is 1. The deletes run before the
@@ -67,7 +67,7 @@ Namespace Schedule
                         Dim numRecords As Integer = Await ExecuteNonQueryRetryAsync(sqlCommand)
 
                         logMessage = $"Removed: {numRecords} media items"
-                        Log.Append(logMessage)
+                        Append(logMessage)
 
                     Catch ex As Exception
                         ' Returning here skips every later step, including clearing the rebuild
@@ -101,7 +101,7 @@ Namespace Schedule
                         Dim numRecords As Integer = Await ExecuteNonQueryRetryAsync(sqlCommand)
 
                         logMessage = $"Removed: {numRecords} media packets"
-                        Log.Append(logMessage)
+                        Append(logMessage)
 
                     Catch ex As Exception
                         ReportError(String.Format(My.Resources.DatabaseResources.RemovingAnyInvalidItemsFrom0DeckText, EnumDescription(itemType)), ex, silentMode)
@@ -129,7 +129,7 @@ Namespace Schedule
                         Dim numRecords As Integer = Await ExecuteNonQueryRetryAsync(sqlCommand)
 
                         logMessage = $"Removed: {numRecords} media items from the media deck that are in Packets"
-                        Log.Append(logMessage)
+                        Append(logMessage)
 
                     Catch ex As Exception
                         ReportError(String.Format(My.Resources.DatabaseResources.RemovingAnyInvalidItemsFrom0DeckText, EnumDescription(itemType)), ex, silentMode)
@@ -139,7 +139,7 @@ Namespace Schedule
                     End Try
 
                     ' Check for any Library Item Media not in Alternative Deck
-                    Log.Append("Inserting any missing media items")
+                    Append("Inserting any missing media items")
 
                     ' Adds media of this item type that have a category attribute and a scheduling
                     ' value that is null or 0. The media must not already be in the deck at that
@@ -180,7 +180,7 @@ Namespace Schedule
                         numRecords = Await ExecuteNonQueryRetryAsync(sqlCommand)
 
                         logMessage = $"Inserted {numRecords} Media Items into Deck"
-                        Log.Append(logMessage)
+                        Append(logMessage)
                     Catch ex As Exception
                         ReportError(String.Format(My.Resources.DatabaseResources.CheckingForAnyMissingItemsIn0DeckText, EnumDescription(itemType)), ex, silentMode)
                         Return False
@@ -190,7 +190,7 @@ Namespace Schedule
 
 
                     ' Check for any Packets whose Media Items are not in the Alternative Deck
-                    Log.Append("Inserting any missing media packets")
+                    Append("Inserting any missing media packets")
 
                     ' Adds a deck row for each packet of this station and item type that has no
                     ' matching negated MediaId in its category. CategoryIndex is always 1 here,
@@ -222,7 +222,7 @@ Namespace Schedule
                         numRecords = Await ExecuteNonQueryRetryAsync(sqlCommand)
 
                         logMessage = $"Inserted '{numRecords}' Media Packets into Deck"
-                        Log.Append(logMessage)
+                        Append(logMessage)
                     Catch ex As Exception
                         ReportError(String.Format(My.Resources.DatabaseResources.CheckingForAnyMissingItemsIn0DeckText, EnumDescription(itemType)), ex, silentMode)
                         Return False
@@ -231,7 +231,7 @@ Namespace Schedule
                     End Try
 
                     ' Update MediaAttributes.InPacket dbItems
-                    Log.Append("Updating MediaAttributes.InPacket values")
+                    Append("Updating MediaAttributes.InPacket values")
 
                     ' Rewrites InPacket on every category attribute row of the station: 1 when the
                     ' media is an item of a packet of that same station, otherwise 0. It runs
@@ -257,7 +257,7 @@ Namespace Schedule
                         numRecords = Await ExecuteNonQueryRetryAsync(sqlCommand)
 
                         logMessage = $"Updated '{numRecords}' MediaAttributes.InPacket values"
-                        Log.Append(logMessage)
+                        Append(logMessage)
                     Catch ex As Exception
                         ReportError(My.Resources.DatabaseResources.UpdatingMediaAttributesInPacketValuesText, ex, silentMode)
                         Return False

@@ -51,7 +51,7 @@ Namespace Schedule
           categoriesAttributes = New List(Of StationAttribute)
         End If
         For Each rs In newStationRules.SongCategoriesRuleSet.Values
-          Dim rsa = categoriesAttributes.FirstOrDefault(Function(x) x.AttributeId = rs.AttributeId)
+          Dim rsa = categoriesAttributes.FirstOrDefault(Function(x) x.AttributeNumber = rs.AttributeNumber)
           ' Categories whose description ends in "-list" (any case) get no rules. Every other
           ' category gets the full rule set for the chosen Plus mode.
           If rsa IsNot Nothing AndAlso rsa.Description.ToLowerInvariant.EndsWith("-list") Then

@@ -147,11 +147,11 @@ Partial Public Class Storage
 
     Public Async Function ReadClockInClockActualLengthAsync(clockReference As Integer, attributesStationId As Integer, runningInfo As UpdateClockRunningInfo, defaultStationRulesCriteria As AllItemTypeCategoryCriteria) As Task(Of TimeSpan)
         ' A missing database, a missing storage object or an unknown clock all give a zero length.
-        Dim TheClock = _MyriadDatabase?.ScheduleStorage?.ReadClock(clockReference, attributesStationId:=attributesStationId)?.Result
+        Dim TheClock = _MyriadDatabase?.ScheduleStorage?.ReadClock(clockReference, Nothing, attributesStationId, False, True)?.Result
         If TheClock Is Nothing Then Return TimeSpan.Zero
         ' Log clocks are not expanded. Their configured minimum duration stands in for their
         ' length.
-        If TheClock.ClockType = RadioMethods.ClockTypeEnum.Log Then
+        If TheClock.ClockType = ClockInfo.ClockTypeEnum.LogImportClock Then
             'WTF are we doing reading a log in a schedule??
             Return TheClock.Settings.MinimumDuration
         End If

@@ -38,6 +38,15 @@ Partial Public Class Storage
         Public Function GetAllItemsCount() As Integer
             Return SchedulableItemCount + NonSchedulableItemCount
         End Function
+
+        ''' <summary>
+        ''' The average length of all the category's items: each average weighted by its count.
+        ''' </summary>
+        Public Function GetAllItemsLength() As TimeSpan
+            Dim count = GetAllItemsCount()
+            If count = 0 Then Return TimeSpan.Zero
+            Return TimeSpan.FromTicks((SchedulableAverageLength.Ticks * SchedulableItemCount + NonSchedulableAverageLength.Ticks * NonSchedulableItemCount) \ count)
+        End Function
     End Class
 
     ''' <summary>

@@ -148,7 +148,7 @@ order by ItemType,AttributeNumber"
                             cmd.Parameters.AddWithValue("@StationId", stationAttributesId)
                             Using reader = Common6.DatabaseMethods.ExecuteReaderRetry(cmd, 5, 250)
                                 While reader.Read
-                                    Dim itemType = Common6.DatabaseMethods.SafeItem(Of MediaItemTypes)(reader, "ItemType", -1)
+                                    Dim itemType = Common6.DatabaseMethods.SafeItem(Of MediaItemTypes)(reader, "ItemType", CType(-1, MediaItemTypes))
                                     Dim itemCategory = Common6.DatabaseMethods.SafeItem(Of Integer)(reader, "AttributeNumber", 0)
                                     ' Rows with no category, or category 0, are skipped.
                                     If itemCategory > 0 Then
@@ -202,7 +202,7 @@ ORDER BY ItemType,CategoryNumber"
                             cmd.Parameters.AddWithValue("@StationId", stationAttributesId)
                             Using reader = Common6.DatabaseMethods.ExecuteReaderRetry(cmd, 5, 250)
                                 While reader.Read
-                                    Dim itemType = Common6.DatabaseMethods.SafeItem(Of MediaItemTypes)(reader, "ItemType", -1)
+                                    Dim itemType = Common6.DatabaseMethods.SafeItem(Of MediaItemTypes)(reader, "ItemType", CType(-1, MediaItemTypes))
                                     Dim categoryNumber = Common6.DatabaseMethods.SafeItem(Of Integer)(reader, "CategoryNumber", 0)
                                     If categoryNumber > 0 Then
                                         Select Case itemType

@@ -174,12 +174,7 @@ Namespace SmartInfo
             If Not disposedValue Then
                 If disposing Then
                     ' The timers stop first, so no weather, traffic or custom tab reads start later.
-                    _WeatherTimer?.Stop()
-                    _WeatherTimer = Nothing
-                    _TrafficTimer?.Stop()
-                    _TrafficTimer = Nothing
-                    _CustomTab1Timer?.Stop()
-                    _CustomTab1Timer = Nothing
+                    StopInternetServiceTimers()
                     _DisplayCancellationSource?.Cancel()
                 End If
                 disposedValue = True
@@ -197,7 +192,7 @@ Namespace SmartInfo
     ''' What to read for an item from the internet: the kind of facts and the artist chosen.
     ''' </summary>
     Public Class ReadSmartInfoParams
-        Public Property SongfactsType As Songfacts.FactsTypeEnum = Songfacts.FactsTypeEnum.Songfacts
+        Public Property SongfactsType As Songfacts.FactsTypeEnum = Songfacts.FactsTypeEnum.Unassigned
         Public Property ArtistIndex As Integer
     End Class
 End Namespace

@@ -116,7 +116,7 @@ Partial Public Class SmartInfoEngine
 	''' <summary>
 	''' Exceptions are caught here because one escaping an Async Sub would not reach any caller.
 	''' </summary>
-	Private Async Sub _WeatherTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs)
+	Private Async Sub _WeatherTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _WeatherTimer.Elapsed
 		Try
 
 			Await Me.ReadLatestWeatherAsync(True)

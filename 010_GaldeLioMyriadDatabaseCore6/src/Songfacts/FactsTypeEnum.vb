@@ -6,5 +6,7 @@ Public Enum FactsTypeEnum
     Unknown = 0
     Songfacts = 1
     Artistfacts = 2
+    ' No facts type chosen: the engine's own type is used.
+    Unassigned = Unknown
 End Enum
 End Namespace

@@ -366,6 +366,11 @@ Namespace AutoPlayer
     Public Enum ItemTypeEnum
       MediaItem = 1
       MediaItemPlaylist
+      Media = MediaItem
+      SingleItem = MediaItem
+      Track = MediaItem
+      MediaWall = 3
+      Structured = 4
     End Enum
 
     Private _Type As ItemTypeEnum

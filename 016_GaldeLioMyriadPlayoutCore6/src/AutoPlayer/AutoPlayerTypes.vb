@@ -9,11 +9,15 @@ Namespace AutoPlayer
         Public Enum DragActionEnum
             Move = 1
             Insert = 2
+            DragToMove = Move
+            DragToInsert = Insert
         End Enum
         Public Enum ItemTypeEnum
             PadList = 0
             MediaItem = 1
             APItem = 2
+            Playlist = PadList
+            AutoPlayerItem = APItem
         End Enum
 
         Public Property StartTime As TimeSpan

@@ -303,4 +303,14 @@ Friend Class ItScheduleAssignment
     Private _HourDateTimeUtc As Date
     Private _Assignment As ItAssignmentItem
 End Class
+
+''' <summary>
+''' The weightings' filtered and sorted views as the collections the settings expose.
+''' </summary>
+Friend Module ObservableCollectionExtensions
+    <System.Runtime.CompilerServices.Extension>
+    Friend Function ToObservableCollection(Of T)(items As IEnumerable(Of T)) As ObservableCollection(Of T)
+        Return New ObservableCollection(Of T)(items)
+    End Function
+End Module
 End Namespace
