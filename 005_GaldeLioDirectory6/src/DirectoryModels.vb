@@ -25,6 +25,23 @@ Public Enum DirectoryEventStatusEnum
     Success = 1
     Failed = 2
     Warning = 3
+    Information = 4
+    Modified = 5
+    Denied = 6
+    Successful = Success
+    Ok = Success
+    Done = Success
+    Completed = Success
+    Fail = Failed
+    Failure = Failed
+    [Error] = Failed
+End Enum
+
+''' <summary>
+''' The applications whose events are written to the Directory's history under their own area.
+''' </summary>
+Public Enum DirectoryMasterApplicationEnum
+    AudioIngester = 1
 End Enum
 
 ''' <summary>

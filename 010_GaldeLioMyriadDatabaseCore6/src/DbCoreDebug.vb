@@ -20,6 +20,13 @@ Friend NotInheritable Class Debug
         System.Diagnostics.Debug.Assert(condition)
     End Sub
 
+    ''' <summary>
+    ''' The enter line of the calling method, its message formatted with the arguments.
+    ''' </summary>
+    Public Overloads Shared Sub EnterMethod(message As String, ParamArray args() As Object)
+        ___BRDebug.EnterMethod(DebugMode.Database, If(args Is Nothing OrElse args.Length = 0, message, String.Format(message, args)))
+    End Sub
+
 End Class
 
 ''' <summary>
@@ -261,6 +268,22 @@ Namespace Tracing
 
     Friend Sub ExitMethod(methodName As String, mode As DbCoreDebug.DebugModes)
         ___BRDebug.ExitMethod2(CType(mode, DebugMode), "", methodName)
+    End Sub
+
+    ''' <summary>
+    ''' Enter, exit and trace lines of the media library's writers, which name the depth of their
+    ''' detail as a number; each is traced at the database level.
+    ''' </summary>
+    Friend Sub EnterMethod(indent As Integer, Optional message As String = "", Optional methodName As String = Nothing)
+        ___BRDebug.EnterMethod2(DebugMode.Database, message, methodName)
+    End Sub
+
+    Friend Sub ExitMethod(indent As Integer, Optional message As String = "", <CallerMemberName> Optional methodName As String = Nothing)
+        ___BRDebug.ExitMethod2(DebugMode.Database, message, methodName)
+    End Sub
+
+    Friend Sub AppendDebugLine(message As String, indent As Integer)
+        ___BRDebug.Append(message, DebugMode.Database)
     End Sub
 
     <Extension>

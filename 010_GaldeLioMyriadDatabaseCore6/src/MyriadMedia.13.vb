@@ -124,7 +124,7 @@ Partial Public Class MyriadMedia
             ' Keeps only the ranges whose sweeper flag matches isSweeper; when isSweeper is
             ' Nothing, every range is kept. If no range matches, the loop below does nothing and
             ' an empty list comes back as a success.
-            MediaRanges.RemoveAll(Function(R) R.IsSweeperType <> isSweeper)
+            MediaRanges.RemoveAll(Function(R) R.IsSweeper <> isSweeper)
         End If
         Dim SelectedIds As New List(Of Integer)
         For Each MediaRange As MediaRange In MediaRanges

@@ -11,6 +11,8 @@ Public Interface IViewTileSmartInfoSource
 
   Event DisplaySmartInfo(sender As IViewTileSmartInfoSource, e As DisplaySmartInfoItemEventArgs)
 
+  Property SmartInfoEngineId As Integer
+
   Class DisplayInfoItemEventArgs
     Inherits EventArgs
     Public Sub New(stationId As Integer,

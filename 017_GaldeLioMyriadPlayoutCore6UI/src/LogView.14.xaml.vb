@@ -27,7 +27,7 @@ Partial Public Class LogView
       item = _VisibleLogViewItems?.HighlitItem
     End If
     If item?.LogItem Is Nothing Then Return False
-    Return IsLogItemEditable(item.LogItem, _Log, True, True)
+    Return PlayoutCoreShared.IsLogItemEditable(item.LogItem, _Log, True, True)
   End Function
 
   Public Async Function DeleteItemAsync(ByVal item As QaeLogItemViewModel) As Task(Of Boolean)

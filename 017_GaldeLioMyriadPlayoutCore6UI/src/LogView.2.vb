@@ -239,13 +239,13 @@ Partial Public Class LogView
         End Get
     End Property
 
-    Public ReadOnly Property HasRibbon As Boolean Implements IViewRibbon.HasRibbon
+    Public ReadOnly Property HasRibbon As Boolean Implements IViewTile.HasRibbon
         Get
             Return True
         End Get
     End Property
 
-    Public Property IsRibbonMinimised As Boolean Implements IViewRibbon.IsRibbonMinimised
+    Public Property IsRibbonMinimised As Boolean Implements IViewTile.IsRibbonMinimised
         Get
             Return _IsRibbonMinimised
         End Get
@@ -421,7 +421,7 @@ Partial Public Class LogView
         End Set
     End Property
 
-    Public Property AttributesStationId As Integer Implements IViewTileDatabase.AttributesStationId
+    Public Property AttributesStationId As Integer Implements IViewTileStation.AttributesStationId
         Get
             Return _AttributesStationId
         End Get

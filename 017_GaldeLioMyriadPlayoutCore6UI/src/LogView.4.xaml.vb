@@ -75,7 +75,7 @@ Partial Public Class LogView
 #Region " Preferences"
 
 
-	Public Property TilePreferences As PreferencesBase Implements IViewTile.TilePreferences
+	Public Property TilePreferences As PreferencesBase Implements IViewTilePreferences.TilePreferences
 		Get
 			Return _TilePreferences
 		End Get
@@ -254,7 +254,7 @@ Partial Public Class LogView
 		For Each item In SelectedItems
 			' Stops at the first item that fails, so the caller gets either every item or
 			' nothing.
-			If Not IsLogItemEditable(item, _Log, True, silentMode) Then Return Nothing
+			If Not PlayoutCoreShared.IsLogItemEditable(item, _Log, True, silentMode) Then Return Nothing
 		Next
 		Return SelectedItems
 	End Function
@@ -440,7 +440,7 @@ Partial Public Class LogView
 			End If
 		End If
 		If item?.LogItem Is Nothing Then Return False
-		If Not IsLogItemEditable(item.LogItem, _Log, True, True) Then Return False
+		If Not PlayoutCoreShared.IsLogItemEditable(item.LogItem, _Log, True, True) Then Return False
 		Return True
 	End Function
 

@@ -580,6 +580,131 @@ Partial Public Class LogView
 
 #Region "Jog"
    Private ReadOnly _JogSemaphore As System.Threading.SemaphoreSlim
+
+   ''' <summary>
+   ''' A jog moves the highlight one item down (forwards) or up (backwards).
+   ''' </summary>
+   Public Sub DoJog(jog As IJogable.JogDirection) Implements IJogable.DoJog
+      Select Case jog
+         Case IJogable.JogDirection.Forwards : ScrollDownByAsync(1)
+         Case IJogable.JogDirection.Backwards : ScrollUpByAsync(1)
+      End Select
+   End Sub
+
+   ''' <summary>
+   ''' The shuttle moves the highlight by its amount: positive down the log, negative up.
+   ''' </summary>
+   Public Sub DoShuttleStart(shuttleAmount As Integer) Implements IJogable.DoShuttleStart
+      DoShuttleChanged(shuttleAmount)
+   End Sub
+
+   Public Sub DoShuttleChanged(shuttleAmount As Integer) Implements IJogable.DoShuttleChanged
+      If shuttleAmount > 0 Then
+         ScrollDownByAsync(shuttleAmount)
+      ElseIf shuttleAmount < 0 Then
+         ScrollUpByAsync(-shuttleAmount)
+      End If
+   End Sub
+
+   ''' <summary>
+   ''' Each shuttle step has already moved the highlight, so releasing the shuttle leaves it there.
+   ''' </summary>
+   Public Sub DoShuttleFinish() Implements IJogable.DoShuttleFinish
+   End Sub
+
+   ''' <summary>
+   ''' The log has no play position: seeking moves to the next or previous hour start.
+   ''' </summary>
+   Public Async Function SeekForwardAsync(seekAmount As TimeSpan) As Task Implements IJogable.SeekForwardAsync
+      Await JumpToNextHourStartAsync()
+   End Function
+
+   Public Async Sub SeekBackward() Implements IJogable.SeekBackward
+      Await JumpToPreviousHourStartAsync()
+   End Sub
+
+   Public Async Function SeekBackwardAsync(seekAmount As TimeSpan) As Task Implements IJogable.SeekBackwardAsync
+      Await JumpToPreviousHourStartAsync()
+   End Function
+
+   ''' <summary>
+   ''' The log has no audio selection, position or recorder: these controller actions do nothing here.
+   ''' </summary>
+   Public Sub SetSelection(startTime As TimeSpan, duration As TimeSpan) Implements IJogable.SetSelection
+   End Sub
+
+   Public Sub ProcessButton(buttonKey As String) Implements IJogable.ProcessButton
+   End Sub
+
+   Public Sub RecordAction() Implements IJogable.RecordAction
+   End Sub
+
+   Public Sub UpdateAudioPosition(newPosition As TimeSpan, updateWaveDisplay As Boolean) Implements IJogable.UpdateAudioPosition
+   End Sub
+
+   ''' <summary>
+   ''' Play previews the highlit item, the hook previews its hook, and stop closes the previews.
+   ''' </summary>
+   Public Sub DoPlayPause() Implements IMediaView.DoPlayPause
+      PreviewItemAsync(Nothing)
+   End Sub
+
+   Public Sub DoPlayHook() Implements IMediaView.DoPlayHook
+      PreviewItemAsync(QuickPlayMediaModeEnum.Hook)
+   End Sub
+
+   Public Async Sub DoStop() Implements IMediaView.DoStop
+      If _MediaEngine?.MediaPlayers?.Players Is Nothing Then Return
+      For Each player In _MediaEngine.MediaPlayers.Players.Values.Where(Function(p) p.PreviewMode).ToList()
+         Await player.CloseAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.Unknown)
+         player.PreviewMode = False
+      Next
+   End Sub
+
+   ''' <summary>
+   ''' Jumps to the hour holding the given time, local or UTC, as the first hour of the view.
+   ''' </summary>
+   Public Async Function JumpToAsync(dateTime As Date) As Task
+      Dim dateTimeUtc = If(dateTime.Kind = DateTimeKind.Utc, dateTime, dateTime.ToUniversalTime())
+      Await JumpToAsync(New LogItemSequence(LogItemSequence.GetSequenceBaseFromUtcDateTime(dateTimeUtc), MyriadLog.HourStartIndex), 0)
+   End Function
+
+   ''' <summary>
+   ''' Highlights an item sequence, reading the log from it when it is not on view. In the advanced
+   ''' display, hourPosition places its hour in the view: 0 first, -1 last.
+   ''' </summary>
+   Public Async Function JumpToAsync(seqJumpTo As LogItemSequence, hourPosition As Integer) As Task
+      UpdateUserLastActive()
+      If seqJumpTo Is Nothing Then Return
+      Dim indexSeq = If(_VisibleLogViewItems?.IndexOfItemSequence(seqJumpTo), -1)
+      If indexSeq >= 0 Then
+         _VisibleLogViewItems.HighlitIndex = indexSeq
+         Return
+      End If
+      _BaseLogItemSequence = seqJumpTo
+      If AdvancedLogDisplayMode Then
+         Dim hoursBefore = If(hourPosition >= 0, hourPosition, AdvancedViewNumberOfHours + hourPosition)
+         FirstHourUtc = seqJumpTo.SequenceBaseDateTimeUtc.AddHours(-hoursBefore)
+         LastHourUtc = FirstHourUtc.AddHours(AdvancedViewNumberOfHours - 1)
+      End If
+      Await ReadAndUpdateLogDisplayAsync(PreserveLogViewSelection.ResetToFirst, True, RestartNotificationEnum.Delayed, False)
+      If _VisibleLogViewItems IsNot Nothing Then _VisibleLogViewItems.HighlitSequence = seqJumpTo
+   End Function
+#End Region
+
+#Region "Drop"
+   ''' <summary>
+   ''' A drop goes to the same handler as the row reorder behaviour's, after the drag-scroll stops.
+   ''' </summary>
+   Public Async Sub Drop(dropInfo As IDropInfo) Implements IDropTarget.Drop
+      ClearLogScrolling()
+      If dropInfo?.Data Is Nothing Then Return
+      Try
+         Await AgnosticDropHandler(New AgnosticDragDropData(dropInfo))
+      Catch ex As Exception
+         ReportError(ex.Message, ex, False)
+      End Try
+   End Sub
 #End Region
 
 End Class

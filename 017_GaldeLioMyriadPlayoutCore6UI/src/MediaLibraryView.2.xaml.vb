@@ -67,13 +67,13 @@ Partial Public Class MediaLibraryView
         End Get
     End Property
 
-    Public ReadOnly Property HasRibbon As Boolean Implements IViewRibbon.HasRibbon
+    Public ReadOnly Property HasRibbon As Boolean Implements IViewTile.HasRibbon
         Get
             Return True
         End Get
     End Property
 
-    Public Property IsRibbonMinimised As Boolean Implements IViewRibbon.IsRibbonMinimised
+    Public Property IsRibbonMinimised As Boolean Implements IViewTile.IsRibbonMinimised
         Get
             Return _IsRibbonMinimised
         End Get
@@ -166,7 +166,7 @@ Partial Public Class MediaLibraryView
         End Set
     End Property
 
-    Public Property PadMediaList As MediaList Implements IViewTilePlayout.PadMediaList
+    Public Property PadMediaList As MediaList Implements IViewTileEngine.PadMediaList
         Get
             Return _PadMediaList
         End Get

@@ -311,13 +311,13 @@ Partial Public Class MediaLibraryViewModel
     Public Sub New()
         _AllItemsTree = New FilterTreeRoot()
         _SearchResultsTree = New FilterTreeRoot()
-        _ReloadDatabaseInformationCommand = New DelegateCommand(AddressOf ReloadDatabaseInformation, AddressOf CanReloadDatabaseInformation)
-        SearchMediaCommand = New DelegateCommand(AddressOf SearchMediaAsync, AddressOf CanSearchMedia)
-        _AdvancedSearchCommand = New DelegateCommand(AddressOf SearchMediaAsync, Function() Not _IsBusy AndAlso MyriadDatabaseBasic IsNot Nothing AndAlso SearchMediaParams IsNot Nothing)
-        ResetMediaIdsCommand = New DelegateCommand(AddressOf ResetMediaIds, Function() SearchMediaParams IsNot Nothing)
-        _SearchSimilarCommand = New DelegateCommand(Of MediaSimilarViewSearchTypeEnum?)(AddressOf SearchSimilarMedia, AddressOf CanSearchSimilarMedia)
-        _ClearSearchCommand = New DelegateCommand(AddressOf ClearSearch)
-        _RefreshDisplayCommand = New DelegateCommand(AddressOf RefreshDisplay, AddressOf CanRefreshDisplay)
+        _ReloadDatabaseInformationCommand = New Prism.Commands.DelegateCommand(AddressOf ReloadDatabaseInformation, AddressOf CanReloadDatabaseInformation)
+        SearchMediaCommand = New Prism.Commands.DelegateCommand(AddressOf SearchMediaAsync, AddressOf CanSearchMedia)
+        _AdvancedSearchCommand = New Prism.Commands.DelegateCommand(AddressOf SearchMediaAsync, Function() Not _IsBusy AndAlso MyriadDatabaseBasic IsNot Nothing AndAlso SearchMediaParams IsNot Nothing)
+        ResetMediaIdsCommand = New Prism.Commands.DelegateCommand(AddressOf ResetMediaIds, Function() SearchMediaParams IsNot Nothing)
+        _SearchSimilarCommand = New Prism.Commands.DelegateCommand(Of MediaSimilarViewSearchTypeEnum?)(AddressOf SearchSimilarMedia, AddressOf CanSearchSimilarMedia)
+        _ClearSearchCommand = New Prism.Commands.DelegateCommand(AddressOf ClearSearch)
+        _RefreshDisplayCommand = New Prism.Commands.DelegateCommand(AddressOf RefreshDisplay, AddressOf CanRefreshDisplay)
         SearchMediaParams = New SearchMediaParams()
     End Sub
 
@@ -519,7 +519,7 @@ Partial Public Class MediaLibraryViewModel
     ''' item-type node or an attribute group shows all results of its kind.
     ''' </summary>
     Private Sub _SelectedFilters_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _SelectedFilters.CollectionChanged
-        Dim shown As New MediaItemsViewModel()
+        Dim shown As New MyriadDatabaseCore6.UI.MediaItemsViewModel()
         If _AllSearchResults IsNot Nothing AndAlso _SelectedFilters IsNot Nothing Then
             For Each item In _AllSearchResults.Where(Function(i) _SelectedFilters.Any(Function(f) IsInFilter(i, f)))
                 shown.Add(item)
@@ -532,18 +532,19 @@ Partial Public Class MediaLibraryViewModel
         Select Case True
             Case TypeOf filter Is FilterStationAttribute
                 Dim attribute = CType(filter, FilterStationAttribute).Attribute
-                If attribute Is Nothing Then Return False
-                Return item.MediaItem.ItemType = attribute.ItemType AndAlso
-                       item.MediaItem.Attributes IsNot Nothing AndAlso
-                       item.MediaItem.Attributes.Any(Function(a) a.AttributeType = attribute.AttributeType AndAlso a.AttributeNumber = attribute.AttributeNumber)
+                If attribute Is Nothing OrElse item.MediaItem.MediaItemType <> attribute.ItemType Then Return False
+                Dim itemAttributes As New List(Of Object) From {item.CategoryAttribute, item.TypeAttribute, item.GenderAttribute, item.EraAttribute, item.EnergyAttribute,
+                                                                item.TempoAttribute, item.TextureAttribute, item.MoodAttribute, item.BurnoutAttribute}
+                If item.TagAttributes IsNot Nothing Then itemAttributes.AddRange(item.TagAttributes)
+                Return itemAttributes.Any(Function(a) a IsNot Nothing AndAlso a.AttributeType = attribute.AttributeType AndAlso a.AttributeNumber = attribute.AttributeNumber)
             Case TypeOf filter Is MediaFilterYear
                 Dim yearFilter = CType(filter, MediaFilterYear)
-                If item.MediaItem.ItemType <> yearFilter.ItemType Then Return False
+                If item.MediaItem.MediaItemType <> yearFilter.ItemType Then Return False
                 Return yearFilter.Year = 0 OrElse item.MediaItem.FirstReleaseYear = yearFilter.Year
             Case TypeOf filter Is FilterAttributeType
-                Return item.MediaItem.ItemType = CType(filter, FilterAttributeType).ItemType
-            Case TypeOf filter Is FilterItemBase AndAlso TypeOf CType(filter, FilterItemBase).Tag Is MediaItemTypes
-                Return item.MediaItem.ItemType = CType(CType(filter, FilterItemBase).Tag, MediaItemTypes)
+                Return item.MediaItem.MediaItemType = CType(filter, FilterAttributeType).ItemType
+            Case TypeOf filter Is MediaFilterItemType
+                Return item.MediaItem.MediaItemType = CType(filter, MediaFilterItemType).ItemType
             Case Else
                 Return True
         End Select
@@ -560,17 +561,17 @@ Partial Public Class MediaLibraryViewModel
             If group Is Nothing OrElse Not group.Any Then Continue For
             Dim numbers = group.Select(Function(a) a.AttributeNumber).ToList()
             Select Case group(0).AttributeType
-                Case AttributeTypeInfo.AttributesTypeEnum.MediaTypes
-                    Dim selected = Function(categories As ObservableCollection(Of StationAttribute)) New ObservableCollection(Of StationAttribute)(If(categories, New ObservableCollection(Of StationAttribute)).Where(Function(c) numbers.Contains(c.AttributeNumber)))
+                Case AttributeTypeInfo.AttributesTypeEnum.Category
+                    Dim selected = Function(categories As ObjectModel.ObservableCollection(Of StationAttribute)) New ObjectModel.ObservableCollection(Of StationAttribute)(If(categories, New ObjectModel.ObservableCollection(Of StationAttribute)).Where(Function(c) numbers.Contains(c.AttributeNumber)))
                     Select Case params.ItemType
                         Case MediaItemTypes.Song : SelectedSongCategories = selected(SongCategories)
                         Case MediaItemTypes.Link : SelectedLinkCategories = selected(LinkCategories)
                         Case MediaItemTypes.Advert : SelectedAdvertCategories = selected(AdvertCategories)
                         Case MediaItemTypes.News : SelectedNewsMediaCategories = selected(NewsMediaCategories)
                     End Select
-                Case AttributeTypeInfo.AttributesTypeEnum.Types : SelectAttributes(TypeAttributes, params.ItemType, numbers)
-                Case AttributeTypeInfo.AttributesTypeEnum.Genders : SelectAttributes(GenderAttributes, params.ItemType, numbers)
-                Case AttributeTypeInfo.AttributesTypeEnum.Eras : SelectAttributes(EraAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Type : SelectAttributes(TypeAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Gender : SelectAttributes(GenderAttributes, params.ItemType, numbers)
+                Case AttributeTypeInfo.AttributesTypeEnum.Era : SelectAttributes(EraAttributes, params.ItemType, numbers)
                 Case AttributeTypeInfo.AttributesTypeEnum.Energy : SelectAttributes(EnergyAttributes, params.ItemType, numbers)
                 Case AttributeTypeInfo.AttributesTypeEnum.Tempo : SelectAttributes(TempoAttributes, params.ItemType, numbers)
                 Case AttributeTypeInfo.AttributesTypeEnum.Texture : SelectAttributes(TextureAttributes, params.ItemType, numbers)
@@ -584,7 +585,7 @@ Partial Public Class MediaLibraryViewModel
     Private Shared Sub SelectAttributes(target As SearchMediaParamsAttribute, itemType As MediaItemTypes, numbers As List(Of Integer))
         If target Is Nothing Then Return
         target.UseAttribute = True
-        Dim selected = Function(attributes As List(Of StationAttribute)) New ObservableCollection(Of StationAttribute)(If(attributes, New List(Of StationAttribute)).Where(Function(a) numbers.Contains(a.AttributeNumber)))
+        Dim selected = Function(attributes As List(Of StationAttribute)) New ObjectModel.ObservableCollection(Of StationAttribute)(If(attributes, New List(Of StationAttribute)).Where(Function(a) numbers.Contains(a.AttributeNumber)))
         Select Case itemType
             Case MediaItemTypes.Song : target.SelectedSongAttributes = selected(target.SongAttributes)
             Case MediaItemTypes.Link : target.SelectedLinkAttributes = selected(target.LinkAttributes)

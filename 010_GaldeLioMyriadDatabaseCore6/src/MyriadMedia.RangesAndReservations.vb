@@ -1,0 +1,237 @@
+' The library's media ranges (the id blocks set aside for each item type), the free ids in a
+' range, an item's status row, and the reservation of an id while an item is imported into it.
+Imports System.Data.SqlClient
+Imports GaldeLio.Common6
+Imports GaldeLio.Common6.DatabaseMethods
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadMediaEngineCore6
+Imports Newtonsoft.Json
+
+Partial Public Class MyriadMedia
+
+#Region "Media ranges"
+
+    ''' <summary>
+    ''' A range from its MediaRanges row; its settings are stored as JSON.
+    ''' </summary>
+    Private Shared Function FillMediaRangeFromDataReader(reader As SqlDataReader) As MediaRange
+        Dim range As New MediaRange(SafeItem(Of Integer)(reader, "StartId", 0), SafeItem(Of Integer)(reader, "EndId", 0), SafeItem(Of MediaItemTypes)(reader, "ItemType", MediaItemTypes.Other)) With {
+            .IsSweeper = SafeItem(Of Boolean)(reader, "IsSweeper", False)}
+        Dim settingsJson As String = SafeItem(reader, "Settings", "")
+        If settingsJson > "" Then
+            Try
+                range.Settings = JsonConvert.DeserializeObject(Of MediaRangeSettings)(settingsJson)
+            Catch ex As Exception
+                ' Settings that can't be read leave the range's defaults.
+            End Try
+        End If
+        Return range
+    End Function
+
+    ''' <summary>
+    ''' Every range, lowest first; Nothing when they can't be read.
+    ''' </summary>
+    Public Function ReadMediaRanges() As List(Of MediaRange)
+        Try
+            Using connection = _MyriadDatabase.GetNewDbConnection(False)
+                Using command As New SqlCommand("SELECT * FROM [MediaRanges] ORDER BY StartId ASC", connection)
+                    Dim ranges As New List(Of MediaRange)
+                    Using reader = ExecuteReaderRetry(command, 5, 250)
+                        Do While reader.Read
+                            ranges.Add(FillMediaRangeFromDataReader(reader))
+                        Loop
+                    End Using
+                    Return ranges
+                End Using
+            End Using
+        Catch ex As Exception
+            ___BRDebug.AppendException2(ex)
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The ranges of one item type, lowest first; Nothing when they can't be read.
+    ''' </summary>
+    Public Function ReadMediaRanges(itemType As MyriadItemTypes) As List(Of MediaRange)
+        Return ReadMediaRanges()?.Where(Function(r) CInt(r.ItemType) = CInt(itemType)).ToList
+    End Function
+
+    ''' <summary>
+    ''' The range holding the id; Nothing when none does.
+    ''' </summary>
+    Public Function ReadMediaRangeForId(mediaId As Integer) As MediaRange
+        Return ReadMediaRanges()?.FirstOrDefault(Function(r) r.StartId <= mediaId AndAlso mediaId <= r.EndId)
+    End Function
+
+    ''' <summary>
+    ''' Replaces the stored ranges with these, in one transaction.
+    ''' </summary>
+    Public Shared Function WriteMediaRanges(connection As SqlConnection, ranges As IEnumerable(Of MediaRange)) As BooleanResult
+        Try
+            Using transaction = connection.BeginTransaction
+                Using command As New SqlCommand("DELETE FROM [MediaRanges]", connection, transaction)
+                    command.ExecuteNonQuery()
+                End Using
+                If ranges IsNot Nothing Then
+                    For Each range In ranges
+                        Using command As New SqlCommand("INSERT INTO [MediaRanges] (StartId,EndId,ItemType,IsSweeper,Settings) VALUES (@StartId,@EndId,@ItemType,@IsSweeper,@Settings)", connection, transaction)
+                            command.Parameters.Add("@StartId", SqlDbType.Int).Value = range.StartId
+                            command.Parameters.Add("@EndId", SqlDbType.Int).Value = range.EndId
+                            command.Parameters.Add("@ItemType", SqlDbType.Int).Value = CInt(range.ItemType)
+                            command.Parameters.Add("@IsSweeper", SqlDbType.Bit).Value = range.IsSweeper
+                            command.Parameters.Add("@Settings", SqlDbType.NVarChar).Value = JsonConvert.SerializeObject(range.Settings)
+                            command.ExecuteNonQuery()
+                        End Using
+                    Next
+                End If
+                transaction.Commit()
+            End Using
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Return New BooleanResult(False) With {.FailMessage = ___BRDebug.ReportError(My.Resources.DatabaseResources.CreatingCommandToSaveMediaRangesToDatabaseText, ex, True, False)}
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Up to count ids from startId to endId that no item holds, lowest first: an id is free when
+    ''' it has no Media row or only a deleted item's tombstone (a reserved row holds its id).
+    ''' </summary>
+    Public Async Function ReadAvailableMediaIdsAsync(startId As Integer, endId As Integer, count As Integer) As Task(Of ObjectResult(Of List(Of Integer)))
+        Dim freeIds As New List(Of Integer)
+        If count <= 0 OrElse endId < startId Then Return New ObjectResult(Of List(Of Integer))(freeIds)
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand("SELECT MediaId FROM [Media] WHERE MediaId BETWEEN @StartId AND @EndId AND (ItemStatus IS NULL OR ItemStatus<>@Deleted) ORDER BY MediaId", connection)
+                    command.Parameters.Add("@StartId", SqlDbType.Int).Value = startId
+                    command.Parameters.Add("@EndId", SqlDbType.Int).Value = endId
+                    command.Parameters.Add("@Deleted", SqlDbType.Int).Value = CInt(MediaItem.ItemStatusFlags.Deleted)
+                    Dim nextId As Integer = startId
+                    Using reader = Await ExecuteReaderRetryAsync(command, 5, 250)
+                        Do While freeIds.Count < count AndAlso Await reader.ReadAsync
+                            Dim usedId As Integer = SafeItem(Of Integer)(reader, "MediaId", 0)
+                            Do While nextId < usedId AndAlso freeIds.Count < count
+                                freeIds.Add(nextId)
+                                nextId += 1
+                            Loop
+                            nextId = Math.Max(nextId, usedId + 1)
+                        Loop
+                    End Using
+                    Do While nextId <= endId AndAlso freeIds.Count < count
+                        freeIds.Add(nextId)
+                        nextId += 1
+                    Loop
+                End Using
+            End Using
+            Return New ObjectResult(Of List(Of Integer))(freeIds)
+        Catch ex As Exception
+            Return New ObjectResult(Of List(Of Integer))(CType(Nothing, List(Of Integer)), ex)
+        End Try
+    End Function
+
+#End Region
+
+#Region "Item status and reservations"
+
+    ''' <summary>
+    ''' The status of the first row the command selects; a result holding Nothing when there is
+    ''' none. The id is the row's MediaId, or the command's @MediaId.
+    ''' </summary>
+    Private Async Function ReadItemStatusInternalAsync(command As SqlCommand) As Task(Of ObjectResult(Of ReadItemStatusResult))
+        Try
+            Using reader = Await ExecuteReaderRetryAsync(command, 5, 250)
+                If Not Await reader.ReadAsync Then Return New ObjectResult(Of ReadItemStatusResult)(CType(Nothing, ReadItemStatusResult))
+                Dim status As New ReadItemStatusResult With {
+                    .ItemTitle = SafeItem(reader, "ItemTitle", Nothing),
+                    .ItemStatus = SafeItem(Of MediaItem.ItemStatusFlags)(reader, "ItemStatus", MediaItem.ItemStatusFlags.None),
+                    .ItemStatusReference = SafeItem(reader, "ItemStatusReference", Nothing),
+                    .TotalLength = TimeSpan.FromSeconds(SafeItem(Of Double)(reader, "Length", 0)),
+                    .LastModifiedUtc = ModGeneral.Truncate(SafeItem(Of DateTime)(reader, "LastModifiedDateUtc", DateTime.MinValue), TimeSpan.FromSeconds(1))}
+                status.MediaId = SafeItem(Of Integer)(reader, "MediaId", 0)
+                If status.MediaId = 0 AndAlso command.Parameters.Contains("@MediaId") Then status.MediaId = CInt(command.Parameters("@MediaId").Value)
+                Return New ObjectResult(Of ReadItemStatusResult)(status)
+            End Using
+        Catch ex As Exception
+            Return New ObjectResult(Of ReadItemStatusResult)(CType(Nothing, ReadItemStatusResult), ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The status bits a reservation sets and its release clears.
+    ''' </summary>
+    Private Const RESERVATION_STATUS_BITS As Integer = MediaItem.ItemStatusFlags.ReservedForImport Or MediaItem.ItemStatusFlags.ReservedForRecording Or MediaItem.ItemStatusFlags.MoveCopyInProgress
+
+    ''' <summary>
+    ''' Marks the id as taken while an item is imported into it. An existing row takes the status
+    ''' and reference; otherwise an empty row (length -1) is added that shows what is being
+    ''' imported, where and by whom.
+    ''' </summary>
+    Public Async Function ReserveItemAsync(mediaId As Integer, itemStatus As MediaItem.ItemStatusFlags, statusCaption As String, itemTitle As String, statusDetail As String, statusReference As String, Optional itemType As MediaItemTypes? = Nothing, Optional silentMode As Boolean = False) As Task(Of Boolean)
+        If Not IsMediaIdValid(mediaId) Then Return False
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using transaction = connection.BeginTransaction
+                    Using update As New SqlCommand("UPDATE [Media] SET ItemStatus=@ItemStatus, ItemStatusReference=@ItemStatusReference WHERE MediaId=@MediaId", connection, transaction)
+                        update.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaId
+                        update.Parameters.Add("@ItemStatus", SqlDbType.Int).Value = CInt(itemStatus)
+                        update.Parameters.Add("@ItemStatusReference", SqlDbType.NVarChar).Value = TextOrNull(statusReference, 250)
+                        If Await update.ExecuteNonQueryAsync = 0 Then
+                            Dim itemTitleId As Object = DBNull.Value
+                            If Not String.IsNullOrWhiteSpace(itemTitle) Then
+                                Using title As New SqlCommand("SELECT TOP 1 ItemTitleId FROM [ItemTitles] WHERE ItemTitle=@ItemTitle; IF @@ROWCOUNT=0 BEGIN INSERT INTO [ItemTitles] (ItemTitle) VALUES (@ItemTitle) SELECT CAST(SCOPE_IDENTITY() AS int) END", connection, transaction)
+                                    title.Parameters.Add("@ItemTitle", SqlDbType.NVarChar).Value = ModGeneral.StringLeft(itemTitle, 250).Trim
+                                    itemTitleId = Await title.ExecuteScalarAsync
+                                End Using
+                            End If
+                            Using insert As New SqlCommand("INSERT INTO [Media] (MediaId, ItemTitleId, DisplayAs, DisplayBy, ItemType, IsSweeper, ContentType, [Length], ItemStatus, ItemStatusReference, CreatedDateUtc, LastModifiedDateUtc) " &
+                                                           "VALUES (@MediaId, @ItemTitleId, @DisplayAs, @DisplayBy, @ItemType, 0, @ContentType, -1, @ItemStatus, @ItemStatusReference, @NowUtc, @NowUtc)", connection, transaction)
+                                insert.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaId
+                                insert.Parameters.Add("@ItemTitleId", SqlDbType.Int).Value = If(itemTitleId, DBNull.Value)
+                                insert.Parameters.Add("@DisplayAs", SqlDbType.NVarChar).Value = TextOrNull(statusCaption, 250)
+                                insert.Parameters.Add("@DisplayBy", SqlDbType.NVarChar).Value = TextOrNull(statusDetail, 250)
+                                insert.Parameters.Add("@ItemType", SqlDbType.Int).Value = CInt(If(itemType, If(ReadMediaRangeForId(mediaId)?.ItemType, MediaItemTypes.Other)))
+                                insert.Parameters.Add("@ContentType", SqlDbType.Int).Value = CInt(MediaContentTypesEnum.Main)
+                                insert.Parameters.Add("@ItemStatus", SqlDbType.Int).Value = CInt(itemStatus)
+                                insert.Parameters.Add("@ItemStatusReference", SqlDbType.NVarChar).Value = TextOrNull(statusReference, 250)
+                                insert.Parameters.Add("@NowUtc", SqlDbType.DateTime).Value = DateTime.UtcNow
+                                Await insert.ExecuteNonQueryAsync
+                            End Using
+                        End If
+                    End Using
+                    transaction.Commit()
+                End Using
+            End Using
+            _ReadItemCache.Keys.Where(Function(k) k.Item1 = mediaId).ToList.ForEach(Sub(k) _ReadItemCache.TryRemove(k, Nothing))
+            Return True
+        Catch ex As Exception
+            ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.OpeningConnectionToDatabaseToReadStatusForMediaItem0Text, mediaId), ex, silentMode, False)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Ends a reservation: an empty row that was never filled is removed; a filled row loses the
+    ''' reservation bits and reference.
+    ''' </summary>
+    Public Async Function ReleaseReservedItemAsync(mediaId As Integer, silentMode As Boolean) As Task(Of Boolean)
+        If Not IsMediaIdValid(mediaId) Then Return False
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand("DELETE FROM [Media] WHERE MediaId=@MediaId AND [Length]<0 AND (ItemStatus & @ReservationBits)<>0; " &
+                                                "UPDATE [Media] SET ItemStatus=ItemStatus & ~@ReservationBits, ItemStatusReference=NULL WHERE MediaId=@MediaId AND (ItemStatus & @ReservationBits)<>0", connection)
+                    command.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaId
+                    command.Parameters.Add("@ReservationBits", SqlDbType.Int).Value = RESERVATION_STATUS_BITS
+                    Await ExecuteNonQueryRetryAsync(command, 5, 250)
+                End Using
+            End Using
+            _ReadItemCache.Keys.Where(Function(k) k.Item1 = mediaId).ToList.ForEach(Sub(k) _ReadItemCache.TryRemove(k, Nothing))
+            Return True
+        Catch ex As Exception
+            ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.OpeningConnectionToDatabaseToReadStatusForMediaItem0Text, mediaId), ex, silentMode, False)
+            Return False
+        End Try
+    End Function
+
+#End Region
+
+End Class
