@@ -12,6 +12,14 @@ Public Module CommonMethods
     Return boolResult.Result
   End Function
 
+  ''' <summary>
+  ''' String.Format with this text as the format.
+  ''' </summary>
+  <System.Runtime.CompilerServices.Extension()>
+  Public Function FormatString(format As String, ParamArray args As Object()) As String
+    Return String.Format(format, args)
+  End Function
+
   Public Function GetCurrencyFromCulture() As CurrencyEnum
     If CommonDefaultCultureCodeOverride > "" Then
       Return GetCurrencyFromCulture(CommonDefaultCultureCodeOverride)

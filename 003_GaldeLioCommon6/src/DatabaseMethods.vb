@@ -120,6 +120,23 @@ Public Module DatabaseMethods
     End Function
 
     ''' <summary>
+    ''' Reads the column as T, or gives T's default (Nothing, 0, False, Date.MinValue) when the
+    ''' column is missing, NULL or does not convert. An enum reads from its number or its name.
+    ''' </summary>
+    <Extension()>
+    Public Function SafeItem(Of T)(ByVal reader As DbDataReader, ByVal colField As String) As T
+        Try
+            Dim result = reader.Item(colField)
+            If result Is DBNull.Value OrElse result Is Nothing Then Return Nothing
+            If TypeOf result Is T Then Return DirectCast(result, T)
+            If GetType(T).IsEnum Then Return DirectCast([Enum].Parse(GetType(T), result.ToString()), T)
+            Return DirectCast(Convert.ChangeType(result, GetType(T), Globalization.CultureInfo.InvariantCulture), T)
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
     ''' A SqlDataReader with a String or value-type default matches both the Object overload above
     ''' and the DbDataReader ones; these take it and hand it to the DbDataReader ones.
     ''' </summary>

@@ -150,6 +150,13 @@ Public Module EnumFunctions
   Public Function EnumValueType(ByVal value As [Enum]) As Type
     Return GetEnumValueType(value)
   End Function
+
+  ''' <summary>
+  ''' Each member's number with its Description (or name); empty for a type that is no enum.
+  ''' </summary>
+  Public Function EnumToKeyValuePairs(enumType As Type) As List(Of KeyValuePair(Of Integer, String))
+    Return ModGeneral.EnumToKeyValuePairs(enumType)
+  End Function
 End Module
 
 ''' <summary>

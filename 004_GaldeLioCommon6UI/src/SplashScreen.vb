@@ -98,6 +98,13 @@ Public Class SplashScreen
         _Dialog?.SetCurrentAction(action)
     End Sub
 
+    ''' <summary>
+    ''' Loading has finished: the splash window fades out and closes itself.
+    ''' </summary>
+    Public Sub LoadComplete()
+        _Dialog?.LoadComplete()
+    End Sub
+
     Public Sub Close()
         _Dialog?.Close()
     End Sub

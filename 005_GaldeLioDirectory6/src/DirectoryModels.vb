@@ -310,6 +310,17 @@ Public Class EventItem
         Me.Status = status
     End Sub
 
+    Public Sub New(applicationAreaId As Integer, eventId As Integer, stationName As String, notes As String, status As DirectoryEventStatusEnum)
+        Me.New(applicationAreaId, eventId, notes, status)
+        Me.StationName = If(stationName, "")
+    End Sub
+
+    Public Sub New(applicationAreaId As Integer, eventId As Integer, stationName As String, dateTime1Utc As Date, dateTime2Utc As Date, notes As String, status As DirectoryEventStatusEnum)
+        Me.New(applicationAreaId, eventId, stationName, notes, status)
+        Me.DateTime1Utc = dateTime1Utc
+        Me.DateTime2Utc = dateTime2Utc
+    End Sub
+
     Public Overrides Function ToString() As String
         Return $"{ApplicationAreaId}-{EventId} {Status} {Notes}"
     End Function

@@ -123,6 +123,14 @@ Public Class AudioFormat
         ''' The "Comfort broadcast" entry of a transport file.
         ''' </summary>
         <System.ComponentModel.Description("Comfort broadcast audio")> <EnumFunctions.EnumOrderAttribute(Order:=8)> ComfortAudio = 1024
+        ''' <summary>
+        ''' As a primary format: each item keeps the format of the file it came from.
+        ''' </summary>
+        <System.ComponentModel.Description("Original format")> <EnumFunctions.EnumOrderAttribute(Order:=9)> AnyOriginalFormat = 2048
+        ''' <summary>Uncompressed audio: linear PCM wave, whose size the RIFF header limits.</summary>
+        <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> RawAudio = Wav
+        ''' <summary>The formats a chooser offers unless told otherwise: the main formats.</summary>
+        <System.ComponentModel.Description("Main Formats")> <EnumFunctions.EnumOrderAttribute(Order:=99)> [Default] = All
     End Enum
 
     ''' <summary>
@@ -211,6 +219,13 @@ Public Class AudioFormat
         FF_ALL = &H7FFF
         All = FF_ALL
         _All = FF_ALL
+        ''' <summary>
+        ''' The sections each kind of format needs: every kind takes a sample rate and channels,
+        ''' linear PCM its wave format, and lossy formats a bit rate.
+        ''' </summary>
+        PcmSection = FF_SAMPLERATESELECTION Or FF_CHANNELSELECTION Or FF_WAVFORMATSELECTION
+        LossySection = FF_SAMPLERATESELECTION Or FF_CHANNELSELECTION Or FF_BITRATESELECTION
+        LoseLessSection = FF_SAMPLERATESELECTION Or FF_CHANNELSELECTION
     End Enum
 
     ''' <summary>

@@ -163,6 +163,12 @@ Public MustInherit Class CopyAudioFileBase
         LUFS
         ''' <summary>The name some callers give RMS.</summary>
         RMSNormalisation = RMS
+        ''' <summary>
+        ''' The audio is not normalised to a measured level: <see cref="CopyAudioFileBase.NormalisePercentage"/> (or <see cref="CopyAudioFileBase.NormalisationdB"/>) is applied as a fixed gain.
+        ''' </summary>
+        GainOnly = 4
+        ''' <summary>The name some callers give Peak: the audio is scanned, then normalised.</summary>
+        ScanAndNormalise = Peak
     End Enum
 
     ''' <summary>

@@ -845,6 +845,8 @@ Public Class CopyAudioFileNAudio
         Else
             ' The calculator's scale is applied later as a per-item volume stage in AddFromFile.
             _CurrentItemScaleFactor = calculator.ScaleFactor
+            ' GainOnly still scans (for the temp file and first audio time) but applies the set level as it is.
+            If NormalisationMode = NormaliseModeEnum.GainOnly Then _CurrentItemScaleFactor = params.NormValue
         End If
 
         RemoveHandler calculator.ScanAudioProgressEvent, handler

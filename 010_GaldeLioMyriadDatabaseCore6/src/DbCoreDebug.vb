@@ -218,6 +218,21 @@ Friend Module DbCoreDebug
         ___BRDebug.Append(message, DebugMode.Verbose)
     End Sub
 
+    Friend Sub BrAppend(message As String)
+        ___BRDebug.Append(message, DebugMode.Verbose)
+    End Sub
+
+    Friend Sub BrAppendException(ex As Exception)
+        ___BRDebug.AppendException2(ex)
+    End Sub
+
+    ''' <summary>
+    ''' A trace line naming the calling method, marking that it ran.
+    ''' </summary>
+    Friend Sub BrTraceNotice(<CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.Append(memberName, DebugMode.Verbose)
+    End Sub
+
     Friend Function BrReport(prompt As String, ex As Exception, silentMode As Boolean) As String
         Return ___BRDebug.ReportError(prompt, ex, silentMode)
     End Function
@@ -284,6 +299,26 @@ Namespace Tracing
 
     Friend Sub AppendDebugLine(message As String, indent As Integer)
         ___BRDebug.Append(message, DebugMode.Database)
+    End Sub
+
+    ''' <summary>
+    ''' Enter, exit and trace lines of the calling method at the verbose level, under the names
+    ''' the station, news and notification code calls.
+    ''' </summary>
+    Friend Sub DebugEnter(Optional message As String = "", <CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.EnterMethod2(DebugMode.Verbose, message, memberName)
+    End Sub
+
+    Friend Sub DebugExit(Optional message As String = "", <CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.ExitMethod2(DebugMode.Verbose, message, memberName)
+    End Sub
+
+    Friend Sub DebugMethodExit(Optional message As String = "", <CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.ExitMethod2(DebugMode.Verbose, message, memberName)
+    End Sub
+
+    Friend Sub DebugAppend(message As String)
+        ___BRDebug.Append(message, DebugMode.Verbose)
     End Sub
 
     <Extension>

@@ -18,6 +18,31 @@ Partial Public Class MyriadDatabase
 
     Public Property MediaEngineSettings As MediaEngineSettings
     Public Property FileLocations As SharedSettings.FileLocationsClass
+
+    Private _MyriadTasksStorage As MyriadTasks.MyriadTaskStorage
+    Public ReadOnly Property MyriadTasksStorage As MyriadTasks.MyriadTaskStorage
+        Get
+            If _MyriadTasksStorage Is Nothing Then _MyriadTasksStorage = New MyriadTasks.MyriadTaskStorage(Me)
+            Return _MyriadTasksStorage
+        End Get
+    End Property
+
+    Private _ImporterGroupStorage As ImporterGroups.ImporterGroupStorage
+    Public ReadOnly Property ImporterGroupStorage As ImporterGroups.ImporterGroupStorage
+        Get
+            If _ImporterGroupStorage Is Nothing Then _ImporterGroupStorage = New ImporterGroups.ImporterGroupStorage(Me)
+            Return _ImporterGroupStorage
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True when media is copied to a local cache: the cache is switched on and has a folder.
+    ''' </summary>
+    Public ReadOnly Property IsLocalCacheActive As Boolean
+        Get
+            Return FileLocations IsNot Nothing AndAlso FileLocations.IsLocalCacheEnabled AndAlso Not String.IsNullOrWhiteSpace(FileLocations.LocalCache)
+        End Get
+    End Property
     Public Property DirectoryDatabase As DirectoryDatabase
     Public Property CurrentUser As MyriadUser
 

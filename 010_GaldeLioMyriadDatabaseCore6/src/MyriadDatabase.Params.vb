@@ -9,6 +9,9 @@ Partial Public Class MyriadDatabase
         Public Property SoftwareTypes As List(Of LocationInfo.SoftwareTypeEnum)
         Public Property SmartTransferMode As LocationInfo.SmartTransferModeFlags?
         Public Property IncludeHiddenStations As Boolean
+        ''' <summary>Only the locations marked to show in remote control.</summary>
+        Public Property ShowInRemoteOnly As Boolean
+        Public Property SilentMode As Boolean
     End Class
 
     Public Class CreateStationParams
@@ -17,6 +20,8 @@ Partial Public Class MyriadDatabase
         Public Property StationSettings As StationSettings
         ''' <summary>A station whose attributes the new station starts with, if any.</summary>
         Public Property CopyAttributesFromStationId As Integer?
+        ''' <summary>Copies the media's attributes of that station too, not only the station's attribute types.</summary>
+        Public Property CopyMediaAttributes As Boolean
     End Class
 
 End Class

@@ -74,6 +74,11 @@ Partial Public Class MyriadLog
         UseStationSettings = 0
         ForceToSweeper = -1
         LeaveIntact = 2
+        ' The names the fillers call the same choices by: the station's (or hour's) setting for
+        ' a normal item, and the sweeper chain for a sweeper.
+        ReadFromHourOrStation = UseStationSettings
+        Normal = UseStationSettings
+        FromSweeper = ForceToSweeper
     End Enum
 
     Public Delegate Sub PreviewHourStartTimesUpdatedEventHandler(sender As MyriadLog, e As MyriadLog.HourStartTimesUpdatedEventArgs)

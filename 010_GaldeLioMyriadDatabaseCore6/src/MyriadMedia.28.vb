@@ -37,6 +37,37 @@ Partial Public Class MyriadMedia
         Return If(range?.Path, If(locations.Media, "")).TrimEnd("\"c)
     End Function
 
+    ''' <summary>
+    ''' The full name of an item's media file in the format: its id with the format's extension,
+    ''' in its media folder for the location.
+    ''' </summary>
+    Public Function GetItemFilename(mediaId As Integer, formatType As Multimedia6.AudioFormat.FormatTypeEnum, Optional locationType As DataLocations.LocationTypeEnum = DataLocations.LocationTypeEnum.Primary) As String
+        Dim extension As String = Multimedia6.MultimediaMethods.GetAudioFileExtension(formatType)
+        Return GetMediaItemBasePath(mediaId, locationType) & "\" & GetMediaItemFileTitle(mediaId) & If(extension > "", "." & extension, "")
+    End Function
+
+    ''' <summary>
+    ''' The item's files in its media folder for the location: those named by its id, whatever
+    ''' the extension. Empty when the folder can't be read.
+    ''' </summary>
+    Public Function GetMediaItemFiles(mediaId As Integer, locationType As DataLocations.LocationTypeEnum, silentMode As Boolean) As List(Of String)
+        Try
+            Dim basePath As String = GetMediaItemBasePath(mediaId, locationType)
+            If String.IsNullOrWhiteSpace(basePath) OrElse Not IO.Directory.Exists(basePath) Then Return New List(Of String)
+            Return IO.Directory.GetFiles(basePath, GetMediaItemFileTitle(mediaId) & ".*", IO.SearchOption.TopDirectoryOnly).ToList
+        Catch ex As Exception
+            ReportError($"reading the files of media item {mediaId}", ex, silentMode, False)
+            Return New List(Of String)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' FindMediaIdByExternalReferenceAsync for synchronous callers, run on the pool.
+    ''' </summary>
+    Public Function FindMediaIdByExternalReference(externalReference As String, silentMode As Boolean) As Integer
+        Return Task.Run(Function() FindMediaIdByExternalReferenceAsync(externalReference, silentMode)).Result
+    End Function
+
 #End Region
 
 #Region "Search SQL"

@@ -50,6 +50,56 @@ Partial Public Class MyriadMedia
         ''' </summary>
         Private _ForceFirstArtistName As String
 
+        ''' <summary>
+        ''' Artists given for the item, in order, in place of those read from its file.
+        ''' </summary>
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property ForceArtistNames As List(Of String)
+            Get
+                Return _ForceArtistNames
+            End Get
+            Set(value As List(Of String))
+                _ForceArtistNames = value
+                NotifyPropertyChanged("ForceArtistNames")
+                NotifyPropertyChanged("ArtistsSummary")
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The first artist given for the item, used when no list of artists is given.
+        ''' </summary>
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property ForceFirstArtistName As String
+            Get
+                Return _ForceFirstArtistName
+            End Get
+            Set(value As String)
+                If _ForceFirstArtistName Is Nothing OrElse Not _ForceFirstArtistName.Equals(value) Then
+                    _ForceFirstArtistName = value
+                    NotifyPropertyChanged("ForceFirstArtistName")
+                    NotifyPropertyChanged("ArtistsSummary")
+                End If
+            End Set
+        End Property
+
+        Private _ForceItemTitle As String
+
+        ''' <summary>
+        ''' A title given for the item in place of the one read from its file.
+        ''' </summary>
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property ForceItemTitle As String
+            Get
+                Return _ForceItemTitle
+            End Get
+            Set(value As String)
+                If _ForceItemTitle Is Nothing OrElse Not _ForceItemTitle.Equals(value) Then
+                    _ForceItemTitle = value
+                    NotifyPropertyChanged("ForceItemTitle")
+                End If
+            End Set
+        End Property
+
         Private _ForceItemDescription As String
 
         ''' <summary>

@@ -129,6 +129,34 @@ Partial Public Class MyriadMedia
         End Try
     End Function
 
+    ''' <summary>
+    ''' The first free id from startId on: up to the end of the range holding startId when
+    ''' limited to it (and there is one), else up to the highest id. 0 when there is none.
+    ''' </summary>
+    Public Function ReadFirstAvailableId(startId As Integer, limitToRange As Boolean) As Integer
+        Dim endId As Integer = CInt(_MyriadDatabase.MaxMediaId)
+        If limitToRange Then
+            Dim range As MediaRange = ReadMediaRangeForId(startId)
+            If range IsNot Nothing Then endId = range.EndId
+        End If
+        Dim result = Task.Run(Function() ReadAvailableMediaIdsAsync(Math.Max(startId, 1), endId, 1)).Result
+        Return If(result?.Result?.FirstOrDefault, 0)
+    End Function
+
+    ''' <summary>
+    ''' The first free id in the ranges of the item type (sweeper ranges or the others), reserved
+    ''' for the caller when asked. 0 when there is none, or it can't be reserved.
+    ''' </summary>
+    Public Function FindFirstAvailableIdByItemType(itemType As MyriadItemTypes, isSweeper As Boolean, reserve As Boolean, silentMode As Boolean) As Integer
+        Dim result = Task.Run(Function() ReadAvailableMediaIdsByItemTypeAsync(CType(itemType, MediaItemTypes), isSweeper, 1)).Result
+        Dim mediaId As Integer = If(result?.Result?.FirstOrDefault, 0)
+        If mediaId > 0 AndAlso reserve Then
+            Dim reserved As Boolean = Task.Run(Function() ReserveItemAsync(mediaId, MediaItem.ItemStatusFlags.ProgramReserved, Nothing, Nothing, Nothing, Environment.MachineName, CType(itemType, MediaItemTypes), silentMode)).Result
+            If Not reserved Then Return 0
+        End If
+        Return mediaId
+    End Function
+
 #End Region
 
 #Region "Item status and reservations"

@@ -116,6 +116,14 @@ Partial Public Class MyriadMedia
     End Sub
 
     ''' <summary>
+    ''' GetSuggestedUniqueExternalReferenceAsync for the synchronous writer; it runs on the pool so
+    ''' a caller on the UI thread does not block the lookups it waits for.
+    ''' </summary>
+    Public Function GetSuggestedUniqueExternalReference(item As MediaItem) As String
+        Return Task.Run(Function() GetSuggestedUniqueExternalReferenceAsync(item)).Result
+    End Function
+
+    ''' <summary>
     ''' Blank text as null, longer text cut to the column's length.
     ''' </summary>
     Private Shared Function TextOrNull(text As String, maxLength As Integer) As Object

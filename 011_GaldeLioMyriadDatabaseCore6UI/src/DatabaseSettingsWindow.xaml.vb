@@ -296,7 +296,7 @@ Partial Friend Class DatabaseSettingsWindow
         Get
             Dim result As New List(Of EnumerationExtension.EnumerationMember)
 
-            For Each m As MyriadCore6.NormaliseModeEnum In [Enum].GetValues(GetType(NormaliseModeEnum))
+            For Each m As MyriadCore6.NormaliseModeEnum In [Enum].GetValues(GetType(NormaliseModeEnum)).Cast(Of NormaliseModeEnum).Distinct
                 result.Add(New EnumerationExtension.EnumerationMember(m))
             Next
 

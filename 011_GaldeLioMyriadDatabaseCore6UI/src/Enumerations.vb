@@ -111,6 +111,8 @@ Public Interface IRowReorderBehaviorDropHandler
   Function RowReorderCanStartDrag(sender As Object, draggedItem As Object, details As DropIndicationDetails, targetCollection As IList, e As Telerik.Windows.DragDrop.DragInitializeEventArgs) As Boolean
   Sub RowReorderCompleteDrop(sender As Object, draggedItem As Object, details As DropIndicationDetails, targetCollection As IList, e As Telerik.Windows.DragDrop.DragEventArgs)
   Sub RowReorderDragOverHandler(sender As Object, draggedItem As Object, details As DropIndicationDetails, targetCollection As IList, e As Telerik.Windows.DragDrop.DragEventArgs)
+  Sub AgnosticDragOverHandler(dropInfo As AgnosticDragDropData)
+  Function AgnosticDropHandler(dropInfo As AgnosticDragDropData) As Threading.Tasks.Task
 
 End Interface
 

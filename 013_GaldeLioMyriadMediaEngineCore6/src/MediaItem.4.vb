@@ -85,6 +85,18 @@ Partial Public Class MediaItem
 		End If
 	End Sub
 
+	''' <summary>
+	''' Reads the length of the item's media file and compares it with the stored total length.
+	''' </summary>
+	''' <returns>True when the two differ by more than maxDiscrepancySeconds; False when they agree
+	''' or the file's length cannot be read.</returns>
+	Public Function CheckTimingDiscrepancies(maxDiscrepancySeconds As Double) As Boolean
+		If String.IsNullOrEmpty(_MediaLocation) Then Return False
+		Dim fileLength = MultimediaMethods.ReadAudioFileLength(_MediaLocation)
+		If fileLength Is Nothing OrElse fileLength.Result < TimeSpan.Zero Then Return False
+		Return Math.Abs((fileLength.Result - _TotalLength).TotalSeconds) > maxDiscrepancySeconds
+	End Function
+
 
 	''' <summary>
 	''' Private serializer properties set the field directly, bypassing the public setters. Loaded

@@ -55,6 +55,16 @@ Public Class SimpleItemAttribute
         End Get
     End Property
 
+    ''' <summary>
+    ''' True for an entry that names one attribute of the station's list by its number: the
+    ''' opposite of IsPresence.
+    ''' </summary>
+    Public ReadOnly Property IsSimpleAttribute As Boolean
+        Get
+            Return Not IsPresence
+        End Get
+    End Property
+
     Public ReadOnly Property IsCategoryAttribute As Boolean
         Get
             Return AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category

@@ -212,10 +212,33 @@ Partial Public Class LogView
 
 #Region "Property _IsFollowingPlayback"
    Private _IsFollowingPlayback As Boolean
+
+   ''' <summary>
+   ''' The view keeps the playing item highlit until the user moves away from it.
+   ''' </summary>
+   Public Property IsFollowingPlayback As Boolean
+      Get
+         Return _IsFollowingPlayback
+      End Get
+      Set(value As Boolean)
+         If _IsFollowingPlayback <> value Then
+            _IsFollowingPlayback = value
+            NotifyPropertyChanged("IsFollowingPlayback")
+         End If
+      End Set
+   End Property
 #End Region
 
 #Region "Property _LastUserActivityUtc"
    Private _LastUserActivityUtc As Date
+
+   ''' <summary>
+   ''' Notes the user's last action in the view (or in a segue editor on the same station), from
+   ''' which the return to following playback counts.
+   ''' </summary>
+   Public Sub UpdateUserLastActive()
+      _LastUserActivityUtc = Date.UtcNow
+   End Sub
 #End Region
 
 #Region "Property _AutoFollowPlaybackTimer"

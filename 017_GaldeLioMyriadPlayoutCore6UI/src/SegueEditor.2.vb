@@ -21,11 +21,456 @@ Imports System.Windows.Interop
 Partial Public Class SegueEditor
 	Implements IDropTarget, INotifyPropertyChanged, IDisposable
 
+	Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+	Protected Friend Sub NotifyPropertyChanged(propName As String)
+		RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+	End Sub
+
 #Region "Shared declarations"
 
 #End Region
 
+#Region "Private Class Variables"
+
+	Private _MyriadDatabase As MyriadDatabase
+	Private _Media As MyriadDatabaseCore6.Media.IMedia
+	Private WithEvents _Log As ILog
+	Private WithEvents _PreviewQae As QnxtAudioEngine
+	Private _PreviewMediaEngine As MediaEngine
+	Private WithEvents _Recorder As MediaRecorderAudio
+	Private WithEvents _QaeCurrentItem As QaeMediaItem
+	Private _Internals As ___BRDebug
+	Private ReadOnly _MetricsWatcher As Metrics.ViewWatcher = New Metrics.ViewWatcher(Me)
+	Private _StationId As Integer
+	Private _AttributesStationId As Integer
+	Private _RemoteMode As Boolean
+	Private _CurrentStatus As StatusEnum = StatusEnum.Stopped
+	Private _RecordingSegueItemIndex As Integer = -1
+	Private _QaeCurrentItemSegueItemIndex As Integer = -1
+	Private _StartPlaybackInProgress As Boolean
+	Private _StartNewLinkInProgress As Boolean
+	Private _StartNextItemRequested As Boolean
+	Private _SavingNewRecordingInProgress As Boolean
+	Private _SaveSegueInProgress As Boolean
+	Private _UpdateSegueItemTimingsInProgress As Boolean
+	Private _UseRecorderTiming As Boolean
+	Private _ReadPeakFilesLastTime As Boolean
+	Private _RecorderLastTriggeredUserActiveUtc As Date
+	Private _ConfirmResult As Boolean?
+	Private _ConfirmResultSemaphore As SemaphoreSlim
+	Private ReadOnly _LoadPeakFilesTimer As New DispatcherTimer With {.Interval = TimeSpan.FromMilliseconds(500)}
+
+#End Region
+
 #Region "Public Declarations"
+
+	Public Event SegueSaved As SegueSavedEventHandler
+	Public Event StatusChanged As StatusChangedEventHandler
+	Public Event SelectedStationChanged As SelectedStationChangedEventHandler
+
+	''' <summary>
+	''' The items of the segue in play order: the outgoing item, the voice link and the incoming item.
+	''' </summary>
+	Public ReadOnly Property SegueItems As New ObjectModel.ObservableCollection(Of SegueEditorItem)
+
+	Public ReadOnly Property MetricsWatcher As Metrics.ViewWatcher
+		Get
+			Return _MetricsWatcher
+		End Get
+	End Property
+
+	Public Property CurrentUser As MyriadUser
+	Public Property StationEnabler As Stations.StationEnablerCodeInfo
+
+	Public Property StationId As Integer
+		Get
+			Return _StationId
+		End Get
+		Set(value As Integer)
+			_StationId = value
+			NotifyPropertyChanged(NameOf(StationId))
+		End Set
+	End Property
+
+	Public Property AttributesStationId As Integer
+		Get
+			Return _AttributesStationId
+		End Get
+		Set(value As Integer)
+			_AttributesStationId = value
+			NotifyPropertyChanged(NameOf(AttributesStationId))
+		End Set
+	End Property
+
+	Public Property Recorder As MediaRecorderAudio
+		Get
+			Return _Recorder
+		End Get
+		Set(value As MediaRecorderAudio)
+			_Recorder = value
+			NotifyPropertyChanged(NameOf(Recorder))
+		End Set
+	End Property
+
+	Public ReadOnly Property QaeCurrentItem As QaeMediaItem
+		Get
+			Return _QaeCurrentItem
+		End Get
+	End Property
+
+	Public Property Status As StatusEnum
+		Get
+			Return _CurrentStatus
+		End Get
+		Set(value As StatusEnum)
+			If _CurrentStatus <> value Then
+				_CurrentStatus = value
+				NotifyPropertyChanged(NameOf(Status))
+				NotifyPropertyChanged(NameOf(IsBusy))
+				RaiseEvent StatusChanged(Me, value)
+			End If
+		End Set
+	End Property
+
+	''' <summary>
+	''' True while the segue is read, saved, played or recorded, or a recording is being stored.
+	''' </summary>
+	Public ReadOnly Property IsBusy As Boolean
+		Get
+			Return IsUpdating OrElse CheckingMediaPresent OrElse _SaveSegueInProgress OrElse _SavingNewRecordingInProgress OrElse
+				_StartPlaybackInProgress OrElse _StartNewLinkInProgress OrElse _CurrentStatus <> StatusEnum.Stopped
+		End Get
+	End Property
+
+	Private Sub SetNotifying(Of T)(ByRef field As T, value As T, name As String)
+		If Not Equals(field, value) Then
+			field = value
+			NotifyPropertyChanged(name)
+		End If
+	End Sub
+
+	Private _IsUpdating As Boolean
+	Public Property IsUpdating As Boolean
+		Get
+			Return _IsUpdating
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_IsUpdating, value, NameOf(IsUpdating))
+		End Set
+	End Property
+
+	Private _CheckingMediaPresent As Boolean
+	Public Property CheckingMediaPresent As Boolean
+		Get
+			Return _CheckingMediaPresent
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_CheckingMediaPresent, value, NameOf(CheckingMediaPresent))
+		End Set
+	End Property
+
+	Private _IsEdited As Boolean
+	''' <summary>
+	''' The segue has changes that are not saved.
+	''' </summary>
+	Public Property IsEdited As Boolean
+		Get
+			Return _IsEdited
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_IsEdited, value, NameOf(IsEdited))
+			NotifyPropertyChanged(NameOf(HasEdits))
+		End Set
+	End Property
+
+	Public ReadOnly Property HasEdits As Boolean
+		Get
+			Return _IsEdited
+		End Get
+	End Property
+
+	''' <summary>
+	''' The voice link of a two-item segue in a log can be deleted.
+	''' </summary>
+	Public ReadOnly Property IsDeletable As Boolean
+		Get
+			Return _Log IsNot Nothing AndAlso SegueItems.Count >= 2 AndAlso SegueItems(1).LogItem?.ItemType = MyriadItemTypes.VoiceTrack
+		End Get
+	End Property
+
+	Private _IsSplitVoiceTrack As Boolean
+	Public Property IsSplitVoiceTrack As Boolean
+		Get
+			Return _IsSplitVoiceTrack
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_IsSplitVoiceTrack, value, NameOf(IsSplitVoiceTrack))
+		End Set
+	End Property
+
+	Private _IsTimingEditable As Boolean
+	Public Property IsTimingEditable As Boolean
+		Get
+			Return _IsTimingEditable
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_IsTimingEditable, value, NameOf(IsTimingEditable))
+		End Set
+	End Property
+
+	Private _IsVoiceTrackItem As Boolean
+	Public Property IsVoiceTrackItem As Boolean
+		Get
+			Return _IsVoiceTrackItem
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_IsVoiceTrackItem, value, NameOf(IsVoiceTrackItem))
+		End Set
+	End Property
+
+	Private _HasAtLeastOneSplitVt As Boolean
+	Public Property HasAtLeastOneSplitVt As Boolean
+		Get
+			Return _HasAtLeastOneSplitVt
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_HasAtLeastOneSplitVt, value, NameOf(HasAtLeastOneSplitVt))
+		End Set
+	End Property
+
+	Private _ProgressVisible As Boolean
+	Public Property ProgressVisible As Boolean
+		Get
+			Return _ProgressVisible
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_ProgressVisible, value, NameOf(ProgressVisible))
+		End Set
+	End Property
+
+	Private _PeakFileScanNeeded As Boolean
+	Public Property PeakFileScanNeeded As Boolean
+		Get
+			Return _PeakFileScanNeeded
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_PeakFileScanNeeded, value, NameOf(PeakFileScanNeeded))
+		End Set
+	End Property
+
+	Private _ShowConfirmActions As Boolean
+	Public Property ShowConfirmActions As Boolean
+		Get
+			Return _ShowConfirmActions
+		End Get
+		Set(value As Boolean)
+			SetNotifying(_ShowConfirmActions, value, NameOf(ShowConfirmActions))
+		End Set
+	End Property
+
+	Private _ConfirmActionCaption As String
+	Public Property ConfirmActionCaption As String
+		Get
+			Return _ConfirmActionCaption
+		End Get
+		Set(value As String)
+			SetNotifying(_ConfirmActionCaption, value, NameOf(ConfirmActionCaption))
+		End Set
+	End Property
+
+	Private _CurrentPosition As TimeSpan
+	''' <summary>
+	''' The play or record position within the segue.
+	''' </summary>
+	Public Property CurrentPosition As TimeSpan
+		Get
+			Return _CurrentPosition
+		End Get
+		Set(value As TimeSpan)
+			SetNotifying(_CurrentPosition, value, NameOf(CurrentPosition))
+		End Set
+	End Property
+
+	''' <summary>
+	''' The length of the segue: the end of its last item.
+	''' </summary>
+	Public ReadOnly Property TotalSegueLength As TimeSpan
+		Get
+			If SegueItems.Count = 0 Then Return TimeSpan.Zero
+			Return SegueItems.Max(Function(i) i.EndTimeInSegue)
+		End Get
+	End Property
+
+	Private _FirstVisibleTime As TimeSpan
+	Public Property FirstVisibleTime As TimeSpan
+		Get
+			Return _FirstVisibleTime
+		End Get
+		Set(value As TimeSpan)
+			SetNotifying(_FirstVisibleTime, value, NameOf(FirstVisibleTime))
+			NotifyPropertyChanged(NameOf(LastVisibleTime))
+		End Set
+	End Property
+
+	Private _VisibleLength As TimeSpan
+	Public Property VisibleLength As TimeSpan
+		Get
+			Return _VisibleLength
+		End Get
+		Set(value As TimeSpan)
+			SetNotifying(_VisibleLength, value, NameOf(VisibleLength))
+			NotifyPropertyChanged(NameOf(LastVisibleTime))
+		End Set
+	End Property
+
+	Public ReadOnly Property LastVisibleTime As TimeSpan
+		Get
+			Return _FirstVisibleTime + _VisibleLength
+		End Get
+	End Property
+
+	''' <summary>
+	''' Shows the range from firstVisibleTime for visibleLength, kept within the segue's length.
+	''' </summary>
+	Private Sub SetViewTiming(totalLength As TimeSpan, firstVisibleTime As TimeSpan, visibleLength As TimeSpan)
+		If visibleLength <= TimeSpan.Zero OrElse visibleLength > totalLength Then visibleLength = totalLength
+		If firstVisibleTime + visibleLength > totalLength Then firstVisibleTime = totalLength - visibleLength
+		If firstVisibleTime < TimeSpan.Zero Then firstVisibleTime = TimeSpan.Zero
+		Me.FirstVisibleTime = firstVisibleTime
+		Me.VisibleLength = visibleLength
+	End Sub
+
+	Public Property MultiStationVtStations As ObjectModel.ObservableCollection(Of MultiStationVtStationItem)
+
+	Private _SelectedMultiStationVtStation As MultiStationVtStationItem
+	Public Property SelectedMultiStationVtStation As MultiStationVtStationItem
+		Get
+			Return _SelectedMultiStationVtStation
+		End Get
+		Set(value As MultiStationVtStationItem)
+			If Not Equals(_SelectedMultiStationVtStation, value) Then
+				_SelectedMultiStationVtStation = value
+				NotifyPropertyChanged(NameOf(SelectedMultiStationVtStation))
+				RaiseEvent SelectedStationChanged(Me, EventArgs.Empty)
+			End If
+		End Set
+	End Property
+
+	''' <summary>
+	''' The next item can be started while playing or recording, before the last item.
+	''' </summary>
+	Public ReadOnly Property CanStartNextItem As Boolean
+		Get
+			Return _CurrentStatus <> StatusEnum.Stopped AndAlso Not _StartNewLinkInProgress AndAlso
+				_QaeCurrentItemSegueItemIndex >= 0 AndAlso _QaeCurrentItemSegueItemIndex < SegueItems.Count - 1
+		End Get
+	End Property
+
+	Private Sub NotifyPropertiesChanged()
+		For Each propertyName In {NameOf(Status), NameOf(IsBusy), NameOf(IsEdited), NameOf(HasEdits), NameOf(IsDeletable), NameOf(CanStartNextItem), NameOf(TotalSegueLength), NameOf(CurrentPosition)}
+			NotifyPropertyChanged(propertyName)
+		Next
+		HelperWpf.RaiseAllDelegateCommandCanExecutes(Me)
+	End Sub
+
+#End Region
+
+#Region "Commands"
+
+	Public ReadOnly Property PlaySegueCommand As New Prism.Commands.DelegateCommand(AddressOf StartPlayback, Function() _CurrentStatus = StatusEnum.Stopped AndAlso Not IsBusy AndAlso SegueItems.Count > 0)
+	Public ReadOnly Property StopSegueCommand As New Prism.Commands.DelegateCommand(AddressOf StopSegueAsyncByUser)
+	Public ReadOnly Property StopSeguePlaybackCommand As New Prism.Commands.DelegateCommand(AddressOf StopPlaybackByUserAsync, Function() _CurrentStatus = StatusEnum.Playing)
+	Public ReadOnly Property StopSegueRecordingCommand As New Prism.Commands.DelegateCommand(AddressOf StopSegueAsyncByUser, Function() _CurrentStatus = StatusEnum.Recording)
+	Public ReadOnly Property StartNewVoiceLinkCommand As New Prism.Commands.DelegateCommand(AddressOf StartNewVoiceLinkAsync, Function() _Log IsNot Nothing AndAlso Not IsBusy)
+	Public ReadOnly Property StartRecordingVoiceLinkCommand As New Prism.Commands.DelegateCommand(AddressOf StartNewVoiceLinkAsync, Function() _Log IsNot Nothing AndAlso Recorder IsNot Nothing AndAlso Not IsBusy)
+	Public ReadOnly Property StartNextItemCommand As New Prism.Commands.DelegateCommand(AddressOf ExecuteSecondaryAction, Function() CanStartNextItem)
+	Public ReadOnly Property SaveSegueCommand As New Prism.Commands.DelegateCommand(AddressOf SaveSegueByUserAsync, Function() IsEdited AndAlso _CurrentStatus = StatusEnum.Stopped)
+	Public ReadOnly Property PrimaryActionCommand As New Prism.Commands.DelegateCommand(AddressOf ExecutePrimaryAction)
+	Public ReadOnly Property SecondaryActionCommand As New Prism.Commands.DelegateCommand(AddressOf ExecuteSecondaryAction)
+	Public ReadOnly Property ConfirmActionCommand As New Prism.Commands.DelegateCommand(AddressOf ConfirmAction)
+	Public ReadOnly Property DeclineActionCommand As New Prism.Commands.DelegateCommand(AddressOf DeclineAction)
+
+	''' <summary>
+	''' The primary button starts playback when stopped and stops the segue otherwise.
+	''' </summary>
+	Private Sub ExecutePrimaryAction()
+		If _CurrentStatus = StatusEnum.Stopped Then
+			If PlaySegueCommand.CanExecute() Then StartPlayback()
+		Else
+			StopSegueAsyncByUser()
+		End If
+	End Sub
+
+	''' <summary>
+	''' Answers the pending question (save the recording...) with yes.
+	''' </summary>
+	Private Sub ConfirmAction()
+		If Not ShowConfirmActions Then Return
+		_ConfirmResult = True
+		_ConfirmResultSemaphore?.Release()
+	End Sub
+
+	''' <summary>
+	''' Answers the pending question with no.
+	''' </summary>
+	Private Sub DeclineAction()
+		If Not ShowConfirmActions Then Return
+		_ConfirmResult = False
+		_ConfirmResultSemaphore?.Release()
+	End Sub
+
+#End Region
+
+#Region "State"
+
+	''' <summary>
+	''' Raised when the user acts in the editor, so the station's log views can keep the segue on view.
+	''' </summary>
+	Public Event UserActive(sender As SegueEditor)
+
+	Private Sub UpdateUserLastActive()
+		RaiseEvent UserActive(Me)
+	End Sub
+
+	''' <summary>
+	''' Back to stopped, with no current, recording or pending item and no open question.
+	''' </summary>
+	Private Sub ClearState()
+		_QaeCurrentItem = Nothing
+		_QaeCurrentItemSegueItemIndex = -1
+		_RecordingSegueItemIndex = -1
+		_StartNextItemRequested = False
+		ShowConfirmActions = False
+		ConfirmActionCaption = ""
+		CurrentPosition = TimeSpan.Zero
+		Status = StatusEnum.Stopped
+		NotifyPropertiesChanged()
+	End Sub
+
+	Private Sub ResetSegueView()
+		ResetSegueView(Nothing)
+	End Sub
+
+	''' <summary>
+	''' Shows the given items, or none, with the whole segue in view.
+	''' </summary>
+	Private Sub ResetSegueView(newSegueItems As IEnumerable(Of SegueEditorItem))
+		Dim items = If(newSegueItems?.ToList(), New List(Of SegueEditorItem))
+		SegueItems.Clear()
+		For Each item In items
+			SegueItems.Add(item)
+		Next
+		SetViewTiming(TotalSegueLength, TimeSpan.Zero, TotalSegueLength)
+		NotifyPropertyChanged(NameOf(TotalSegueLength))
+	End Sub
+
+	''' <summary>
+	''' Playback needs a stopped, idle editor with items and a preview engine.
+	''' </summary>
+	Private Function CanStartPlayback() As Boolean
+		Return _CurrentStatus = StatusEnum.Stopped AndAlso Not IsBusy AndAlso SegueItems.Count > 0 AndAlso _PreviewQae IsNot Nothing
+	End Function
 
 #End Region
 
@@ -33,11 +478,50 @@ Partial Public Class SegueEditor
 
 #End Region
 
-#Region "Private Class Variables"
+#Region "Constructors"
 
 #End Region
 
-#Region "Constructors"
+#Region "IDisposable"
+
+	Private _Disposed As Boolean
+
+	''' <summary>
+	''' Stops listening to the log, the preview engine and the recorder.
+	''' </summary>
+	Public Sub Dispose() Implements IDisposable.Dispose
+		If _Disposed Then Return
+		_Disposed = True
+		_Log = Nothing
+		_PreviewQae = Nothing
+		Recorder = Nothing
+		GC.SuppressFinalize(Me)
+	End Sub
+
+#End Region
+
+#Region "IDropTarget"
+
+	''' <summary>
+	''' A drop is offered only between the two items of a segue in a log: a log item (copied with
+	''' Ctrl, else moved) or a single media item.
+	''' </summary>
+	Public Sub DragOver(dropInfo As IDropInfo) Implements IDropTarget.DragOver
+		If dropInfo Is Nothing Then Return
+		dropInfo.Effects = DragDropEffects.None
+		If dropInfo.Data Is Nothing OrElse _Log Is Nothing OrElse SegueItems.Count <> 2 Then Return
+		Dim targetItem As QaeLogItemViewModel = SegueItems(1).QaeLogItemViewModel
+		If targetItem Is Nothing OrElse targetItem.ItemType = MyriadItemTypes.EndOfTopic Then Return
+
+		Dim draggedLogItem As LogItem = DbCoreUIShared.GetLogItemFromObject(dropInfo.Data)
+		If draggedLogItem IsNot Nothing Then
+			If draggedLogItem.Reference = targetItem.LogItem.Reference Then Return
+			dropInfo.Effects = If((dropInfo.KeyStates And DragDropKeyStates.ControlKey) = DragDropKeyStates.ControlKey, DragDropEffects.Copy, DragDropEffects.Move)
+		ElseIf TypeOf dropInfo.Data Is List(Of MediaItemViewModel) AndAlso CType(dropInfo.Data, List(Of MediaItemViewModel)).Count = 1 Then
+			dropInfo.Effects = DragDropEffects.Copy
+		End If
+		If dropInfo.Effects <> DragDropEffects.None Then dropInfo.DropTargetAdorner = DropTargetAdorners.Insert
+	End Sub
 
 #End Region
 

@@ -21,7 +21,7 @@ Partial Public Class SegueEditor
     ''' While edits are pending, only deletion of a segue item matters, and it offers to abandon
     ''' the edits. Otherwise only inserts are acted on, and Updated does nothing.
     ''' </summary>
-    Private Async Sub _Log_ItemChangedEvent(sender As ILog, e As ILog.LogItemChangedEventArgs)
+    Private Async Sub _Log_ItemChangedEvent(sender As ILog, e As ILog.LogItemChangedEventArgs) Handles _Log.ItemChangedEvent
         If IsEdited Then
             If e.ChangeType = ILog.ItemChangeTypeEnum.Deleted AndAlso SegueItems.Where(Function(l As SegueEditorItem) l.LogItem Is e.Value).Any Then
                 If Await AbandonEditsAsync() Then

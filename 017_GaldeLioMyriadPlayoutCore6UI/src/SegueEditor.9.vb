@@ -72,7 +72,7 @@ Partial Public Class SegueEditor
         'If we are not in remote mode then any user can record VT - though they may still be prevented by other sorts of permission
         If _MyriadDatabase.CurrentUser IsNot Nothing AndAlso Not _MyriadDatabase.CurrentUser.MyriadPermissions.Log.CanRecordVoiceLinks Then
             HelperWpf.TopMostMessageBox.Show(PlayoutStringResources.YouDoNotHavePermissionsToRecordNewVoiceLinksIntoScheduledLogText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
-            MetricsWatcher.TrackEvent("StartNewVoiceLink", GetPropertiesFromPairsArray("failedToRecord", "cantRecordVoiceLinks"), metricsParams)
+            MetricsWatcher.TrackEvent("StartNewVoiceLink", Metrics.GetPropertiesFromPairsArray("failedToRecord", "cantRecordVoiceLinks"), metricsParams)
             Exit Sub
         End If
 
@@ -80,20 +80,20 @@ Partial Public Class SegueEditor
         Dim canEditHourResult = PlayoutCoreShared.CanEditHourResult(_Log, SegueItems(0).LogItem.SequenceBaseDateTimeUtc, True)
         If canEditHourResult <> PlayoutCoreShared.CanEditHourResultEnum.CanEdit Then
             HelperWpf.TopMostMessageBox.Show(PlayoutStringResources.YouCannotRecordNewLinkHereBecauseYouDoNotHavePermissionsToEditThisHourText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
-            MetricsWatcher.TrackEvent("StartNewVoiceLink", GetPropertiesFromPairsArray("failedToRecord", canEditHourResult.ToString), metricsParams)
+            MetricsWatcher.TrackEvent("StartNewVoiceLink", Metrics.GetPropertiesFromPairsArray("failedToRecord", canEditHourResult.ToString), metricsParams)
             Exit Sub
         End If
 
         If SegueItems.Count < 2 Then
             HelperWpf.TopMostMessageBox.Show(PlayoutStringResources.YouCannotRecordNewLinkHereBecauseYouMustRecordBetweenTwoItemsText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
-            MetricsWatcher.TrackEvent("StartNewVoiceLink", GetPropertiesFromPairsArray("failedToRecord", "notEnoughItems"), metricsParams)
+            MetricsWatcher.TrackEvent("StartNewVoiceLink", Metrics.GetPropertiesFromPairsArray("failedToRecord", "notEnoughItems"), metricsParams)
             Exit Sub
         End If
         ' A Reference of 0 means the item has no database row yet; both items must exist
         ' before a link can be placed between them.
         If SegueItems(0).LogItem.Reference = 0 Or SegueItems(1).LogItem.Reference = 0 Then
             HelperWpf.TopMostMessageBox.Show(PlayoutStringResources.YouCannotRecordNewLinkHereBecauseAtLeastOneTheseItemsHasNotBeenCreatedInDatabaseText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
-            MetricsWatcher.TrackEvent("StartNewVoiceLink", GetPropertiesFromPairsArray("failedToRecord", "itemMissingReference"), metricsParams)
+            MetricsWatcher.TrackEvent("StartNewVoiceLink", Metrics.GetPropertiesFromPairsArray("failedToRecord", "itemMissingReference"), metricsParams)
             Exit Sub
         End If
         ' Recording is blocked only when both items are locked; a single locked item is still
@@ -101,7 +101,7 @@ Partial Public Class SegueEditor
         If Not _Log.StationSettings.SegueEditor.AllowInsertVoiceLinksBetweenLockedItems Then
             If SegueItems(0).LogItem.IsLocked AndAlso SegueItems(1).LogItem.IsLocked Then
                 HelperWpf.TopMostMessageBox.Show(PlayoutStringResources.YouCannotRecordNewLinkHereBecauseBothItemsAreLockedText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
-                MetricsWatcher.TrackEvent("StartNewVoiceLink", GetPropertiesFromPairsArray("failedToRecord", "bothItemsLocked"), metricsParams)
+                MetricsWatcher.TrackEvent("StartNewVoiceLink", Metrics.GetPropertiesFromPairsArray("failedToRecord", "bothItemsLocked"), metricsParams)
                 Exit Sub
             End If
         End If

@@ -40,7 +40,7 @@ Partial Public Class SegueEditor
 #Region "QAE event handlers"
 #Region "Preview QAE"
     Private Async Sub _PreviewQae_ModeChangedEvent(sender As QnxtAudioEngine,
-                                                   e As QnxtAudioEngine.ModeChangedEventArgs)
+                                                   e As QnxtAudioEngine.ModeChangedEventArgs) Handles _PreviewQae.ModeChangedEvent
         HelperWpf.RaiseAllDelegateCommandCanExecutes(Me)
         NotifyPropertyChanged("CanStartNextItem")
 
@@ -78,7 +78,7 @@ Partial Public Class SegueEditor
         End Select
     End Sub
 
-    Private Async Sub _QaeCurrentItem_StateChangeEvent(sender As QaeBaseItem, e As QaeBaseItem.StateChangeEventArgs)
+    Private Async Sub _QaeCurrentItem_StateChangeEvent(sender As QaeBaseItem, e As QaeBaseItem.StateChangeEventArgs) Handles _QaeCurrentItem.StateChangeEvent
         ' Every state change is dropped while playback is starting, including position updates
         ' and outro edits.
         If _StartPlaybackInProgress Then

@@ -22,7 +22,7 @@ Partial Public Class SegueEditor
 
 #Region "Recording of voice track"
 
-    Private Async Sub _Recorder_PositionChangedEvent(sender As MediaRecorderAudio, e As AudioRecorderBase.PositionChangedEventArgs)
+    Private Async Sub _Recorder_PositionChangedEvent(sender As MediaRecorderAudio, e As AudioRecorderBase.PositionChangedEventArgs) Handles _Recorder.PositionChangedEvent
         'The recording time includes "pre-roll" (before the point at which recording was started, typically the end of the previous item)
         If Not _StartNewLinkInProgress AndAlso sender.Status <> MediaRecorderAudio.StatusEnum.Idle AndAlso Status <> StatusEnum.Idle AndAlso _RecordingSegueItemIndex >= 0 Then
             Try

@@ -14,6 +14,8 @@ Public Enum NormaliseModeEnum
     ' Members the callers use, numbered on from the ones above.
     DatabaseLevels = 2
     Off = 3
+    ''' <summary>The level is applied as a fixed gain, with no normalisation to a measured level.</summary>
+    <Description("Gain")> Gain = 4
 
     ' Names callers give the members above.
     <Description("No normalisation")> <EnumOrder(Order:=0)> None = Disabled

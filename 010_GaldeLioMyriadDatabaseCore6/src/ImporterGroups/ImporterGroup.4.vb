@@ -30,7 +30,7 @@ Partial Public Class ImporterGroup
     ''' Processing errors are caught and logged here because an Async Sub event handler has no
     ''' caller to pass an exception to.
     ''' </summary>
-    Private Async Sub _source_GotNewFilesCompleted(sender As Object, e As ImporterNewFilesEventArgs)
+    Private Async Sub _source_GotNewFilesCompleted(sender As Object, e As ImporterNewFilesEventArgs) Handles _Source.GotNewFilesCompleted
 
         ___BRDebug.EnterMethod($"File count: {e.Files.Count}")
         If e.Files.Any = True Then

@@ -18,7 +18,7 @@ Namespace MediaImportWizard
 
                 Dim sw As Stopwatch = Stopwatch.StartNew()
 
-                Dim tcr As Common6.IntegerResult = Await Task.Run(Function() ViewModel.Importer.ImportAsync())
+                Dim tcr As Common6.IntegerResult = Await RunImportAsync()
 
                 sw.Stop()
 
@@ -93,7 +93,7 @@ Namespace MediaImportWizard
             Await Task.CompletedTask
         End Function
 
-        Private Async Sub MediaImportWizardWindow_Closing(sender As Object, e As CancelEventArgs)
+        Private Async Sub MediaImportWizardWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
 
             ' Closing is refused while an import, preview rebuild or file load is running.
             If IsBusy Then

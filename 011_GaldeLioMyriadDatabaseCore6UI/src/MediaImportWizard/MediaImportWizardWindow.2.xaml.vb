@@ -10,23 +10,10 @@ Namespace MediaImportWizard
     Partial Public Class MediaImportWizardWindow
         Inherits System.Windows.Window
 
-        Private ReadOnly _WindowMetrics As WindowWatcher
 
-        Private _HelpCommand As DelegateCommand
 
-        Friend WithEvents ThisWindow As MediaImportWizardWindow
-        Friend WithEvents SidePanel As System.Windows.Controls.Border
-        Friend WithEvents HeaderPanel As System.Windows.Controls.Border
-        Friend WithEvents ButtonsPanel As System.Windows.Controls.Border
-        Friend WithEvents HelpButton As System.Windows.Controls.Button
-        Friend WithEvents CancelButton As System.Windows.Controls.Button
-        Friend WithEvents FinishButton As System.Windows.Controls.Button
-        Friend WithEvents NextButton As System.Windows.Controls.Button
 
-        Private WithEvents _ViewModel As MediaImporterViewModel
 
-        Friend WithEvents Separator1Combo As Telerik.Windows.Controls.RadComboBox
-        Friend WithEvents Separator2Combo As Telerik.Windows.Controls.RadComboBox
 
         ''' <summary>
         ''' Sends one "ImportWizardCompleted" event. Only items whose MediaFilePathIsOk is set are

@@ -14,11 +14,6 @@ Partial Public Class MediaImportWizardWindow
     Inherits System.Windows.Window
     Implements INotifyPropertyChanged
 
-    Friend WithEvents BackButton As System.Windows.Controls.Button
-    Friend WithEvents PromoOnlyButton As Telerik.Windows.Controls.RadSplitButton
-    Friend WithEvents LoadListHelpHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents SummaryListView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents ImportResultPage As System.Windows.Controls.Border
 
     Private Class WizardNavigationArgs
         Public Property DestinationPage As MediaImportWizardPageEnum

@@ -239,6 +239,38 @@ Partial Public Class MediaImportWizardWindow
         Return valueToReturn
     End Function
 
+    ''' <summary>
+    ''' Sets the buttons for the page just entered and starts its work: the summary is built on
+    ''' the way forward into the summary page, and the import runs on the importing page, which
+    ''' then moves on to the results page by itself.
+    ''' </summary>
+    Private Async Function OnEnteredPageAsync(args As WizardNavigationArgs) As Task
+        BackIsVisible = args.DestinationPage <> MediaImportWizardPageEnum.EntryPage AndAlso args.DestinationPage <> MediaImportWizardPageEnum.ImportResultsPage
+        BackIsEnabled = BackIsVisible
+        NextIsVisible = args.DestinationPage <> MediaImportWizardPageEnum.ImportResultsPage
+        CancelIsVisible = NextIsVisible
+        FinishIsVisible = Not NextIsVisible
+        NextIsEnabled = args.DestinationPage <> MediaImportWizardPageEnum.ImportMediaFilesPage OrElse ViewModel.ImportItems.HasItems
+        IsSidePanelVisible = args.DestinationPage = MediaImportWizardPageEnum.EntryPage
+
+        Select Case args.DestinationPage
+            Case MediaImportWizardPageEnum.SummaryPage
+                If args.IsForward Then Await RebuildPreviewAsync()
+            Case MediaImportWizardPageEnum.ImportingPage
+                BackIsEnabled = False
+                NextIsEnabled = False
+                Await DoImportAsync()
+                ' A stopped import has already been taken to the results page by CancelImporting.
+                If _ImportCancelled Then Return
+                Dim leavingPage = CurrentPage
+                CurrentPage = Pages.FirstOrDefault(Function(p) p.PageType = MediaImportWizardPageEnum.ImportResultsPage)
+                UpdatePageStatuses(leavingPage, CurrentPage, True)
+                Await OnEnteredPageAsync(New WizardNavigationArgs With {.DestinationPage = MediaImportWizardPageEnum.ImportResultsPage, .IsForward = True})
+            Case MediaImportWizardPageEnum.ImportResultsPage
+                _ImportComplete = True
+        End Select
+    End Function
+
     Private Async Sub NextButton_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles NextButton.Click
 
         Dim args As New WizardNavigationArgs With {.IsForward = True}

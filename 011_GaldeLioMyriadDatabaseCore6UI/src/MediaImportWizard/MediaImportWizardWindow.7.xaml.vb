@@ -15,7 +15,7 @@ Namespace MediaImportWizard
   ''' </summary>
   Partial Public Class MediaImportWizardWindow : Inherits Window
 
-    Private Async Function DoImportAsync() As Task(Of IntegerResult)
+    Private Async Function RunImportAsync() As Task(Of IntegerResult)
       ' ToList passes a new list of the queued items, so later changes to ImportItems do not alter
       ' this run.
       Dim result = Await ViewModel.Importer.RunImportAsync(ViewModel.Importer.ImportItems.ToList, False)

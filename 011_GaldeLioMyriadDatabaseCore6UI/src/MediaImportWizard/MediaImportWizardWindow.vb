@@ -10,7 +10,7 @@ Imports System.Windows.Controls
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.MediaImportWizard
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports ___BRGeneral = GaldeLio.Common6.General
+Imports ___BRGeneral = GaldeLio.Common6.___BRGeneral
 #If iLiveMusicServices = 1 Then
 Imports GaldeLio.IlmClient
 #End If
@@ -159,7 +159,7 @@ Partial Public Class MediaImportWizardWindow
             firstPage = MediaImportWizardPageEnum.EntryPage
         End If
         ' FirstOrDefault leaves CurrentPage as Nothing if no page carries this enum value.
-        CurrentPage = Pages.Where(Function(p) p.PageEnum = firstPage).FirstOrDefault
+        CurrentPage = Pages.Where(Function(p) p.PageType = firstPage).FirstOrDefault
         ' Treated as a forward move into firstPage so the page's entry handling also runs for the
         ' opening page.
         Dim NavArgs = New WizardNavigationArgs With {.DestinationPage = firstPage, .IsForward = True}
@@ -477,7 +477,7 @@ Partial Public Class MediaImportWizardWindow
     Private _SaveListCommand As New ___BRPrism.Commands.DelegateCommand(AddressOf SaveList, AddressOf CanSaveList)
 
     Private _IsLoadingList As Boolean
-    Private _LoadingListCts As Threading.CancellationTokenSource
+    Private _LoadingListCts As System.Threading.CancellationTokenSource
 
     Private _LoadListCommand As New ___BRPrism.Commands.DelegateCommand(AddressOf LoadListAsync, AddressOf CanLoadList)
 
@@ -524,31 +524,6 @@ Partial Public Class MediaImportWizardWindow
 
 #Region "Controls - Note: placed here to aid with intellisense stability"
 
-    Friend WithEvents ThisWindow As MediaImportWizardWindow
-    Friend WithEvents SidePanel As Border
-    Friend WithEvents HeaderPanel As Border
-    Friend WithEvents ButtonsPanel As Border
-    Friend WithEvents HelpButton As Button
-    Friend WithEvents CancelButton As Button
-    Friend WithEvents FinishButton As Button
-    Friend WithEvents NextButton As Button
-    Friend WithEvents BackButton As Button
-    Friend WithEvents EntryPage As Border
-    Friend WithEvents ImportMediaFilesPage As Border
-    Friend WithEvents ILikeMusicDropDownButton As Telerik.Windows.Controls.RadSplitButton
-    Friend WithEvents PromoOnlyButton As Telerik.Windows.Controls.RadSplitButton
-    Friend WithEvents LoadOtherDatabaseMenu As Telerik.Windows.Controls.RadContextMenu
-    Friend WithEvents FilesListView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents LoadListHelpHyperlink As System.Windows.Documents.Hyperlink
-    Friend WithEvents Separator1Combo As Telerik.Windows.Controls.RadComboBox
-    Friend WithEvents Separator2Combo As Telerik.Windows.Controls.RadComboBox
-    Friend WithEvents AudioOptionsPage As Border
-    Friend WithEvents MediaDestinationPage As Border
-    Friend WithEvents FindDuplicatesPage As Border
-    Friend WithEvents SummaryPage As Border
-    Friend WithEvents SummaryListView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents ImportingPage As Border
-    Friend WithEvents ImportResultPage As Border
 
 #End Region
 

@@ -11,21 +11,9 @@ Partial Public Class MediaImportWizardWindow
     Implements INotifyPropertyChanged
 
 #Region "Variables"
-    Private _TempFiles As List(Of String)
-    Private _ImportComplete As Boolean
 #End Region
 
 #Region "Controls"
-    Friend WithEvents EntryPage As System.Windows.Controls.Border
-    Friend WithEvents ImportMediaFilesPage As System.Windows.Controls.Border
-    Friend WithEvents ILikeMusicDropDownButton As Telerik.Windows.Controls.RadSplitButton
-    Friend WithEvents LoadOtherDatabaseMenu As Telerik.Windows.Controls.RadContextMenu
-    Friend WithEvents FilesListView As Telerik.Windows.Controls.RadGridView
-    Friend WithEvents AudioOptionsPage As System.Windows.Controls.Border
-    Friend WithEvents MediaDestinationPage As System.Windows.Controls.Border
-    Friend WithEvents FindDuplicatesPage As System.Windows.Controls.Border
-    Friend WithEvents SummaryPage As System.Windows.Controls.Border
-    Friend WithEvents ImportingPage As System.Windows.Controls.Border
 #End Region
 
 #Region "Commands"
@@ -44,7 +32,6 @@ Partial Public Class MediaImportWizardWindow
         End Try
     End Sub
 
-    Private _SaveReportCommand As DelegateCommand
     Public ReadOnly Property SaveReportCommand As DelegateCommand
         Get
             Return _SaveReportCommand
@@ -94,7 +81,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "ShowAudioBrowser"
-    Private _ShowAudioBrowserCommand As DelegateCommand
     Public ReadOnly Property ShowAudioBrowserCommand As DelegateCommand
         Get
             Return _ShowAudioBrowserCommand
@@ -117,7 +103,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "SelectAudioFormatCommand"
-    Private _SelectAudioFormatCommand As DelegateCommand
     Public ReadOnly Property SelectAudioFormatCommand As DelegateCommand
         Get
             Return _SelectAudioFormatCommand
@@ -137,7 +122,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "ViewParseErrors"
-    Private _ViewParseErrorsCommand As DelegateCommand(Of MediaImportItemViewModel)
     Public ReadOnly Property ViewParseErrorsCommand As DelegateCommand(Of MediaImportItemViewModel)
         Get
             Return _ViewParseErrorsCommand
@@ -160,7 +144,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "SaveListCommand"
-    Private _SaveListCommand As DelegateCommand
     Public ReadOnly Property SaveListCommand As DelegateCommand
         Get
             Return _SaveListCommand
@@ -214,8 +197,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "LoadListCommand"
-    Private _IsLoadingList As Boolean
-    Private _LoadingListCts As System.Threading.CancellationTokenSource
     Public Property IsLoadingList As Boolean
         Get
             Return _IsLoadingList
@@ -230,7 +211,6 @@ Partial Public Class MediaImportWizardWindow
         End Set
     End Property
 
-    Private _LoadListCommand As DelegateCommand
     Public ReadOnly Property LoadListCommand As DelegateCommand
         Get
             Return _LoadListCommand
@@ -243,7 +223,6 @@ Partial Public Class MediaImportWizardWindow
         Return True
     End Function
 
-    Private _CancelLoadListCommand As DelegateCommand
     Public ReadOnly Property CancelLoadListCommand As DelegateCommand
         Get
             Return _CancelLoadListCommand
@@ -267,7 +246,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "RemoveFilesCommand"
-    Private _RemoveFilesCommand As DelegateCommand
     Public ReadOnly Property RemoveFilesCommand As DelegateCommand
         Get
             Return _RemoveFilesCommand
@@ -304,7 +282,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "AddFolderCommand"
-    Private _AddFolderCommand As DelegateCommand
     Public ReadOnly Property AddFolderCommand As DelegateCommand
         Get
             Return _AddFolderCommand
@@ -318,7 +295,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "AddFilesCommand"
-    Private _AddFilesCommand As DelegateCommand
     Public ReadOnly Property AddFilesCommand As DelegateCommand
         Get
             Return _AddFilesCommand
@@ -339,7 +315,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "AddFromIlmByIdCommand"
-    Private _AddFromIlmByIdCommand As DelegateCommand
     Public ReadOnly Property AddFromIlmByIdCommand As DelegateCommand
         Get
             Return _AddFromIlmByIdCommand
@@ -347,14 +322,12 @@ Partial Public Class MediaImportWizardWindow
     End Property
 #End Region
 
-    Private _SearchIlmCommand As DelegateCommand
     Public ReadOnly Property SearchIlmCommand As DelegateCommand
         Get
             Return _SearchIlmCommand
         End Get
     End Property
 
-    Private _SearchPromoOnlyCommand As DelegateCommand
     Public ReadOnly Property SearchPromoOnlyCommand As DelegateCommand
         Get
             Return _SearchPromoOnlyCommand
@@ -388,7 +361,6 @@ Partial Public Class MediaImportWizardWindow
         End Get
     End Property
 
-    Private _DuplicatesVisible As Boolean
 
     Public Property DuplicatesVisible As Boolean
         Get
@@ -402,7 +374,6 @@ Partial Public Class MediaImportWizardWindow
         End Set
     End Property
 
-    Private _IsScanningForDuplicates As Boolean
     Public Property IsScanningForDuplicates As Boolean
         Get
             Return _IsScanningForDuplicates
@@ -417,7 +388,6 @@ Partial Public Class MediaImportWizardWindow
         End Set
     End Property
 
-    Private _OtherAudioOptionsText As String
     Public Property OtherAudioOptionsText As String
         Get
             Return _OtherAudioOptionsText
@@ -436,11 +406,10 @@ Partial Public Class MediaImportWizardWindow
         Get
             If MyriadDatabase Is Nothing Then Return False
             ' Returns False until a database is available.
-            Return MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = Settings.Database.MediaBaseSettings.DatabasePlayoutModeEnum.ExternalPlayout
+            Return MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = MyriadCore6.DatabasePlayoutModeEnum.External
         End Get
     End Property
 
-    Private _IsBusy As Boolean
     Property IsBusy As Boolean
         Get
             Return _IsBusy
@@ -496,7 +465,7 @@ Partial Public Class MediaImportWizardWindow
     Private Sub ShowPageStatus(type As MediaImportWizardPageEnum, show As Boolean)
         ' An unknown page type leaves all pages unchanged.
         Dim Page = (From X In Pages
-                    Where X.Type = type).FirstOrDefault
+                    Where X.PageType = type).FirstOrDefault
         If Page IsNot Nothing Then Page.IsVisibleInSidePanel = show
     End Sub
 
@@ -507,7 +476,6 @@ Partial Public Class MediaImportWizardWindow
 
 #Region "Commands"
 #Region "ReadFromRcsSelectorDatabaseCommand"
-    Private _ReadFromRcsSelectorDatabaseCommand As DelegateCommand
     Public ReadOnly Property ReadFromRcsSelectorDatabaseCommand As DelegateCommand
         Get
             Return _ReadFromRcsSelectorDatabaseCommand
@@ -525,7 +493,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "ReadFromMusic1DatabaseCommand"
-    Private _ReadFromMusic1DatabaseCommand As DelegateCommand
     Public ReadOnly Property ReadFromMusic1DatabaseCommand As DelegateCommand
         Get
             Return _ReadFromMusic1DatabaseCommand
@@ -541,7 +508,6 @@ Partial Public Class MediaImportWizardWindow
 #End Region
 
 #Region "ReadFromIxdeLinDatabaseCommand"
-    Private _ReadFromIxdeLinDatabaseCommand As DelegateCommand
     Public ReadOnly Property ReadFromIxdeLinDatabaseCommand As DelegateCommand
         Get
             Return _ReadFromIxdeLinDatabaseCommand
@@ -566,7 +532,6 @@ Partial Public Class MediaImportWizardWindow
         ImportResult = False
     End Sub
 
-    Private _ImportResult As Boolean
     Public Property ImportResult As Boolean
         Get
             Return _ImportResult

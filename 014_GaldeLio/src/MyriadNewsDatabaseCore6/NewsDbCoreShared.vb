@@ -105,6 +105,14 @@ Partial Public Class NewsDbCoreShared
         HtmlHelper.InitialiseViaDispatcher()
     End Sub
 
+    ''' <summary>
+    ''' The folder of the profile's local files that holds the CMS publishing helpers
+    ''' (News\CMSApp\MyriadNewsPost<Name>.exe).
+    ''' </summary>
+    Public Shared Function GetLocalNewsCMSAppPath(profileName As String) As String
+        Return IO.Path.Combine(MyriadMediaEngineCore6.MediaEngCoreShared.GetMyriadLocalFilesDirectory(profileName, MyriadMediaEngineCore6.MediaEngCoreShared.MyriadVersionEnum.Six), "News", "CMSApp")
+    End Function
+
 End Class
 
 End Namespace

@@ -340,5 +340,250 @@ Partial Public Class ReplicateMediaWindow
     ''' Contains the search preferences that are saved after each search.
     ''' </summary>
     Private _RemoteSearchParams As SearchMediaParams
+
+#Region "Remote information"
+
+    Public Property AllStationInfos As List(Of StationInfo)
+
+    Public Property RemoteDatabaseDescription As DatabaseDescription
+        Get
+            Return _RemoteDatabaseDescription
+        End Get
+        Set(value As DatabaseDescription)
+            _RemoteDatabaseDescription = value
+            NotifyPropertyChanged(NameOf(RemoteDatabaseDescription))
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The remote station whose media and attributes are read. Setting it reloads the remote
+    ''' attribute list.
+    ''' </summary>
+    Public Property RemoteStationId As Integer
+        Get
+            Return _RemoteStationId
+        End Get
+        Set(value As Integer)
+            _RemoteStationId = value
+            NotifyPropertyChanged(NameOf(RemoteStationId))
+            NotifyPropertyChanged(NameOf(RemoteAttributes))
+            NotifyPropertyChanged(NameOf(LocalAttributes))
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The attributes of the remote station, offered for mappings.
+    ''' </summary>
+    Public ReadOnly Property RemoteAttributes As List(Of StationAttribute)
+        Get
+            Return _RemoteDatabaseWrapper?.GetAllStationAttributes(_RemoteStationId, True)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The attributes of the local station, offered for mappings and for attributes given to every
+    ''' replicated item.
+    ''' </summary>
+    Public ReadOnly Property LocalAttributes As List(Of StationAttribute)
+        Get
+            Return _MyriadDatabase?.GetAllStationAttributes(_AttributeStationId, True)
+        End Get
+    End Property
+
+    Public Property SelectedRemoteAttribute As StationAttribute
+    Public Property SelectedLocalAttribute As StationAttribute
+
+#End Region
+
+#Region "Media ids"
+
+    ''' <summary>
+    ''' Gives each listed item the local media id its matching mode finds: the remote item's own id,
+    ''' the local item with the same external reference or unique id, or else the first free id of
+    ''' its type. The local items are then rebuilt with these ids.
+    ''' </summary>
+    Private Async Sub UpdateMediaIdsAsync()
+        If _MyriadDatabase Is Nothing OrElse Not HasItems(MediaItems) Then Return
+        IsBusy = True
+        Try
+            For Each item In MediaItems.ToList()
+                Dim remoteItem = item.RemoteItem?.MediaItem
+                If remoteItem Is Nothing Then Continue For
+                Dim localMediaId As Integer = 0
+                Select Case MediaIdMatching
+                    Case MediaIdMatchingModeEnum.ByMediaId
+                        localMediaId = remoteItem.MediaId
+                    Case MediaIdMatchingModeEnum.ByExtReference
+                        localMediaId = Await _MyriadDatabase.Media.FindMediaIdByExternalReferenceAsync(remoteItem.ExternalReference, True)
+                    Case MediaIdMatchingModeEnum.ByGuid
+                        Dim guidResult = Await _MyriadDatabase.Media.FindMediaIdByGuidAsync(remoteItem.Guid)
+                        If guidResult IsNot Nothing AndAlso Not guidResult.FailOrExceptionMessage() > "" Then localMediaId = guidResult.Result
+                End Select
+                If localMediaId <= 0 Then localMediaId = _MyriadDatabase.Media.FindFirstAvailableIdByItemType(CType(remoteItem.ItemType, MyriadCore6.MyriadItemTypes), False, False, True)
+                item.LocalMediaId = localMediaId
+            Next
+            UpdateLocalMediaItems()
+        Catch ex As Exception
+            ReportError(My.Resources.PlayoutStringResources.MatchByMediaIdText, ex, False)
+        Finally
+            IsBusy = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Lists the item selected in the remote database's media library, opened over this window.
+    ''' </summary>
+    Private Sub AddRemoteMediaItems()
+        Dim library As New MediaLibraryView With {.StationId = _RemoteStationId, .AttributesStationId = _RemoteStationId}
+        library.MyriadDatabaseBasic = _RemoteDatabaseWrapper
+        Dim addButton As New Button With {.Content = My.Resources.GeneralResources.AddText, .IsDefault = True, .MinWidth = 80, .Margin = New Thickness(5)}
+        Dim panel As New DockPanel
+        DockPanel.SetDock(addButton, Dock.Bottom)
+        addButton.HorizontalAlignment = HorizontalAlignment.Right
+        panel.Children.Add(addButton)
+        panel.Children.Add(library)
+        Dim libraryWindow As New Window With {.Owner = Me, .Title = WindowTitle, .Content = panel, .Width = 900, .Height = 600, .WindowStartupLocation = WindowStartupLocation.CenterOwner}
+        AddHandler addButton.Click, Sub() libraryWindow.DialogResult = True
+        If libraryWindow.ShowDialog() <> True Then Return
+        Dim selectedItem = library.ViewModel?.FilteredDisplayItems?.SelectedItem
+        If selectedItem Is Nothing OrElse MediaItems.Any(Function(i) If(i.RemoteItem?.MediaItem?.MediaId, 0) = selectedItem.MediaItem.MediaId) Then Return
+        MediaItems.Add(New ReplicateMediaItemInfo With {.RemoteItem = selectedItem})
+        UpdateMediaIdsCommand.Execute()
+    End Sub
+
+#End Region
+
+#Region "Mappings and attributes"
+
+    Public ReadOnly Property AddMappingCommand As DelegateCommand
+        Get
+            Return _AddMappingCommand
+        End Get
+    End Property
+
+    Public ReadOnly Property RemoveMappingsCommand As DelegateCommand(Of IEnumerable(Of Object))
+        Get
+            Return _RemoveMappingsCommand
+        End Get
+    End Property
+
+    Public ReadOnly Property AddAttributeCommand As DelegateCommand
+        Get
+            Return _AddAttributeCommand
+        End Get
+    End Property
+
+    Public ReadOnly Property RemoveAttributesCommand As DelegateCommand(Of IEnumerable(Of Object))
+        Get
+            Return _RemoveAttributesCommand
+        End Get
+    End Property
+
+    Public ReadOnly Property SaveAttributesCommand As DelegateCommand
+        Get
+            Return _SaveAttributesCommand
+        End Get
+    End Property
+
+    Private Function CanExecuteLocalCommand() As Boolean
+        Return _MyriadDatabase IsNot Nothing AndAlso Not IsBusy
+    End Function
+
+    ''' <summary>
+    ''' Maps each remote attribute without a mapping to the local attribute of the same item type,
+    ''' attribute type and description.
+    ''' </summary>
+    Private Sub AutoDetectMappings()
+        Dim remoteList = RemoteAttributes
+        Dim localList = LocalAttributes
+        If remoteList Is Nothing OrElse localList Is Nothing Then Return
+        For Each remoteAttribute In remoteList
+            If MatchedAttributes.Any(Function(m) m.RemoteAttribute IsNot Nothing AndAlso m.RemoteAttribute.ItemType = remoteAttribute.ItemType AndAlso
+                                         m.RemoteAttribute.AttributeType = remoteAttribute.AttributeType AndAlso m.RemoteAttribute.AttributeNumber = remoteAttribute.AttributeNumber) Then Continue For
+            Dim localAttribute = localList.FirstOrDefault(Function(l) l.ItemType = remoteAttribute.ItemType AndAlso l.AttributeType = remoteAttribute.AttributeType AndAlso
+                                                              String.Equals(l.Description, remoteAttribute.Description, StringComparison.OrdinalIgnoreCase))
+            If localAttribute IsNot Nothing Then MatchedAttributes.Add(New MatchedAttribute With {.RemoteAttribute = remoteAttribute, .LocalAttribute = localAttribute})
+        Next
+        UpdateLocalMediaItems()
+    End Sub
+
+    ''' <summary>
+    ''' Maps the selected remote attribute to the selected local attribute.
+    ''' </summary>
+    Private Sub AddMapping()
+        If SelectedRemoteAttribute Is Nothing OrElse SelectedLocalAttribute Is Nothing Then Return
+        MatchedAttributes.Add(New MatchedAttribute With {.RemoteAttribute = SelectedRemoteAttribute, .LocalAttribute = SelectedLocalAttribute})
+        UpdateLocalMediaItems()
+    End Sub
+
+    Private Sub RemoveMappings(items As IEnumerable(Of Object))
+        If items Is Nothing Then Return
+        For Each mapping In items.OfType(Of MatchedAttribute)().ToList()
+            MatchedAttributes.Remove(mapping)
+        Next
+        UpdateLocalMediaItems()
+    End Sub
+
+    ''' <summary>
+    ''' The selected local attribute is given to every replicated item.
+    ''' </summary>
+    Private Sub AddAttribute()
+        If SelectedLocalAttribute Is Nothing OrElse NewAttributes.Contains(SelectedLocalAttribute) Then Return
+        NewAttributes.Add(SelectedLocalAttribute)
+        SaveAttributesCommand.RaiseCanExecuteChanged()
+        UpdateLocalMediaItems()
+    End Sub
+
+    Private Sub RemoveAttributes(items As IEnumerable(Of Object))
+        If items Is Nothing Then Return
+        For Each attribute In items.OfType(Of StationAttribute)().ToList()
+            NewAttributes.Remove(attribute)
+        Next
+        SaveAttributesCommand.RaiseCanExecuteChanged()
+        UpdateLocalMediaItems()
+    End Sub
+
+    Private Function CanSaveMappings() As Boolean
+        Return RemotePlayoutServerDetails IsNot Nothing AndAlso _MyriadDatabase IsNot Nothing AndAlso Not IsBusy
+    End Function
+
+    Private Function CanSaveAttributes() As Boolean
+        Return RemotePlayoutServerDetails IsNot Nothing AndAlso _MyriadDatabase IsNot Nothing AndAlso Not IsBusy
+    End Function
+
+    ''' <summary>
+    ''' Stores the mappings in the remote database connection's settings.
+    ''' </summary>
+    Private Async Sub SaveMappingsAsync()
+        RemotePlayoutServerDetails.MatchedAttributes = MatchedAttributes.Where(Function(m) m.RemoteAttribute IsNot Nothing AndAlso m.LocalAttribute IsNot Nothing).
+            Select(Function(m) New RemoteDatabaseSettings.MatchedAttribute With {
+                       .RemoteAttr = New RemoteDatabaseSettings.MatchedAttributeItem(m.RemoteAttribute),
+                       .LocalAttr = New RemoteDatabaseSettings.MatchedAttributeItem(m.LocalAttribute)}).ToList()
+        Await WriteRemotePlayoutServerDetailsAsync()
+    End Sub
+
+    ''' <summary>
+    ''' Stores the attributes given to every replicated item in the connection's settings.
+    ''' </summary>
+    Private Async Sub SaveAttributesAsync()
+        RemotePlayoutServerDetails.NewAttributes = NewAttributes.Select(Function(a) New SimpleItemAttributeWithItemType With {
+                                                                            .ItemType = a.ItemType, .AttributeType = a.AttributeType, .AttributeNumber = a.AttributeNumber}).ToList()
+        Await WriteRemotePlayoutServerDetailsAsync()
+    End Sub
+
+    Private Async Function WriteRemotePlayoutServerDetailsAsync() As Task
+        IsBusy = True
+        Try
+            Dim writeResult = Await _MyriadDatabase.WriteDatabaseConnectionAsync(Of RemoteDatabaseSettings)(RemotePlayoutServerDetails)
+            If writeResult?.FailOrExceptionMessage() > "" Then
+                MessageBox.Show(writeResult.FailOrExceptionMessage(), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            End If
+        Finally
+            IsBusy = False
+        End Try
+    End Function
+
+#End Region
+
 End Class
 End Namespace

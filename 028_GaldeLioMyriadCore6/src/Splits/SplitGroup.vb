@@ -12,6 +12,12 @@ Namespace Splits
 
         Public Property GroupId As Integer
         Public Property GroupTitle As String = ""
+        ''' <summary>The name a clock's split item gives the group (its ItemKey): the title.</summary>
+        Public ReadOnly Property GroupName As String
+            Get
+                Return GroupTitle
+            End Get
+        End Property
         Public Property IsSweeper As Boolean = False
         Public Property MediaId As Integer = 0
         ''' <summary>

@@ -60,4 +60,27 @@ Public Class DatabaseMethodsTests
         Assert.Equal("", DatabaseMethods.ReadSettingFromDataTable(table, "Count", "none", "NoSuchColumn"))
     End Sub
 
+    ' A reader row of the kinds the log readers take: numbers, an enum stored as its number,
+    ' a date, a NULL and a Single read as Double.
+    <Fact>
+    Public Sub SafeItemWithoutDefaultReadsTheColumnAsTOrGivesTsDefault()
+        Dim table As New DataTable()
+        table.Columns.Add("MediaId", GetType(Integer))
+        table.Columns.Add("ItemStatus", GetType(Short))
+        table.Columns.Add("PlayedDateUtc", GetType(Date))
+        table.Columns.Add("ItemTitle", GetType(String))
+        table.Columns.Add("Information1", GetType(Single))
+        table.Rows.Add(17, CShort(2), New Date(2024, 5, 1), DBNull.Value, 1.5F)
+        Using reader = table.CreateDataReader()
+            Assert.True(reader.Read())
+            Assert.Equal(17, reader.SafeItem(Of Integer)("MediaId"))
+            Assert.Equal(DayOfWeek.Tuesday, reader.SafeItem(Of DayOfWeek)("ItemStatus"))
+            Assert.Equal(New Date(2024, 5, 1), reader.SafeItem(Of Date)("PlayedDateUtc"))
+            Assert.Equal(1.5, reader.SafeItem(Of Double)("Information1"))
+            Assert.Null(reader.SafeItem(Of String)("ItemTitle"))
+            Assert.Equal(Date.MinValue, reader.SafeItem(Of Date)("NoSuchColumn"))
+            Assert.Equal(0, reader.SafeItem(Of Integer)("ItemTitle"))
+        End Using
+    End Sub
+
 End Class

@@ -55,7 +55,7 @@ Partial Public Class NewsDatabase
             ___BRDebug.ExitMethod2(DebugMode.Database, "Invalid location id")
             Return New BooleanResult(False, "Invalid Location ID")
         End If
-        Dim location = DatabaseSettings.SendToLocations.Where(Function(x) x.LocationId = sendToLocationId).FirstOrDefault
+        Dim location = DatabaseSettings.SendToLocations.Where(Function(x) x.ID = sendToLocationId).FirstOrDefault
         If location Is Nothing Then
             ___BRDebug.ExitMethod2(DebugMode.Database, "send to location not found")
             Return New BooleanResult(False, "Send To location not found")
@@ -156,7 +156,7 @@ Partial Public Class NewsDatabase
 
     Public Async Function ReadSendToLocationImageAsync(sendToLocationId As Integer) As Task(Of ObjectResult(Of Byte())) Implements MyriadDatabaseCore6.News.Database.INewsDatabase.ReadSendToLocationImageAsync
         ' A missing location list gives the same "not found" result as an unknown id.
-        Dim location = DatabaseSettings.SendToLocations?.Where(Function(x) x.LocationId = sendToLocationId).FirstOrDefault
+        Dim location = DatabaseSettings.SendToLocations?.Where(Function(x) x.ID = sendToLocationId).FirstOrDefault
         If location Is Nothing Then
             Await Task.CompletedTask
             Return New ObjectResult(Of Byte())("Send To Location could not be found", Nothing)

@@ -24,7 +24,7 @@ Partial Public Class NewsDatabase
     ''' <summary>
     ''' Settings kept under "Settings." and their property name; the lists have tables of their own.
     ''' </summary>
-    Private Const SETTING_PREFIX As String = "Settings."
+    Friend Const SETTING_PREFIX As String = "Settings."
 
     Public Sub New(currentUser As MyriadUser, fileLocations As SharedSettings.FileLocationsClass)
         _CurrentUser = currentUser
@@ -229,7 +229,7 @@ Partial Public Class NewsDatabase
     ''' <summary>
     ''' The settings' own values: every public read-write property of a plain type, and the fonts.
     ''' </summary>
-    Private Shared Function SettingProperties() As IEnumerable(Of Reflection.PropertyInfo)
+    Friend Shared Function SettingProperties() As IEnumerable(Of Reflection.PropertyInfo)
         Return GetType(NewsDatabaseSettings).GetProperties(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).
             Where(Function(p) p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters.Length = 0 AndAlso
                       (p.PropertyType.IsPrimitive OrElse p.PropertyType.IsEnum OrElse p.PropertyType Is GetType(String) OrElse

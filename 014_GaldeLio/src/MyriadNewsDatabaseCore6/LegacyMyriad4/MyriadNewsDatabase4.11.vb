@@ -9,7 +9,7 @@ Partial Public Class MyriadNewsDatabase4
     ''' Saves the whole tree, then deletes unused categories missing from it; errors come back as a
     ''' failed result, not an exception.
     ''' </summary>
-    Public Async Function WriteStoryCategoriesAsync(categories As List(Of Category)) As Task(Of BooleanResult)
+    Public Async Function WriteStoryCategoriesAsync(categories As List(Of Category)) As Task(Of BooleanResult) Implements INewsDatabase.WriteStoryCategoriesAsync
 
         ' Rejecting an empty list also keeps categoryIDs non-empty, so the prune below never
         ' builds "NOT IN ()", which SQL Server rejects.

@@ -15,7 +15,7 @@ Partial Public Class MyriadNewsDatabase4
     ''' rest updated, then any row whose ID is missing from the list is deleted. There is no
     ''' transaction, so a failure part-way leaves earlier inserts and updates in place.
     ''' </summary>
-    Public Async Function WriteStoryPrioritiesAsync(priorities As List(Of Category)) As Task(Of BooleanResult)
+    Public Async Function WriteStoryPrioritiesAsync(priorities As List(Of Category)) As Task(Of BooleanResult) Implements INewsDatabase.WriteStoryPrioritiesAsync
         Dim lst As New List(Of String)
         Try
             Using cnn As SqlConnection = Await GetNewDbConnectionAsync()
@@ -56,7 +56,7 @@ Partial Public Class MyriadNewsDatabase4
     End Function
 #End Region
 
-    Public Async Function ReadStoryCategoriesAsync() As Task(Of ObjectResult(Of List(Of Category)))
+    Public Async Function ReadStoryCategoriesAsync() As Task(Of ObjectResult(Of List(Of Category))) Implements INewsDatabase.ReadStoryCategoriesAsync
         ' This is a root used only to hold the tree. Only its children are returned and cached.
         Dim parent As New Category With {.Description = "All Story Categories", .IsExpanded = True}
         Try

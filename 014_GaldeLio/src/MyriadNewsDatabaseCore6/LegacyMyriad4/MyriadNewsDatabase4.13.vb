@@ -53,7 +53,7 @@ Partial Public Class MyriadNewsDatabase4
                     End If
                     If Not String.IsNullOrWhiteSpace(params.SearchQuery) Then
                         ' A SearchFlags value of 0 is treated as a headline search.
-                        If params.SearchFlags = 0 OrElse (params.SearchFlags And Stories.SearchFlagsEnum.Title) <> 0 Then
+                        If params.SearchFlags = 0 OrElse (params.SearchFlags And SearchFlagsEnum.Title) <> 0 Then
                             conditions.Add("([Title] LIKE @Query)")
                         End If
                         cmd.Parameters.AddWithValue("@Query", "%" & params.SearchQuery & "%")
@@ -61,7 +61,7 @@ Partial Public Class MyriadNewsDatabase4
                     'Does the search include any categories?
                     If params.Category > 0 Then
                         Dim ids As New List(Of Integer)
-                        Dim cat As Database.Category = Nothing
+                        Dim cat As Category = Nothing
                         'Get the parent category
                         Dim search As New Category
                         ' The top-level categories are placed under a temporary root so
@@ -87,17 +87,17 @@ Partial Public Class MyriadNewsDatabase4
                         cmd.CommandText &= " WHERE " & Join(conditions.ToArray, " AND ")
                     End If
                     Select Case params.SortOrder
-                        Case Stories.SortOrderEnum.CreatedAsc
+                        Case SortOrderEnum.CreatedAsc
                             cmd.CommandText &= " ORDER BY [Created] ASC"
                         ' PresentationEnd has no column of its own here, so it sorts
                         ' newest-created first.
-                        Case Stories.SortOrderEnum.CreatedDsc, Stories.SortOrderEnum.PresentationEnd
+                        Case SortOrderEnum.CreatedDsc, SortOrderEnum.PresentationEnd
                             cmd.CommandText &= " ORDER BY [Created] DESC"
-                        Case Stories.SortOrderEnum.ModifiedAsc
+                        Case SortOrderEnum.ModifiedAsc
                             cmd.CommandText &= " ORDER BY [LastModified] ASC"
-                        Case Stories.SortOrderEnum.ModifiedDsc
+                        Case SortOrderEnum.ModifiedDsc
                             cmd.CommandText &= " ORDER BY [LastModified] DESC"
-                        Case Stories.SortOrderEnum.HeadlineAsc
+                        Case SortOrderEnum.HeadlineAsc
                             cmd.CommandText &= " ORDER BY [Title] ASC"
                     End Select
                     If params.MaxResults > 0 Then

@@ -35,7 +35,7 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
         ''' starts MyriadNewsPost{Settings.Name}.exe pointing at it. The helper is not waited for,
         ''' so success only means it was launched, not that the story was published.
         ''' </summary>
-        Public Async Function PublishNewsStoryToSendToAsync(storyReference As Integer, sendToLocationId As Integer, params As SendToParams) As Task(Of BooleanResult)
+        Public Async Function PublishNewsStoryToSendToAsync(storyReference As Integer, sendToLocationId As Integer, params As SendToParams) As Task(Of BooleanResult) Implements INewsDatabase.PublishNewsStoryToSendToAsync
             ' Null params are replaced so the Publish section can still read CategoryReference and
             ' the dates.
             If params Is Nothing Then params = New SendToParams
@@ -66,7 +66,7 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
                 Return New BooleanResult(False, "Invalid Location ID")
             End If
             'Which send to location
-            Dim location = Me._SendToLocations.Where(Function(item) item.LocationId = sendToLocationId).FirstOrDefault
+            Dim location = Me._SendToLocations.Where(Function(item) item.ID = sendToLocationId).FirstOrDefault
             If location Is Nothing Then
                 ___BRDebug.ExitMethod2(DebugMode.FunctionEntryExit, "send to location not found")
                 Return New BooleanResult(False, "Send To location not found")
@@ -153,8 +153,8 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
         ''' or any other location type gives an empty array with a FileNotFoundException rather than
         ''' Nothing.
         ''' </summary>
-        Public Async Function ReadSendToLocationImageAsync(sendToLocationId As Integer) As Task(Of ObjectResult(Of Byte()))
-            Dim location = Me._SendToLocations.Where(Function(item) item.LocationId = sendToLocationId).FirstOrDefault
+        Public Async Function ReadSendToLocationImageAsync(sendToLocationId As Integer) As Task(Of ObjectResult(Of Byte())) Implements INewsDatabase.ReadSendToLocationImageAsync
+            Dim location = Me._SendToLocations.Where(Function(item) item.ID = sendToLocationId).FirstOrDefault
             If location Is Nothing Then
                 ' Keeps the method awaitable, since there is no other asynchronous work on this
                 ' path.
@@ -181,12 +181,12 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
         ''' of ascending sort order, And then alphabetically.
         ''' </summary>
         ''' <returns></returns>
-        Public Async Function ReadDestinationsAsync() As Task(Of ObjectResult(Of List(Of Category)))
+        Public Async Function ReadDestinationsAsync() As Task(Of ObjectResult(Of List(Of Category))) Implements INewsDatabase.ReadDestinationsAsync
             Await Task.CompletedTask
             Return New ObjectResult(Of List(Of Category))(New List(Of Category))
         End Function
 
-        Public Async Function GetCategoryIcons() As Task(Of ObjectResult(Of Dictionary(Of String, Byte())))
+        Public Async Function GetCategoryIcons() As Task(Of ObjectResult(Of Dictionary(Of String, Byte()))) Implements INewsDatabase.GetCategoryIcons
             Await Task.CompletedTask
             Return New ObjectResult(Of Dictionary(Of String, Byte()))(_CategoryIcons)
         End Function

@@ -24,7 +24,7 @@ Partial Public Class MyriadNewsDatabase4
     ''' <param name="story">Story to create or update</param>
     ''' <param name="updateMediaItems">Update the audio attachments with story title information</param>
     ''' <returns>Story reference</returns>
-    Public Async Function WriteStoryAsync(story As MyriadDatabaseCore6.News.Stories.Story, updateMediaItems As Boolean) As Task(Of IntegerResult)
+    Public Async Function WriteStoryAsync(story As MyriadDatabaseCore6.News.Stories.Story, updateMediaItems As Boolean) As Task(Of IntegerResult) Implements INewsDatabase.WriteStoryAsync
         ' The story object is changed in place: dates, Guid, Title, Notes, Body, the capped text
         ' fields and, for a new story, Reference. The caller's instance therefore matches what was
         ' stored.

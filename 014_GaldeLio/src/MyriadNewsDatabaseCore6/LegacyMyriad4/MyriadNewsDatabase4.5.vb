@@ -12,7 +12,7 @@ Partial Public Class MyriadNewsDatabase4
                                                                    storyReference As Integer,
                                                                    filename As String,
                                                                    data As Byte()) _
-                                                                  As Task(Of StringResult)
+                                                                  As Task(Of StringResult) Implements News.Database.INewsDatabase.AddStoryImageAttachmentAsync
 
         ' Bad input returns a failed result rather than throwing.
         If storyReference <= 0 Then Return New StringResult(False, "Invalid Story reference")
@@ -83,7 +83,7 @@ Partial Public Class MyriadNewsDatabase4
 
 #Region "Story"
 
-    Async Function DeleteStoryAsync(reference As Integer) As Task(Of BooleanResult)
+    Async Function DeleteStoryAsync(reference As Integer) As Task(Of BooleanResult) Implements News.Database.INewsDatabase.DeleteStoryAsync
         ___BRDebug.EnterMethod2(DebugMode.News, $"Reference: {reference}")
 
         If reference <= 0 Then
