@@ -65,6 +65,13 @@ Partial Public Class MyriadLog
     Public Enum ImportLogReportingEnum
         ProgressActionOnly
         Messageboxes
+        ' The names the callers give the same two ways: reported only in the progress, or also
+        ' in message boxes.
+        Silent = ProgressActionOnly
+        None = ProgressActionOnly
+        ReportAdvertLogProgress = ProgressActionOnly
+        Normal = Messageboxes
+        Dialog = Messageboxes
     End Enum
 
     ''' <summary>

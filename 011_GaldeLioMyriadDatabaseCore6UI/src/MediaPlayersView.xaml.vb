@@ -76,19 +76,19 @@ Public Class MediaPlayersView
 
 #Region "Implementation of IViewTileRibbon"
 
-    Public ReadOnly Property HasRibbon As Boolean Implements IViewTileRibbon.HasRibbon
+    Public ReadOnly Property HasRibbon As Boolean Implements IViewTile.HasRibbon
         Get
             Return False
         End Get
     End Property
 
-    Public Property IsRibbonMinimised As Boolean Implements IViewTileRibbon.IsRibbonMinimised
+    Public Property IsRibbonMinimised As Boolean Implements IViewTile.IsRibbonMinimised
 
 #End Region ' Implementation of IViewTileRibbon
 
 #Region "Implementation of IViewTileDatabase"
 
-    Public Property SharedSettings As SharedSettings Implements IViewTileGeneral.SharedSettings
+    Public Property SharedSettings As SharedSettings Implements IViewTile.SharedSettings
 
     Public Property MyriadDatabase As MyriadDatabase Implements IViewTileDatabase.MyriadDatabase
 
@@ -96,9 +96,9 @@ Public Class MediaPlayersView
 
 #Region "Implementation of IViewTileGeneral"
 
-    Public Property AppCallback As IAppCallback Implements IViewTileGeneral.AppCallback
+    Public Property AppCallback As IAppCallback Implements IViewTileDatabase.AppCallback
 
-    Public Property CurrentUser As MyriadUser Implements IViewTileGeneral.CurrentUser
+    Public Property CurrentUser As MyriadUser Implements IViewTile.CurrentUser
         Get
             Return _CurrentUser
         End Get
@@ -117,10 +117,10 @@ Public Class MediaPlayersView
 
     Private _CurrentUser As MyriadUser
 
-    Public Sub ProcessUserLoggingOut() Implements IViewTileGeneral.ProcessUserLoggingOut
+    Public Sub ProcessUserLoggingOut() Implements IViewTile.ProcessUserLoggingOut
     End Sub
 
-    Public ReadOnly Property TileTitle As String Implements IViewTileGeneral.TileTitle
+    Public ReadOnly Property TileTitle As String Implements IViewTile.TileTitle
         Get
             Return My.Resources.MediaEngineResources.PlayersText
         End Get
@@ -130,7 +130,7 @@ Public Class MediaPlayersView
 
 #Region "Implementation of IViewTileMetrics"
 
-    Public ReadOnly Property MetricsWatcher As Metrics.ViewWatcher = New Metrics.ViewWatcher(Me) Implements IViewTileMetrics.MetricsWatcher
+    Public ReadOnly Property MetricsWatcher As Metrics.ViewWatcher = New Metrics.ViewWatcher(Me) Implements IViewTile.MetricsWatcher
 
 #End Region ' Implementation of IViewTileMetrics
 
@@ -248,7 +248,7 @@ Public Class MediaPlayersView
 
 #Region "Implementation of IViewTile"
 
-    Public ReadOnly Property EventSubscriber As EventSubscriber Implements IViewTile.EventSubscriber
+    Public ReadOnly Property EventSubscriber As EventSubscriber Implements IViewTileNotification.EventSubscriber
         Get
             Return _EventSubscriber
         End Get
