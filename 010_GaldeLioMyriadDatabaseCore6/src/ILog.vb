@@ -15,6 +15,11 @@ Public Interface ILog
 #Region "Public Members/Properties/Methods"
 
     ''' <summary>
+    ''' The station whose log this is.
+    ''' </summary>
+    ReadOnly Property StationId As Integer
+
+    ''' <summary>
     ''' Instance of MyriadDatabaseBasic that can be used to save publish objects without creating a new instance
     ''' </summary>
     ReadOnly Property MyriadDatabaseBasic As MyriadDatabaseBase

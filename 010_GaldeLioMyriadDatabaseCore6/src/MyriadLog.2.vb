@@ -78,7 +78,7 @@ Partial Public Class MyriadLog
 
 
     Private _StationId As Integer
-    Public Property StationId() As Integer
+    Public Property StationId() As Integer Implements ILog.StationId
         Get
             Return _StationId
         End Get

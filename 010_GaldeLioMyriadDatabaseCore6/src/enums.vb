@@ -3,11 +3,11 @@ Option Strict On
 Option Infer On
 
 ''' <summary>
-''' Bit flags combined with Or; 4 and 8192 are unassigned, and with no named zero an item with no
-''' flags prints as 0.
+''' Bit flags combined with Or; 4 and 8192 are unassigned, and an item with no flags is None.
 ''' </summary>
 <Flags()>
 Public Enum LogItemFlagsEnum
+    None = 0
     NotDroppable = 1
     NotTrimmable = 2
     AutoFilled = 8
@@ -36,6 +36,10 @@ Public Enum LogItemStatusEnum
     SoftDeleted = 4
     Dropped = 16
     PendingMedia = 32
+    Played = 64
+    UnknownExternalFile = 128
+    ' A removed item is a soft-deleted one.
+    Removed = SoftDeleted
 End Enum
 
 ''' <summary>
@@ -63,4 +67,6 @@ Public Enum LogItemChainTypeEnum
     [Stop] = 0
     Auto = 50
     Sweep = 100
+    ' A stop is a break in the chain.
+    Break = [Stop]
 End Enum

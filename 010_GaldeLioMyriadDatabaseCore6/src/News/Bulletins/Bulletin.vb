@@ -216,6 +216,7 @@ Public Class Bulletin
     Public Enum BulletinTypeEnum
         Dynamic
         Template
+        BulletinType_Standard = Dynamic
     End Enum
 
     ''' <summary>

@@ -11,6 +11,11 @@ Namespace News.Database
         End Enum
 
         ''' <summary>
+        ''' The category a new story starts in: the local stories root.
+        ''' </summary>
+        Public Const catStoryConversion As Integer = Enums.DefaultStoryCategoryKeyEnum.Local
+
+        ''' <summary>
         ''' IsEdited is set before the change is raised, so a listener already sees IsEdited True.
         ''' Only its own setter turns it back to False.
         ''' </summary>

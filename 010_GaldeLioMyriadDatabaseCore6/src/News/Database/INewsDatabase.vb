@@ -94,6 +94,17 @@ Public Interface INewsDatabase
     Function AudioIsInCaptureRange(mediaId As Integer) As BooleanResult
 
     Function ReadTotalNumberStoriesAsync() As Task(Of IntegerResult)
+
+    Function GetStoryCategoryCountAsync() As Task(Of Integer)
+    Function StoryCategoryContainsItemsAsync(category As Category) As Task(Of Boolean)
+    Function DestinationContainsItemsAsync(category As Category) As Task(Of Boolean)
+    Function GetCategoryByReference(reference As Integer) As Category
+    Sub FindCategory(reference As Integer, category As Category, ByRef categoryOut As Category)
+    Function DeleteNewsStoryMediaAttachmentAsync(mediaId As Integer) As Task(Of BooleanResult)
+    Function ArchiveAudioAsync(storyReference As Integer, mediaIds As List(Of Integer), silentMode As Boolean) As Task
+    Function DoHouseKeepingAsync(silentMode As Boolean) As Task
+    Sub SendDatabaseStatisticsAsync(sharedProps As Dictionary(Of String, String), silentMode As Boolean)
+
     ''' <summary>
     ''' This is an ObjectResult that also carries paging state. The constructors only pass through
     ''' to ObjectResult. ResultsStartOffset stays 0 and MoreResultsAvailable stays False unless the

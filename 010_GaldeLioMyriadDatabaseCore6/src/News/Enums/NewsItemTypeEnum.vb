@@ -9,5 +9,15 @@ Namespace News.Enums
         ''' order.
         ''' </summary>
         Advert = 4
+        NewsStart = 44
+        NewsItem = 45
+        PostRoll = 46
+        StoryArchive = 47
+        Category = 48
+        StoryMedia = 49
+        StoryImageAttachmentAdded = 50
+        MediaItem = 51
+        NewsBulletin_ElementGroup = 52
+        NewsBulletin_Collection = 53
     End Enum
 End Namespace

@@ -121,6 +121,7 @@ Public Class SendToLocation
         <Description("Audio File")> AudioFile
         <Description("Transport File")> TransportFile
         <Description("Custom CMS")> CustomCMS
+        CMS = CustomCMS
     End Enum
 
     Private _ID As Integer

@@ -9,6 +9,9 @@ Namespace News.Stories
         Body = 2
         Author = 4
         ApprovedBy = 8
+        None = 0
+        All_Journalists = Author
+        Approved_By = ApprovedBy
     End Enum
 
     Public Enum SortOrderEnum
@@ -18,6 +21,24 @@ Namespace News.Stories
         LastModifiedAscending
         LastModifiedDescending
         PriorityThenCreatedDescending
+        PresentationEnd
+        Unknown
+        CreatedAsc = CreatedAscending
+        CreatedOldestFirst = CreatedAscending
+        CreatedDateUtcAsc = CreatedAscending
+        CreatedDesc = CreatedDescending
+        CreatedDsc = CreatedDescending
+        CreatedNewestFirst = CreatedDescending
+        LastModifiedAsc = LastModifiedAscending
+        ModifiedAsc = LastModifiedAscending
+        LastModifiedOldestFirst = LastModifiedAscending
+        LastModifiedDesc = LastModifiedDescending
+        ModifiedDsc = LastModifiedDescending
+        LastModifiedNewestFirst = LastModifiedDescending
+        TitleAsc = TitleAscending
+        HeadlineAsc = TitleAscending
+        Alphabetical = TitleAscending
+        PriorityDesc = PriorityThenCreatedDescending
     End Enum
 
 End Namespace

@@ -82,6 +82,9 @@ Namespace News.Stories
 			Locked = 1
 			PastCaptureLicenseExpiry = 256
 			AsCaptured = 512
+			Text = 2
+			AutoCategorised = 4
+			LoadedFromSource = 8
 		End Enum
 
 		Dim _Author As String

@@ -10,7 +10,7 @@ Public Class ArqivaDABOutputSettings
     Inherits OcpOutputSettingsBase
 
     Public Sub New()
-        OutputType = OcpOutputSettingsBase.OutputTypeEnum.ArqivaDab
+        OutputType = OutputTypeEnum.ArqivaDab
     End Sub
 
     Protected Overrides Function GetDefaultOutputTypeReference() As String

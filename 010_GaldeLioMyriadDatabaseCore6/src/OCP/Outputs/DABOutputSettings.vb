@@ -8,7 +8,7 @@ Public Class DABOutputSettings
     Inherits OcpOutputSettingsBase
 
     Public Sub New()
-        OutputType = OcpOutputSettingsBase.OutputTypeEnum.Dab
+        OutputType = OutputTypeEnum.Dab
     End Sub
 
     Protected Overrides Function GetDefaultOutputTypeReference() As String

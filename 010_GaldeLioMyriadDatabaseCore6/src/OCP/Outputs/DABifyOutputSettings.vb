@@ -9,7 +9,7 @@ Public Class DABifyOutputSettings
     Inherits OcpOutputSettingsBase
 
     Public Sub New()
-        OutputType = OcpOutputSettingsBase.OutputTypeEnum.DABify
+        OutputType = OutputTypeEnum.DABify
     End Sub
 
     Protected Overrides Function GetDefaultOutputTypeReference() As String

@@ -12,7 +12,7 @@ Public Class FileFtpOutputSettings
     Inherits OcpOutputSettingsBase
 
     Public Sub New()
-        OutputType = OcpOutputSettingsBase.OutputTypeEnum.FileFtp
+        OutputType = OutputTypeEnum.FileFtp
     End Sub
 
     Protected Overrides Function GetDefaultOutputTypeReference() As String

@@ -11,7 +11,7 @@ Public Class GaldeLioOutputSettings
     Inherits OcpOutputSettingsBase
 
     Public Sub New()
-        OutputType = OcpOutputSettingsBase.OutputTypeEnum.GaldeLio
+        OutputType = OutputTypeEnum.GaldeLio
     End Sub
 
     Protected Overrides Function GetDefaultOutputTypeReference() As String
