@@ -11,6 +11,11 @@ Imports GaldeLio.Multimedia6
 
 Partial Public Class MyriadLog
 
+    ''' <summary>
+    ''' One search at a time for a free AI voice link id, so two links never take the same one.
+    ''' </summary>
+    Private ReadOnly _FindFirstAvailableAiVoiceMediaIdByItemTypeLock As New Threading.SemaphoreSlim(1, 1)
+
 #Region " AI Voice Link "
 
     Public Async Function GenerateAiVoiceLinkMediaAsync(logItem As LogItem, item As AiVoiceLinkItem, progress As ProgressClass) As Task(Of ObjectResult(Of MediaItem))

@@ -144,17 +144,43 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
-    ''' The first free id in the ranges of the item type (sweeper ranges or the others), reserved
-    ''' for the caller when asked. 0 when there is none, or it can't be reserved.
+    ''' The first id in the ranges of the item type (lowest range first) that an item can take: one
+    ''' with no item, or whose item is a deleted one's tombstone, an unused empty item (length
+    ''' below 0, not reserved) or one whose end date has passed, each unless excluded. 0 when
+    ''' there is none.
     ''' </summary>
-    Public Function FindFirstAvailableIdByItemType(itemType As MyriadItemTypes, isSweeper As Boolean, reserve As Boolean, silentMode As Boolean) As Integer
-        Dim result = Task.Run(Function() ReadAvailableMediaIdsByItemTypeAsync(CType(itemType, MediaItemTypes), isSweeper, 1)).Result
-        Dim mediaId As Integer = If(result?.Result?.FirstOrDefault, 0)
-        If mediaId > 0 AndAlso reserve Then
-            Dim reserved As Boolean = Task.Run(Function() ReserveItemAsync(mediaId, MediaItem.ItemStatusFlags.ProgramReserved, Nothing, Nothing, Nothing, Environment.MachineName, CType(itemType, MediaItemTypes), silentMode)).Result
-            If Not reserved Then Return 0
-        End If
-        Return mediaId
+    Public Function FindFirstAvailableIdByItemType(itemType As MyriadItemTypes, excludeDeletedItems As Boolean, excludeUnusedItems As Boolean, excludeItemsWithExpiringEmbargoes As Boolean) As Integer
+        Dim ranges As List(Of MediaRange) = ReadMediaRanges(itemType)
+        If ranges Is Nothing Then Return 0
+        Try
+            Using connection = _MyriadDatabase.GetNewDbConnection(False)
+                For Each range In ranges.OrderBy(Function(r) r.StartId)
+                    Dim taken As New Dictionary(Of Integer, Boolean)
+                    Using command As New SqlCommand("SELECT MediaId, ItemStatus, [Length], EndDateUtc FROM [Media] WHERE MediaId BETWEEN @StartId AND @EndId", connection)
+                        command.Parameters.Add("@StartId", SqlDbType.Int).Value = range.StartId
+                        command.Parameters.Add("@EndId", SqlDbType.Int).Value = range.EndId
+                        Using reader = ExecuteReaderRetry(command, 5, 250)
+                            Do While reader.Read
+                                Dim status As Integer = SafeItem(Of Integer)(reader, "ItemStatus", 0)
+                                Dim endDateUtc As DateTime = SafeItem(Of DateTime)(reader, "EndDateUtc", DateTime.MaxValue)
+                                Dim usable As Boolean =
+                                    (Not excludeDeletedItems AndAlso status = MediaItem.ItemStatusFlags.Deleted) OrElse
+                                    (Not excludeUnusedItems AndAlso SafeItem(Of Double)(reader, "Length", 0) < 0 AndAlso (status And RESERVATION_STATUS_BITS) = 0) OrElse
+                                    (Not excludeItemsWithExpiringEmbargoes AndAlso endDateUtc < DateTime.UtcNow)
+                                taken(SafeItem(Of Integer)(reader, "MediaId", 0)) = Not usable
+                            Loop
+                        End Using
+                    End Using
+                    For mediaId As Integer = Math.Max(range.StartId, 1) To range.EndId
+                        Dim isTaken As Boolean
+                        If Not taken.TryGetValue(mediaId, isTaken) OrElse Not isTaken Then Return mediaId
+                    Next
+                Next
+            End Using
+        Catch ex As Exception
+            ___BRDebug.ReportError(My.Resources.DatabaseResources.OpeningConnectionToDatabaseToFindFirstAvailableMediaIdText, ex, True, False)
+        End Try
+        Return 0
     End Function
 
 #End Region

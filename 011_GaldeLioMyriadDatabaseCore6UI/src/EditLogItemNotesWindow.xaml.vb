@@ -23,9 +23,6 @@ Public Class EditLogItemNotesWindow
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-    Friend WithEvents ThisEditLogNotesWindow As EditLogItemNotesWindow
-    Friend WithEvents TextTextBox As RadWatermarkTextBox
-    Friend WithEvents CancelButton As System.Windows.Controls.Button
 
     Private _WindowWatcher As New WindowWatcher(Me)
     Private _LogItem As LogItem

@@ -5,13 +5,6 @@ Imports GaldeLio.Licensing6
 Public Module MediaEngineCoreMethods
 
     ''' <summary>
-    ''' As CommonMethods.IsSuccess: a missing result counts as failure.
-    ''' </summary>
-    Public Function IsSuccess(boolResult As BooleanResult) As Boolean
-        Return CommonMethods.IsSuccess(boolResult)
-    End Function
-
-    ''' <summary>
     ''' Null, empty or whitespace-only input is returned unchanged and is not trimmed.
     ''' </summary>
     Public Function RemoveTextInChevrons(ByVal str As String) As String

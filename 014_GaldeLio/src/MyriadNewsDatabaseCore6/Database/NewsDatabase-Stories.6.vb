@@ -59,7 +59,7 @@ Namespace MyriadNewsDatabaseCore6.Database
                             For Each mediaID As Integer In mediaIDs
                                 ' Only media for which AudioIsInCaptureRange reports success is
                                 ' deleted; other media is kept.
-                                If MediaEngineCoreMethods.IsSuccess(AudioIsInCaptureRange(mediaID)) Then
+                                If Common6.CommonMethods.IsSuccess(AudioIsInCaptureRange(mediaID)) Then
                                     Await MyriadDatabase.Media.DeleteItemAsync(mediaID, Nothing, True)
                                 End If
                             Next
