@@ -162,11 +162,17 @@ Public Class ArtistExternalInfo
 
         <ComponentModel.Description("Bluesky")> BlueskyHandle = Bluesky
 
+        <ComponentModel.Description("Bluesky")> BlueskySocialId = Bluesky
+
         Instagram = 31
 
         Homepage = 91
 
         Wikipedia = 101
+
+        <ComponentModel.Description("Wikipedia")> WikipediaPage = Wikipedia
+
+        <ComponentModel.Description("Wikipedia")> WikipediaUrl = Wikipedia
 
     End Enum
 

@@ -215,6 +215,34 @@ Public Class StationAttribute
         End Get
     End Property
 
+    ' Names other parts of the program use for the members above.
+    Public ReadOnly Property AttributeTypeID As AttributeTypeInfo.AttributesTypeEnum
+        Get
+            Return AttributeType
+        End Get
+    End Property
+
+    Public ReadOnly Property Name As String
+        Get
+            Return Description
+        End Get
+    End Property
+
+    Public ReadOnly Property Identifier As String
+        Get
+            Return Description
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True for a real numbered attribute; pseudo attributes (simulcast, virtual) have numbers below 1.
+    ''' </summary>
+    Public ReadOnly Property HasNumericValue As Boolean
+        Get
+            Return AttributeNumber > 0
+        End Get
+    End Property
+
 #End Region 'Station Attribute Properties
 
 #Region "Constructors"

@@ -16,10 +16,13 @@ Public Enum NormaliseModeEnum
     Off = 3
     ''' <summary>The level is applied as a fixed gain, with no normalisation to a measured level.</summary>
     <Description("Gain")> Gain = 4
+    <Description("Auto track")> AutoTrack = 5
 
     ' Names callers give the members above.
     <Description("No normalisation")> <EnumOrder(Order:=0)> None = Disabled
     <Description("Peak normalise")> <EnumOrder(Order:=1)> PeakLevelNormalisation = Peak
     <Description("RMS normalise")> <EnumOrder(Order:=2)> RMSNormalisation = RMS
+    <Description("No normalisation")> <EnumOrder(Order:=0)> NoNormalisation = Disabled
+    <Description("Gain")> Fixed = Gain
 
 End Enum

@@ -188,7 +188,7 @@ Namespace MediaImportWizard
                     ' Results stay while the duplicates page is shown, so changes made there do
                     ' not wipe the list being worked on. On any other page they are discarded as
                     ' stale.
-                    If CurrentPage IsNot FindDuplicatesPage Then
+                    If CurrentPage?.PageType <> MediaImportWizardPageEnum.FindDuplicatesPage Then
                         'reset duplicates page
                         Duplicates.Clear()
                         DuplicatesVisible = False

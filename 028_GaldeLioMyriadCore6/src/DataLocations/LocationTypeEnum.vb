@@ -25,6 +25,11 @@ Namespace DataLocations
         LocationMedia = 6
         Media = 7
 
+        ' Names callers give the primary store: the shared media folders, as against the local cache.
+        Permanent = Primary
+        Network = Primary
+        Import = Primary
+
     End Enum
 
 

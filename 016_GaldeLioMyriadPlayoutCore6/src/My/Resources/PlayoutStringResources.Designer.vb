@@ -1071,5 +1071,83 @@ Namespace My.Resources
             End Get
         End Property
         
+
+        Public Shared ReadOnly Property CancelButtonText() As String
+            Get
+                Return ResourceManager.GetString("CancelButtonText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property CancelText() As String
+            Get
+                Return ResourceManager.GetString("CancelText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property EnterYourSearchTermAndClickSearchButtonViewResultsNote() As String
+            Get
+                Return ResourceManager.GetString("EnterYourSearchTermAndClickSearchButtonViewResultsNote", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property FailedToFindMyPageOnWikipidiaPleaseCreateAPageOrEnsureWikipidiaPageExistsAndIsEnglishLangaugeText() As String
+            Get
+                Return ResourceManager.GetString("FailedToFindMyPageOnWikipidiaPleaseCreateAPageOrEnsureWikipidiaPageExistsAndIsEnglishLangaugeText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HardwareAssignAssignFunctionTooltip() As String
+            Get
+                Return ResourceManager.GetString("HardwareAssignAssignFunctionTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HardwareAssignSelectDeviceTooltip() As String
+            Get
+                Return ResourceManager.GetString("HardwareAssignSelectDeviceTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HardwareAssignSelectLineTooltip() As String
+            Get
+                Return ResourceManager.GetString("HardwareAssignSelectLineTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property LineAssignmentWindowTitle() As String
+            Get
+                Return ResourceManager.GetString("LineAssignmentWindowTitle", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property LookupButtonText() As String
+            Get
+                Return ResourceManager.GetString("LookupButtonText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property OKButtonText() As String
+            Get
+                Return ResourceManager.GetString("OKButtonText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property OKText() As String
+            Get
+                Return ResourceManager.GetString("OKText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property SearchForNameLabel() As String
+            Get
+                Return ResourceManager.GetString("SearchForNameLabel", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ViewWikipediaPageSmartInfoButtonText_Format() As String
+            Get
+                Return ResourceManager.GetString("ViewWikipediaPageSmartInfoButtonText_Format", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

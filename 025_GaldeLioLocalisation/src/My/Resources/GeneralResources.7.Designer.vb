@@ -542,5 +542,221 @@ Namespace My.Resources
                 Return ResourceManager.GetString("FilterTextColon", resourceCulture)
             End Get
         End Property
+
+        Public Shared ReadOnly Property AddressSymbol() As String
+            Get
+                Return ResourceManager.GetString("AddressSymbol", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property AlbumTitleText() As String
+            Get
+                Return ResourceManager.GetString("AlbumTitleText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ArtistText() As String
+            Get
+                Return ResourceManager.GetString("ArtistText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property AudioFormatText() As String
+            Get
+                Return ResourceManager.GetString("AudioFormatText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property AutoDetectText() As String
+            Get
+                Return ResourceManager.GetString("AutoDetectText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ComposersText() As String
+            Get
+                Return ResourceManager.GetString("ComposersText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property CopyrightTitleText() As String
+            Get
+                Return ResourceManager.GetString("CopyrightTitleText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DateTextSymbol() As String
+            Get
+                Return ResourceManager.GetString("DateTextSymbol", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DeleteDateText() As String
+            Get
+                Return ResourceManager.GetString("DeleteDateText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DynamicEgCodeDisplay() As String
+            Get
+                Return ResourceManager.GetString("DynamicEgCodeDisplay", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DynamicLpCodeDisplay() As String
+            Get
+                Return ResourceManager.GetString("DynamicLpCodeDisplay", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DynamicPsCodeDisplay() As String
+            Get
+                Return ResourceManager.GetString("DynamicPsCodeDisplay", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property DynamicPtyCodeDisplay() As String
+            Get
+                Return ResourceManager.GetString("DynamicPtyCodeDisplay", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property EndDateText() As String
+            Get
+                Return ResourceManager.GetString("EndDateText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property GeneralText() As String
+            Get
+                Return ResourceManager.GetString("GeneralText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property InternetSearchArtistTooltip() As String
+            Get
+                Return ResourceManager.GetString("InternetSearchArtistTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property InternetSearchDescriptionTooltip() As String
+            Get
+                Return ResourceManager.GetString("InternetSearchDescriptionTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property InternetSearchTitleTooltip() As String
+            Get
+                Return ResourceManager.GetString("InternetSearchTitleTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ItemTypeText() As String
+            Get
+                Return ResourceManager.GetString("ItemTypeText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property LicenceText() As String
+            Get
+                Return ResourceManager.GetString("LicenceText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property LyricistsText() As String
+            Get
+                Return ResourceManager.GetString("LyricistsText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property MusicBrainzText() As String
+            Get
+                Return ResourceManager.GetString("MusicBrainzText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PRSVerbose() As String
+            Get
+                Return ResourceManager.GetString("PRSVerbose", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PerformersAnnouncementText() As String
+            Get
+                Return ResourceManager.GetString("PerformersAnnouncementText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PlayGainText() As String
+            Get
+                Return ResourceManager.GetString("PlayGainText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PromoterText() As String
+            Get
+                Return ResourceManager.GetString("PromoterText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property PublisherText() As String
+            Get
+                Return ResourceManager.GetString("PublisherText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property RDSCustomText() As String
+            Get
+                Return ResourceManager.GetString("RDSCustomText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property RecordLabelText() As String
+            Get
+                Return ResourceManager.GetString("RecordLabelText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property RecordingToneCodeText() As String
+            Get
+                Return ResourceManager.GetString("RecordingToneCodeText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ReplayGainReadjustmentTextSymbol() As String
+            Get
+                Return ResourceManager.GetString("ReplayGainReadjustmentTextSymbol", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property RescanWaveformButtonToolTipText() As String
+            Get
+                Return ResourceManager.GetString("RescanWaveformButtonToolTipText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property StartDateText() As String
+            Get
+                Return ResourceManager.GetString("StartDateText", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property SwapArtistDescriptionTooltip() As String
+            Get
+                Return ResourceManager.GetString("SwapArtistDescriptionTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property SwapTitleArtistTooltip() As String
+            Get
+                Return ResourceManager.GetString("SwapTitleArtistTooltip", resourceCulture)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property TitleText() As String
+            Get
+                Return ResourceManager.GetString("TitleText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace
