@@ -25,7 +25,7 @@ Partial Friend Class DatabaseSettingsWindow
 
 #Region "DeleteScriptButton"
 
-    Private Async Sub EmptyRecycleBinButton_Click(sender As Object, e As RoutedEventArgs)
+    Private Async Sub EmptyRecycleBinButton_Click(sender As Object, e As RoutedEventArgs) Handles EmptyRecycleBinButton.Click
         ' Both prompts default to No, so pressing Enter cancels. vbLf is the format argument, so
         ' the resource text can place its own line breaks.
         If MessageBox.Show(String.Format(My.Resources.DatabaseSettingsResources.AreYouSureYouWantToEmptyMediaRecyleBinRightNowCannotBeUndoneQuestionText, vbLf), GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
