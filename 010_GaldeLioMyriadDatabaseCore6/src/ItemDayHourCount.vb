@@ -33,6 +33,14 @@ Public Class ItemDayHourCount
     Public Property HourCount As HourCountClass()
 
     ''' <summary>
+    ''' The item plays of the whole day.
+    ''' </summary>
+    Public Function GetTotalItemPlayCount() As Integer
+        If HourCount Is Nothing Then Return 0
+        Return HourCount.Where(Function(h) h IsNot Nothing).Sum(Function(h) h.ItemPlayCount)
+    End Function
+
+    ''' <summary>
     ''' The week number shown on the first day of each week.
     ''' </summary>
     Public Property WeekCaption As String

@@ -320,6 +320,11 @@ ELSE
     End If
   End Function
 
+  ' The station logo file, e.g. Station3.bmp.
+  Public Shared Function GetStationLogoFileTitle(stationId As Integer) As String
+    Return "Station" & stationId.ToString(Globalization.CultureInfo.InvariantCulture) & ".bmp"
+  End Function
+
   Public Overrides Function GetStationLogoFilename(stationId As Integer) As String
     ' With no file locations set, only the file title is returned, without a folder.
     If FileLocations Is Nothing Then

@@ -159,6 +159,22 @@ Public MustInherit Class MyriadDatabaseBase
         Return GetAllStationAttributes(attributesStationId, False).FirstOrDefault(Function(a) a.ItemType = itemType AndAlso a.AttributeType = attributeType AndAlso a.AttributeNumber = attributeNumber)
     End Function
 
+    ''' <summary>
+    ''' The station's attribute of the type whose description (or, with matchAliases, one of
+    ''' whose aliases) is the given text, ignoring case; an Undefined item type matches any.
+    ''' Nothing when there is none.
+    ''' </summary>
+    Public Function FindAttributeByDescription(description As String, attributesStationId As Integer, itemType As MediaItemTypes, attributeType As AttributesTypeEnum, matchAliases As Boolean) As StationAttribute
+        If String.IsNullOrWhiteSpace(description) Then Return Nothing
+        Dim text = description.Trim
+        Dim candidates = GetAllStationAttributes(attributesStationId, False).Where(Function(a) a.AttributeType = attributeType AndAlso (itemType = MediaItemTypes.Undefined OrElse a.ItemType = itemType)).ToList
+        Dim found = candidates.FirstOrDefault(Function(a) String.Equals(a.Description?.Trim, text, StringComparison.CurrentCultureIgnoreCase))
+        If found Is Nothing AndAlso matchAliases Then
+            found = candidates.FirstOrDefault(Function(a) a.Aliases IsNot Nothing AndAlso a.Aliases.Any(Function(al) String.Equals(al?.Trim, text, StringComparison.CurrentCultureIgnoreCase)))
+        End If
+        Return found
+    End Function
+
     Private Function SortIfSet(attributes As IEnumerable(Of StationAttribute), honourAlphabeticSortSetting As Boolean) As List(Of StationAttribute)
         If honourAlphabeticSortSetting AndAlso DatabaseSettings?.Media IsNot Nothing AndAlso DatabaseSettings.Media.SortAttributesAlphabetically Then
             Return attributes.OrderBy(Function(a) a.Description, StringComparer.CurrentCultureIgnoreCase).ToList

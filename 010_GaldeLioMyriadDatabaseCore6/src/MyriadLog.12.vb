@@ -55,7 +55,7 @@ Partial Public Class MyriadLog
                     ' Each hour starts at zero counts so the populate step can write into every
                     ' slot without null checks.
                     If dayCount.HourCount(hour) Is Nothing Then
-                        dayCount.HourCount(hour) = New HourCountClass(0, 0)
+                        dayCount.HourCount(hour) = New ItemDayHourCount.HourCountClass(0, 0)
                     End If
                 Next
                 result.Predictions.Add(dayCount)

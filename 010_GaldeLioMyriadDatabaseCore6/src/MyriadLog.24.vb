@@ -146,7 +146,7 @@ and [Log].SequenceBase>=@StartSequence AND [Log].SequenceBase<=@EndSequence"
                 ' The first hit in an hour creates its count entry. An existing entry holding zero
                 ' is set to 1, and any other count is incremented.
                 If rowToUpdate.HourCount(timeLocal.Hour) Is Nothing Then
-                  rowToUpdate.HourCount(timeLocal.Hour) = New HourCountClass(1, 0)
+                  rowToUpdate.HourCount(timeLocal.Hour) = New ItemDayHourCount.HourCountClass(1, 0)
                 ElseIf rowToUpdate.HourCount(timeLocal.Hour).ItemPlayCount = 0 Then
                   rowToUpdate.HourCount(timeLocal.Hour).ItemPlayCount = 1
                 Else

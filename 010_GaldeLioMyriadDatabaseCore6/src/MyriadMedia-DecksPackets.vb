@@ -234,4 +234,17 @@ Partial Public Class MyriadMedia
 
 #End Region
 
+    ''' <summary>
+    ''' The station and every station that shares its family (its FamilyStationId), which share
+    ''' its decks and packets; just the station when it isn't in the station list.
+    ''' </summary>
+    Private Function GetSameFamilyStationIds(stationId As Integer) As List(Of Integer)
+        Dim stations = _MyriadDatabase.Stations
+        Dim station As StationInfo = Nothing
+        If stations Is Nothing OrElse Not stations.TryGetValue(stationId, station) Then Return New List(Of Integer) From {stationId}
+        Dim ids = stations.Values.Where(Function(s) s.FamilyStationId = station.FamilyStationId).Select(Function(s) s.StationId).ToList
+        If Not ids.Contains(stationId) Then ids.Insert(0, stationId)
+        Return ids
+    End Function
+
 End Class

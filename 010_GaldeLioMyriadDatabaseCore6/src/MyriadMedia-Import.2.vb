@@ -498,4 +498,24 @@ Partial Public Class MyriadMedia
 
 #End Region
 
+  ''' <summary>
+  ''' The gain in dB that brings measured levels to the normalisation level: the target less the
+  ''' peak (Peak mode) or the classic RMS (RMS mode), e.g. target -4 with a -7.5 dB peak gives
+  ''' 3.5. Nothing when normalisation is off or the level wasn't measured.
+  ''' </summary>
+  Public Shared Function GetCustomGainForLevels(normalisation As NormalisationParams, levels As LevelsSummary) As Double?
+    If normalisation Is Nothing OrElse levels Is Nothing Then Return Nothing
+    Dim measured As Single
+    Select Case normalisation.Mode
+      Case NormaliseModeEnum.Peak
+        measured = levels.GetMaxLeveldB
+      Case NormaliseModeEnum.RMS
+        measured = levels.GetMaxRMSClassicLeveldB
+      Case Else
+        Return Nothing
+    End Select
+    If measured = Single.MinValue Then Return Nothing
+    Return Math.Round(normalisation.LeveldB - measured, 1)
+  End Function
+
 End Class

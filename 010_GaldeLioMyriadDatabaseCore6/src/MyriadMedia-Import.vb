@@ -1189,4 +1189,10 @@ Partial Public Class MyriadMedia
 		Return New ImportMediaFileResult(True, "", importedItem)
 	End Function
 
+	' The path without its extension, e.g. C:\Audio\00123.wav gives C:\Audio\00123.
+	Private Shared Function RemoveFilenameExtension(filename As String) As String
+		If String.IsNullOrEmpty(filename) Then Return filename
+		Return IO.Path.Combine(If(IO.Path.GetDirectoryName(filename), ""), IO.Path.GetFileNameWithoutExtension(filename))
+	End Function
+
 End Class

@@ -33,6 +33,7 @@ Partial Public Class MyriadMedia
         <Flags>
         Public Enum ImportFlags
             SimpleImport = 0
+            None = 0
             PreventCallbacks = &H4000
             DeleteOriginal = &H2
             ReadInformation = &H4

@@ -145,6 +145,7 @@ Public Class StationInfo
     ''' </summary>
     Enum StationTypeEnum
         Playout = 0
+        Standard = Playout
         MyriadNetworkSE = 401
         ''' <summary>
         ''' Summary uses ToString and shows "SplitPlayer", not this description.

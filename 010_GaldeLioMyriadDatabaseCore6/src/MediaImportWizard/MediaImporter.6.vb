@@ -16,6 +16,11 @@ Namespace MediaImportWizard
 
         Public Event Cancelled(ByVal sender As Object, ByVal e As EventArgs)
 
+        Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+        Protected Sub NotifyPropertyChanged(ByVal propName As String)
+            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+        End Sub
+
         ''' <summary>
         ''' Chooses whether a created summary describes the source settings or the destination
         ''' settings.

@@ -362,6 +362,7 @@ Namespace MediaImportWizard
         ''' </summary>
         Private Sub OnItemsAdded(items As List(Of MediaImportItem))
             If HasItems(items) Then
+                items.ForEach(Sub(it) it.KeepOriginalSettings())
                 If Me.SetItemType AndAlso Me.SetCategory Then
                     For Each item In items
                         item.SourceSettings.ForceItemType = Me.ItemType

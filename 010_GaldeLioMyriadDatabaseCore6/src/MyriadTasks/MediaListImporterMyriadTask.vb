@@ -60,7 +60,7 @@ Public Class MediaListImporterMyriadTask
 
 	Public Class MediaListImporterMyriadTaskParams
 		Inherits MyriadTaskParamsBase
-		Public Property StationInfo As GaldeLio.Common6.StationInfo
+		Public Property StationInfo As StationInfo
 		Public Property Settings As RemoteMediaImporterSettings
 		Public Property FileExtension As String
 		Public Property ProgressTracker As ProgressClassTracker

@@ -664,7 +664,7 @@ Namespace Research
                                                 playsPeriod.PeriodEndUtc.ToLocalTime.Date) Then
                      Select Case playsPeriod.PointInterval
                         Case PointIntervalEnum.Hourly
-                           For hour = 0 To 23
+                           For hour As Integer = 0 To 23
                               ' Each history entry is taken as one day starting at ScheduledDate,
                               ' with HourCount holding per-hour counts; hours beyond the list
                               ' length or with a Nothing entry are skipped.

@@ -15,6 +15,13 @@ Partial Public Class Storage
     Implements INotifyPropertyChanged
 
     ''' <summary>
+    ''' ReadLastDeckPositionAsync for callers that can't await (inside a write transaction).
+    ''' </summary>
+    Public Function ReadLastDeckPosition(stationId As Integer, itemType As MediaItemTypes, categoryNumber As Integer, silentMode As Boolean) As Integer
+        Return Task.Run(Function() ReadLastDeckPositionAsync(stationId, itemType, categoryNumber, silentMode)).Result
+    End Function
+
+    ''' <summary>
     ''' Returns the highest deck position for a station, item type and media-type category, or -1
     ''' when the database is missing or cannot be opened.
     ''' </summary>

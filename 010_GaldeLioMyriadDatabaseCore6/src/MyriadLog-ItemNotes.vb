@@ -1,0 +1,75 @@
+Imports System.Data.SqlClient
+Imports GaldeLio.Common6
+Imports GaldeLio.MyriadDatabaseCore6.My.Resources
+Imports GaldeLio.MyriadDatabaseCore6.Schedule
+Imports GaldeLio.MyriadMediaEngineCore6
+
+Partial Public Class MyriadLog
+
+    ''' <summary>
+    ''' Replaces the stored notes of a log item with its Notes: the old rows in this station's
+    ''' LogNotes table are deleted, then one row is added a note.
+    ''' </summary>
+    Friend Function WriteItemNotes(logItem As LogItem, connection As SqlConnection, transaction As SqlTransaction, silentMode As Boolean) As Boolean
+        If logItem Is Nothing OrElse logItem.Reference = 0 Then Return False
+        Try
+            Using cmd As New SqlCommand(ProcessSqlString("DELETE FROM [LogNotes] WHERE LogReference=@LogReference"), connection, transaction)
+                cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = logItem.Reference
+                DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 10)
+            End Using
+            If logItem.Notes Is Nothing OrElse logItem.Notes.Count = 0 Then Return True
+            Using cmd As New SqlCommand(ProcessSqlString("INSERT INTO [LogNotes] (LogReference,NoteType,Notes) VALUES(@LogReference,@NoteType,@Notes)"), connection, transaction)
+                cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = logItem.Reference
+                cmd.Parameters.Add("@NoteType", SqlDbType.Int).Value = 0
+                cmd.Parameters.Add("@Notes", SqlDbType.NVarChar).Value = ""
+                For Each note In logItem.Notes
+                    cmd.Parameters("@NoteType").Value = CInt(note.NoteType)
+                    cmd.Parameters("@Notes").Value = If(note.Notes, "")
+                    DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 250)
+                Next
+            End Using
+            Return True
+        Catch ex As Exception
+            ReportError(String.Format(DatabaseResources.WritingLogItem0ToLogText, logItem.ToString), ex, silentMode)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Replaces the stored tested and rejected items of a log item with its RejectedItems.
+    ''' </summary>
+    Friend Function WriteItemTestedRejectedItems(logItem As LogItem, connection As SqlConnection, transaction As SqlTransaction, silentMode As Boolean) As Boolean
+        If logItem Is Nothing OrElse logItem.Reference = 0 Then Return False
+        Try
+            Using cmd As New SqlCommand("DELETE FROM [ScheduledRejectedItems] WHERE LogReference=@LogReference", connection, transaction)
+                cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = logItem.Reference
+                DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 10)
+            End Using
+            If logItem.RejectedItems Is Nothing OrElse logItem.RejectedItems.Count = 0 Then Return True
+            Using cmd As New SqlCommand("INSERT INTO [ScheduledRejectedItems] (StationId,LogReference,LogSequenceBase,ReferenceDateUtc,RuleNumber,RuleReason,PassNumber,MediaId,ItemType,RelatedItemId1,RelatedItemId2,RelatedDateUtc) " &
+                                        "VALUES(@StationId,@LogReference,@LogSequenceBase,@ReferenceDateUtc,@RuleNumber,@RuleReason,@PassNumber,@MediaId,@ItemType,@RelatedItemId1,@RelatedItemId2,@RelatedDateUtc)", connection, transaction)
+                For Each item As RejectedItem In logItem.RejectedItems
+                    cmd.Parameters.Clear()
+                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = If(item.StationId <> 0, item.StationId, StationId)
+                    cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = logItem.Reference
+                    cmd.Parameters.Add("@LogSequenceBase", SqlDbType.Int).Value = If(item.LogSequenceBase <> 0, item.LogSequenceBase, logItem.SequenceBase)
+                    cmd.Parameters.Add("@ReferenceDateUtc", SqlDbType.DateTime).Value = If(item.ReferenceDateUtc.HasValue, CObj(item.ReferenceDateUtc.Value), DBNull.Value)
+                    cmd.Parameters.Add("@RuleNumber", SqlDbType.Int).Value = CInt(item.RuleNumber)
+                    cmd.Parameters.Add("@RuleReason", SqlDbType.Int).Value = If(item.RuleReason.HasValue, CObj(item.RuleReason.Value), DBNull.Value)
+                    cmd.Parameters.Add("@PassNumber", SqlDbType.Int).Value = item.PassNumber
+                    cmd.Parameters.Add("@MediaId", SqlDbType.Int).Value = item.MediaId
+                    cmd.Parameters.Add("@ItemType", SqlDbType.Int).Value = CInt(item.ItemType)
+                    cmd.Parameters.Add("@RelatedItemId1", SqlDbType.Int).Value = If(item.RelatedItemId1.HasValue, CObj(item.RelatedItemId1.Value), DBNull.Value)
+                    cmd.Parameters.Add("@RelatedItemId2", SqlDbType.Int).Value = If(item.RelatedItemId2.HasValue, CObj(item.RelatedItemId2.Value), DBNull.Value)
+                    cmd.Parameters.Add("@RelatedDateUtc", SqlDbType.DateTime).Value = If(item.RelatedDateUtc.HasValue, CObj(item.RelatedDateUtc.Value), DBNull.Value)
+                    DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 250)
+                Next
+            End Using
+            Return True
+        Catch ex As Exception
+            ReportError(String.Format(DatabaseResources.WritingLogItem0ToLogText, logItem.ToString), ex, silentMode)
+            Return False
+        End Try
+    End Function
+
+End Class
