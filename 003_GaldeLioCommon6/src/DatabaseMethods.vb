@@ -144,9 +144,27 @@ Public Module DatabaseMethods
     Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As String) As String
         Return SafeItem(DirectCast(reader, DbDataReader), colField, defaultValue)
     End Function
+    ''' <summary>
+    ''' Serves String as well as the value types. IComparable keeps a DBNull, array or Object
+    ''' default on the Object overload, and sends Color and Size to the DbDataReader one.
+    ''' </summary>
     <Extension()>
-    Public Function SafeItem(Of T As Structure)(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As T) As T
-        Return SafeItem(Of T)(DirectCast(reader, DbDataReader), colField, defaultValue)
+    Public Function SafeItem(Of T As IComparable)(ByVal reader As SqlDataReader, ByVal colField As String, ByVal defaultValue As T) As T
+        If GetType(T).IsValueType Then
+            ' The DbDataReader overload's rules, reached through its generic definition as its
+            ' Structure constraint can't be named here.
+            Dim valueTypeRead = New Func(Of DbDataReader, String, Integer, Integer)(AddressOf SafeItem(Of Integer)).Method.GetGenericMethodDefinition().MakeGenericMethod(GetType(T))
+            Return DirectCast(valueTypeRead.Invoke(Nothing, New Object() {reader, colField, defaultValue}), T)
+        End If
+        ' A reference type is the value converted to T; a missing column, NULL or a value that
+        ' won't convert gives defaultValue.
+        Try
+            Dim result = reader.Item(colField)
+            If result IsNot DBNull.Value Then Return result
+            Return defaultValue
+        Catch ex As Exception
+            Return defaultValue
+        End Try
     End Function
     <Extension()>
     Public Function SafeItem(ByVal reader As SqlDataReader, ByVal colField As String) As Object

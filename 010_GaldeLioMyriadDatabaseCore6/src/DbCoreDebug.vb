@@ -193,6 +193,27 @@ Friend Module DbCoreDebug
         ___BRDebug.Append(message, DebugMode.Verbose)
     End Sub
 
+    ''' <summary>
+    ''' A trace line naming a value.
+    ''' </summary>
+    Friend Sub Dbg(label As String, value As Object)
+        ___BRDebug.Append($"{label}: {value}", DebugMode.Verbose)
+    End Sub
+
+    ''' <summary>
+    ''' A trace line at the given level.
+    ''' </summary>
+    Friend Sub Trace(message As String, mode As DebugMode)
+        ___BRDebug.Append(message, mode)
+    End Sub
+
+    ''' <summary>
+    ''' The exit line of the calling method, at the verbose level its entry line was written at.
+    ''' </summary>
+    Friend Sub EndMethod(<CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.ExitMethod2(DebugMode.Verbose, "", memberName)
+    End Sub
+
     Friend Sub BrErrorDebug(message As String)
         ___BRDebug.Append(message, DebugMode.Error)
     End Sub

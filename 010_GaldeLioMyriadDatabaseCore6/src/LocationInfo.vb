@@ -143,6 +143,9 @@ Public Class LocationInfo
         <Description("News Capture Daemon")>
         NewsCaptureDaemon = 502
 
+        ' Rows written before SoftwareType existed hold NULL: they are Playout's.
+        RadioSoftware = Playout
+
     End Enum
 
     Private _SoftwareType As SoftwareTypeEnum

@@ -42,7 +42,7 @@ Partial Public Class MyriadDatabase
                             sqlCmdString += " AND smartTransferMode=@smartTransferMode"
                             ' In this overload the hidden-station filter applies only when a
                             ' transfer mode is given. NULL flags count as visible.
-                            sqlCmdString += $" AND ([VisibilityFlags] IS NULL OR ([VisibilityFlags] & {Convert.ToInt32(LocationInfo.VisibilityFlags.Hidden)}) = 0)"
+                            sqlCmdString += $" AND ([VisibilityFlags] IS NULL OR ([VisibilityFlags] & {Convert.ToInt32(LocationInfo.LocationVisibilityFlags.Hidden)}) = 0)"
                         End If
 
                         Using sqlCmd As New SqlCommand(sqlCmdString & " ORDER BY locationid ASC", dbConnection)
@@ -136,12 +136,12 @@ Partial Public Class MyriadDatabase
                     If Not params.IncludeHiddenStations Then
                         ' Unlike the other overload, this filter does not depend on the transfer
                         ' mode.
-                        sqlCmdString &= $" AND ([VisibilityFlags] IS NULL OR ([VisibilityFlags] & {Convert.ToInt32(LocationInfo.VisibilityFlags.Hidden)}) = 0)"
+                        sqlCmdString &= $" AND ([VisibilityFlags] IS NULL OR ([VisibilityFlags] & {Convert.ToInt32(LocationInfo.LocationVisibilityFlags.Hidden)}) = 0)"
                     End If
                     If params.ShowInRemoteOnly Then
                         ' Rows with NULL VisibilityFlags are excluded here, because NULL & x <> 0
                         ' is never true.
-                        sqlCmdString &= $" AND ([VisibilityFlags] & {Convert.ToInt32(LocationInfo.VisibilityFlags.ShowInRemote)}) <> 0"
+                        sqlCmdString &= $" AND ([VisibilityFlags] & {Convert.ToInt32(LocationInfo.LocationVisibilityFlags.ShowInRemote)}) <> 0"
                     End If
 
                     ' Ascending LocationId gives callers a stable order.

@@ -240,7 +240,7 @@ ELSE
     Return (From s In Stations.Values
             Where s.StationType = stationType _
             AndAlso s.IsEnabled _
-            AndAlso (allowChildStations OrElse Not s.IsChildStation _
+            AndAlso (allowChildStations OrElse Not s.HasParentStation _
             )).ToList
 
   End Function

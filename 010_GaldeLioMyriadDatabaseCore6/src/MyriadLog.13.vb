@@ -135,10 +135,10 @@ Partial Public Class MyriadLog
     ''' reported here instead.
     ''' </summary>
     Public Async Sub SetItemStartTimeAsync(itemSequence As LogItemSequence, startTime As Date)
-        EnterMethod(NameOf(SetItemStartTimeAsync), $"logReference: {itemSequence.ToString}, startTime: {startTime.ToString}", DebugModes.DataAccess)
+        Tracing.EnterMethod(NameOf(SetItemStartTimeAsync), $"logReference: {itemSequence.ToString}, startTime: {startTime.ToString}", DebugModes.DataAccess)
         ' A Reference of 0 means no Log row can match, so the database is never touched.
         If itemSequence.Reference.Equals(0) Then
-            ExitMethod(NameOf(SetItemStartTimeAsync), "No logReference", DebugModes.DataAccess)
+            Tracing.ExitMethod(NameOf(SetItemStartTimeAsync), "No logReference", DebugModes.DataAccess)
             Exit Sub
         End If
         Try
@@ -162,13 +162,13 @@ Partial Public Class MyriadLog
                         If recordsUpdated > 0 Then
                             RaiseEvent ItemChangedEvent(Me, New ILog.LogItemChangedEventArgs(itemSequence, ILog.ItemChangeTypeEnum.StartTimeUpdated, startTime))
                         End If
-                        ExitMethod(NameOf(SetItemStartTimeAsync), $"recordsUpdated: {recordsUpdated.ToString}", DebugModes.DataAccess)
+                        Tracing.ExitMethod(NameOf(SetItemStartTimeAsync), $"recordsUpdated: {recordsUpdated.ToString}", DebugModes.DataAccess)
                     Catch ex As SqlException
                         ReportError(String.Format(My.Resources.DatabaseResources.SettingLogItem0StartTimeTo1InSqlDatabaseText, itemSequence, startTime), ex)
-                        ExitMethod(NameOf(SetItemStartTimeAsync), DebugModes.DataAccess)
+                        Tracing.ExitMethod(NameOf(SetItemStartTimeAsync), DebugModes.DataAccess)
                     Catch ex As Exception
                         ReportError(String.Format(My.Resources.DatabaseResources.SettingLogItem0StartTimeTo1InDatabaseText, itemSequence, startTime), ex)
-                        ExitMethod(NameOf(SetItemStartTimeAsync), DebugModes.DataAccess)
+                        Tracing.ExitMethod(NameOf(SetItemStartTimeAsync), DebugModes.DataAccess)
                     Finally
                         myConnection.Close()
                     End Try
@@ -176,7 +176,7 @@ Partial Public Class MyriadLog
             End Using
         Catch ex As Exception
             ReportError(String.Format(My.Resources.DatabaseResources.OpeningConnectionToDatabaseToSetLogItem0StartTimeTo1Text, itemSequence, startTime), ex)
-            ExitMethod(NameOf(SetItemStartTimeAsync), DebugModes.DataAccess)
+            Tracing.ExitMethod(NameOf(SetItemStartTimeAsync), DebugModes.DataAccess)
         End Try
     End Sub
 

@@ -110,7 +110,7 @@ Partial Public Class MyriadLog
          ' not recorded in the history either.
          If .OverwriteExisting = False And existingHours.Count > 0 Then
             If .SilentMode = False Then
-               Dim s = Environment.NewLine & vbTab & String.Join(Environment.NewLine & vbTab, (From h In existingHours Select h.HourStartDateTimeUtc.ToLocalTime.ToString).ToArray)
+               Dim s = Environment.NewLine & vbTab & String.Join(Environment.NewLine & vbTab, (From h In existingHours Select HourText = h.HourStartDateTimeUtc.ToLocalTime.ToString).ToArray)
                Append("hours already in log: " & s.Replace(Environment.NewLine, ""), DebugMode.Method, DebugIndent.None)
                LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdded, .ImportDateUtc, .ImportDateUtc, String.Format(My.Resources.DatabaseResources.HoursAlreadyInLogColon0Text, s))
                MessageBox.Show(String.Format(My.Resources.DatabaseResources.LogFileWasNotImportedBecauseTheseHoursAlreadyExistInLogColon0Text, s), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
@@ -225,7 +225,7 @@ Partial Public Class MyriadLog
             Next
          Else
             ' Metrics are sent only when the whole import succeeded.
-            _MyriadDatabase.MetricsWatcher.TrackEvent("ImportingLogSection", GetPropertiesFromPairsArray("FileType", LogFile.LogFileType.ToString, "HourCount", ToInvariantString(Math.Round((maxDateUtc - importBaseDateUtc).TotalHours)), "ItemsCount", ToInvariantString(LogFile.LogItems.Count)))
+            _MyriadDatabase.MetricsWatcher.TrackEvent("ImportingLogSection", GetPropertiesFromPairsArray("FileType", LogFile.LogFileType.ToString, "HourCount", ToInvariantString(Math.Round((maxDateUtc - importBaseDateUtc).TotalHours)), "ItemsCount", ToInvariantString(LogFile.LogItems.Count)), Nothing)
          End If
 
          logFileItems = Nothing

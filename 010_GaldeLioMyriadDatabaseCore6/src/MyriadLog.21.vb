@@ -46,7 +46,7 @@ Partial Public Class MyriadLog
 					' The cutoff is in UTC. For example, a 2 hour max age at 14:00 UTC only
 					' reads requests created from 12:00 UTC.
 					Dim minimumCreatedAt As DateTime = DateTime.UtcNow.Subtract(maxRequestAge)
-					Dim allRequests = Await BroadcastDotRadioListenerRequest.ReadAllRequestsAsync(apiKey, minimumCreatedAt, False)
+					Dim allRequests = Await BroadcastDotRadioListenerRequest.ReadAllRequestsAsync(apiKey, minimumCreatedAt)
 					' ReSharper disable once PossibleNullReferenceException
 					If allRequests Is Nothing OrElse allRequests.Result?.body?.requests Is Nothing OrElse allRequests.Result.body.requests.Count = 0 Then
 						If lockSlotIfNoRequestFound Then

@@ -60,7 +60,7 @@ Partial Public Class MyriadLog
                         ' A zero result is taken to mean no row was written, and nothing else is
                         ' written for the item.
                         If reference = 0 Then
-                            BrReport(String.Format(My.Resources.DatabaseResources.WritingNewLogItem0ToLogText, .LogItem.ToString), Nothing, .SilentMode)
+                            BrReport(String.Format(My.Resources.DatabaseResources.WritingNewLogItem0ToLogText, .LogItem.ToString), CStr(Nothing), .SilentMode)
                             BrTrace("Failed to update any records")
                             Return False
                         End If

@@ -17,7 +17,7 @@ Partial Public Class MyriadMedia
 
         Const TOKEN As String = "PerformMediaItemFutureMoveAsync"
 
-        ___BRDebug.EnterMethodAuto($"Reference={futureMove?.Reference}")
+        ___BRDebug.EnterMethod2(appendMessage:=$"Reference={futureMove?.Reference}")
 
         Try
 
@@ -139,14 +139,14 @@ Partial Public Class MyriadMedia
             Me.UpdateMediaItemFutureMoveStatus(futureMove.Reference, FutureMoveStatusEnum.Completed)
             futureMove.Status = FutureMoveStatusEnum.Completed
 
-            ___BRDebug.AppendAuto("OK")
+            ___BRDebug.Append("OK")
             Return New PerformMediaItemFutureMoveResult With {.Success = True, .ItemAttributes = mediaItem.ItemAttributes.ToList}
 
         Catch ex As Exception
             Dim message = ___BRDebug.ReportError("performing a media item future move", ex, True, False)
             Return New PerformMediaItemFutureMoveResult(ex) With {.FailMessage = message}
         Finally
-            ___BRDebug.ExitMethodAuto()
+            ___BRDebug.ExitMethod2()
         End Try
 
     End Function

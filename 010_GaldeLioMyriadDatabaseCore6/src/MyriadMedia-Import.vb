@@ -127,7 +127,7 @@ Partial Public Class MyriadMedia
 
 				Try
 					___BRDebug.Append($"resourceUrl '{resourceUrl}', tempFilename '{downloadedFilename}'", DebugMode.Database)
-					Await WebUtilitiesShared.DownloadPresignedAsync(resourceUrl, downloadedFilename)
+					Await Global.GaldeLio.WebUtilitiesShared.DownloadPresignedAsync(resourceUrl, downloadedFilename)
 					importFileName = downloadedFilename
 					' The downloaded temp file is flagged for deletion once the import
 					' finishes.
@@ -154,7 +154,7 @@ Partial Public Class MyriadMedia
 							End If
 
 							Dim artworkTempFilename = IO.Path.ChangeExtension(downloadedFilename, imageExtn)
-							Await WebUtilitiesShared.DownloadPresignedAsync(ilmTrackInfo.Artwork, artworkTempFilename)
+							Await Global.GaldeLio.WebUtilitiesShared.DownloadPresignedAsync(ilmTrackInfo.Artwork, artworkTempFilename)
 							importedItem.TemporaryImageFiles.Add(artworkTempFilename)
 						Catch ex As Exception
 
@@ -241,7 +241,7 @@ Partial Public Class MyriadMedia
 							End If
 
 							Dim artworkTempFilename = IO.Path.ChangeExtension(downloadRes.DestinationFilename, imageExtn)
-							Await WebUtilitiesShared.DownloadPresignedAsync(poolSearchResultItem.ReleaseImage, artworkTempFilename)
+							Await Global.GaldeLio.WebUtilitiesShared.DownloadPresignedAsync(poolSearchResultItem.ReleaseImage, artworkTempFilename)
 							importedItem.TemporaryImageFiles.Add(artworkTempFilename)
 						Catch ex As Exception
 

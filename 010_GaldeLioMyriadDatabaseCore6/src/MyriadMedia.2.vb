@@ -26,7 +26,7 @@ Partial Public Class MyriadMedia
                 Dim strSql As String = "SELECT [Length],[LastModifiedDateUtc] FROM [Media] WHERE [MediaId] = @MediaId"
                 Using command As New SqlCommand(strSql, connection)
                     command.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaId
-                    Using reader As SqlDataReader = command.ExecuteReaderRetry(5, 250)
+                    Using reader As SqlDataReader = DatabaseMethods.ExecuteReaderRetry(command, 5, 250)
                         If reader.Read Then
                             result = New MediaItemLengthLastModified
                             ' Length is stored in seconds, so 185.5 becomes 00:03:05.5. A NULL
@@ -126,7 +126,7 @@ Partial Public Class MyriadMedia
                     End With
 
                     Try
-                        Using reader As SqlDataReader = command.ExecuteReaderRetry(5, 250)
+                        Using reader As SqlDataReader = DatabaseMethods.ExecuteReaderRetry(command, 5, 250)
                             If reader.Read Then
                                 Dim item As New MediaItem(mediaId)
                                 If FillMediaItemFromReader(item, reader, stationId, attributesStationId, additionalInfo, extraInfo, Nothing, Nothing, itemLoadedFromLocalDb, silentMode) = FillMediaItemResultEnum.Ok Then

@@ -29,7 +29,7 @@ Partial Public Class MyriadMedia
 
         Dim result As BooleanResult
 
-        EnterMethod(DebugIndent, , methodName)
+        Tracing.EnterMethod(DebugIndent, , methodName)
 
         ' Upsert keyed on MediaId, so each item has at most one ChangedMedia row. Repeated changes
         ' only move LastChangedDateUtc forward to the latest write.
@@ -61,7 +61,7 @@ ELSE
                 Dim msg = ReportError(String.Format(My.Resources.DatabaseResources.UpdatingMediaItem0InChangedmediaListText, mediaId), ex, True)
                 result = New BooleanResult(False, ex) With {.FailMessage = msg}
             Finally
-                ExitMethod(DebugIndent)
+                Tracing.ExitMethod(DebugIndent)
             End Try
         End Using
 
@@ -75,7 +75,7 @@ ELSE
         Const MethodName As String = "WriteItemNotes"
         Const DebugIndent As Integer = 10
 
-        EnterMethod(DebugIndent, "Item:" & If(mediaItem Is Nothing, "Nothing", mediaItem.MediaId), MethodName)
+        Tracing.EnterMethod(DebugIndent, "Item:" & If(mediaItem Is Nothing, "Nothing", mediaItem.MediaId), MethodName)
 
         With mediaItem
 
@@ -90,7 +90,7 @@ ELSE
                 Catch ex As Exception
                     ReportError(String.Format(My.Resources.DatabaseResources.RemovingAnyOldNotesForMediaItem0Text, .MediaId),
                                 ex, silentmode, False)
-                    ExitMethod(DebugIndent, "failed to delete from MediaNotes")
+                    Tracing.ExitMethod(DebugIndent, "failed to delete from MediaNotes")
                     Return False
                 End Try
 
@@ -137,7 +137,7 @@ ELSE
                         Catch ex As Exception
                             ReportError(String.Format(My.Resources.DatabaseResources.AddingNote0ToMediaItem1Text, Note.ToString, .MediaId),
                                         ex, silentmode, False)
-                            ExitMethod(DebugIndent, "failed to insert into MediaNotes")
+                            Tracing.ExitMethod(DebugIndent, "failed to insert into MediaNotes")
                             Return False
                         End Try
                     Next
@@ -148,7 +148,7 @@ ELSE
 
         End With
 
-        ExitMethod(DebugIndent)
+        Tracing.ExitMethod(DebugIndent)
         Return True
 
     End Function
@@ -160,14 +160,14 @@ ELSE
         Const MethodName As String = "WriteItemSchedulingInternal"
         Const DebugIndent As Integer = 5
 
-        EnterMethod(DebugIndent, , MethodName)
+        Tracing.EnterMethod(DebugIndent, , MethodName)
 
         If mediaItem?.ItemScheduling Is Nothing Then
-            ExitMethod(DebugIndent, "No Media Item/Scheduling object")
+            Tracing.ExitMethod(DebugIndent, "No Media Item/Scheduling object")
             Return False
         End If
         If cn Is Nothing OrElse tn Is Nothing Then
-            ExitMethod(DebugIndent, "missing cn/tn")
+            Tracing.ExitMethod(DebugIndent, "missing cn/tn")
             Return False
         End If
 
@@ -178,21 +178,21 @@ ELSE
             Try
                 ' This delete always runs, even when the item type is not schedulable. Rows left
                 ' over from an earlier type are cleared before the early return below.
-                Dim result = (DatabaseMethods.ExecuteNonQueryRetry(cmd, writes:=10) <> 0) '0 = fail
+                Dim result = (DatabaseMethods.ExecuteNonQueryRetry(cmd, retryCount:=10) <> 0) '0 = fail
             Catch ex As Exception
                 ReportError($"removing existing scheduling information for {mediaItem.Summary}", ex, silentmode)
                 ' The rollback here is why both connection and transaction must be supplied. A
                 ' failed insert further down returns False without rolling back, so the caller
                 ' must handle that case.
                 tn.Rollback()
-                ExitMethod(DebugIndent, "Failed")
+                Tracing.ExitMethod(DebugIndent, "Failed")
                 Return False
             End Try
         End Using
 
 
         If Not mediaItem.IsItemTypeSchedulable Then
-            ExitMethod(DebugIndent, "Item Type does not have MediaScheduling")
+            Tracing.ExitMethod(DebugIndent, "Item Type does not have MediaScheduling")
             Return True
         End If
 
@@ -245,17 +245,17 @@ ELSE
                                 .Item("@NumericIntValue" & ToInvariantString(i)).Value = item.DayHourRestrictions.Item(i).GetDayHourRestrictionValue
                             Next
 
-                            DatabaseMethods.ExecuteNonQueryRetry(cmd, writes:=10)
+                            DatabaseMethods.ExecuteNonQueryRetry(cmd, retryCount:=10)
                         End If
                     End With
                 Next
 
-                ExitMethod(DebugIndent, "Success")
+                Tracing.ExitMethod(DebugIndent, "Success")
                 Return True
 
             Catch ex As Exception
                 ReportError($"adding new MediaItemScheduling {mediaItem.Summary} to database", ex, silentmode)
-                ExitMethod(DebugIndent, "Failed to write (with exception)")
+                Tracing.ExitMethod(DebugIndent, "Failed to write (with exception)")
                 Return False
 
             End Try

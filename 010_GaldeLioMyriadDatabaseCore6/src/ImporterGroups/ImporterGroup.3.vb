@@ -217,12 +217,12 @@ Partial Public Class ImporterGroup
                 ' NoNormalisation sets only the mode. A dB level is passed only for Peak and RMS.
                 If Settings.UseOverrideNormalisation Then
                     Select Case Settings.NormaliseMode
-                        Case GroupSettings.NormaliseModeEnum.NoNormalisation
+                        Case NormaliseModeEnum.NoNormalisation
                             oParameters.NormaliseModeOverride = MyriadMedia.ImportItemBase.NormaliseModeOverrideEnum.Disabled
-                        Case GroupSettings.NormaliseModeEnum.Peak
+                        Case NormaliseModeEnum.Peak
                             oParameters.NormaliseModeOverride = MyriadMedia.ImportItemBase.NormaliseModeOverrideEnum.Peak
                             oParameters.NormaliseOverridedB = CSng(Settings.NormaliseLevelPeakdB)
-                        Case GroupSettings.NormaliseModeEnum.RMS
+                        Case NormaliseModeEnum.RMS
                             oParameters.NormaliseModeOverride = MyriadMedia.ImportItemBase.NormaliseModeOverrideEnum.Rms
                             oParameters.NormaliseOverridedB = CSng(Settings.NormaliseLevelRMSdB)
                     End Select
@@ -432,12 +432,12 @@ Partial Public Class ImporterGroup
 
             If Settings.UseOverrideNormalisation Then
                 Select Case Settings.NormaliseMode
-                    Case GroupSettings.NormaliseModeEnum.NoNormalisation
+                    Case NormaliseModeEnum.NoNormalisation
                         oParameters.NormaliseModeOverride = MyriadMedia.ImportItemBase.NormaliseModeOverrideEnum.Disabled
-                    Case GroupSettings.NormaliseModeEnum.Peak
+                    Case NormaliseModeEnum.Peak
                         oParameters.NormaliseModeOverride = MyriadMedia.ImportItemBase.NormaliseModeOverrideEnum.Peak
                         oParameters.NormaliseOverridedB = CSng(Settings.NormaliseLevelPeakdB)
-                    Case GroupSettings.NormaliseModeEnum.RMS
+                    Case NormaliseModeEnum.RMS
                         oParameters.NormaliseModeOverride = MyriadMedia.ImportItemBase.NormaliseModeOverrideEnum.Rms
                         oParameters.NormaliseOverridedB = CSng(Settings.NormaliseLevelRMSdB)
                 End Select
