@@ -469,6 +469,9 @@ Imports Newtonsoft.Json.Converters
     End Property
     Private _ItemStatus As LogItemStatusEnum
 
+    ' Identifies this item in memory; an item inserted in place of another gets a new one.
+    Public Property LogItemId As Guid = Guid.NewGuid
+
     <DataMember(EmitDefaultValue:=False, Name:="Flags")>
     Public Property ItemFlags As LogItemFlagsEnum
         Get

@@ -113,7 +113,7 @@ Partial Public Class MyriadDatabase
         ' Read the custom field types
         Dim customFields = Await ReadMediaCustomFieldTypesAsync()
         If customFields IsNot Nothing Then
-            mcmdi.CustomFields = New List(Of MassChangeCustomField)(customFields.Select(Function(field) New MassChangeCustomField(field)))
+            mcmdi.CustomFields = New List(Of MassChangeCustomField)(customFields.Select(Function(field) New MassChangeCustomField(field, String.Empty)))
         End If
         Return mcmdi
     End Function

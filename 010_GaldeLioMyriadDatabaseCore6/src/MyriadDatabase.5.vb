@@ -73,6 +73,13 @@ Partial Public Class MyriadDatabase
         End Try
     End Function
 
+    ''' <summary>
+    ''' ReadMediaCustomFieldTypes on a worker thread.
+    ''' </summary>
+    Public Function ReadMediaCustomFieldTypesAsync() As Task(Of List(Of MediaCustomFieldType))
+        Return Task.Run(Function() ReadMediaCustomFieldTypes())
+    End Function
+
     Public Function ReadMediaCustomFieldTypes() As List(Of MediaCustomFieldType)
         Try
             Using dbConnection As SqlConnection = GetNewDbConnection()

@@ -404,7 +404,7 @@ MergeBreaks:
                                                                                     ' allocate a new Guid so any traps can identify new ones
                                                                                     a.LogItemId = Guid.NewGuid
                                                                                     ' reset flags
-                                                                                    a.LogItemFlags = 0
+                                                                                    a.ItemFlags = 0
                                                                                 End Sub)
                                                 ' The last inserted advert takes the break's
                                                 ' ChainType, so the chaining that followed the break

@@ -257,8 +257,8 @@ and [Log].SequenceBase>=@StartSequence AND [Log].SequenceBase<=@EndSequence"
                 End If
 
                 ' An artist count with no category is matched as category 0.
-                aArtistCount = artistCountResults.FirstOrDefault(Function(a) If(a.Category.HasValue, a.Category.Value, 0) = Item.ItemCategory)
-                aPlayCount = playsOnMoreThanOneHourCounts.FirstOrDefault(Function(c) c.Category = Item.ItemCategory)
+                aArtistCount = artistCountResults.FirstOrDefault(Function(a) a.AttributeNumber = Item.ItemCategory)
+                aPlayCount = playsOnMoreThanOneHourCounts.FirstOrDefault(Function(c) c.AttributeNumber = Item.ItemCategory)
 
                 summary = New Schedule.CategoryAnalysisSummary With {.CategoryNumber = Item.ItemCategory,
                                                                .Attribute = MyriadDatabase.GetStationAttribute(_AttributesStationId, itemType, AttributesTypeEnum.Category, Item.ItemCategory),

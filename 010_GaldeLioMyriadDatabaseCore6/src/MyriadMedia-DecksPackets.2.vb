@@ -21,6 +21,7 @@ Partial Public Class MyriadMedia
         Public StationId As Integer
         Public PacketReference As Integer
         Public CategoryNumber As Integer
+        Public MediaId As Integer
     End Class
 
     ''' <summary>
@@ -64,6 +65,7 @@ Partial Public Class MyriadMedia
                             Dim resultEntry As New ReadMediaPacketsForItemResult() With
                             {
                                 .StationId = attributesStationId,
+                                .MediaId = mediaId,
                                 .PacketReference = SafeItem(Of Integer)(reader, "PacketReference", 0),
                                 .CategoryNumber = SafeItem(Of Integer)(reader, "CategoryNumber", 0)}
                             returnList.Add(resultEntry)

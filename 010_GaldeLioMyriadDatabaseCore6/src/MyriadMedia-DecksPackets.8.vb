@@ -61,7 +61,7 @@ Partial Public Class MyriadMedia
 
             ' Any packet of a different category blocks the move. A missing result is taken as no
             ' packets, so the move goes ahead.
-            If existingPackets IsNot Nothing AndAlso existingPackets.Result IsNot Nothing AndAlso existingPackets.Result.Any(Function(p) p.Category <> requiredCategory) Then
+            If existingPackets IsNot Nothing AndAlso existingPackets.Result IsNot Nothing AndAlso existingPackets.Result.Any(Function(p) p.CategoryNumber <> requiredCategory) Then
                 Return New BooleanResult(False) With {.FailMessage = String.Format(My.Resources.DatabaseResources.ValueAlreadyInAnotherPacketInDifferentCategorySoCannotBeMovedText,
                         item.Summary)}
                 ' Else is Different Category

@@ -44,7 +44,7 @@ Partial Public Class MyriadMedia
                     ' Unspecified date as local time and shifts it, so callers should pass a Utc
                     ' date.
                     sqlCommand.Parameters.Add("@OnOrBeforeDateUtc", SqlDbType.DateTime).Value = itemsOnOrBeforeDateUtc.ToUniversalTime
-                    sqlCommand.Parameters.Add("@Status", SqlDbType.Int).Value = CInt(MediaItemFutureMove.MovementStatus.Pending)
+                    sqlCommand.Parameters.Add("@Status", SqlDbType.Int).Value = CInt(FutureMoveStatusEnum.Pending)
 
                     Using sqlDataReader = Await sqlCommand _
                                                           .ExecuteReaderAsync

@@ -59,7 +59,7 @@ Partial Public Class MyriadMedia
 
             Dim JumpSet As String = IO.Path.Combine(_MyriadDatabase.FileLocations.Media, "JumpSets.xml")
             ' The folder must exist before the file is loaded or saved.
-            If Not CreateDirectory(IO.Path.GetDirectoryName(JumpSet), True) Then Return New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.FailedToCheckCreateSharedJumpLocationText}
+            If Not Global.GaldeLio.SharedMethods.CreateDirectory(IO.Path.GetDirectoryName(JumpSet), True) Then Return New BooleanResult(False) With {.FailMessage = My.Resources.DatabaseResources.FailedToCheckCreateSharedJumpLocationText}
 
             ' The defaults are written only when the file cannot be loaded, so an existing
             ' jump set file is never overwritten.
