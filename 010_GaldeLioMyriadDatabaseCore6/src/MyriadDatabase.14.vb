@@ -92,7 +92,7 @@ Partial Public Class MyriadDatabase
                                 }
                             ' Hour profiles are imported only when station 0 has the SchedulePlus
                             ' feature enabled.
-                            If Await IsStationFeatureEnabledAsync(0, Stations.EnablerCodeFeaturesFlags.SchedulePlus) Then
+                            If Await IsStationFeatureEnabledAsync(0, EnablerCodeFeaturesFlags.SchedulePlus) Then
                                 attributeTypes.Add(AttributeTypeInfo.AttributesTypeEnum.HourProfile)
                             End If
 
@@ -226,7 +226,7 @@ Partial Public Class MyriadDatabase
                                 AttributeTypeInfo.AttributesTypeEnum.MarkerCategory,
                                 AttributeTypeInfo.AttributesTypeEnum.Region,
                                 AttributeTypeInfo.AttributesTypeEnum.Advertiser}
-                            If Await IsStationFeatureEnabledAsync(0, Stations.EnablerCodeFeaturesFlags.SchedulePlus) Then
+                            If Await IsStationFeatureEnabledAsync(0, EnablerCodeFeaturesFlags.SchedulePlus) Then
                                 attributeTypes.Add(AttributeTypeInfo.AttributesTypeEnum.HourProfile)
                             End If
 
@@ -336,7 +336,7 @@ Partial Public Class MyriadDatabase
                         errorCount = 0
                         ' Assignments are read against the clocks loaded above, which already hold
                         ' the new attribute numbers.
-                        Dim nmClockAssignments As List(Of ClockAssignmentSet) = Await nmDb.ReadClockAssignmentsAsync(0, nmClocks, Nothing)
+                        Dim nmClockAssignments As List(Of Schedule.ClockAssignmentSet) = Await nmDb.ReadClockAssignmentsAsync(0, nmClocks, Nothing)
                         If HasItems(nmClockAssignments) Then
                             For Each nmClockAssignment In nmClockAssignments
                                 Dim result As BooleanResult = Await ScheduleStorage.WriteClockAssignmentSetAsync(nmClockAssignment, WriteFlags.None)
@@ -363,5 +363,16 @@ Partial Public Class MyriadDatabase
         ExitMethod2(DebugMode.Verbose, "Success")
         Return BooleanResult.TrueResult
     End Function
+
+    ''' <summary>
+    ''' An attribute's number before and after an import renumbered it, for its item and attribute
+    ''' type; clock items are pointed at the new number through it.
+    ''' </summary>
+    Private Class AttrMap
+        Public ItemType As MediaItemTypes
+        Public AttributeType As AttributeTypeInfo.AttributesTypeEnum
+        Public OldAttributeNumber As Integer
+        Public NewAttributeNumber As Integer
+    End Class
 
 End Class

@@ -27,5 +27,15 @@ Partial Public Class MyriadDatabase
         End Using
     End Function
 
+    ''' <summary>
+    ''' A station passes when the enabler code of its station (its parent's, for a child station)
+    ''' has been read and validated and has not expired. Only validated codes are cached, so a
+    ''' station whose code was refused, or not yet read, is left out.
+    ''' </summary>
+    Private Function FilterStationsByLicense(station As StationInfo) As Boolean
+        Dim info As StationEnablerCodeInfo = Nothing
+        Return _StationEnablerCodeCache.TryGetValue(If(station.ParentStationId, station.StationId), info) AndAlso info IsNot Nothing AndAlso Not info.HasExpired
+    End Function
+
 
 End Class

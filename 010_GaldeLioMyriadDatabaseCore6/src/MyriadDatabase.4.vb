@@ -179,6 +179,38 @@ END
         End Using
     End Function
 
+    ''' <summary>
+    ''' Deletes the station attribute row, keyed as WriteStationAttributeByCn keys it, through the
+    ''' given connection. False when no row was deleted or the delete failed.
+    ''' </summary>
+    Public Async Function DeleteStationAttributeByCnAsync(cn As SqlClient.SqlConnection, attribute As StationAttribute, silentMode As Boolean) As Task(Of Boolean)
+        Using cmd As New SqlClient.SqlCommand("DELETE FROM [StationAttributes] WHERE StationId=@StationId AND ItemType=@ItemType AND AttributeType=@AttributeType AND AttributeNumber=@AttributeNumber", cn)
+            cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = attribute.StationId
+            cmd.Parameters.Add("@ItemType", SqlDbType.Int).Value = attribute.ItemType
+            cmd.Parameters.Add("@AttributeType", SqlDbType.Int).Value = attribute.AttributeType
+            cmd.Parameters.Add("@AttributeNumber", SqlDbType.Int).Value = attribute.AttributeNumber
+            Try
+                If Await DatabaseMethods.ExecuteNonQueryRetryAsync(cmd, 5, 250) = 0 Then Return False
+                _StationCharacteristicStats.Clear()
+                Return True
+            Catch ex As Exception
+                ReportError($"deleting station attribute '{attribute}'", ex, silentMode)
+                Return False
+            End Try
+        End Using
+    End Function
+
+    Public Async Function DeleteStationAttributeAsync(attribute As StationAttribute, silentMode As Boolean) As Task(Of Boolean)
+        Try
+            Using cn = Await GetNewDbConnectionAsync(False)
+                Return Await DeleteStationAttributeByCnAsync(cn, attribute, silentMode)
+            End Using
+        Catch ex As Exception
+            ReportError($"deleting station attribute '{attribute}'", ex, silentMode)
+            Return False
+        End Try
+    End Function
+
     Public Function ReadStationAttributesLastModifiedDate() As Date
         Dim val As String = DatabaseSettings("AttributesLastModifiedDateUtc")
         If String.IsNullOrWhiteSpace(val) Then Return Date.MinValue

@@ -237,7 +237,7 @@ Public Function WriteItem(connection As SqlClient.SqlConnection, transaction As 
                         Return False
                     End If
                     ' Deal with item notes
-                    If ((.LogItem.InformationLevel And ItemInformationLevel.NotesOnly) <> 0) OrElse (.LogItem.Notes.Any) Then
+                    If ((.LogItem.InformationLevel And LogItemAdditionalInfoEnum.Notes) <> 0) OrElse (.LogItem.Notes.Any) Then
                         WriteItemNotes(.LogItem, connection, transaction, .SilentMode)
                     End If
 

@@ -22,6 +22,10 @@ Partial Public Class MyriadMedia
         Public PacketReference As Integer
         Public CategoryNumber As Integer
         Public MediaId As Integer
+        ''' <summary>
+        ''' Packets take their items' first category attribute (index 0), as their deck rows record.
+        ''' </summary>
+        Public CategoryIndex As Integer
     End Class
 
     ''' <summary>

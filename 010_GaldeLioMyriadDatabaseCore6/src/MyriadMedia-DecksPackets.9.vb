@@ -109,7 +109,7 @@ Partial Public Class MyriadMedia
                         ' A failure on one station is only logged, and the method still reports
                         ' success.
                         If Not result.Result Then
-                            GaldeLio.Common6.DebugMode.Append(String.Format(My.Resources.DatabaseResources.FailedToAddItemValueToDeckCategoryValueErrorText, packetItem.MediaId, packet.CategoryNumber, result.FailMessage))
+                            DebugMode.Append(String.Format(My.Resources.DatabaseResources.FailedToAddItemValueToDeckCategoryValueErrorText, packetItem.MediaId, packet.CategoryNumber, result.FailMessage))
                         End If
                     Next
                 Next

@@ -158,6 +158,75 @@ Partial Public Class MyriadMedia : Implements GaldeLio.MyriadDatabaseCore6.Media
 
     End Function
 
+    ''' <summary>
+    ''' Puts the item in the station's deck for the category, after the deck's last item, unless it
+    ''' is there already; then nothing changes and the result is still success.
+    ''' </summary>
+    Public Async Function EnsureMediaItemIsInDeckAsync(stationId As Integer, mediaId As Integer, itemType As MediaItemTypes, categoryNumber As Integer) As Task(Of BooleanResult)
+        Try
+            Dim position As Integer = Await _MyriadDatabase.ScheduleStorage.ReadLastDeckPositionAsync(stationId, itemType, categoryNumber, True) + 30
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Dim sql As String = "IF NOT EXISTS (SELECT 1 FROM MediaDeck WHERE StationId=@StationId AND MediaId=@MediaId AND CategoryNumber=@CategoryNumber)
+      INSERT INTO [dbo].[MediaDeck] ([MediaId],[StationId],[ItemType],[CategoryIndex],[CategoryNumber],[Position])
+        VALUES (@MediaId, @StationId, @ItemType, 0, @CategoryNumber, @Position)"
+                Using command As New SqlClient.SqlCommand(sql, connection)
+                    command.Parameters.AddWithValue("@StationId", stationId)
+                    command.Parameters.AddWithValue("@MediaId", mediaId)
+                    command.Parameters.AddWithValue("@ItemType", CInt(itemType))
+                    command.Parameters.AddWithValue("@CategoryNumber", categoryNumber)
+                    command.Parameters.AddWithValue("@Position", position)
+                    Await command.ExecuteNonQueryRetryAsync(5, 250)
+                End Using
+            End Using
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Dim msg As String = ___BRDebug.ReportError($"adding item {mediaId} to the deck of station {stationId}, category {categoryNumber}", ex, True, False)
+            Return New BooleanResult(False, msg, ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Move takes the item's deck entry from moveFromCategoryNumber to categoryNumber; Add, or a
+    ''' move that finds no entry, puts the item in the category's deck. Raises AddedItemToDeck.
+    ''' </summary>
+    Public Async Function AddItemToDeckAsync(mediaId As Integer, stationId As Integer, categoryNumber As Integer, action As AddItemToDeckActionEnum, moveFromCategoryNumber As Integer) As Task(Of BooleanResult)
+        Dim result As BooleanResult = Nothing
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                If action = AddItemToDeckActionEnum.Move Then
+                    Using command As New SqlClient.SqlCommand("UPDATE MediaDeck SET CategoryNumber=@CategoryNumber WHERE StationId=@StationId AND MediaId=@MediaId AND CategoryNumber=@FromCategoryNumber", connection)
+                        command.Parameters.AddWithValue("@CategoryNumber", categoryNumber)
+                        command.Parameters.AddWithValue("@StationId", stationId)
+                        command.Parameters.AddWithValue("@MediaId", mediaId)
+                        command.Parameters.AddWithValue("@FromCategoryNumber", moveFromCategoryNumber)
+                        If Await command.ExecuteNonQueryRetryAsync(5, 250) > 0 Then result = New BooleanResult(True)
+                    End Using
+                End If
+                If result Is Nothing Then
+                    Dim itemType As Object
+                    Using command As New SqlClient.SqlCommand("SELECT ItemType FROM [Media] WHERE MediaId=@MediaId", connection)
+                        command.Parameters.AddWithValue("@MediaId", mediaId)
+                        itemType = Await command.ExecuteScalarAsync()
+                    End Using
+                    If itemType Is Nothing OrElse IsDBNull(itemType) Then Return New BooleanResult(False, $"Item {mediaId} was not found")
+                    result = Await EnsureMediaItemIsInDeckAsync(stationId, mediaId, CType(Convert.ToInt32(itemType), MediaItemTypes), categoryNumber)
+                End If
+            End Using
+        Catch ex As Exception
+            Dim msg As String = ___BRDebug.ReportError($"adding item {mediaId} to the deck of station {stationId}, category {categoryNumber}", ex, True, False)
+            Return New BooleanResult(False, msg, ex)
+        End Try
+        If result.Result Then RaiseEvent ActionEvent(Me, New MyriadMediaActionEventArgs(mediaId, MyriadMediaEventArgsBase.ActionFlags.AddedItemToDeck) With {.StationId = stationId, .ParamValue = categoryNumber})
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' Raises ActionEvent for a change made outside this class.
+    ''' </summary>
+    Public Sub TriggerActionEvent(e As MyriadMediaActionEventArgs)
+        RaiseEvent ActionEvent(Me, e)
+    End Sub
+
 End Class
 
 Partial Public Class MyriadMedia

@@ -214,6 +214,25 @@ Partial Public Class MyriadMedia
         End If
     End Function
 
+    ''' <summary>
+    ''' Scans the item's audio file into the peak (waveform) file beside it; forceScan rebuilds one
+    ''' that is already there (the audio was replaced). The caller sets the progress item's caption
+    ''' and outcome. Returns the peak file, or Nothing when the scan failed.
+    ''' </summary>
+    Public Function CreatePeakFile(mediaItem As MediaItem, progress As ProgressItem, forceScan As Boolean, silentMode As Boolean) As PeakFile
+        If String.IsNullOrWhiteSpace(mediaItem?.MediaLocation) Then Return Nothing
+        Try
+            Dim peakFilename As String = PeakFile.GetPeakFilename(mediaItem.MediaLocation)
+            Dim peak As New PeakFile()
+            Dim result = peak.ScanAudioFile(mediaItem.MediaLocation, peakFilename, forceScan)
+            If result = PeakFile.PeakFileErrorEnum.Ok Then Return peak
+            ___BRDebug.ReportError($"creating the waveform of '{mediaItem.MediaLocation}'", result.ToString, silentMode, False)
+        Catch ex As Exception
+            ___BRDebug.ReportError($"creating the waveform of '{mediaItem.MediaLocation}'", ex, silentMode, False)
+        End Try
+        Return Nothing
+    End Function
+
 #End Region
 
 End Class

@@ -253,7 +253,7 @@ Partial Public Class MyriadMedia
                     '
                     Dim ignoreContent As Boolean = False
                     Try
-                        If MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = MyriadDatabaseSettings.PlayoutMode.MyriadPlayout Then
+                        If MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabasePlayoutModeEnum.MyriadPlayout Then
                             ' An .xml among the selected entries marks the archive as
                             ' information-only, so audio entries are left out. Any error during
                             ' this check leaves ignoreContent False.

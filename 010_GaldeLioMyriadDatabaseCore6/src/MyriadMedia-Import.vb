@@ -90,7 +90,7 @@ Partial Public Class MyriadMedia
 				End If
 
 				Dim ilmTrackInfo As AssetsResultDto = Nothing
-				Dim requestResult As ObjectResult(Of AssetsResultDto) = Await RequestIlmTrackInfoAsync(ilmIdentifier)
+				Dim requestResult As ObjectResult(Of AssetsResultDto) = Await RequestIlmTrackInfoAsync(ilmIdentifier, If(params?.Progress?.CancellationTokenSource?.Token, System.Threading.CancellationToken.None))
 				ilmTrackInfo = requestResult?.Result
 				If ilmTrackInfo IsNot Nothing Then
 					ApplyIlmInfoToImportSettings(params.Settings, ilmTrackInfo)
@@ -196,7 +196,7 @@ Partial Public Class MyriadMedia
 					Return New ImportMediaFileResult(False, errText)
 				End If
 
-				Dim requestResult = Await RequestPoolTrackInfoAsync(poolId)
+				Dim requestResult = Await RequestPoolTrackInfoAsync(poolId, If(params?.Progress?.CancellationTokenSource?.Token, System.Threading.CancellationToken.None))
 				poolSearchResultItem = requestResult?.Result
 				If poolSearchResultItem IsNot Nothing Then
 					ApplyPoolInfoToImportSettings(params.Settings, poolSearchResultItem)
@@ -213,7 +213,7 @@ Partial Public Class MyriadMedia
 
 					Dim prog As New Progress(Of DownloadProgress)
 					AddHandler prog.ProgressChanged, Sub(sender, value) Me.DownloadProgressChanged(sender, value.FromDto(params.Progress))
-					Dim downloadRes = Await _PoolClient.DownloadTrackAsync(poolSearchResultItem.TrackId.Value, Path.GetTempPath(), prog, Nothing, If(params?.Progress?.CancellationTokenSource?.Token, Threading.CancellationToken.None))
+					Dim downloadRes = Await _PoolClient.DownloadTrackAsync(poolSearchResultItem.TrackId.Value, Path.GetTempPath(), prog, Nothing, If(params?.Progress?.CancellationTokenSource?.Token, System.Threading.CancellationToken.None))
 					importFileName = downloadRes.DestinationFilename
 					' After the download the import step reports again from zero.
 					If params?.ImportFileProgress IsNot Nothing Then
@@ -272,7 +272,7 @@ Partial Public Class MyriadMedia
 		If Not params.IsHeaderOnlyImport AndAlso Not String.IsNullOrWhiteSpace(params.InformationFilename) Then
 			' Reading the file runs on a thread-pool thread so the caller's thread is not
 			' blocked.
-			params.metadataLevel = Await Task.Run(Function() importedItem.ReadFromFile(params))
+			params.metadataLevel = Await Task.Run(Function() importedItem.ReadFromFile(params.InformationFilename, True, silentMode))
 			If params.metadataLevel = MediaItem.ReadFromFileResultEnum.Failed Then
 				' In external playout mode an unreadable file is still accepted and linked by
 				' its path.
@@ -774,7 +774,7 @@ Partial Public Class MyriadMedia
 			End If
 		End If
 
-		If importedItem.ContentType = MediaContentTypesEnum.SourceMediaFile AndAlso Me.MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabaseSettings.DatabasePlayoutModeFlags.UseFilesPlayDirect Then
+		If importedItem.ContentType = MediaContentTypesEnum.SourceMediaFile AndAlso Me.MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabasePlayoutModeEnum.UseFilesPlayDirect Then
 			' In direct-play mode the item is marked as distributed. With UseOriginalFiles no
 			' media location is stored.
 			importedItem.ContentType = MediaContentTypesEnum.SourceMediaFile Or MediaContentTypesEnum.DirectFileDistributed
@@ -808,7 +808,7 @@ Partial Public Class MyriadMedia
 		' When the import file has the slot's own base name, the audio is already in place, so
 		' only an existing image for the slot is attached.
 		If importFileNameMatchesDBName Then
-			mediaItemFile = GetMediaItemImageFilename(mediaId, DataLocations.LocationTypeEnum.Import)
+			mediaItemFile = GetMediaItemImageFilename(mediaId, DataLocations.LocationTypeEnum.Import, 0, MediaImage.ImageTypeEnum.UncroppedImage)
 			If CheckFileExists(mediaItemFile) Then
 				currentMediaImage = New MediaImage With {
 					.Location = mediaItemFile,
@@ -1164,7 +1164,7 @@ Partial Public Class MyriadMedia
 				strBuild.Append(String.Format(DatabaseResources.CommaOriginalAudioFormatColonText, sourceAudioFormat.Description))
 			End If
 
-			LogActionToHistory(SecurityLogging.MediaWallEventIdsEnum.ImportedMediaFile, mediaId, "", strBuild.ToString, DirectoryEventStatusEnum.Done)
+			LogActionToHistory(SecurityLogging.MediaWallEventIdsEnum.ImportedMediaFile, mediaId, "", strBuild.ToString, Directory6.DirectoryEventStatusEnum.Done)
 		End If
 
 		If Not importParams.Flags.HasFlag(ImportMediaFileParams.ImportFlags.PreventCallbacks) Then

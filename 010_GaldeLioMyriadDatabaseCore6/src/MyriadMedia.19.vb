@@ -119,7 +119,7 @@ Partial Public Class MyriadMedia
 
         ' The source file list is taken before mi is repointed at the destination id. When the
         ' list is empty, no files are copied and the copy still succeeds.
-        Dim _ofiles As List(Of MediaItemFile) = GetMediaItemFiles(sourceMediaId, LocationTypeEnum.Primary, True)
+        Dim _ofiles As List(Of String) = GetMediaItemFiles(sourceMediaId, LocationTypeEnum.Primary, True)
 
         With mi
 
@@ -288,5 +288,12 @@ Partial Public Class MyriadMedia
     End Function
 
 #End Region
+
+    ''' <summary>
+    ''' The enabled playout stations, with their attributes, that media items are scheduled for.
+    ''' </summary>
+    Private Function GetAllStationsWithAttributes() As List(Of StationInfo)
+        Return If(MyriadDatabase.ReadStationInfos(StationInfo.StationTypeEnum.Playout, True, True), New List(Of StationInfo))
+    End Function
 
 End Class

@@ -142,6 +142,20 @@ Partial Public Class MyriadMedia
         ___BRDebug.ExitMethod2(_DebugMode, "")
         Return True
     End Function
+
+    ''' <summary>
+    ''' Total size in bytes of the files in the folder and its subfolders; 0 when it can't be read.
+    ''' </summary>
+    Private Function GetDirectorySizeAsync(folderPath As String) As Task(Of Long)
+        Return Task.Run(Function()
+                            Try
+                                Return New DirectoryInfo(folderPath).EnumerateFiles("*", SearchOption.AllDirectories).Sum(Function(f) f.Length)
+                            Catch ex As Exception
+                                ___BRDebug.ReportError($"reading the size of folder '{folderPath}'", ex, True, False)
+                                Return 0L
+                            End Try
+                        End Function)
+    End Function
 #End Region
 
 End Class

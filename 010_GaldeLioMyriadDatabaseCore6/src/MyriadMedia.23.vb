@@ -125,4 +125,16 @@ Partial Public Class MyriadMedia
         Return BooleanResult.TrueResult
     End Function
 
+    ''' <summary>
+    ''' The ILM track's details become the import's forced values; those the service leaves empty
+    ''' keep what the import has.
+    ''' </summary>
+    Private Shared Sub ApplyIlmInfoToImportSettings(settings As ImportFileSettings, info As AssetsResultDto)
+        If Not String.IsNullOrWhiteSpace(info.SongTitle) Then settings.ForceItemTitle = info.SongTitle
+        If Not String.IsNullOrWhiteSpace(info.ArtistName) Then settings.ForceFirstArtistName = info.ArtistName
+        If Not String.IsNullOrWhiteSpace(info.AlbumTitle) Then settings.ForceAlbumTitle = info.AlbumTitle
+        If info.ReleaseYear.HasValue Then settings.ForceFirstReleaseYear = info.ReleaseYear.Value
+        If Not String.IsNullOrWhiteSpace(info.TrackISRC) Then settings.ForceISRC = info.TrackISRC
+    End Sub
+
 End Class

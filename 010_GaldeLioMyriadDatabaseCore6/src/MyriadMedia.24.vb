@@ -108,4 +108,14 @@ Partial Public Class MyriadMedia : Implements Media.IMedia, System.ComponentMode
         End Try
     End Function
 
+    ''' <summary>
+    ''' The pool track's details become the import's forced values; those the service leaves empty
+    ''' keep what the import has.
+    ''' </summary>
+    Private Shared Sub ApplyPoolInfoToImportSettings(settings As ImportFileSettings, track As PromoOnly.TrackListingBase)
+        If Not String.IsNullOrWhiteSpace(track.Title) Then settings.ForceItemTitle = track.Title
+        If Not String.IsNullOrWhiteSpace(track.Artist) Then settings.ForceFirstArtistName = track.Artist
+        If Not String.IsNullOrWhiteSpace(track.EndString) Then settings.ForceEnding = track.EndType
+    End Sub
+
 End Class

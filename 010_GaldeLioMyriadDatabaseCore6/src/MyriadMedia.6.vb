@@ -1005,4 +1005,12 @@ Partial Public Class MyriadMedia
         Friend metadataLevel As GaldeLio.MyriadMediaEngineCore6.MediaItem.ReadFromFileResultEnum
     End Class
 
+    ''' <summary>
+    ''' Levels of metadata that an import reads, on the scale of MediaItem.ReadFromFileResultEnum
+    ''' that the import compares them with.
+    ''' </summary>
+    Public Enum ToolsMetadataScanningLevelEnum
+        MetadataOnly = GaldeLio.MyriadMediaEngineCore6.MediaItem.ReadFromFileResultEnum.SimpleMetadata
+    End Enum
+
 End Class

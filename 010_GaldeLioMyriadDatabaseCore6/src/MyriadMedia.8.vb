@@ -37,6 +37,10 @@ Partial Public Class MyriadMedia
       MyBase.New(fromResult)
     End Sub
 
+    Public Sub New(failMessage As String)
+      MyBase.New(failMessage, Nothing)
+    End Sub
+
     Public Sub New(failMessage As String, ex As Exception)
       MyBase.New(failMessage, ex)
     End Sub
@@ -319,6 +323,12 @@ Partial Public Class MyriadMedia
 
     Private _HasFirstReleaseYear As Boolean = False
     Private _FirstReleaseYear As Short = 0
+
+    ''' <summary>
+    ''' Start offset, in seconds, of the MediaCopyright row the copyright changes are written to;
+    ''' 0 is the item's first.
+    ''' </summary>
+    Public Property StartOffset As Double
 
     Public Property HasFirstReleaseYear As Boolean
       Get

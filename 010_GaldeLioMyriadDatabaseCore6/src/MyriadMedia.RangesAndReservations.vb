@@ -65,6 +65,25 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' The item type to use for the item: with Ranges among the sources, that of the range holding
+    ''' its id when the range gives a type (the stored ranges when none are passed); else the item's
+    ''' own type.
+    ''' </summary>
+    Public Function ReadItemTypeByMediaItem(mediaItem As MediaItem, sources As ItemSourceFlags, mediaRanges As List(Of MediaRange)) As ReadItemTypeResult
+        Dim result As New ReadItemTypeResult With {.MediaId = mediaItem.MediaId, .MediaItem = mediaItem,
+            .ItemSource = ItemSourceFlags.MediaItemType, .ItemType = mediaItem.ItemType, .IsSweeper = mediaItem.IsSweeper}
+        If sources.HasFlag(ItemSourceFlags.Ranges) Then
+            Dim range = If(mediaRanges, ReadMediaRanges())?.FirstOrDefault(Function(r) r.StartId <= mediaItem.MediaId AndAlso mediaItem.MediaId <= r.EndId)
+            If range IsNot Nothing AndAlso range.ItemType <> MediaItemTypes.Unknown Then
+                result.ItemSource = ItemSourceFlags.Ranges
+                result.ItemType = range.ItemType
+                result.IsSweeper = range.IsSweeper
+            End If
+        End If
+        Return result
+    End Function
+
+    ''' <summary>
     ''' Replaces the stored ranges with these, in one transaction.
     ''' </summary>
     Public Shared Function WriteMediaRanges(connection As SqlConnection, ranges As IEnumerable(Of MediaRange)) As BooleanResult

@@ -641,4 +641,84 @@ Partial Public Class MyriadMedia
   End Function
 
 
+  ''' <summary>
+  ''' Imports the image file as the item's image of that number, with its thumbnails. With
+  ''' replaceExisting False an image already held under that number is kept and returned.
+  ''' Nothing when the import fails.
+  ''' </summary>
+  Private Function ImportImageForMediaItemInternal(mediaId As Integer, filename As String, imageNumber As Integer, replaceExisting As Boolean, silentMode As Boolean) As MediaImage
+    If Not replaceExisting Then
+      Dim existingFn = GetMediaItemImageFilename(mediaId, LocationTypeEnum.Local, imageNumber, MediaImage.ImageTypeEnum.UncroppedImage)
+      If File.Exists(existingFn) Then Return ReadItemImages(mediaId, False)?.FirstOrDefault(Function(i) String.Equals(i.Location, existingFn, StringComparison.OrdinalIgnoreCase))
+    End If
+    Try
+      Using stream = File.OpenRead(filename)
+        Return ImportImageForMediaItemFromStream(mediaId, stream, imageNumber)?.Result
+      End Using
+    Catch ex As Exception
+      ReportError($"importing image '{filename}' for MediaId {mediaId}", ex, silentMode, False)
+      Return Nothing
+    End Try
+  End Function
+
+  ''' <summary>
+  ''' Writes the image's small and medium thumbnails beside it as PNG, scaled down to fit the sizes
+  ''' the database settings give. False when the image can't be read or written.
+  ''' </summary>
+  Public Function CreateItemImageThumbnails(image As MediaImage) As Boolean
+    If image Is Nothing OrElse Not File.Exists(image.Location) Then Return False
+    Try
+      Dim source As System.Windows.Media.Imaging.BitmapSource
+      Using stream = File.OpenRead(image.Location)
+        source = System.Windows.Media.Imaging.BitmapFrame.Create(stream, System.Windows.Media.Imaging.BitmapCreateOptions.None, System.Windows.Media.Imaging.BitmapCacheOption.OnLoad)
+      End Using
+      WriteImageThumbnail(source, image.SmallThumbnailLocation, MyriadDatabase.DatabaseSettings.Media.SmallImageThumbnailSize)
+      WriteImageThumbnail(source, image.MediumThumbnailLocation, MyriadDatabase.DatabaseSettings.Media.MediumImageThumbnailSize)
+      Return True
+    Catch ex As Exception
+      ReportError($"creating the thumbnails of image '{image.Location}'", ex, True, False)
+      Return False
+    End Try
+  End Function
+
+  Private Shared Sub WriteImageThumbnail(source As System.Windows.Media.Imaging.BitmapSource, location As String, size As System.Windows.Size)
+    If String.IsNullOrEmpty(location) Then Return
+    Dim scale As Double = Math.Min(1, Math.Min(size.Width / source.PixelWidth, size.Height / source.PixelHeight))
+    Dim thumbnail As New System.Windows.Media.Imaging.TransformedBitmap(source, New System.Windows.Media.ScaleTransform(scale, scale))
+    Directory.CreateDirectory(Path.GetDirectoryName(location))
+    Dim encoder As New System.Windows.Media.Imaging.PngBitmapEncoder
+    encoder.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(thumbnail))
+    Using stream As New FileStream(location, FileMode.Create)
+      encoder.Save(stream)
+    End Using
+  End Sub
+
+  ''' <summary>
+  ''' Deletes the item's image of that number with its thumbnails; the images after it move down
+  ''' one number, so the numbers stay without a gap. False when a file can't be deleted or moved.
+  ''' </summary>
+  Public Async Function RemoveItemImageAsync(mediaId As Integer, imageNumber As Integer, silentMode As Boolean) As Task(Of Boolean)
+    Dim imageTypes = {MediaImage.ImageTypeEnum.UncroppedImage, MediaImage.ImageTypeEnum.SmallThumbnail, MediaImage.ImageTypeEnum.MediumThumbnail}
+    Try
+      Await Task.Run(Sub()
+                       For Each imageType In imageTypes
+                         Dim fn = GetMediaItemImageFilename(mediaId, LocationTypeEnum.Local, imageNumber, imageType)
+                         If File.Exists(fn) Then GeneralEx.DFSDelete(fn)
+                       Next
+                       Dim n As Integer = imageNumber + 1
+                       Do While File.Exists(GetMediaItemImageFilename(mediaId, LocationTypeEnum.Local, n, MediaImage.ImageTypeEnum.UncroppedImage))
+                         For Each imageType In imageTypes
+                           Dim fn = GetMediaItemImageFilename(mediaId, LocationTypeEnum.Local, n, imageType)
+                           If File.Exists(fn) Then File.Move(fn, GetMediaItemImageFilename(mediaId, LocationTypeEnum.Local, n - 1, imageType))
+                         Next
+                         n += 1
+                       Loop
+                     End Sub)
+      Return True
+    Catch ex As Exception
+      ReportError($"removing image {imageNumber} of MediaId {mediaId}", ex, silentMode, False)
+      Return False
+    End Try
+  End Function
+
 End Class

@@ -488,7 +488,7 @@ Partial Public Class MyriadMedia
 								End If
 								Dim weekAssignment1 As AdvertLineWeekAssignment = currentAdvert.Lines.First(Function(l) l.StationId = attributesStationIdAdvert).Settings.WeekAssignment
 								For Each dayAssignment As AdvertLineDayAssignment In weekAssignment1.Days
-									Dim dayAssignment2 As AdvertLineDayAssignment = weekAssignment.Days.Where(Function(d) d.Dayweek = dayAssignment.Dayweek).First
+									Dim dayAssignment2 As AdvertLineDayAssignment = weekAssignment.Days.Where(Function(d) d.DayOfWeek = dayAssignment.DayOfWeek).First
 									dayAssignment.ARangeRequiredPlays = dayAssignment2.ARangeRequiredPlays
 									dayAssignment.BRangeRequiredPlays = dayAssignment2.BRangeRequiredPlays
 									dayAssignment.CRangeRequiredPlays = dayAssignment2.CRangeRequiredPlays

@@ -168,7 +168,7 @@ Partial Public Class MyriadMedia
 
 				searchParams.RequiredAttributesMode = If(params.MustHaveAttributeMode = QuickSearchMediaParams.MustHaveAttributeModeEnum.All, SearchMediaParams.RequiredModeEnum.AND_All, SearchMediaParams.RequiredModeEnum.OR_Some)
 				searchParams.RequiredAttributes = New ObservableCollection(Of ItemAttribute)(params.MustHaveAttributes.Select(Function(a)
-																								Return New ItemAttribute(a.AttributeNumber, a.AttributeValue, a.AttributeLevel)
+																								Return New ItemAttribute(stationAttributesId, a.AttributeType, 0, a.AttributeNumber)
 																							End Function).ToList)
 			End If
 			' The resolved numbers are not passed to the search; the exclusion is done per item on

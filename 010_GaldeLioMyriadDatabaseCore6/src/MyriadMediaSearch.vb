@@ -812,7 +812,7 @@ Partial Public Class MyriadMedia
                                 ' item's content state. Only a definite FalseEnum counts, not an
                                 ' unknown state.
                                 If searchParams.AdvancedMode AndAlso searchParams.UseMissingMedia Then
-                                    If item.ShouldHaveMediaLength AndAlso item.ContentExists = TriStateEnum.FalseEnum Then
+                                    If item.ShouldHaveMediaLength AndAlso item.ContentExists = ContentExistsEnum.No Then
                                         results.Add(item)
                                     End If
                                     Continue Do

@@ -274,6 +274,13 @@ Public Class MediaItemInfo
     End Sub
 
     ''' <summary>
+    ''' The state of an info row: 1 marks it selected.
+    ''' </summary>
+    Public Enum BitMapEnum
+        Selected = 1
+    End Enum
+
+    ''' <summary>
     ''' Names, not numbers, are written to the type attribute.
     ''' </summary>
     Public Enum InfoTypeEnum

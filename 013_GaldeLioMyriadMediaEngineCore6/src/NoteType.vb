@@ -69,6 +69,7 @@ Public Class NoteType
         AiVoiceLinkUserInstructions = 1020
         MedleyNoteType = 1021
         MessageNoteType = 1022
+        PortionNumber = 1023
     End Enum
     Private _NoteType As NotesTypeEnum
     Public Property NotesType() As NotesTypeEnum

@@ -21,5 +21,6 @@ Public Enum DatabasePlayoutModeEnum
     OneContent = 4103
     VaultOrNonlinearOnly = 4104
     VerifyChecksumBeforePlayout = 4105
+    UseFilesPlayDirect = 4106
 
 End Enum

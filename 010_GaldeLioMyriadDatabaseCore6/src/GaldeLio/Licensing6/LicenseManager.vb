@@ -16,6 +16,10 @@ Namespace Global.GaldeLio.Licensing6
         Private _License As AuthenticatedLicense
         Private _ProductId As Integer
         Private _AppName As String
+        ''' <summary>
+        ''' The provider of the last check or install, through which the licence is uninstalled.
+        ''' </summary>
+        Friend _AuthLicenseProvider As AuthenticatedLicenseProvider
 
         Public Sub New()
         End Sub
@@ -98,7 +102,8 @@ Namespace Global.GaldeLio.Licensing6
             _License = Nothing
             LicenseType = LicenseTypeEnum.None
             Try
-                Dim license = Await Task.Run(Function() GetLicenseProvider(_LicenseParameters, _LicenseFile).GetLicense(LicenseManagerContext, Me.GetType, Me, False))
+                _AuthLicenseProvider = GetLicenseProvider(_LicenseParameters, _LicenseFile)
+                Dim license = Await Task.Run(Function() _AuthLicenseProvider.GetLicense(LicenseManagerContext, Me.GetType, Me, False))
                 _License = TryCast(license, AuthenticatedLicense)
                 If _License IsNot Nothing Then
                     LicenseType = LicenseTypeEnum.LocalLicense
@@ -128,7 +133,8 @@ Namespace Global.GaldeLio.Licensing6
         ''' Saves the key as the licence when its provider validates it; returns the licence, else Nothing.
         ''' </summary>
         Public Function InstallLicenseKey(key As String) As AuthenticatedLicense
-            Dim license = GetLicenseProvider(_LicenseParameters, _LicenseFile).ValidateLicenseKey(key)
+            _AuthLicenseProvider = GetLicenseProvider(_LicenseParameters, _LicenseFile)
+            Dim license = _AuthLicenseProvider.ValidateLicenseKey(key)
             If license IsNot Nothing Then
                 Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(_LicenseFile)))
                 File.WriteAllText(_LicenseFile, license.LicenseKey)
