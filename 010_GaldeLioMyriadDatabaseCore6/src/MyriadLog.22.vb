@@ -581,4 +581,66 @@ MergeBreaks:
 
 #End Region
 
+#Region "remove advert logs"
+
+    ''' <summary>
+    ''' The reverse of a merge: in each hour of the range, the adverts that fill a break (those sharing
+    ''' a break time and not yet played) are put back into one empty break, and the hour loses its
+    ''' merged flag. With ForceBreakRemoval, the empty breaks go too.
+    ''' </summary>
+    Public Async Function RemoveAdvertsAsync(params As RemoveAdvertsParams, progress As ProgressItem, silentMode As Boolean) As Task(Of RemoveAdvertsResult)
+        Dim result As New RemoveAdvertsResult(False)
+        If params Is Nothing Then Return result
+        Dim firstHourUtc = params.FirstHourUtc.Date.AddHours(params.FirstHourUtc.Hour)
+        Dim lastHourUtc = params.LastHourUtc.Date.AddHours(params.LastHourUtc.Hour)
+        Dim totalHours = Math.Max((lastHourUtc - firstHourUtc).TotalHours, 0) + 1
+        Try
+            Using db = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Dim currentHour = firstHourUtc
+                While currentHour <= lastHourUtc
+                    If progress IsNot Nothing Then progress.Progress = 100 * (currentHour - firstHourUtc).TotalHours / totalHours
+                    Dim itemQuery = String.Format("(ItemType={0} OR ItemType={1}) ", MyriadItemTypes.Advert.ToInvariantString, MyriadItemTypes.BreakLog.ToInvariantString)
+                    Dim hourItems = ReadItems(GetSequenceWithHourStartIndex(currentHour), GetSequenceWithLastIndex(currentHour), LogItemAdditionalInfoEnum.None, itemQuery, silentMode)
+                    If hourItems IsNot Nothing AndAlso hourItems.Count > 0 Then
+                        Using transaction = db.BeginTransaction(IsolationLevel.ReadUncommitted)
+                            Dim deleteReferences As New List(Of Integer)
+                            For Each breakAdverts In hourItems.Where(Function(item) item.ItemType = MyriadItemTypes.Advert AndAlso Not item.HasPlayed).GroupBy(Function(item) item.ReferenceDateTimeUtc)
+                                Dim adverts = breakAdverts.ToList
+                                Dim emptyBreak As New LogItem With {.ItemType = MyriadItemTypes.BreakLog, .ItemStatus = LogItemStatusEnum.Bad, .ReferenceDateTimeUtc = breakAdverts.Key, .ChainType = adverts.Last.ChainType}
+                                If Not PrvReplaceItemWithItems(adverts.First.ItemSequence, New LogItems From {emptyBreak}, db, transaction, True, silentMode) Then
+                                    transaction.Rollback()
+                                    Return result
+                                End If
+                                deleteReferences.AddRange(adverts.Skip(1).Select(Function(item) item.ItemSequence.Reference))
+                                result.AdvertBreaksReset += 1
+                                result.AdvertsRemovedFromBreaks += adverts.Count
+                            Next
+                            If params.ForceBreakRemoval Then
+                                deleteReferences.AddRange(hourItems.Where(Function(item) item.ItemType = MyriadItemTypes.BreakLog AndAlso item.ItemStatus = LogItemStatusEnum.Bad).Select(Function(item) item.ItemSequence.Reference))
+                            End If
+                            For Each reference In deleteReferences
+                                Using command As New SqlClient.SqlCommand($"DELETE FROM [{_TableName}] WHERE [Reference]=@Reference", db, transaction)
+                                    command.Parameters.Add("@Reference", SqlDbType.Int).Value = reference
+                                    command.ExecuteNonQuery()
+                                End Using
+                            Next
+                            Await ClearHourEditFlagsAsync(GetSequenceWithHourStartIndex(currentHour).SequenceBase, LogItemFlagsEnum.HourAdvertsMerged, db, transaction, silentMode)
+                            transaction.Commit()
+                            DatabaseMethods.ResetIsolationLevel(db)
+                        End Using
+                        ItemEditedUpdateTimes(GetSequenceWithHourStartIndex(currentHour), MyriadItemTypes.Unknown, True, False, silentMode)
+                    End If
+                    currentHour = currentHour.AddHours(1)
+                End While
+            End Using
+            result.Success = True
+            If progress IsNot Nothing Then progress.Progress = 100
+        Catch ex As Exception
+            ReportError(String.Format("removing the adverts from {0} to {1} (utc)", firstHourUtc, lastHourUtc), ex, silentMode, False)
+        End Try
+        Return result
+    End Function
+
+#End Region
+
 End Class

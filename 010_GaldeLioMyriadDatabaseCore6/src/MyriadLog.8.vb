@@ -778,4 +778,22 @@ Partial Public Class MyriadLog
     End Function
 
 #End Region
+    ''' <summary>
+    ''' The media of the coming log items that have a hook, from the item after the given one to the
+    ''' end of the given number of hours; with stopAtNextHook the list ends at the next auto hook.
+    ''' Nothing when no item has a hook.
+    ''' </summary>
+    Private Function ReadItemsWithHooks(sequenceBase As Integer, sequenceIndex As Integer, stopAtNextHook As Boolean, numberHours As Integer, silentMode As Boolean) As MediaList
+        Dim lastHourUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(sequenceBase).AddHours(Math.Max(numberHours, 1) - 1)
+        Dim items = ReadItems(New LogItemSequence(sequenceBase, sequenceIndex + 1), GetSequenceWithLastIndex(lastHourUtc), LogItemAdditionalInfoEnum.MediaItem, "", silentMode)
+        If items Is Nothing Then Return Nothing
+        Dim hookList As New MediaList
+        For Each logItem As LogItem In items
+            If stopAtNextHook AndAlso logItem.ItemType = MyriadItemTypes.Autohook Then Exit For
+            Dim media = logItem.MediaItem
+            If media?.Hook IsNot Nothing AndAlso media.Hook.End > media.Hook.Start Then hookList.AddItem(media, MediaListItem.ListItemTypeEnum.Hook)
+        Next
+        Return If(hookList.Items.Count > 0, hookList, Nothing)
+    End Function
+
 End Class

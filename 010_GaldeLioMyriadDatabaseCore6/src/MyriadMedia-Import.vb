@@ -1195,4 +1195,79 @@ Partial Public Class MyriadMedia
 		Return IO.Path.Combine(If(IO.Path.GetDirectoryName(filename), ""), IO.Path.GetFileNameWithoutExtension(filename))
 	End Function
 
+	Private Sub DownloadProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs)
+		TryCast(e.UserState, ProgressClass)?.AddFileProgress(sender, e)
+	End Sub
+
+	''' <summary>
+	''' The Force* settings of the import params override what was read from the file.
+	''' </summary>
+	Private Sub ApplyImportParamsToMediaItem(item As MediaItem, params As ImportMediaFileParams, importFileName As String)
+		Dim s = params?.Settings
+		If item Is Nothing OrElse s Is Nothing Then Return
+		If s.ForceArtistNames IsNot Nothing AndAlso s.ForceArtistNames.Count > 0 Then
+			item.Artists = New Collections.ObjectModel.ObservableCollection(Of ArtistInfo)(s.ForceArtistNames.Select(Function(n) New ArtistInfo With {.ArtistName = n}))
+		ElseIf s.ForceFirstArtistName > "" Then
+			If item.Artists Is Nothing Then item.Artists = New Collections.ObjectModel.ObservableCollection(Of ArtistInfo)
+			If item.Artists.Count > 0 Then item.Artists(0) = New ArtistInfo With {.ArtistName = s.ForceFirstArtistName} Else item.Artists.Add(New ArtistInfo With {.ArtistName = s.ForceFirstArtistName})
+		End If
+		If s.ForceItemTitle > "" Then item.ItemTitle = s.ForceItemTitle
+		If s.ForceItemDescription > "" Then item.ItemDescription = s.ForceItemDescription
+		If s.ForceAlbumTitle > "" Then item.AlbumTitle = s.ForceAlbumTitle
+		If s.ForceIsSweeper.HasValue Then item.IsSweeper = s.ForceIsSweeper.Value
+		If s.ForceEnding.HasValue Then item.Ending = s.ForceEnding.Value
+		If s.ForceItemType.HasValue Then item.ItemType = s.ForceItemType.Value
+		If s.ForceMediaLength IsNot Nothing Then item.MediaLength = s.ForceMediaLength
+		If s.ForceIntroStart.HasValue Then item.Intro.Start = s.ForceIntroStart.Value
+		If s.ForceIntroEnd.HasValue Then item.Intro.End = s.ForceIntroEnd.Value
+		If s.ForceHookStart.HasValue Then item.Hook.Start = s.ForceHookStart.Value
+		If s.ForceHookEnd.HasValue Then item.Hook.End = s.ForceHookEnd.Value
+		If s.ForceExtro.HasValue Then item.Extro.Start = s.ForceExtro.Value
+		If s.ForceExtroOffsetFromMediaEnd.HasValue Then item.Extro.Start = item.MediaLength.End - s.ForceExtroOffsetFromMediaEnd.Value
+		If s.ForceCreatedDateUtc.HasValue Then item.CreatedDateTime = s.ForceCreatedDateUtc.Value
+		If s.ForceStartDateUtc.HasValue Then item.StartDateTime = s.ForceStartDateUtc.Value
+		If s.ForceEndDateUtc.HasValue Then item.EndDateTime = s.ForceEndDateUtc.Value
+		If s.ForceDeleteDateUtc.HasValue Then item.DeleteDateTime = s.ForceDeleteDateUtc.Value
+		If s.ForceAttributes IsNot Nothing Then
+			For Each attr In s.ForceAttributes
+				item.SetAttribute(attr)
+			Next
+		End If
+		If s.ForceTimeStretchOption.HasValue Then item.TimeStretchOption = s.ForceTimeStretchOption.Value
+		If s.ForceFirstReleaseYear > 0 Then item.FirstReleaseYear = CShort(s.ForceFirstReleaseYear)
+		If s.ForceExternalReference > "" Then item.ExternalReference = s.ForceExternalReference
+		If s.ForceSourceReference > "" Then item.SourceReference = s.ForceSourceReference
+		If s.ForceMusicBrainzId > "" Then item.MusicBrainzId = s.ForceMusicBrainzId
+		If s.ForceNotes IsNot Nothing AndAlso s.ForceNotes.Count > 0 Then item.Notes = New Collections.ObjectModel.ObservableCollection(Of MediaNote)(s.ForceNotes)
+		If s.ForceOutCue > "" Then item.OutCue = s.ForceOutCue
+		item.OriginalMediaLocation = If(s.ForceOriginalMediaLocation > "", s.ForceOriginalMediaLocation, importFileName)
+		If s.ForceBackColor.HasValue Then item.BackColor = s.ForceBackColor.Value
+		If s.ForceTextColor.HasValue Then item.TextColor = s.ForceTextColor.Value
+		If s.ForceItemScheduling IsNot Nothing Then item.ItemScheduling = s.ForceItemScheduling
+		If s.ForceSchedulingInhibited.HasValue AndAlso item.ItemScheduling IsNot Nothing Then
+			For Each itemScheduling In item.ItemScheduling.Values
+				itemScheduling.SchedulingInhibited = s.ForceSchedulingInhibited.Value
+			Next
+		End If
+		If item.Copyright Is Nothing Then item.Copyright = New MediaCopyright
+		With item.Copyright
+			If s.ForceISRC > "" Then .ISRC = s.ForceISRC
+			If s.ForceComposer > "" Then .Composer = s.ForceComposer
+			If s.ForcePerformer > "" Then .Performer = s.ForcePerformer
+			If s.ForceLicense > "" Then .License = s.ForceLicense
+			If s.ForceLyricist > "" Then .Lyricist = s.ForceLyricist
+			If s.ForcePromoter > "" Then .Promoter = s.ForcePromoter
+			If s.ForceAddress > "" Then .Address = s.ForceAddress
+			If s.ForcePRS > "" Then .PRS = s.ForcePRS
+			If s.ForcePublisher > "" Then .Publisher = s.ForcePublisher
+			If s.ForceRecordLabel > "" Then .RecordLabel = s.ForceRecordLabel
+			If s.ForceRecordingNumber > "" Then .RecordingNumber = s.ForceRecordingNumber
+			If s.ForceCopyrightTitle > "" Then .CopyrightTitle = s.ForceCopyrightTitle
+			If s.ForceCopyrightCustom1 > "" Then .Custom1 = s.ForceCopyrightCustom1
+			If s.ForceCopyrightCustom2 > "" Then .Custom2 = s.ForceCopyrightCustom2
+			If s.ForceCopyrightCustom3 > "" Then .Custom3 = s.ForceCopyrightCustom3
+			If s.ForceCopyrightCustom4 > "" Then .Custom4 = s.ForceCopyrightCustom4
+		End With
+	End Sub
+
 End Class

@@ -70,6 +70,7 @@ Partial Public Class MyriadMedia
                     Dim addParams = Sub(cmd As SqlClient.SqlCommand, isInsert As Boolean)
                                         cmd.Parameters.AddWithValue("@MediaId", mediaId)
                                         cmd.Parameters.AddWithValue("@StartOffset", params.StartOffset)
+                                        cmd.Parameters.AddWithValue("@ISRC", If(params.ISRC, ""))
                                     End Sub
 
                     ' Setting MediaId to its own value keeps the SET list valid, so optional

@@ -240,7 +240,17 @@ Partial Public Class MyriadMedia
             Dim _destfilename As String = MyriadMedia.GetMediaItemFileTitle(destMediaId)
 
             'copy/overwrite the entire folder
-            If Await Task.Run(Function() FileIO.CopyFileFolder(_srcfilename, _srcPath, _destfilename, _destPath)) Then
+            If Await Task.Run(Function()
+                                  Try
+                                      For Each srcFile In _ofiles
+                                          File.Copy(srcFile, _destPath & _destfilename & Path.GetFileName(srcFile).Substring(_srcfilename.Length), True)
+                                      Next
+                                      Return True
+                                  Catch ex As Exception
+                                      ReportError(String.Format("copying media item {0} to {1}", sourceMediaId, destMediaId), ex, silentMode, False)
+                                      Return False
+                                  End Try
+                              End Function) Then
 
                 If mi.ContentType = MyriadCore6.MediaContentTypesEnum.Audio Then
                     ' The audio file now sits at the destination location, so its peak header is

@@ -71,7 +71,7 @@ Partial Public Class MyriadMedia
                         Dim recycleTimeInHours = recycleAge * 24 'We want a minimum of at least 1 day here
 
                         If Ranges IsNot Nothing Then
-                            Dim range = Ranges.Where(Function(r) r.MediaId = recycleRangeMediaId).Select(Function(r) r).FirstOrDefault
+                            Dim range = Ranges.Where(Function(r) r.StartId <= recycleRangeMediaId AndAlso recycleRangeMediaId <= r.EndId).Select(Function(r) r).FirstOrDefault
                             ' The override's hours replace the default as they stand, so the
                             ' one-day minimum does not apply to them.
                             If range IsNot Nothing Then recycleTimeInHours = range.Settings.RecycleHours

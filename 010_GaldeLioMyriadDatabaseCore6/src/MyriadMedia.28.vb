@@ -198,4 +198,36 @@ Partial Public Class MyriadMedia
 
 #End Region
 
+    ''' <summary>
+    ''' An auto hook's list: the start item, the chosen hooks with the separator between them, and the
+    ''' end item. Random choice is seeded by the hour and start time, so each timing pass of one
+    ''' item builds the same list.
+    ''' </summary>
+    Public Function CreateAutoHookList(hookItems As MediaList, format As AutoHookParams, stationId As Integer, attributesStationId As Integer, sequenceBase As Integer, startDateTimeUtc As Date, silentMode As Boolean) As MediaList
+        If hookItems?.Items Is Nothing OrElse format Is Nothing Then Return Nothing
+        Dim chosen As List(Of MediaListItem) = hookItems.Items.ToList
+        Select Case format.SelectionMode
+            Case AutoHookParams.SelectionModeEnum.Random
+                Dim rnd As New Random(sequenceBase Xor startDateTimeUtc.GetHashCode)
+                chosen = chosen.OrderBy(Function(item) rnd.Next).Take(Math.Max(format.NumberItems, 1)).ToList
+            Case AutoHookParams.SelectionModeEnum.NextReverse
+                chosen = chosen.Take(Math.Max(format.NumberItems, 1)).Reverse.ToList
+            Case Else
+                chosen = chosen.Take(Math.Max(format.NumberItems, 1)).ToList
+        End Select
+
+        Dim list As New MediaList
+        Dim addItem = Sub(mediaId As Integer, itemType As MediaListItem.ListItemTypeEnum)
+                          Dim media = If(mediaId > 0, ReadItem(mediaId, silentMode), Nothing)
+                          If media IsNot Nothing Then list.AddItem(media, itemType)
+                      End Sub
+        addItem(format.StartMediaId, MediaListItem.ListItemTypeEnum.Full)
+        For i = 0 To chosen.Count - 1
+            If i > 0 Then addItem(format.SeparatorMediaId, MediaListItem.ListItemTypeEnum.Separator)
+            list.AddItem(chosen(i))
+        Next
+        addItem(format.EndMediaId, MediaListItem.ListItemTypeEnum.Full)
+        Return list
+    End Function
+
 End Class

@@ -43,7 +43,10 @@ namespace Telerik.Windows.Controls
     public class RadAutoCompleteBox : ItemsControl
     {
         public static readonly DependencyProperty SearchTextProperty = DependencyProperty.Register(
-            nameof(SearchText), typeof(string), typeof(RadAutoCompleteBox), new FrameworkPropertyMetadata(string.Empty, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => ((RadAutoCompleteBox)d).SearchTextChanged?.Invoke(d, EventArgs.Empty)));
+            nameof(SearchText), typeof(string), typeof(RadAutoCompleteBox), new FrameworkPropertyMetadata(string.Empty, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => { ((RadAutoCompleteBox)d).SetCurrentValue(TextProperty, e.NewValue); ((RadAutoCompleteBox)d).SearchTextChanged?.Invoke(d, EventArgs.Empty); }));
+        // The box's text, kept equal to SearchText.
+        public static readonly DependencyProperty TextProperty = DependencyProperty.Register(
+            nameof(Text), typeof(string), typeof(RadAutoCompleteBox), new FrameworkPropertyMetadata(string.Empty, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => { if (!Equals(((RadAutoCompleteBox)d).SearchText, e.NewValue)) ((RadAutoCompleteBox)d).SearchText = (string)e.NewValue; }));
         public static readonly DependencyProperty IsDropDownOpenProperty = DependencyProperty.Register(
             nameof(IsDropDownOpen), typeof(bool), typeof(RadAutoCompleteBox), new FrameworkPropertyMetadata(false, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => ((RadAutoCompleteBox)d).OnIsDropDownOpenChanged((bool)e.NewValue)));
         public static readonly DependencyProperty SelectedItemProperty = DependencyProperty.Register(
@@ -68,6 +71,7 @@ namespace Telerik.Windows.Controls
         }
 
         public string SearchText { get => (string)GetValue(SearchTextProperty); set => SetValue(SearchTextProperty, value); }
+        public string Text { get => (string)GetValue(TextProperty); set => SetValue(TextProperty, value); }
         public bool IsDropDownOpen { get => (bool)GetValue(IsDropDownOpenProperty); set => SetValue(IsDropDownOpenProperty, value); }
         public object SelectedItem { get => GetValue(SelectedItemProperty); set => SetValue(SelectedItemProperty, value); }
         public AutoCompleteMode AutoCompleteMode { get; set; } = AutoCompleteMode.SuggestAppend;

@@ -383,7 +383,7 @@ Namespace PromoOnly
 			Await EnsureValidBearerAsync(ct).ConfigureAwait(False)
 
 			Dim safeGenre = FormatGenreForUrl(genre)
-			Dim dateString = dateValue.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+			Dim dateString = dateValue.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
 			' The genre is reshaped before escaping, so & and spaces never reach
 			' Uri.EscapeDataString.
 			Dim url = $"{ApiBase}/genres/{Uri.EscapeDataString(safeGenre)}/{Uri.EscapeDataString(dateString)}"

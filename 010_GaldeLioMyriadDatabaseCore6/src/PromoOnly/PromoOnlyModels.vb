@@ -48,6 +48,14 @@ Namespace PromoOnly
         Public ReadOnly Property TotalBytes As Long?
         Public ReadOnly Property Percent As Double?
         Public ReadOnly Property Completed As Boolean
+
+        ''' <summary>
+        ''' This report as the arguments a progress display takes: the whole percent, and the progress
+        ''' it is shown on as the user state.
+        ''' </summary>
+        Public Function FromDto(progress As ProgressClass) As System.ComponentModel.ProgressChangedEventArgs
+            Return New System.ComponentModel.ProgressChangedEventArgs(CInt(If(Percent, 0)), progress)
+        End Function
     End Class
 
     ''' <summary>
