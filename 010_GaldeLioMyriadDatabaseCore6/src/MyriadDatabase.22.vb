@@ -138,6 +138,44 @@ Partial Public Class MyriadDatabase
         End Get
     End Property
 
+    ''' <summary>
+    ''' Adds rejected items to ScheduledRejectedItems inside the caller's connection and transaction.
+    ''' </summary>
+    Friend Function WriteRejectedItems(items As List(Of Schedule.RejectedItem), connection As SqlConnection, transaction As SqlTransaction) As BooleanResult
+        Try
+            Using cmd As New SqlCommand("INSERT INTO [ScheduledRejectedItems] (StationId,LogReference,LogSequenceBase,ReferenceDateUtc,RuleNumber,RuleReason,PassNumber,MediaId,ItemType,RelatedItemId1,RelatedItemId2,RelatedDateUtc) " &
+                                        "VALUES(@StationId,@LogReference,@LogSequenceBase,@ReferenceDateUtc,@RuleNumber,@RuleReason,@PassNumber,@MediaId,@ItemType,@RelatedItemId1,@RelatedItemId2,@RelatedDateUtc)", connection, transaction)
+                For Each item In items
+                    cmd.Parameters.Clear()
+                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = item.StationId
+                    cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = item.LogReference
+                    cmd.Parameters.Add("@LogSequenceBase", SqlDbType.Int).Value = item.LogSequenceBase
+                    cmd.Parameters.Add("@ReferenceDateUtc", SqlDbType.DateTime).Value = If(item.ReferenceDateUtc.HasValue, CObj(item.ReferenceDateUtc.Value), DBNull.Value)
+                    cmd.Parameters.Add("@RuleNumber", SqlDbType.Int).Value = CInt(item.RuleNumber)
+                    cmd.Parameters.Add("@RuleReason", SqlDbType.Int).Value = If(item.RuleReason.HasValue, CObj(item.RuleReason.Value), DBNull.Value)
+                    cmd.Parameters.Add("@PassNumber", SqlDbType.Int).Value = item.PassNumber
+                    cmd.Parameters.Add("@MediaId", SqlDbType.Int).Value = item.MediaId
+                    cmd.Parameters.Add("@ItemType", SqlDbType.Int).Value = CInt(item.ItemType)
+                    cmd.Parameters.Add("@RelatedItemId1", SqlDbType.Int).Value = If(item.RelatedItemId1.HasValue, CObj(item.RelatedItemId1.Value), DBNull.Value)
+                    cmd.Parameters.Add("@RelatedItemId2", SqlDbType.Int).Value = If(item.RelatedItemId2.HasValue, CObj(item.RelatedItemId2.Value), DBNull.Value)
+                    cmd.Parameters.Add("@RelatedDateUtc", SqlDbType.DateTime).Value = If(item.RelatedDateUtc.HasValue, CObj(item.RelatedDateUtc.Value), DBNull.Value)
+                    DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 250)
+                Next
+            End Using
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Return New BooleanResult(ex)
+        End Try
+    End Function
+
+    Private _AdvertBreaksStorage As AdvertBreaks.Storage
+    Public ReadOnly Property AdvertBreaksStorage As AdvertBreaks.Storage
+        Get
+            If _AdvertBreaksStorage Is Nothing Then _AdvertBreaksStorage = New AdvertBreaks.Storage(Me)
+            Return _AdvertBreaksStorage
+        End Get
+    End Property
+
     Private _OcpStorage As OCP.Storage
     Public ReadOnly Property OcpStorage As OCP.Storage
         Get

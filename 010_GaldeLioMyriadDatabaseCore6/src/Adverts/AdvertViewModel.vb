@@ -49,6 +49,12 @@ Namespace Adverts
 			End Get
 		End Property
 
+		Public ReadOnly Property HasCategoryAttribute As Boolean
+			Get
+				Return Not String.IsNullOrWhiteSpace(MyBase.FirstCategoryAttributeName)
+			End Get
+		End Property
+
 		<DataMember>
 		Public ReadOnly Property AdvertiserName As String
 			Get
