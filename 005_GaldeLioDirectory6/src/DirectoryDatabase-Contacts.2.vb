@@ -57,6 +57,25 @@ Partial Public Class DirectoryDatabase
     End Function
 
     ''' <summary>
+    ''' Reads the stream Url or path stored with a contact; an unknown contact or one with none gives an empty Result.
+    ''' </summary>
+    ''' <param name="reference">The reference number of the contact to read.</param>
+    Public Async Function ReadContactStreamUrlAsync(reference As Integer) As Task(Of StringResult)
+        Try
+            Using connection = Await SqlConnectionSettings.GetDatabaseConnectionAsync(DatabaseName, True)
+                Using readStreamUrlCmd As New SqlCommand("SELECT [StreamUrl] FROM [Contacts] WHERE [Reference] = @Reference", connection)
+                    readStreamUrlCmd.Parameters.AddWithValue("@Reference", reference)
+                    Dim value = Await readStreamUrlCmd.ExecuteScalarAsync
+                    Return New StringResult(If(value Is Nothing OrElse IsDBNull(value), "", CStr(value)))
+                End Using
+            End Using
+        Catch ex As Exception
+            Dim errorMsg = ___BRDebug.ReportError(Nothing, My.Resources.DirectoryStringResources.ReadingContactsStreamUrlErrorText, ex, True, False)
+            Return New StringResult("", ex) With {.FailMessage = errorMsg}
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Reads contacts from the database
     ''' </summary>
     ''' <param name="silentMode">false to allow logging</param>

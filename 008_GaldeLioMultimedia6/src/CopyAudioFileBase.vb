@@ -169,6 +169,9 @@ Public MustInherit Class CopyAudioFileBase
         GainOnly = 4
         ''' <summary>The name some callers give Peak: the audio is scanned, then normalised.</summary>
         ScanAndNormalise = Peak
+        ''' <summary>The name some callers give GainOnly.</summary>
+        Fixed = GainOnly
+        AutoTrack = 5
     End Enum
 
     ''' <summary>

@@ -81,6 +81,71 @@ Public MustInherit Class AiVoiceLinkGeneratorBase
         End If
     End Sub
 
+    ''' <summary>
+    ''' The SSML of the item: a voice element for each section with text, in the section's voice
+    ''' (else the last one named, else the default), at the section's rate (else the station's,
+    ''' as a percentage either side of normal), in the section's style (else the default style)
+    ''' where styles are allowed. "[pause(n)]" in the text becomes a break of n seconds, and a next
+    ''' item marker a "nextItem" bookmark, which the result records with the script and SSML.
+    ''' </summary>
+    Protected Function CreateSsml(item As AiVoiceLinkItem, defaultVoiceReference As String, defaultRate As Double, language As String, defaultStyle As String, allowStyles As Boolean, result As RenderResult) As XElement
+        Dim ssmlNs As XNamespace = "http://www.w3.org/2001/10/synthesis"
+        Dim msttsNs As XNamespace = "http://www.w3.org/2001/mstts"
+        Dim speak As New XElement(ssmlNs + "speak", New XAttribute("version", "1.0"), New XAttribute(XNamespace.Xml + "lang", If(language, "en-US")))
+        If allowStyles Then speak.Add(New XAttribute(XNamespace.Xmlns + "mstts", msttsNs))
+        Dim voiceName As String = defaultVoiceReference
+        For Each section In If(item?.Sections, New List(Of AiVoiceLinkSection))
+            If section.VoiceReference > "" Then voiceName = section.VoiceReference
+            Dim voiceElement As New XElement(ssmlNs + "voice")
+            If voiceName > "" Then voiceElement.SetAttributeValue("name", voiceName)
+            Select Case section.SectionType
+                Case AiVoiceLinkSection.SectionTypeEnum.Script
+                    If Not section.ScriptText > "" Then Continue For
+                    AddSilencesToSection(voiceElement)
+                    Dim rate As Double = If(section.Rate, defaultRate)
+                    Dim content As New XElement(ssmlNs + "prosody", New XAttribute("rate", If(rate >= 0, "+", "") & ToInvariantString(rate) & "%"))
+                    Dim parts() As String = Text.RegularExpressions.Regex.Split(section.ScriptText, "\[pause\(([0-9.]*)\)\]", Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    For index = 0 To parts.Length - 1
+                        ' Split keeps the captured seconds at the odd places, between the text.
+                        If index Mod 2 = 1 Then
+                            content.Add(New XElement(ssmlNs + "break", New XAttribute("time", ToInvariantString(Val(parts(index))) & "s")))
+                        ElseIf parts(index) > "" Then
+                            content.Add(New XText(parts(index)))
+                        End If
+                    Next
+                    Dim style As String = If(section.VoiceStyle > "", section.VoiceStyle, defaultStyle)
+                    If allowStyles AndAlso style > "" Then
+                        voiceElement.Add(New XElement(msttsNs + "express-as", New XAttribute("style", style), content))
+                    Else
+                        voiceElement.Add(content)
+                    End If
+                    If voiceName > "" AndAlso Not result.VoicesUsed.Contains(voiceName) Then result.VoicesUsed.Add(voiceName)
+                Case AiVoiceLinkSection.SectionTypeEnum.NextItemMarker
+                    result.HasNextItemStartMarker = True
+                    voiceElement.Add(New XElement(ssmlNs + "bookmark", New XAttribute("mark", "nextItem")))
+            End Select
+            speak.Add(voiceElement)
+        Next
+        result.FinalScript = item?.GetScriptText
+        result.FinalSsml = speak.ToString
+        Return speak
+    End Function
+
+    ''' <summary>
+    ''' Voices grouped by locale and language, the groups in language order and the voices in each
+    ''' by display name; an empty language shows as "(Other)".
+    ''' </summary>
+    Protected Shared Function GroupVoicesByLocale(voices As List(Of FullVoiceInformation)) As List(Of VoicesByLocale)
+        Return (From voc In voices Order By voc.Language, voc.DisplayName Group By locale = voc.Locale, language = voc.Language Into localeVoices = Group Order By language Select New VoicesByLocale With {.Locale = locale, .Language = If(language > "", language, "(Other)"), .Voices = localeVoices.ToList}).ToList()
+    End Function
+
+    ''' <summary>
+    ''' A new temporary file name with the extension given, for rendered speech.
+    ''' </summary>
+    Protected Shared Function GetTemporaryAudioFileName(extension As String) As String
+        Return Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & extension)
+    End Function
+
     Public Shared Function GetInformationUrl() As String
         Return "https://vendor.example/AIVoiceLinks"
     End Function

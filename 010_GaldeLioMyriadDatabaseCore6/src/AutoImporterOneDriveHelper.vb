@@ -223,7 +223,7 @@ Public Class AutoImporterOneDriveHelper
         Try
             ' SelectAccount shows the account picker even when an account is already cached. The
             ' mail address saved below becomes the login hint for AcquireTokenSilent.
-            Authentication = Await _clientApp.AcquireTokenInteractive(_scopes).WithParentActivityOrWindow(windowHandle).WithPrompt(Prompt.SelectAccount).ExecuteAsync
+            Authentication = Await _clientApp.AcquireTokenInteractive(_scopes).WithParentActivityOrWindow(windowHandle).WithPrompt(Microsoft.Identity.Client.Prompt.SelectAccount).ExecuteAsync
             IsAuthorised = True
             _importerGroup.Settings.OneDriveAccountName = CType(Await _client.Me.GetAsync(), User).Mail
         Catch ex As Exception

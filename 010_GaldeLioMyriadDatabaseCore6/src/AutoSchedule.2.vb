@@ -36,7 +36,7 @@ Partial Public Class AutoSchedule
             ' True only when this method created the docked progress bar. Only then is the bar
             ' released, either in Finally or before an early return.
             Dim havePriorScheduleProgress As Boolean = False
-            Dim schedulingProgress As ProgressItem = params.Progress
+            Dim schedulingProgress As ProgressClass = params.Progress
             ' True when the range spans more than one hour. Example: 10:00 to 12:00 gives True,
             ' while 10:00 to 11:00 gives False because the end equals start plus one hour. It only
             ' decides whether the extra stage progress row is shown.
@@ -271,7 +271,7 @@ Partial Public Class AutoSchedule
                             End If
                         End If
 
-                        If oneHourLogItems.Any(Function(i) IsMyriadTypeMediaItem(i.ItemType, False) AndAlso i.ItemType <> MyriadItemTypes.BreakItem AndAlso i.ItemStatus = LogItemStatusEnum.Bad) Then
+                        If oneHourLogItems.Any(Function(i) MediaEngCoreShared.IsMyriadTypeMediaItem(i.ItemType, False) AndAlso i.ItemType <> MyriadItemTypes.BreakItem AndAlso i.ItemStatus = LogItemStatusEnum.Bad) Then
                             thisHourInfo.NeedsWork = True
                         End If
 
@@ -964,7 +964,7 @@ Partial Public Class AutoSchedule
 
                                 ' Each date is read only once per distinct file path, so several
                                 ' hours in the same daily file share one read.
-                                If Not simulcastFilesToRead.Any(Function(o) o.BaseDate = x.SimulcastLogFileHourDateTime.Date AndAlso o.SimulcastLogFilesLocation.GetLogFilePath(x.SimulcastLogFileHourDateTime.Date) = x.SimulcastLogFilesLocation.GetLogFilePath(o.BaseDate)) Then
+                                If Not simulcastFilesToRead.Any(Function(o) o.BaseDate = x.SimulcastLogFileHourDateTime.Date AndAlso o.LogFilesLocation.GetLogFilePath(x.SimulcastLogFileHourDateTime.Date) = x.SimulcastLogFilesLocation.GetLogFilePath(o.BaseDate)) Then
                                     simulcastFilesToRead.Add(New SimulcastFileToRead(x.SimulcastLogFilesLocation, x.SimulcastLogFileHourDateTime.Date, x.SimulcastLogFilename))
                                 End If
 
@@ -1010,7 +1010,7 @@ Partial Public Class AutoSchedule
                         ' files are still read one after another.
                         Await Task.Run(Async Function()
 
-                                           simulcastFile.SimulcastLogFilesLocation.ReadSimulcastImports(chooseItemsProgress)
+                                           simulcastFile.LogFilesLocation.ReadSimulcastImports(simulcastFile.LogFileName, simulcastFile.BaseDate, chooseItemsProgress)
 
                                        End Function)
 
@@ -1101,8 +1101,8 @@ Partial Public Class AutoSchedule
                         ' Shifts only apply to real categories with a positive number. The
                         ' simulcast pass and the virtual pass never shuffle or kick.
                         If itemCategory > 0 Then
-                            categoryDeckShift = If(rawStationShifts Is Nothing, Nothing, (From c In rawStationShifts Where AreEqual(c, mediaItemType, itemCategory) AndAlso c.ShiftType = ShiftTypeEnum.Shift).FirstOrDefault)
-                            categoryLogShift = If(rawStationShifts Is Nothing, Nothing, (From c In rawStationShifts Where AreEqual(c, mediaItemType, itemCategory) AndAlso c.ShiftType = ShiftTypeEnum.HourShift).FirstOrDefault)
+                            categoryDeckShift = If(rawStationShifts Is Nothing, Nothing, (From c In rawStationShifts Where AreEqual(c, mediaItemType, itemCategory) AndAlso c.ShiftType = ShiftTypeEnum.Shuffle).FirstOrDefault)
+                            categoryLogShift = If(rawStationShifts Is Nothing, Nothing, (From c In rawStationShifts Where AreEqual(c, mediaItemType, itemCategory) AndAlso c.ShiftType = ShiftTypeEnum.Kick).FirstOrDefault)
                         End If
 
                         ' The deck is read once per category and reused for every hour in the
@@ -1175,9 +1175,8 @@ Partial Public Class AutoSchedule
 
                                 If HasItems(rawPendingMoves) Then
 
-                                    ' These are the pending moves whose check point accepts this
-                                    ' hour's UTC start.
-                                    Dim futureMovesIn = (From fm In rawPendingMoves Where fm.MovePoint?.CheckPoint IsNot Nothing AndAlso fm.MovePoint.CheckPoint(thisHourInfo.HourDateTimeUtc)).ToList
+                                    ' These are the pending moves due by this hour's UTC start.
+                                    Dim futureMovesIn = (From fm In rawPendingMoves Where fm.MoveDateTimeUtc.HasValue AndAlso fm.MoveDateTimeUtc.Value <= thisHourInfo.HourDateTimeUtc).ToList
 
                                     If futureMovesIn.Any Then
 

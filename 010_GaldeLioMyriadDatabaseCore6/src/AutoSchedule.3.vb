@@ -61,7 +61,7 @@ Partial Public Class AutoSchedule
             'Get any media packets stored with the Scheduler object to see if any match.
             If thisScheduler.MediaPackets.ContainsKey(itemType) Then
                 'There are media packets stored for this itemType.
-                Dim mpList = thisScheduler.MediaPackets(itemType).Where(Function(mp) mp.CatInfo.CatNum = categoryNumber).Select(Function(mp) mp).ToList
+                Dim mpList = thisScheduler.MediaPackets(itemType).Where(Function(mp) mp.CategoryNumber = categoryNumber).Select(Function(mp) mp).ToList
 
                 'let's hope for 1 item.
                 If mpList IsNot Nothing Then
@@ -69,9 +69,9 @@ Partial Public Class AutoSchedule
                     ' whose CatNum equals categoryNumber, so non-positive categories end up with
                     ' nothing to link.
                     For Each thisCatItem In (From categoryItem In updateItemList Where categoryItem.MediaInfo.MediaId < 0)
-                        ' If several packets share this MediaId, the first one wins; with no
+                        ' A packet sits in the deck as minus its PacketReference. If several packets share this MediaId, the first one wins; with no
                         ' match, the item's MediaPacket is left as it was.
-                        Dim mp = (From p In mpList Where p.MediaInfo.MediaId = thisCatItem.MediaInfo.MediaId).FirstOrDefault
+                        Dim mp = (From p In mpList Where -p.PacketReference = thisCatItem.MediaInfo.MediaId).FirstOrDefault
                         If mp IsNot Nothing Then
                             thisCatItem.MediaPacket = mp
                         End If

@@ -28,6 +28,11 @@ Partial Public Class AutoSchedule
 
     Public PromptForClockSettingsAsyncDelegate As PromptForClockSettingsAsync
 
+    ''' <summary> True when the shifts belong to the given item type and category. </summary>
+    Private Shared Function AreEqual(shifts As Media.CategoryDeckShifts, itemType As MyriadItemTypes, categoryNumber As Integer) As Boolean
+        Return shifts IsNot Nothing AndAlso CInt(shifts.ItemType) = CInt(itemType) AndAlso shifts.CategoryNumber = categoryNumber
+    End Function
+
     ''' <summary> Schedule Log Futures against the given category items. 
     ''' </summary>
     ''' <remarks>Rely on the play count of the given media item and match to the posiition in the given
@@ -38,11 +43,9 @@ Partial Public Class AutoSchedule
         If Not allPendingFutureMoves.HasItems OrElse Not itemsInCat.HasItems Then Return
         ' Moves without MovePlays are play-count independent and are left for other handling.
         For Each moveItem In allPendingFutureMoves.Where(Function(m) m.MovePlays IsNot Nothing)
-            ' Only the first item matching both MediaId and MediaItemTypeId gets the move
-            ' directly, since the same MediaId may exist under another item type. Later duplicates
-            ' in the list get nothing here.
-            Dim catItem = itemsInCat.FirstOrDefault(Function(item) item.MediaInfo.MediaId = moveItem.MediaId AndAlso
-                                                                   item.MediaInfo.MediaItemTypeId = moveItem.MediaItemTypeId)
+            ' Only the first item matching the MediaId gets the move directly (the deck holds one
+            ' item type and MediaIds are unique). Later duplicates in the list get nothing here.
+            Dim catItem = itemsInCat.FirstOrDefault(Function(item) item.MediaInfo.MediaId = moveItem.MediaId)
             If catItem IsNot Nothing Then
                 ' The list is created on first use, so items with no moves keep Nothing.
                 If catItem.MediaInfo.LinkedFutureMoves Is Nothing Then catItem.MediaInfo.LinkedFutureMoves = New List(Of FutureMoves.MediaItemFutureMove)
@@ -53,8 +56,7 @@ Partial Public Class AutoSchedule
             ' several items. ToList takes a snapshot before any linking is done.
             For Each item In itemsInCat.Where(Function(ci) ci.MediaPacket IsNot Nothing).ToList
                 ' Within each packet only the first matching packet item gets the move.
-                Dim mp = item.MediaPacket.Items.FirstOrDefault(Function(mpi) mpi.MediaId = moveItem.MediaId AndAlso
-                                                                             mpi.MediaItemTypeId = moveItem.MediaItemTypeId)
+                Dim mp = item.MediaPacket.Items.FirstOrDefault(Function(mpi) mpi.MediaId = moveItem.MediaId)
                 If mp IsNot Nothing Then
                     If mp.LinkedFutureMoves Is Nothing Then mp.LinkedFutureMoves = New List(Of FutureMoves.MediaItemFutureMove)
                     mp.LinkedFutureMoves.Add(moveItem)
@@ -262,6 +264,19 @@ Partial Public Class AutoSchedule
         ' LoadScheduleLogSettingsPreset check for that.
         PlayoutLog = Me.MyriadDatabase.GetSharedPlayoutLog(Me.StationId, True)
     End Sub
+
+    ''' <summary>
+    ''' Schedules the hours from params.FirstHourUtc to params.LastHourUtc (whole hours) into the
+    ''' station's shared playout log.
+    ''' </summary>
+    Public Async Function AutoScheduleAsync(params As AutoScheduleParams, ct As CancellationToken) As Task(Of AutoScheduleResult)
+        If params Is Nothing Then Return New AutoScheduleResult(False, My.Resources.DatabaseResources.NoParametersSuppliedText)
+        Dim thisStation As StationInfo = PlayoutLog?.StationInfo
+        If thisStation Is Nothing Then Return New AutoScheduleResult(False, String.Format(My.Resources.DatabaseResources.Station0CouldNotBeFoundInDatabaseText, StationId))
+        Dim startHourUtc As Date = params.FirstHourUtc.Date.AddHours(params.FirstHourUtc.Hour)
+        Dim endHourUtc As Date = params.LastHourUtc.Date.AddHours(params.LastHourUtc.Hour)
+        Return Await ScheduleHoursIntoLogEnhancedAsync(params, thisStation, startHourUtc, endHourUtc, PlayoutLog, ct)
+    End Function
 
     Public Function Schedule(params As AutoScheduleParams) As AutoScheduleResult
         ' This blocks the calling thread until the async run finishes and cannot be cancelled.

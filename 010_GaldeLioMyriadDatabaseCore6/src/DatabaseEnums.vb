@@ -52,6 +52,10 @@ Public Enum AiVoiceLinkPhraseReferenceEnum
     TimeStationNameTagLine = 24
     <Description("Time, Station Tagline, Name")>
     TimeStationTagLineName = 25
+    PrevTitle = 26
+    PrevArtist = 27
+    NextTitle = 28
+    NextArtist = 29
 End Enum
 
 ''' <summary>

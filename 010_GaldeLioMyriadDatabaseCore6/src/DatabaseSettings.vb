@@ -1758,7 +1758,7 @@ Public Class DatabaseSettings
 
             ' This awaits a database read between events. "0" is sent when the read gives no
             ' result.
-            Dim result = Await Me.MyriadDatabase.ReadDatabaseConnectionsAsync(Of Stations.Settings.Connections.RemoteDatabaseSettings)(Connections.ConnectionTypeEnum.RemoteBroadcastManager, True)
+            Dim result = Await Me.MyriadDatabase.ReadDatabaseConnectionsAsync(Of Stations.Settings.Connections.RemoteDatabaseSettings)(MyriadCore6.Connections.ConnectionTypeEnum.RemoteBroadcastManager, True)
             If result?.Result IsNot Nothing Then
                 props("NumberOfRemoteDatabaseConnections") = result.Result.Count.ToString
             Else

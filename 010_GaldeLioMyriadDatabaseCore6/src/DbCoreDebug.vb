@@ -108,6 +108,27 @@ Friend NotInheritable Class DebugOnly
 End Class
 
 ''' <summary>
+''' Enter line of the calling method of a task (with the task's type and a caller's number) when
+''' made, its exit line when disposed.
+''' </summary>
+Friend NotInheritable Class MethodLogger
+    Implements IDisposable
+
+    Private ReadOnly _Scope As DebugTraceScope
+
+    Public Sub New(owner As Object, Optional id As Integer = 0,
+                   <CallerMemberName> Optional memberName As String = Nothing,
+                   <CallerFilePath> Optional sourceFilePath As String = Nothing)
+        _Scope = New DebugTraceScope(DebugMode.EntryExit, $"{owner?.GetType.Name} {id}", memberName, sourceFilePath)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _Scope.Dispose()
+    End Sub
+
+End Class
+
+''' <summary>
 ''' Writes the exit line of an entered block when disposed; made empty, it writes nothing.
 ''' </summary>
 Friend NotInheritable Class DebugTraceScope
@@ -235,6 +256,13 @@ Friend Module DbCoreDebug
         DataAccess = DebugMode.Database
     End Enum
 
+    ''' <summary>
+    ''' Levels named by what a trace line shows; each is the DebugMode level it traces at.
+    ''' </summary>
+    Friend Enum DebugIDs
+        DBG1_Parameter = DebugMode.Detail
+    End Enum
+
     Friend Sub BrTrace(message As String)
         ___BRDebug.Append(message, DebugMode.Verbose)
     End Sub
@@ -275,15 +303,17 @@ Namespace Tracing
     <Extension>
     Friend Sub EnterMethod2(mode As DebugMode, Optional message As String = "",
                             <CallerMemberName> Optional memberName As String = Nothing,
-                            <CallerFilePath> Optional sourceFilePath As String = Nothing)
-        ___BRDebug.EnterMethod2(mode, message, memberName, sourceFilePath)
+                            <CallerFilePath> Optional sourceFilePath As String = Nothing,
+                            <CallerLineNumber> Optional sourceLineNumber As Integer = 0)
+        ___BRDebug.EnterMethod2(mode, message, memberName, sourceFilePath, sourceLineNumber)
     End Sub
 
     <Extension>
     Friend Function ExitMethod2(mode As DebugMode, Optional message As String = "",
                                 <CallerMemberName> Optional memberName As String = Nothing,
-                                <CallerFilePath> Optional sourceFilePath As String = Nothing) As String
-        Return ___BRDebug.ExitMethod2(mode, message, memberName, sourceFilePath)
+                                <CallerFilePath> Optional sourceFilePath As String = Nothing,
+                                <CallerLineNumber> Optional sourceLineNumber As Integer = 0) As String
+        Return ___BRDebug.ExitMethod2(mode, message, memberName, sourceFilePath, sourceLineNumber)
     End Function
 
     <Extension>
@@ -332,6 +362,10 @@ Namespace Tracing
 
     Friend Sub DebugExit(Optional message As String = "", <CallerMemberName> Optional memberName As String = Nothing)
         ___BRDebug.ExitMethod2(DebugMode.Verbose, message, memberName)
+    End Sub
+
+    Friend Sub DebugMethodEntry(mode As DebugMode, Optional message As String = "", <CallerMemberName> Optional memberName As String = Nothing)
+        ___BRDebug.EnterMethod2(mode, message, memberName)
     End Sub
 
     Friend Sub DebugMethodExit(Optional message As String = "", <CallerMemberName> Optional memberName As String = Nothing)

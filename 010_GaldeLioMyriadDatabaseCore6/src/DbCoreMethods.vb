@@ -288,7 +288,7 @@ Public Module DbCoreMethods
                     ResetLogItem(item, resetScheduledItems)
                     If item.SchedulerSettings IsNot Nothing Then
                         'Extract all scheduler attributes into real attributes
-                        Dim schedAttributes As List(Of Integer) = item.SchedulerSettings.GetScheduledAttributes(AttributeTypeInfo.AttributesTypeEnum.Attribute)
+                        Dim schedAttributes As List(Of Integer) = item.SchedulerSettings.GetScheduledAttributes(AttributeTypeInfo.AttributesTypeEnum.Attribute).Select(Function(a) a.AttributeNumber).ToList
                         ' Existing item attributes are replaced by the scheduled attribute ids
                         ' only.
                         item.SchedulerSettings.ItemAttributes.Clear()

@@ -33,7 +33,7 @@ Partial Public Class DbCoreShared
         End If
         Dim allItemsAttributes = Await tmpDb.ReadStationAttributesAsync(sourceStation.StationId, -1, -1, silentMode)
         If allItemsAttributes Is Nothing OrElse allItemsAttributes.Count = 0 Then
-            If Not silentMode Then MessageBox.Show(My.Resources.DatabaseResources.ThereAreNoCategoriesOrOtherAttributesSetInSourceStationSoThereNothingToCopyText, ApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+            If Not silentMode Then MessageBox.Show(My.Resources.DatabaseResources.ThereAreNoCategoriesOrOtherAttributesSetInSourceStationSoThereNothingToCopyText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
             If multiProgress IsNot Nothing Then multiProgress.CurrentActionSuccess = ProgressItem.SuccessEnum.Failure
             Debug.ExitMethod(My.Resources.DatabaseResources.NoAttributesFoundText)
             ' An empty source counts as success for the caller, even though the progress action is

@@ -65,7 +65,7 @@ Partial Public Class DbCoreShared
     Public Shared Async Function ResolveMediaItemLocationAsync(item As MediaItem, directory As DirectoryDatabase) As Task
         If item IsNot Nothing AndAlso directory IsNot Nothing Then
             Dim streamItem = item
-            If streamItem.ContentType = MediaContentType.Station Or streamItem.ContentType = MediaContentType.MusicProvider Then
+            If streamItem.ContentType = MediaContentTypesEnum.Station Or streamItem.ContentType = MediaContentTypesEnum.MusicProvider Then
                 ' Only a JSON location is parsed; a plain address is left untouched.
                 If streamItem.MediaLocation.IndexOf("{", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
                     Try

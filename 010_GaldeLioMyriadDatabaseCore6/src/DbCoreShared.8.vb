@@ -24,7 +24,7 @@ Partial Public Class DbCoreShared
         'valididate
         If database Is Nothing Then
             ExitMethod2(DebugMode.Trace, "No MyriadDatabase object", methodName, "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\DbCoreShared.vb", 90)
-            Return New BooleanResult(False, NoMyriaddatabaseObjectText)
+            Return New BooleanResult(False, My.Resources.DatabaseResources.NoMyriaddatabaseObjectText)
         End If
         ' A settings object passed by the caller takes precedence. The database's own settings are
         ' used only when the argument is omitted or Nothing.
@@ -33,7 +33,7 @@ Partial Public Class DbCoreShared
         ' before any connection is opened.
         If settings Is Nothing Then
             ExitMethod2(DebugMode.Trace, "No settings object", methodName, "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\DbCoreShared.vb", 97)
-            Return New BooleanResult(False, NoSettingsObjectText)
+            Return New BooleanResult(False, My.Resources.DatabaseResources.NoSettingsObjectText)
         End If
 
         ' Every failure in the writes, the reload or the notification lands in the Catch below. A

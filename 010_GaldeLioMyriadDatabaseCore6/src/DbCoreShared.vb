@@ -342,7 +342,7 @@ Partial Public Class DbCoreShared
         If mipp.AllowEditPersonalMedia AndAlso IsInRange(mediaId, mipp.PersonalMediaRangeStartId, mipp.PersonalMediaRangeEndId) Then Return True
 
         ' Any single matching write range is enough; a null list grants nothing.
-        If mipp.WriteRanges IsNot Nothing AndAlso mipp.WriteRanges.Any(Function(r) ModGeneral.IsInRange(mediaId, r)) Then Return True
+        If mipp.WriteRanges IsNot Nothing AndAlso mipp.WriteRanges.Any(Function(r) ModGeneral.IsInRange(mediaId, r.StartId, r.EndId)) Then Return True
 
         mipp = Nothing
 

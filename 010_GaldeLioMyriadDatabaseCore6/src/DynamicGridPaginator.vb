@@ -474,4 +474,13 @@ Public Class ClockAssignmentSetInfo
         End Set
     End Property
 
+    ''' <summary>
+    ''' True when this (non-default, not deleted) set's date range holds the hour; a set with no range
+    ''' never applies, and an end of DateTime.MinValue leaves the range open.
+    ''' </summary>
+    Public Function IsApplicable(hourDateTimeUtc As DateTime) As Boolean
+        If IsDefault OrElse IsDeleted OrElse StartDateTimeUtc = DateTime.MinValue Then Return False
+        Return hourDateTimeUtc >= StartDateTimeUtc AndAlso (EndDateTimeUtc = DateTime.MinValue OrElse hourDateTimeUtc <= EndDateTimeUtc)
+    End Function
+
 End Class

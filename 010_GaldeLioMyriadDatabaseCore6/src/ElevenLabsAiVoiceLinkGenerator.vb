@@ -325,12 +325,12 @@ Public Class ElevenLabsAiVoiceLinkGenerator
             ' Cached entries are returned as clones so callers can change them without altering
             ' the cache. An empty reference uses the separate default-settings slot.
             If VoiceSettingsCache.TryGetValue(voiceReference, cachedSettings) Then
-                Return New ObjectResult(Of ElevenLabsVoiceSettings)(CloneEx(cachedSettings))
+                Return New ObjectResult(Of ElevenLabsVoiceSettings)(CloneObject.CloneEx(cachedSettings))
 
             End If
         Else
             If _DefaultVoiceSettings IsNot Nothing Then
-                Return New ObjectResult(Of ElevenLabsVoiceSettings)(CloneEx(_DefaultVoiceSettings))
+                Return New ObjectResult(Of ElevenLabsVoiceSettings)(CloneObject.CloneEx(_DefaultVoiceSettings))
 
             End If
         End If
@@ -357,9 +357,9 @@ Public Class ElevenLabsAiVoiceLinkGenerator
                 If voiceReference > "" Then
                     ' If two lookups for the same voice finish together, TryAdd keeps the first
                     ' entry. The caller gets bSettings, separate from the cached clone.
-                    VoiceSettingsCache.TryAdd(voiceReference, CloneEx(bSettings))
+                    VoiceSettingsCache.TryAdd(voiceReference, CloneObject.CloneEx(bSettings))
                 Else
-                    _DefaultVoiceSettings = CloneEx(bSettings)
+                    _DefaultVoiceSettings = CloneObject.CloneEx(bSettings)
                 End If
 
                 Return New ObjectResult(Of ElevenLabsVoiceSettings)(bSettings)

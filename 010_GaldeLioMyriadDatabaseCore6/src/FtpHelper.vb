@@ -216,6 +216,23 @@ Public Class FtpHelper
 
 	End Function
 
+	Public Async Function DeleteFileAsync(remotePath As String) As Task(Of BooleanResult)
+		If String.IsNullOrWhiteSpace(remotePath) Then
+			Return New BooleanResult(False, My.Resources.DatabaseResources.NoRemotePathSpecifiedText)
+		End If
+
+		_Cts?.Dispose()
+		_Cts = New CancellationTokenSource()
+
+		Try
+			Await EnsureConnectedAsync(_Cts)
+			Await _FtpClient.DeleteFile(remotePath, _Cts.Token)
+			Return BooleanResult.TrueResult
+		Catch ex As Exception
+			Return New BooleanResult(ex)
+		End Try
+	End Function
+
 	''' <summary>
 	''' Builds the client from the host URI only once and reuses it. The settings below apply only
 	''' on that first creation. Later calls just reconnect if the connection has dropped.

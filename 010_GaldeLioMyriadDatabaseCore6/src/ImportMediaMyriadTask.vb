@@ -159,20 +159,20 @@ Public Class ImportMediaMyriadTask
 					' The null-conditional covers both a null read result and a null item. The
 					' failure result is built from whatever came back.
 					If existingMediaReadItemResult?.Result Is Nothing Then
-						Call Me.LogInfo("Failed to read existing Media item")
+						Call Me.LogToDirectory("Failed to read existing Media item")
 						TaskResult = New ObjectResult(Of MediaItem)(DirectCast(existingMediaReadItemResult, ResultBase))
 						bFailedLoad = True
 					Else
 						' A negative TotalLength marks an empty item, the same convention the
 						' reservation check uses, and an empty item has no audio to replace.
 						If existingMediaReadItemResult.Result.TotalLength < TimeSpan.Zero Then
-							Call Me.LogInfo("Existing Media item is empty")
+							Call Me.LogToDirectory("Existing Media item is empty")
 							TaskResult = New ObjectResult(Of MediaItem)(Nothing, My.Resources.TaskResources.ExistingMediaItemEmptySoCannotHaveItsAudioReplacedText)
 							bFailedLoad = True
 						Else
 							' Replace audio
 							Dim replaceAudioResult = Await MyriadDatabase.Media.ReplaceMediaItemAudioAsync(existingMediaReadItemResult.Result, _Params.Filename, DirectCast(_Params.ImportParams, MyriadMedia.ImportMediaFileParams), False, False, True)
-							Call Me.LogInfo($"result: '{replaceAudioResult}'")
+							Call Me.LogToDirectory($"result: '{replaceAudioResult}'")
 							If replaceAudioResult.Result = True Then
 								result = BooleanResult.TrueResult
 								' Check temporal threading... We might have a problem reading it backimmediately...
@@ -305,7 +305,7 @@ Public Class ImportMediaMyriadTask
 				' this call.
 				Dim bSuccess As Boolean = Await MyriadDatabase.Media.ReserveItemAsync(_Params.MediaId, MediaItem.ItemStatusFlags.ProgramReserved Or MediaItem.ItemStatusFlags.IsInvalid, Nothing, Title, Nothing, Nothing, Nothing, True)
 				If bSuccess = False Then
-					Call LogError($"Failed to reserve Media ID {_Params.MediaId} for import")
+					Call LogToDirectory($"Failed to reserve Media ID {_Params.MediaId} for import", _Params.MediaId, Directory6.DirectoryEventStatusEnum.Failed)
 					Return New BooleanResult(False) With {.FailMessage = $"Failed to reserve Media ID {_Params.MediaId} for import"}
 				End If
 			End If

@@ -81,7 +81,7 @@ Public Class ImportMediaTask
                         Append("Existing Media item is empty")
                         TaskResult = New ObjectResult(Of MediaItem)(Nothing, "The existing media item is empty so cannot have it's audio replaced", Nothing)
                     Else
-                        Dim replResult = Await MyriadDatabase.Media.ReplaceMediaItemAudioAsync(p.Result, _Params.Filename, DirectCast(_Params.ImportParams, MyriadMedia.ImportMediaFileParams), True)
+                        Dim replResult = Await MyriadDatabase.Media.ReplaceMediaItemAudioAsync(p.Result, _Params.Filename, DirectCast(_Params.ImportParams, MyriadMedia.ImportMediaFileParams), True, False, True)
                         Append($"result: '{replResult}'")
                         If replResult.Result Then
                             ' The item is read back so the result carries the replaced audio's

@@ -106,7 +106,7 @@ Public Class ImportSourceDropbox
     End Function
 
     Public Async Function DoPostImportAsync(fileInfo As ImporterGroup.FileInformation) As Task(Of Boolean) Implements IImportSource.DoPostImportAsync
-        If Me.ImporterGroup.Settings.DownloadConstraint = GroupSettings.DownloadConstraintEnum.NewerThan Then
+        If Me.ImporterGroup.Settings.DownloadConstraint = GroupSettings.DownloadConstraintEnum.NewOrChanged Then
             ' Keyed by group reference and original path, e.g. "G1-/Music/song.mp3", with the
             ' file's modified time.
             Me.ImporterGroup.UpdateDALList(Me.ImporterGroup.Reference & "-" & fileInfo.AbsoluteOriginalPath, fileInfo.LastModified)

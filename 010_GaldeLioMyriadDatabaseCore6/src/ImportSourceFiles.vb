@@ -40,7 +40,7 @@ Public Class ImportSourceFiles
             End Select
             Dim fileSearchPattern As String
             Select Case settings.SourceFileSelectionType
-                Case ImporterGroups.GroupSettings.SourceFileSelectionTypeEnum.SpecificFile
+                Case ImporterGroups.GroupSettings.SourceFileSelectionTypeEnum.SpecificFileOnly
                     fileSearchPattern = settings.SpecificSourceFilename
                 Case Else
                     ' Any extension is accepted, e.g. a pattern of "news" searches for "news.*".
@@ -54,7 +54,7 @@ Public Class ImportSourceFiles
 
                 ' LastModified is filled only for the OlderThan constraint, converted from the UTC
                 ' write time to local time.
-                If settings.DownloadConstraint = ImporterGroups.GroupSettings.DownloadConstraintEnum.OlderThan Then
+                If settings.DownloadConstraint = ImporterGroups.GroupSettings.DownloadConstraintEnum.NewOrChanged Then
                     For Each filepath In pathInfos
                         Dim fi As New System.IO.FileInfo(filepath)
                         Dim lastModified As DateTime = fi.LastWriteTimeUtc

@@ -124,7 +124,7 @@ Public Class ImportSourceOneDrive
     Public Async Function DoPostImportAsync(fileInfo As FileInformation) As Task(Of Boolean) Implements IImportSource.DoPostImportAsync
 
         ' Update DAL List before post import - or it gets blitzed.
-        If ImporterGroup.Settings.DownloadConstraint = GroupSettings.DownloadContstraintEnum.AlwaysDownloadAndImport Then
+        If ImporterGroup.Settings.DownloadConstraint = GroupSettings.DownloadConstraintEnum.NewOrChanged Then
             ' The key joins group reference and cloud path, e.g. "G1-/Music/a.mp3", so the
             ' same path in two groups is tracked separately.
             ImporterGroup.UpdateDALList(ImporterGroup.Reference & "-" & fileInfo.AbsoluteOriginalPath, fileInfo.LastModified)

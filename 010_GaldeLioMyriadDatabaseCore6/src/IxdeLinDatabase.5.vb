@@ -119,11 +119,11 @@ Partial Public Class IxdeLinDatabase
                                             ' case. If either lookup fails, the item type is left
                                             ' unchanged.
                                             Dim nmAttribute As NMAttribute = nmAttributes.FirstOrDefault(Function(a)
-                                                                                                             Return a.NMItemReference = parent
+                                                                                                             Return a.NMRestrictionCode = parent
                                                                                                          End Function)
 
                                             If nmAttribute IsNot Nothing Then
-                                                Dim first = attributes.FirstOrDefault(Function(a) a.Name.Equals(nmAttribute.ImportedAttributeTypeName, StringComparison.InvariantCultureIgnoreCase))
+                                                Dim first = attributes.FirstOrDefault(Function(a) a.Name.Equals(nmAttribute.Name, StringComparison.InvariantCultureIgnoreCase))
                                                 If first IsNot Nothing Then
                                                     logItem.SetFirstScheduledAttribute(stationId, AttributeTypeInfo.AttributesTypeEnum.Category, first.AttributeNumber)
                                                     logItem.ItemType = first.ItemType
@@ -143,7 +143,7 @@ Partial Public Class IxdeLinDatabase
                                                         For index As Integer = 0 To attributeStrings.Count - 1
                                                             Dim filterAttribute As NMAttribute = attributeStrings(index)
 
-                                                            Dim first = attributes.FirstOrDefault(Function(a) a.Name.Equals(filterAttribute.ImportedAttributeTypeName, StringComparison.InvariantCultureIgnoreCase))
+                                                            Dim first = attributes.FirstOrDefault(Function(a) a.Name.Equals(filterAttribute.Name, StringComparison.InvariantCultureIgnoreCase))
                                                             If first IsNot Nothing Then
                                                                 ' Positions are 1-based from the parsed filter
                                                                 ' order, so the second filter attribute gets

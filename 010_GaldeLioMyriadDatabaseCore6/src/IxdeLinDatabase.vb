@@ -33,7 +33,7 @@ Partial Public Class IxdeLinDatabase
             ' The Try wraps the whole loop, so one failing daypart stops every daypart after it.
             Try
                 ' Presets are read once, before the loop, and the call blocks on the task.
-                Dim presets = Presets.ReadPresets(_MyriadDatabase, Presets.PresetTypeEnum.HourRestrictions).Result
+                Dim presets = GaldeLio.MyriadDatabaseCore6.Presets.ReadPresets(_MyriadDatabase, GaldeLio.MyriadDatabaseCore6.Presets.PresetTypeEnum.HourRestrictions).Result
                 For Each daypartInfo In restrictions
                     Dim logSettings As New ScheduleLogSettings With {.DayHourRestrictions = New System.Collections.Generic.Dictionary(Of Integer, MyriadMediaEngineCore6.DayHourRestriction)}
                     For Each dayHourRestriction In daypartInfo.Restrictions
@@ -41,20 +41,20 @@ Partial Public Class IxdeLinDatabase
                         logSettings.DayHourRestrictions.Add(dayHourRestriction.Key, dayHourRestriction.Value)
                     Next
                     Dim newName = daypartInfo.DaypartName
-                    Dim existing As PresetItem = presets.Where(Function(x) x.Name = daypartInfo.DaypartName).FirstOrDefault
+                    Dim existing As PresetItem = presets.Where(Function(x) x.PresetName = daypartInfo.DaypartName).FirstOrDefault
                     Dim j = 1
                     ' Adds a numbered suffix until the name is free. If "Morning" and "Morning
                     ' (1)" exist, the new preset is saved as "Morning (2)".
                     Do Until existing Is Nothing
                         newName = daypartInfo.DaypartName & String.Format(" ({0})", ToInvariantString(j))
-                        existing = presets.Where(Function(x) x.Name = newName).FirstOrDefault
+                        existing = presets.Where(Function(x) x.PresetName = newName).FirstOrDefault
                         j += 1
                     Loop
                     Dim call_preset As PresetItem
                     ' Only the dictionary's values are serialized; the day keys are not stored in
                     ' the preset.
                     call_preset = New PresetItem(newName, JsonConvert.SerializeObject(logSettings.DayHourRestrictions.Values.ToList))
-                    Presets.SavePreset(_MyriadDatabase, Presets.PresetTypeEnum.HourRestrictions, call_preset)
+                    GaldeLio.MyriadDatabaseCore6.Presets.SavePreset(_MyriadDatabase, GaldeLio.MyriadDatabaseCore6.Presets.PresetTypeEnum.HourRestrictions, call_preset)
                 Next
             Catch ex As Exception
                 ' Errors are logged and not rethrown, so callers get no sign of failure.
@@ -92,32 +92,32 @@ Partial Public Class IxdeLinDatabase
                 Case "ArtistID"
                 Case "AlsoProtectCode"
                 Case "Gender"
-                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Label))
+                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Name))
                     If HasItems(qualified) Then
                         filteredAttributes.AddRange(qualified)
                     End If
                 Case "Tempo"
-                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Label))
+                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Name))
                     If HasItems(qualified) Then
                         filteredAttributes.AddRange(qualified)
                     End If
                 Case "Intensity"
-                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Label))
+                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Name))
                     If HasItems(qualified) Then
                         filteredAttributes.AddRange(qualified)
                     End If
                 Case "Mood"
-                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Label))
+                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Name))
                     If HasItems(qualified) Then
                         filteredAttributes.AddRange(qualified)
                     End If
                 Case "Style", "Opener"
-                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Label))
+                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Name))
                     If HasItems(qualified) Then
                         filteredAttributes.AddRange(qualified)
                     End If
                 Case "Other"
-                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Label))
+                    Dim qualified As IEnumerable(Of NMAttribute) = attributesByItemType.Where(Function(a) values.Contains(a.Name))
                     If HasItems(qualified) Then
                         filteredAttributes.AddRange(qualified)
                     End If

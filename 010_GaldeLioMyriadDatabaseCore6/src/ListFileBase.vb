@@ -24,6 +24,17 @@ Public MustInherit Class ListFileBase
     ''' </summary>
     Public MustOverride Function ReadAsync(silentMode As Boolean) As Task
 
+    ''' <summary>
+    ''' Matches each column to the media item field whose names hold its caption (case ignored); a
+    ''' column that no field names is left without one.
+    ''' </summary>
+    Public Sub AssignListFileFields(fields As List(Of MediaImportWizard.FieldDef))
+        For Each header In Headers
+            Dim caption As String = If(header.Caption, "").Trim.ToLowerInvariant
+            header.FieldId = fields?.FirstOrDefault(Function(f) f.Names.Contains(caption))?.FieldId
+        Next
+    End Sub
+
 End Class
 
 ''' <summary>
@@ -40,6 +51,7 @@ Public Class ListFileHeader
     Public Property Index As Integer
     Public Property Caption As String
     Public Property Type As HeaderTypeEnum = HeaderTypeEnum.FromFile
+    Public Property FieldId As MediaImportWizard.MediaImportSourceSettings.MediaItemFieldId?
 
     Public Overrides Function ToString() As String
         Return Caption

@@ -69,6 +69,27 @@ Public Class LogFilesLocation
     Public Property LogsLastSentDateTime As Date?
     Public Property LogsLastSentBy As String
 
+    ''' <summary>
+    ''' Whether the settings offer more than one file path and a related suffix (a clock's simulcast logs offer neither).
+    ''' </summary>
+    Public Property SupportsMultipleFilePaths As Boolean = True
+    Public Property RelatedSuffixEnabled As Boolean = True
+
+    ''' <summary>
+    ''' Simulcast import: each simulcast slot takes the file's item at its own position among the hour's
+    ''' items, so locally scheduled items use up file entries too.
+    ''' </summary>
+    Public Property SkipLocallyScheduledSimulcastItems As Boolean
+    ''' <summary>
+    ''' Simulcast import: the slot takes the scheduling attributes of the file's item.
+    ''' </summary>
+    Public Property PreserveSchedulingAttributes As Boolean
+
+    ''' <summary>
+    ''' Items of the simulcast files read so far, by the sequence base of their hour.
+    ''' </summary>
+    Private ReadOnly _SimulcastImports As New Concurrent.ConcurrentDictionary(Of Integer, List(Of LogItem))
+
     <JsonIgnore> Public ReadOnly Property HasFilePath As Boolean
         Get
             Return Not String.IsNullOrWhiteSpace(FirstFilePath)
@@ -119,6 +140,57 @@ Public Class LogFilesLocation
 
     Public Function GetLogFilePath(localDateTime As Date) As String
         Return GetLogFilenames(localDateTime, False).FirstOrDefault()
+    End Function
+
+    ''' <summary>
+    ''' Reads a simulcast log file (named for fileDate) and keeps its items by hour, for GetSimulcastImport.
+    ''' </summary>
+    Public Sub ReadSimulcastImports(fileName As String, fileDate As Date, progress As ProgressItem)
+        If String.IsNullOrWhiteSpace(fileName) OrElse Not File.Exists(fileName) Then Exit Sub
+        Dim logFile As New ScheduledLogFile(_MyriadDatabase, StationId, MediaFieldIsExternalReference) With {
+            .ReadMediaItemsFromDatabase = _MyriadDatabase IsNot Nothing, .PreserveSchedulingAttributes = PreserveSchedulingAttributes,
+            .TreatLogFileTimesAsUtc = UseUTCForFilenames}
+        If progress IsNot Nothing Then progress.Caption = Path.GetFileName(fileName)
+        If Not logFile.LoadFileAsync(fileName, fileDate.Date, True, ScheduledLogFile.LoadPeriodEnum.All).GetAwaiter().GetResult() Then Exit Sub
+        For Each hourItems In logFile.LogItems.GroupBy(Function(li) li.SequenceBase)
+            _SimulcastImports(hourItems.Key) = hourItems.ToList()
+        Next
+        If progress IsNot Nothing Then progress.Progress = 100
+    End Sub
+
+    ''' <summary>
+    ''' The items read by ReadSimulcastImports for the hour named by fileHourDateTime (file time, as
+    ''' GetLogFilenames takes it); Nothing when none were read.
+    ''' </summary>
+    Public Function GetSimulcastImport(fileHourDateTime As Date) As List(Of LogItem)
+        Dim hourUtc As Date = If(UseUTCForFilenames, fileHourDateTime, fileHourDateTime.ToUniversalTime())
+        Dim items As List(Of LogItem) = Nothing
+        _SimulcastImports.TryGetValue(LogItemSequence.GetSequenceBaseFromUtcDateTime(hourUtc), items)
+        Return items
+    End Function
+
+    ''' <summary>
+    ''' Works out from a file's name (prefix, date format, suffix or related suffix) the UTC date and
+    ''' time it was named for; False when the name does not fit.
+    ''' </summary>
+    Public Function TryResolveFileDate(fileName As String, ByRef resolvedDateTimeUtc As Date) As Boolean
+        Dim name As String = Path.GetFileName(If(fileName, ""))
+        If Not name.StartsWith(If(Prefix, ""), StringComparison.OrdinalIgnoreCase) Then Return False
+        name = name.Substring(If(Prefix, "").Length)
+        Dim matched As Boolean = False
+        For Each fileSuffix In {Suffix, RelatedSuffix}
+            If Not String.IsNullOrEmpty(fileSuffix) AndAlso name.EndsWith(fileSuffix, StringComparison.OrdinalIgnoreCase) Then
+                name = name.Substring(0, name.Length - fileSuffix.Length)
+                matched = True
+                Exit For
+            End If
+        Next
+        If Not matched AndAlso Not String.IsNullOrEmpty(Suffix) Then Return False
+        Dim fileDateTime As Date
+        If Not Date.TryParseExact(name, FilenameFormat, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, fileDateTime) Then Return False
+        If UseHourOffset Then fileDateTime = fileDateTime.AddHours(-HourOffset)
+        resolvedDateTimeUtc = If(UseUTCForFilenames, Date.SpecifyKind(fileDateTime, DateTimeKind.Utc), Date.SpecifyKind(fileDateTime, DateTimeKind.Local).ToUniversalTime())
+        Return True
     End Function
 
     Private Function GetFileDateTime(localDateTime As Date) As Date

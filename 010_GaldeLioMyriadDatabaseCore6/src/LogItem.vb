@@ -1226,6 +1226,23 @@ Imports Newtonsoft.Json.Converters
     ''' With no artist list at all this returns False without asking the media item; the media
     ''' item is only checked when the own list lacks the id.
     ''' </summary>
+    ''' <summary>
+    ''' The ids of the item's own artists (none without an artist list).
+    ''' </summary>
+    Public ReadOnly Property ArtistIds As List(Of Integer)
+        Get
+            If _Artists Is Nothing Then Return New List(Of Integer)
+            Return _Artists.Select(Function(info) info.ArtistId).ToList()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True when a split group item names this group: its group id is held in Information(1).
+    ''' </summary>
+    Public Function LogItemMatchesSplitGroupPredicate(group As Splits.SplitGroup) As Boolean
+        Return group IsNot Nothing AndAlso CInt(Information(1)) = group.GroupId
+    End Function
+
     Public Function HasArtist(artistId As Integer) As Boolean
         If _Artists Is Nothing Then
             Return False
@@ -2734,3 +2751,10 @@ Imports Newtonsoft.Json.Converters
         If Me.AutoTrimPlayRate = 0 Then Me.AutoTrimPlayRate = 1
     End Sub
 End Class
+
+''' <summary>
+''' Named slots of LogItem.Information past the attribute numbers it holds in 1 to 5.
+''' </summary>
+Public Enum LogItemInformationEnum
+    MaximumPlayCount = LogItem.INFORMATION_ARRAYSIZE
+End Enum

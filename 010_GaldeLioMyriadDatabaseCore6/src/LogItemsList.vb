@@ -110,7 +110,7 @@ Public Class LogItemsList
     ''' </summary>
     Public Sub AddItems(ByVal items As LogItems)
         If items IsNot Nothing Then
-            For Each item In items
+            For Each item As LogItem In items
                 Add(item)
             Next
         End If
@@ -121,7 +121,7 @@ Public Class LogItemsList
     ''' </summary>
     Public Sub AddItems(ByVal items As IEnumerable(Of LogItem))
         If items IsNot Nothing Then
-            For Each item In items
+            For Each item As LogItem In items
                 Add(item)
             Next
         End If

@@ -33,7 +33,7 @@ Public Class MassChangeTask
             ' not a MassChangeTaskParams cannot be held by the typed field.
             If _params Is Nothing OrElse Not _params.Equals(value) Then
                 _params = value
-                NotifyPropertyChanged()
+                NotifyPropertyChanged("Params")
             End If
         End Set
     End Property
@@ -70,7 +70,7 @@ Public Class MassChangeTask
             Dim changedItemCount As Integer
 
             ' the real work
-            changedItemCount = Await MyriadDatabase.Media.MassChangeMediaAsync(_params.MassChangeParams.AttributesStationId, _params.MassChangeParams, True, Progress)
+            changedItemCount = Await MyriadDatabase.Media.MassChangeMediaAsync(_params.MassChangeParams.AttributesStationId, _params.MassChangeParams, True, Progress, CancellationToken)
 
             TaskResult = New IntegerResult(changedItemCount)
 

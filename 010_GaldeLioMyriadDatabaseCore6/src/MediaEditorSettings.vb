@@ -264,10 +264,10 @@ Imports Prism.Commands
 
         Me.IsEnabled = XmlFn.ReadSettingFromXml(Of Boolean)(editorX, "./isEnabled", Me.IsEnabled)
 
-        Me.EditorFilename = XmlFn.ReadSettingFromXml(Of String)(editorX, "./editorFilename", Me.EditorFilename)
+        Me.EditorFilename = XmlFn.ReadSettingFromXml(editorX, "./editorFilename", Me.EditorFilename)
         Me.PriorityClass = XmlFn.ReadSettingFromXml(Of ProcessPriorityEnum)(editorX, "./priorityClass", Me.PriorityClass)
         Me.UseTemporaryFilesPath = XmlFn.ReadSettingFromXml(Of Boolean)(editorX, "./useTemporaryFilesPath", Me.UseTemporaryFilesPath)
-        Me.TemporaryFilesPath = XmlFn.ReadSettingFromXml(Of String)(editorX, "./temporaryFilesPath", Me.TemporaryFilesPath)
+        Me.TemporaryFilesPath = XmlFn.ReadSettingFromXml(editorX, "./temporaryFilesPath", Me.TemporaryFilesPath)
         Return True
 
     End Function

@@ -169,6 +169,12 @@ Public Class MediaItemViewModel
         End Get
     End Property
 
+    Public ReadOnly Property TotalLength As TimeSpan
+        Get
+            Return If(_MediaItem Is Nothing, TimeSpan.Zero, _MediaItem.TotalLength)
+        End Get
+    End Property
+
     Public ReadOnly Property IntroEnd As TimeSpan
         Get
             Return If(_MediaItem?.Intro Is Nothing, TimeSpan.Zero, _MediaItem.Intro.End)

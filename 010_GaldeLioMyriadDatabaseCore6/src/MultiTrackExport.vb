@@ -558,7 +558,7 @@ Public Class MultiTrackExport
 
                 Dim vpList As New List(Of VPIndex)
                 For i As Integer = 0 To .VolumeInstructionPoints.Count - 1
-                    vpList.Add(New VPIndex With {.VP = .VolumeInstructionPoints(i), .Index = i})
+                    vpList.Add(New VPIndex With {.VP = tr.VolumeInstructionPoints(i), .Index = i})
                 Next
 
                 Dim gapStart As TimeSpan = GetLargestVolumePointGapStartTime(tr)

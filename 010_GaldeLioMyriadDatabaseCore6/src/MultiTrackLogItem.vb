@@ -39,6 +39,24 @@ Public Class MultitrackItem
     Public Extro As TimeSpan
 
     ''' <summary>
+    ''' The audio used from the item (its source in to out points), in samples at its own rate.
+    ''' </summary>
+    Public ReadOnly Property AudioSampleCount As Int64
+        Get
+            Return CLng(Math.Floor((AudioOffset.End - AudioOffset.Start).TotalSeconds * AudioFormat.SampleRate))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The item's length up to its extro, in samples at its own rate.
+    ''' </summary>
+    Public ReadOnly Property AudioSampleCountToExtro As Int64
+        Get
+            Return CLng(Math.Floor(Extro.TotalSeconds * AudioFormat.SampleRate))
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Need to adjust fades/levels for multitrack export
     ''' </summary>
     Public Function GetRelativeVolumePoints() As List(Of MediaVolumePoint)

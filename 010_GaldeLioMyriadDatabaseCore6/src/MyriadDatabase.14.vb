@@ -27,7 +27,7 @@ Partial Public Class MyriadDatabase
         End If
 
         Select Case params.DefaultSongCategorySets
-            Case DefaultSongCategorySets.Standard, DefaultSongCategorySets.Extended
+            Case DefaultSongCategorySets.Rotation, DefaultSongCategorySets.Genre
                 Dim result As BooleanResult = Await CreateDefaultSongCategoriesAsync(0, params.DefaultSongCategorySets)
                 If Not CommonMethods.IsSuccess(result) Then
                     ExitMethod2(DebugMode.Verbose, "Failed to write default song category sets")

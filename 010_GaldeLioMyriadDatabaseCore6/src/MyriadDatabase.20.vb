@@ -265,4 +265,39 @@ Partial Public Class MyriadDatabase
     End Try
   End Function
 
+  ''' <summary>
+  ''' The database's own connections of one type (remote databases and the like), from
+  ''' [DatabaseConnections], each made from its stored settings. isActive filters on IsEnabled;
+  ''' Nothing reads all.
+  ''' </summary>
+  Public Async Function ReadDatabaseConnectionsAsync(Of T As {SettingsBase, New})(connectionType As MyriadCore6.Connections.ConnectionTypeEnum, isActive As Boolean?) As Task(Of ObjectResult(Of List(Of T)))
+    Try
+      Using cn = Await GetNewDbConnectionAsync(False)
+        Dim sql = "SELECT [ConnectionNumber],[ComputerAddress],[ComputerPort],[Description],[IsEnabled],[Settings] FROM [DatabaseConnections] WHERE [ConnectionType]=@ConnectionType" &
+                  If(isActive.HasValue, " AND [IsEnabled]=@IsEnabled", "") & " ORDER BY [ConnectionNumber]"
+        Using cm As New SqlCommand(sql, cn)
+          cm.Parameters.Add("@ConnectionType", SqlDbType.Int).Value = CInt(connectionType)
+          If isActive.HasValue Then cm.Parameters.Add("@IsEnabled", SqlDbType.Bit).Value = isActive.Value
+          Dim list As New List(Of T)
+          Using reader = Await cm.ExecuteReaderAsync()
+            While Await reader.ReadAsync()
+              Dim item As New T
+              Dim settings = SafeItem(reader, "Settings", "")
+              If settings > "" Then item.SetFromSettingsString(settings)
+              item.ConnectionNumber = SafeItem(Of Integer)(reader, "ConnectionNumber", 0)
+              item.ComputerAddress = SafeItem(reader, "ComputerAddress", "")
+              item.ComputerPort = SafeItem(Of Integer)(reader, "ComputerPort", 0)
+              item.Description = SafeItem(reader, "Description", "")
+              item.IsEnabled = SafeItem(Of Boolean)(reader, "IsEnabled", False)
+              list.Add(item)
+            End While
+          End Using
+          Return New ObjectResult(Of List(Of T))(list)
+        End Using
+      End Using
+    Catch ex As Exception
+      Return New ObjectResult(Of List(Of T))(ex) With {.FailMessage = ReportError($"reading the database connections of type {connectionType}", ex, True)}
+    End Try
+  End Function
+
 End Class

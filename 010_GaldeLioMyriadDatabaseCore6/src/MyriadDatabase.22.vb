@@ -248,6 +248,21 @@ Partial Public Class MyriadDatabase
     End Function
 
     ''' <summary>
+    ''' Reads the database settings again from the open database, after they were written.
+    ''' </summary>
+    Public Async Function ReloadSettingsAsync(silentMode As Boolean) As Task(Of Boolean)
+        Try
+            Using connection = Await GetNewDbConnectionAsync(False)
+                If Me.DatabaseSettings Is Nothing Then Me.DatabaseSettings = New DatabaseSettings(Me)
+                Return Me.DatabaseSettings.LoadSettings(connection)
+            End Using
+        Catch ex As Exception
+            ReportError(My.Resources.DatabaseResources.CouldntOpenConnectionToDatabaseToReloadSettingsText, ex, silentMode)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Stops housekeeping and forgets the connection; what was read stays until the next open.
     ''' </summary>
     Public Sub CloseDatabase()

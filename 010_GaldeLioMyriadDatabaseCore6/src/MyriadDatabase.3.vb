@@ -138,6 +138,42 @@ Partial Public Class MyriadDatabase
     End Function
 
     ''' <summary>
+    ''' Writes the station's default song categories for the chosen set: by rotation (A, B and C
+    ''' lists, recurrents, gold) or by genre, numbered from 1 in that order and coloured with the
+    ''' default category colours. Any other set writes nothing and fails.
+    ''' </summary>
+    Public Async Function CreateDefaultSongCategoriesAsync(stationId As Integer, categorySet As DefaultSongCategorySets) As Task(Of BooleanResult)
+        Dim names As String()
+        Select Case categorySet
+            Case DefaultSongCategorySets.Rotation
+                names = {My.Resources.DatabaseResources.SongTagAListText, My.Resources.DatabaseResources.SongTagBListText, My.Resources.DatabaseResources.SongTagCListText,
+                         My.Resources.DatabaseResources.SongTagRecurrentText, My.Resources.DatabaseResources.SongTagGoldText}
+            Case DefaultSongCategorySets.Genre
+                names = {My.Resources.DatabaseResources.SongTagPopText, My.Resources.DatabaseResources.SongTagDanceText, My.Resources.DatabaseResources.SongTagRockText,
+                         My.Resources.DatabaseResources.SongTagRnbText, My.Resources.DatabaseResources.SongTagJazzText, My.Resources.DatabaseResources.SongTagBluesText,
+                         My.Resources.DatabaseResources.SongTagSoulText, My.Resources.DatabaseResources.SongTagIndieText, My.Resources.DatabaseResources.SongTagClassicalText,
+                         My.Resources.DatabaseResources.SongTagCountryText}
+            Case Else
+                Return New BooleanResult(False, EnumDescription(categorySet))
+        End Select
+
+        Try
+            Using cn As SqlConnection = Await GetNewDbConnectionAsync(False)
+                For categoryNumber As Integer = 1 To names.Length
+                    Dim attribute As New StationAttribute(stationId, MediaItemTypes.Song, AttributeTypeInfo.AttributesTypeEnum.Category, categoryNumber, names(categoryNumber - 1))
+                    attribute.BackColor = GetAttributeDefaultColor(MyriadItemTypes.Song, AttributeTypeInfo.AttributesTypeEnum.Category, categoryNumber)
+                    If Not WriteStationAttributeByCn(cn, attribute, True) Then
+                        Return New BooleanResult(False, ___BRDebug.ReportError2(My.Resources.DatabaseResources.GettingDatabaseConnectionToCreateDefaultStationAttributesEGCategoriesEtcText, names(categoryNumber - 1), True))
+                    End If
+                Next
+            End Using
+            Return BooleanResult.TrueResult
+        Catch ex As Exception
+            Return New BooleanResult(___BRDebug.ReportError(My.Resources.DatabaseResources.GettingDatabaseConnectionToCreateDefaultStationAttributesEGCategoriesEtcText, ex, True, False), ex)
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Builds seven gender attributes numbered 1 to 7 in list order, each coloured from the item
     ''' type's palette. For songs that gives numbers 1 to 4 the blue shades and 5 to 7 the red
     ''' shades.

@@ -129,6 +129,23 @@ Partial Public Class MyriadDatabase
         End Try
     End Function
 
+    Private _IsSqlServerSql14OrHigher As Boolean?
+
+    ''' <summary>
+    ''' True when the database server is SQL Server 2017 (version 14) or later, so queries may use
+    ''' STRING_AGG. Read from the server once and then remembered.
+    ''' </summary>
+    Public ReadOnly Property IsSqlServerSql14OrHigher As Boolean
+        Get
+            If Not _IsSqlServerSql14OrHigher.HasValue Then
+                Using dbConnection = GetNewDbConnection()
+                    _IsSqlServerSql14OrHigher = New Version(dbConnection.ServerVersion).Major >= 14
+                End Using
+            End If
+            Return _IsSqlServerSql14OrHigher.Value
+        End Get
+    End Property
+
 #Region "Stations - storage for Stations collection (index=stationId)"
     ''' <summary>
     ''' Collection of all the Stations in the Myriad Database 

@@ -252,4 +252,91 @@ Partial Public Class MyriadLog
    End Function
 
 
+
+   ''' <summary>
+   ''' Imports each hour from StartDateUtc to EndDateUtc (skipping restricted hours) from the log
+   ''' file that params.LogFilesLocation names for it, downloading it first from FTP or Dropbox, and
+   ''' adds it to the log. The result holds the items of every hour added, by hour; it fails when no
+   ''' hour could be imported.
+   ''' </summary>
+   Public Async Function ImportLogAsync(params As ImportLogParams) As Task(Of ImportLogResult)
+      Dim result As New ImportLogResult
+      If params Is Nothing OrElse params.LogFilesLocation Is Nothing Then
+         result.FailMessage = My.Resources.DatabaseResources.NoParametersSuppliedText
+         Return result
+      End If
+      Dim silentMode As Boolean = params.Reporting <> ImportLogReportingEnum.Messageboxes
+      Dim location As LogFilesLocation = params.LogFilesLocation
+      Dim loadedFiles As New Dictionary(Of String, ScheduledLogFile)(StringComparer.OrdinalIgnoreCase)
+      Dim hourUtc As Date = params.StartDateUtc.Date.AddHours(params.StartDateUtc.Hour)
+
+      Do While hourUtc <= params.EndDateUtc
+         If Not params.IsHourRestricted(hourUtc) Then
+            Dim fileName As String = location.GetLogFilenames(hourUtc.ToLocalTime, False).FirstOrDefault
+            Dim logFile As ScheduledLogFile = Nothing
+            If fileName > "" AndAlso Not loadedFiles.TryGetValue(fileName, logFile) Then
+               Dim download = Await DownloadLogFileAsync(location, fileName, params.Progress)
+               If Not download.AnyFailed Then
+                  logFile = New ScheduledLogFile(_MyriadDatabase, _StationId, location.MediaFieldIsExternalReference, params.Progress) With {
+                     .TreatLogFileTimesAsUtc = location.UseUTCForFilenames}
+                  Dim fileDateLocal As Date = If(location.UseUTCForFilenames, hourUtc, hourUtc.ToLocalTime).AddHours(If(location.UseHourOffset, location.HourOffset, 0)).Date
+                  If Not Await logFile.LoadFileAsync(download.LocalFile, fileDateLocal, silentMode, ScheduledLogFile.LoadPeriodEnum.All) Then logFile = Nothing
+               End If
+               loadedFiles(fileName) = logFile
+            End If
+
+            Dim hourItems As List(Of LogItem) = If(logFile Is Nothing, Nothing, Await logFile.GetItemsForHourAsync(hourUtc, Nothing))
+            If hourItems IsNot Nothing AndAlso location.RemoveAdsFromBreaks Then hourItems.RemoveAll(Function(li) li.ItemType = MyriadItemTypes.Advert)
+
+            Dim added As Boolean = False
+            If hourItems IsNot Nothing AndAlso hourItems.Count > 0 Then
+               If params.OverwriteExisting Then Await DeleteHourAsync(hourUtc, Nothing, DeleteHoursParams.DeleteHoursReasonEnum.Overwriting, silentMode)
+               Dim resolveItems As New LogItems
+               resolveItems.AddRange(hourItems)
+               Await _MyriadDatabase.ResolveLogItemsTitleAndArtistIdsAsync(resolveItems)
+               added = AddHourInternal(hourUtc, hourItems, True, silentMode)
+            End If
+
+            If added Then
+               Dim hourList As New LogItemsList
+               hourList.AddItems(hourItems)
+               result.LogItems(hourUtc) = hourList
+               If params.LogImportSuccess Then LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdded, hourUtc, hourUtc, String.Format(My.Resources.DatabaseResources.ImportedFromLogFile0Text, fileName), params.LogEventsAsSystemEvent, DirectoryEventStatusEnum.Success)
+            ElseIf params.LogImportFailures Then
+               LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdded, hourUtc, hourUtc, String.Format(My.Resources.DatabaseResources.LogFileCouldNotBeRead0Text, fileName), params.LogEventsAsSystemEvent, DirectoryEventStatusEnum.Failed)
+            End If
+         End If
+         hourUtc = hourUtc.AddHours(1)
+      Loop
+
+      result.Result = result.LogItems.Count > 0
+      If Not result.Result Then result.FailMessage = String.Format(My.Resources.DatabaseResources.LogFileCouldNotBeRead0Text, location.GetLogFilePath(params.StartDateUtc.ToLocalTime))
+      Return result
+   End Function
+
+   ''' <summary>
+   ''' The local copy of a log file: the file itself for a folder, else a download into the
+   ''' database's Logs folder (Logs\Import\FTP or Logs\Import\Dropbox, keeping the remote path).
+   ''' </summary>
+   Private Async Function DownloadLogFileAsync(location As LogFilesLocation, fileName As String, progress As ProgressClass) As Task(Of DownloadLogFileResult)
+      Select Case location.LocationType
+         Case LogFilesLocation.LocationTypeEnum.FTP
+            Dim localFile As String = Path.Combine(_MyriadDatabase.FileLocations.Logs, "Import", "FTP") & New Uri(fileName).LocalPath.Replace("/", "\")
+            Directory.CreateDirectory(Path.GetDirectoryName(localFile))
+            Using ftpHelper As New FtpHelper(location.FtpHost, location.FtpPassiveMode, location.FtpUsername, location.FtpPassword)
+               Dim downloaded = Await ftpHelper.DownloadFtpFileAsync(New Uri(fileName).LocalPath, localFile, progress)
+               Return New DownloadLogFileResult(downloaded) With {.LocalFile = localFile, .AnyFailed = Not downloaded.Result}
+            End Using
+         Case LogFilesLocation.LocationTypeEnum.Dropbox
+            Dim localFile As String = Path.Combine(_MyriadDatabase.FileLocations.Logs, "Import", "Dropbox") & fileName.Replace("/", "\")
+            Directory.CreateDirectory(Path.GetDirectoryName(localFile))
+            Using dropboxHelper As New LogFilesDropboxHelper(location)
+               Dim downloaded = Await dropboxHelper.DownloadFileAsync(fileName, localFile, progress)
+               Return New DownloadLogFileResult(downloaded) With {.LocalFile = localFile, .AnyFailed = Not downloaded.Result}
+            End Using
+         Case Else
+            Return New DownloadLogFileResult With {.LocalFile = fileName, .AnyFailed = Not File.Exists(fileName)}
+      End Select
+   End Function
+
 End Class

@@ -18,6 +18,22 @@ Partial Public Class MyriadLog
 #Region "Non Code-Gen Functions and Methods"
 
   ''' <summary>
+  ''' Deletes each hour from FirstHourUtc to LastHourUtc (see DeleteHourAsync); True when every hour was deleted
+  ''' </summary>
+  Public Async Function DeleteHoursAsync(params As DeleteHoursParams, reporting As ImportLogReportingEnum, progress As ProgressClass) As Task(Of Boolean)
+    If params Is Nothing Then Return False
+    Dim firstHourUtc As Date = params.FirstHourUtc.Date.AddHours(params.FirstHourUtc.Hour)
+    Dim allDeleted As Boolean = True
+    Dim hourUtc As Date = firstHourUtc
+    Do While hourUtc <= params.LastHourUtc
+      If progress IsNot Nothing AndAlso params.LastHourUtc > firstHourUtc Then progress.CurrentActionProgress = 100 * (hourUtc - firstHourUtc).Ticks / (params.LastHourUtc - firstHourUtc).Ticks
+      If Not Await DeleteHourAsync(hourUtc, params.CurrentUser, params.Reason, reporting <> ImportLogReportingEnum.Messageboxes) Then allDeleted = False
+      hourUtc = hourUtc.AddHours(1)
+    Loop
+    Return allDeleted
+  End Function
+
+  ''' <summary>
   ''' deletes an hour from the log, deleting all records with this sequencebase and notes
   ''' </summary>
   ''' <param name="hourBaseUtc">the starting hour to be deleted from the database in UTC time</param>

@@ -39,6 +39,8 @@ Partial Public Class MyriadLog
         FromQae
         FromCommand
         CLUtility
+        GenerateVoiceLinkForClock
+        UserJustClickedGenerateScript
     End Enum
 
     Public Enum ReadAttributeCountsEnum
@@ -86,6 +88,10 @@ Partial Public Class MyriadLog
         ReadFromHourOrStation = UseStationSettings
         Normal = UseStationSettings
         FromSweeper = ForceToSweeper
+        Sweeper = ForceToSweeper
+        sweeper_items = ForceToSweeper
+        songs_adv = UseStationSettings
+        [Nothing] = UseStationSettings
     End Enum
 
     Public Delegate Sub PreviewHourStartTimesUpdatedEventHandler(sender As MyriadLog, e As MyriadLog.HourStartTimesUpdatedEventArgs)

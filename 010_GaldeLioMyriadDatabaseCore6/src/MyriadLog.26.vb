@@ -371,7 +371,7 @@ Partial Public Class MyriadLog
         ItemEditedUpdateTimes(New LogItemSequence(sequenceBase, sequenceIndex), itemType, False, False, silentMode)
     End Sub
 
-    Private Sub ItemEditedUpdateTimes(itemSequence As LogItemSequence, itemType As MyriadItemTypes, forceUpdate As Boolean, recalculateEntireHour As Boolean, silentMode As Boolean)
+    Friend Sub ItemEditedUpdateTimes(itemSequence As LogItemSequence, itemType As MyriadItemTypes, forceUpdate As Boolean, recalculateEntireHour As Boolean, silentMode As Boolean)
         If itemSequence.SequenceBase <= 0 Then Return
         Dim params As New ILog.UpdateStartTimesStructure With {
             .StartSequenceBase = itemSequence.SequenceBase,

@@ -29,7 +29,7 @@ Partial Public Class MyriadLog
         Dim vtItem As MediaItem = Me._MyriadDatabase.Media.ReadEntireItem(vtMediaId, True)
 
         'Make sure that it really is a playlist that contains several station-specific weathers:
-        If vtItem.TotalLength < TimeSpan.Zero OrElse vtItem.ContentType <> MediaContentTypes.PerStationVoiceTrack Then
+        If vtItem.TotalLength < TimeSpan.Zero OrElse vtItem.ContentType <> MediaContentTypesEnum.MediaListPerStation Then
             BrErrorDebug("VT Item media is not a per-station media list")
             ' A non per-station item has nothing to reset, so this counts as success.
             Return New BooleanResult(True) 'Return success because we have nothing to do anyway.
@@ -58,7 +58,7 @@ Partial Public Class MyriadLog
             Case ResetSplitStationVtMediaOptionsEnum.DeleteMediaAndRemoveFromList
                 'Content doesn't get deleted, it gets ingested to other items.
                 'BUT the media DOES get deleted
-                If vtItem.ContentType = MediaContentTypes.PerStationVoiceTrack Then
+                If vtItem.ContentType = MediaContentTypesEnum.MediaListPerStation Then
                     contentMediaList = New List(Of Integer)
                     contentMediaList.AddRange(vtItem.RelatedMediaItems.Where(Function(m) m.MediaId > 0).Select(Function(c) c.MediaId))
                     For Each mediaId As Integer In contentMediaList
@@ -96,7 +96,7 @@ Partial Public Class MyriadLog
                 ' length is not deleted.
                 mediaList.Add(vtMediaId)
                 'Only if the VT parent is a list, we will also add all the stage weather content media
-                If vtItem.ContentType = MediaContentTypes.PerStationVoiceTrack Then
+                If vtItem.ContentType = MediaContentTypesEnum.MediaListPerStation Then
                     mediaList.AddRange(vtItem.RelatedMediaItems.Where(Function(m) m.MediaId > 0).Select(Function(c) c.MediaId))
                 End If
 

@@ -252,7 +252,7 @@ Partial Public Class MyriadLog
 
                 ' AutoTop trims leading audio. The amount trimmed is read back as
                 ' AutoTopTimeDiscarded when placing the intro.
-                Dim copyAudio As New CopyAudioFileNAudio(allowNonBWave:=False) With {.AutoTop = True, .AutoTopThreshold = 0.5}
+                Dim copyAudio As New CopyAudioFileNAudio() With {.AutoTop = True, .AutoTopThreshold = 0.5}
                 Try
                     ' With permanent processing the gain is baked into the imported file.
                     ' Otherwise only a level summary is scanned, and any gain is kept as
@@ -279,6 +279,7 @@ Partial Public Class MyriadLog
                     ' Handlers are attached only when there is a progress item, and the same
                     ' condition removes them after the copy.
                     If progressItem IsNot Nothing Then
+                        _AiVoiceLinkCopyProgressItem = progress?.Actions.LastOrDefault
                         AddHandler copyAudio.ScanAudioStartEvent, AddressOf AiVoiceLinks_CopyAudioFile_ScanAudioStartEvent
                         AddHandler copyAudio.ScanAudioProgressEvent, AddressOf AiVoiceLinks_CopyAudioFile_ScanAudioProgressEvent
                         AddHandler copyAudio.ScanAudioEndEvent, AddressOf AiVoiceLinks_CopyAudioFile_ScanAudioEndEvent
@@ -492,6 +493,244 @@ Partial Public Class MyriadLog
         Finally
             ___BRDebug.ExitMethod2(DebugMode.Log, $"StationId:{StationId}, {logItem}")
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The words the station's AI voice links say differently, kept as JSON in the station's own
+    ''' files folder beside its voice lists. No file gives an empty dictionary.
+    ''' </summary>
+    Public Function ReadAiVoiceReplacementWordsDictionary() As AiVoiceReplacementWordsDictionaryResult
+        Try
+            Dim folder As String = _MyriadDatabase.FileLocations?.GetStationFilesPath(_MyriadDatabase.DatabaseName, StationInfo.FamilySettingsStationId)
+            Dim fileName As String = If(folder > "", IO.Path.Combine(folder, "AiVoiceReplacementWords.json"), "")
+            Dim words As List(Of AiVoiceReplacementWordPair) = Nothing
+            If fileName > "" AndAlso IO.File.Exists(fileName) Then
+                words = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of AiVoiceReplacementWordPair))(IO.File.ReadAllText(fileName))
+            End If
+            Return New AiVoiceReplacementWordsDictionaryResult With {.Dictionary = If(words, New List(Of AiVoiceReplacementWordPair))}
+        Catch ex As Exception
+            Return New AiVoiceReplacementWordsDictionaryResult(___BRDebug.ReportError("reading the AI voice link replacement words", ex, True, False), ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The progress action that the audio copy of an AI voice link reports into.
+    ''' </summary>
+    Private _AiVoiceLinkCopyProgressItem As ProgressItem
+
+    Private Sub AiVoiceLinks_CopyAudioFile_ScanAudioStartEvent(sender As Object, e As ComponentModel.CancelEventArgs)
+        If _AiVoiceLinkCopyProgressItem IsNot Nothing Then _AiVoiceLinkCopyProgressItem.Progress = 0
+    End Sub
+    Private Sub AiVoiceLinks_CopyAudioFile_ScanAudioProgressEvent(sender As Object, e As CopyAudioFileBase.ProgressCancelEventArgs)
+        If _AiVoiceLinkCopyProgressItem IsNot Nothing Then _AiVoiceLinkCopyProgressItem.Progress = e.ProgressPercentage
+    End Sub
+    Private Sub AiVoiceLinks_CopyAudioFile_ScanAudioEndEvent(sender As Object, e As EventArgs)
+        If _AiVoiceLinkCopyProgressItem IsNot Nothing Then _AiVoiceLinkCopyProgressItem.Progress = 100
+    End Sub
+    Private Sub AiVoiceLinks_CopyAudioFile_AddAudioStartEvent(sender As Object, e As ComponentModel.CancelEventArgs)
+        If _AiVoiceLinkCopyProgressItem IsNot Nothing Then _AiVoiceLinkCopyProgressItem.Progress = 0
+    End Sub
+    Private Sub AiVoiceLinks_CopyAudioFile_AddAudioProgressEvent(sender As Object, e As CopyAudioFileBase.ProgressCancelEventArgs)
+        If _AiVoiceLinkCopyProgressItem IsNot Nothing Then _AiVoiceLinkCopyProgressItem.Progress = e.ProgressPercentage
+    End Sub
+    Private Sub AiVoiceLinks_CopyAudioFile_AddAudioEndEvent(sender As Object, e As EventArgs)
+        If _AiVoiceLinkCopyProgressItem IsNot Nothing Then _AiVoiceLinkCopyProgressItem.Progress = 100
+    End Sub
+
+    ''' <summary>
+    ''' Writes the link's script: a fresh one from the link's Params when there is no script or the
+    ''' caller does not want the existing one, then, when populatePlaceholders is set, the tags
+    ''' ({stationName}, {nextSongArtists}, {previousSongsArtists(2)}, {timeAsWords}, {weather},
+    ''' {scriptfile:Headlines.txt}...) are filled from the items around the link. With useGpt the
+    ''' filled text goes to the station's GPT source, and its answer becomes the script. A filled
+    ''' script moves the link on to PendingMediaGeneration; the log item itself is not written.
+    ''' </summary>
+    Public Async Function GenerateAiVoiceLinkScriptAsync(logItem As LogItem, aiVoiceLink As AiVoiceLinkItem, relatedItems As List(Of LogItem), useExistingScript As Boolean, populatePlaceholders As Boolean, useGpt As Boolean, reason As GenerateAiVoiceLinkScriptReason, progress As ProgressClass) As Task(Of BooleanResult)
+        ___BRDebug.EnterMethod2(DebugMode.Log, $"StationId:{StationId}, {logItem}, {reason}")
+        Try
+            If logItem Is Nothing OrElse aiVoiceLink Is Nothing Then
+                Return New BooleanResult(False, "No Log item/AI Voice Link supplied")
+            End If
+            Dim settings = StationSettings?.AiVoiceLink
+
+            If Not useExistingScript OrElse Not aiVoiceLink.HasSections() Then
+                aiVoiceLink.Sections = New List(Of AiVoiceLinkSection) From {New AiVoiceLinkSection(GetAiVoiceLinkScriptTemplate(aiVoiceLink.Params))}
+            End If
+
+            If populatePlaceholders Then
+                Dim weather As String = Nothing
+                For Each section In aiVoiceLink.Sections
+                    If section.ScriptText > "" AndAlso section.ScriptText.IndexOf("{weather}", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso weather Is Nothing Then
+                        weather = Await ReadAiVoiceLinkWeatherTextAsync()
+                    End If
+                    section.ScriptText = FillAiVoiceLinkTags(section.ScriptText, logItem, relatedItems, weather)
+                Next
+            End If
+
+            If useGpt Then
+                If settings Is Nothing OrElse Not settings.HasGptSource Then
+                    Return New BooleanResult(False, "AI GPT settings are not configured in Station Settings")
+                End If
+                If progress IsNot Nothing Then progress.AddAction(New ProgressItem("Requesting the script from the AI service"))
+                Dim prompt = aiVoiceLink.GetScriptText() & vbCrLf & "Create a script using the above information that will be used between songs."
+                Dim systemPrompt = If(aiVoiceLink.Params.StyleKeywords > "", $"Write in this style: {aiVoiceLink.Params.StyleKeywords}.", "")
+                Dim maxTokens As Integer? = If(aiVoiceLink.Params.UseOverrideMaxTokens AndAlso aiVoiceLink.Params.OverrideMaxTokens > 0, aiVoiceLink.Params.OverrideMaxTokens, CType(Nothing, Integer?))
+                Dim response = Await GetOpenAiChatResponseAsync(settings, prompt, systemPrompt, False, maxTokens, Threading.CancellationToken.None)
+                If String.IsNullOrWhiteSpace(response) Then
+                    If progress IsNot Nothing Then progress.CurrentActionSuccess = ProgressItem.SuccessEnum.Failed
+                    Return New BooleanResult(False, "The AI service returned no script")
+                End If
+                ' The answer is one section in the voice of the first section.
+                Dim firstSection = aiVoiceLink.Sections.FirstOrDefault()
+                aiVoiceLink.Sections = New List(Of AiVoiceLinkSection) From {New AiVoiceLinkSection(firstSection?.VoiceReference, firstSection?.VoiceStyle, firstSection?.Rate) With {.ScriptText = response}}
+                If progress IsNot Nothing Then progress.CurrentActionSuccess = ProgressItem.SuccessEnum.Success
+            End If
+
+            If populatePlaceholders Then
+                aiVoiceLink.Status = AiVoiceLinkStatusEnum.PendingMediaGeneration
+            End If
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Return New BooleanResult(___BRDebug.ReportError("generating the AI Voice Link script", ex, True, False), ex)
+        Finally
+            ___BRDebug.ExitMethod2(DebugMode.Log, $"StationId:{StationId}, {logItem}")
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' A tagged script from the Params' probabilities: 0 leaves a part out, 1 puts it in half the
+    ''' time, 2 or more always. A script is never empty: the next song stands in.
+    ''' </summary>
+    Private Shared Function GetAiVoiceLinkScriptTemplate(params As AiVoiceLinkParams) As String
+        Dim rnd As New Random()
+        Dim include = Function(probability As Integer) rnd.Next(2) < probability
+        Dim parts As New List(Of String)
+        If include(params.IncludeStationNameProbability) Then
+            parts.Add(If(include(params.IncludeStationTaglineProbability), "{stationName}: {stationTagLine}.", "{stationName}."))
+        End If
+        If include(params.IncludeTimeProbability) Then parts.Add("It's {timeAsWords}.")
+        If include(params.PreviousSongProbability) Then parts.Add("That was {previousSongTitle} by {previousSongArtists}.")
+        If include(params.WeatherProbability) Then parts.Add("The latest forecast is {weather}.")
+        If include(params.NextSongProbability) OrElse parts.Count = 0 Then parts.Add("Coming up next is {nextSongTitle} by {nextSongArtists}.")
+        Return String.Join(" ", parts)
+    End Function
+
+    ''' <summary>
+    ''' Fills the tags of one script from the items before and after the link. Tags this code does
+    ''' not know, or that find nothing to say, are left as written.
+    ''' </summary>
+    Private Function FillAiVoiceLinkTags(script As String, logItem As LogItem, relatedItems As List(Of LogItem), weather As String) As String
+        If String.IsNullOrEmpty(script) OrElse script.IndexOf("{", StringComparison.Ordinal) < 0 Then Return script
+        Dim items = If(relatedItems, New List(Of LogItem))
+        Dim reference = logItem.ItemSequence.Reference
+        Dim index = items.FindIndex(Function(i) i Is logItem OrElse (reference > 0 AndAlso i.ItemSequence.Reference = reference))
+        Dim previousItems, nextItems As List(Of LogItem)
+        If index >= 0 Then
+            previousItems = items.Take(index).Reverse().ToList()
+            nextItems = items.Skip(index + 1).ToList()
+        Else
+            previousItems = items.Where(Function(i) i.EstimatedStartDateTimeUtc < logItem.EstimatedStartDateTimeUtc).OrderByDescending(Function(i) i.EstimatedStartDateTimeUtc).ToList()
+            nextItems = items.Where(Function(i) i.EstimatedStartDateTimeUtc > logItem.EstimatedStartDateTimeUtc).OrderBy(Function(i) i.EstimatedStartDateTimeUtc).ToList()
+        End If
+        Dim previousSongs = previousItems.Where(Function(i) i.ItemType = MyriadItemTypes.Song).ToList()
+        Dim nextSongs = nextItems.Where(Function(i) i.ItemType = MyriadItemTypes.Song).ToList()
+        Dim artistsOf = Function(songs As IEnumerable(Of LogItem)) JoinAsSpokenList(songs.Select(Function(song) JoinAsSpokenList(song.Artists.Select(Function(a) a.ArtistName))).Where(Function(a) a > "").Distinct())
+        Dim settings = StationSettings?.AiVoiceLink
+
+        Return Text.RegularExpressions.Regex.Replace(script, "\{(\w+)(?:\((\d+)\)|:([^}]*))?\}",
+            Function(m)
+                Dim count = If(m.Groups(2).Success, CInt(m.Groups(2).Value), 1)
+                Dim value As String = Nothing
+                Select Case m.Groups(1).Value.ToLowerInvariant()
+                    Case "stationname"
+                        value = If(settings?.StationName > "", settings.StationName, StationInfo?.StationName)
+                    Case "stationtagline"
+                        value = If(settings?.StationTagLine > "", settings.StationTagLine, StationInfo?.Tagline)
+                    Case "timeaswords"
+                        value = New TimeAsWords().GetTimeText(logItem.EstimatedStartDateTimeUtc.ToLocalTime.TimeOfDay)
+                    Case "weather"
+                        value = weather
+                    Case "nextsongtitle"
+                        value = nextSongs.FirstOrDefault()?.ItemTitle
+                    Case "nextsongartists", "nextsongsartists"
+                        value = artistsOf(nextSongs.Take(count))
+                    Case "previoussongtitle"
+                        value = previousSongs.FirstOrDefault()?.ItemTitle
+                    Case "previoussongartists", "previoussongsartists"
+                        value = artistsOf(previousSongs.Take(count))
+                    Case "nextitemtitle"
+                        value = nextItems.FirstOrDefault()?.ItemTitle
+                    Case "previousitemtitle"
+                        value = previousItems.FirstOrDefault()?.ItemTitle
+                    Case "scriptfile"
+                        value = ReadAiVoiceLinkScriptFile(m.Groups(3).Value.Trim())
+                End Select
+                Return If(value > "", value.Trim(), m.Value)
+            End Function, Text.RegularExpressions.RegexOptions.IgnoreCase)
+    End Function
+
+    ''' <summary>
+    ''' "A", "A and B", "A, B and C".
+    ''' </summary>
+    Private Shared Function JoinAsSpokenList(names As IEnumerable(Of String)) As String
+        Dim list = names.Where(Function(n) n > "").ToList()
+        If list.Count <= 1 Then Return list.FirstOrDefault()
+        Return String.Join(", ", list.Take(list.Count - 1)) & " and " & list.Last()
+    End Function
+
+    ''' <summary>
+    ''' The text of a {scriptfile:...} tag: a full path as given, or a file in the station's own
+    ''' files folder. Nothing when the file is missing.
+    ''' </summary>
+    Private Function ReadAiVoiceLinkScriptFile(fileName As String) As String
+        If fileName <= "" Then Return Nothing
+        If Not IO.Path.IsPathRooted(fileName) Then
+            Dim folder As String = _MyriadDatabase.FileLocations?.GetStationFilesPath(_MyriadDatabase.DatabaseName, StationInfo.FamilySettingsStationId)
+            If folder <= "" Then Return Nothing
+            fileName = IO.Path.Combine(folder, fileName)
+        End If
+        Return If(IO.File.Exists(fileName), IO.File.ReadAllText(fileName), Nothing)
+    End Function
+
+    ''' <summary>
+    ''' The forecast from the station's weather provider: the first paragraph, or the headline.
+    ''' </summary>
+    Private Async Function ReadAiVoiceLinkWeatherTextAsync() As Task(Of String)
+        Dim provider = SmartInfo.SmartInfoEngine.GetNewWeatherProvider(StationSettings)
+        If provider Is Nothing Then Return ""
+        Dim report = Await provider.ReadFromSourceAsync(StationSettings, True)
+        Dim paragraph = report?.WeatherParagraphs?.FirstOrDefault(Function(p) p.Value > "")
+        Return If(paragraph?.Value, If(report?.WeatherHeadline, ""))
+    End Function
+
+    ''' <summary>
+    ''' One answer from the station's GPT source (OpenAI, or an Azure OpenAI deployment through its
+    ''' OpenAI-compatible endpoint). maxTokens overrides the settings' limit, which is the long one
+    ''' when longResponse is set.
+    ''' </summary>
+    Public Async Function GetOpenAiChatResponseAsync(settings As StationSettings.AiVoiceLinkSettingsClass, prompt As String, systemPrompt As String, longResponse As Boolean, maxTokens As Integer?, ct As Threading.CancellationToken) As Task(Of String)
+        Dim client As OpenAI.Chat.ChatClient
+        Select Case settings?.GptSource
+            Case StationSettings.AiVoiceLinkSettingsClass.GptSourceEnum.OpenAi
+                client = New OpenAI.Chat.ChatClient(If(settings.OpenAiModel > "", settings.OpenAiModel, "gpt-4o"), New System.ClientModel.ApiKeyCredential(settings.OpenAiApiKey))
+            Case StationSettings.AiVoiceLinkSettingsClass.GptSourceEnum.AzureOpenAi
+                Dim options As New OpenAI.OpenAIClientOptions With {.Endpoint = New Uri(settings.AzureOpenAiEndpoint.TrimEnd("/"c) & "/openai/v1/")}
+                client = New OpenAI.Chat.ChatClient(settings.AzureOpenAiDeploymentName, New System.ClientModel.ApiKeyCredential(settings.AzureOpenAiApiKey), options)
+            Case Else
+                Throw New InvalidOperationException("AI GPT settings are not configured in Station Settings")
+        End Select
+
+        If settings.RequestGptTranslation AndAlso settings.GptTranslationLanguage > "" Then
+            systemPrompt = $"{systemPrompt} Write the answer in {settings.GptTranslationLanguage}.".Trim()
+        End If
+        Dim messages As New List(Of OpenAI.Chat.ChatMessage)
+        If systemPrompt > "" Then messages.Add(New OpenAI.Chat.SystemChatMessage(systemPrompt))
+        messages.Add(New OpenAI.Chat.UserChatMessage(prompt))
+        Dim chatOptions As New OpenAI.Chat.ChatCompletionOptions With {
+            .Temperature = settings.GptTemperature,
+            .MaxOutputTokenCount = If(maxTokens, If(longResponse, settings.GptLongResponseMaxTokens, settings.GptMaxTokens))}
+        Dim completion = Await client.CompleteChatAsync(messages, chatOptions, ct)
+        Return String.Concat(completion.Value.Content.Select(Function(part) part.Text)).Trim()
     End Function
 
 #End Region

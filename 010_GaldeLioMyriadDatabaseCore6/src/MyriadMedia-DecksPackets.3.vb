@@ -12,6 +12,25 @@ Partial Public Class MyriadMedia
     ' Media Packets and Packet Items
     '----------------------------------------------------------------
 
+    ''' <summary>
+    ''' The average length of the items in a packet; a failed result for an empty packet (which has
+    ''' no average) or a failed read.
+    ''' </summary>
+    Public Function ReadMediaPacketAverageLength(packetReference As Integer) As TimeSpanResult
+        Try
+            Using connection = _MyriadDatabase.GetNewDbConnection()
+                Using command As New SqlCommand("SELECT AVG(CAST(Media.[Length] AS float)) FROM MediaPacketItems INNER JOIN Media ON Media.MediaId=MediaPacketItems.MediaId WHERE MediaPacketItems.PacketReference=@PacketReference AND Media.[Length]>=0", connection)
+                    command.Parameters.Add("@PacketReference", SqlDbType.Int).Value = packetReference
+                    Dim average As Object = command.ExecuteScalar()
+                    If average Is Nothing OrElse average Is DBNull.Value Then Return New TimeSpanResult(TimeSpan.Zero, String.Format(My.Resources.DatabaseResources.Packet0WithBracketsText, packetReference))
+                    Return New TimeSpanResult(TimeSpan.FromSeconds(CDbl(average)))
+                End Using
+            End Using
+        Catch ex As Exception
+            Return New TimeSpanResult(TimeSpan.Zero, ex)
+        End Try
+    End Function
+
     '----------------------------------------------------------------
     ' ReadMediaPacketAsync
     '----------------------------------------------------------------

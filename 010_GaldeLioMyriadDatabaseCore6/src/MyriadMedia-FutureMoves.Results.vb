@@ -19,6 +19,15 @@ Partial Public Class MyriadMedia
         Public Sub New(ex As Exception)
             MyBase.New(ex)
         End Sub
+
+        ''' <summary>
+        ''' True when, after the move, the item holds the category attribute of that number for the station.
+        ''' </summary>
+        Public Function IsInCategory(attributesStationId As Integer, categoryNumber As Integer) As Boolean
+            Return ItemAttributes IsNot Nothing AndAlso ItemAttributes.Any(Function(a) a.StationId = attributesStationId AndAlso
+                                                                               a.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category AndAlso
+                                                                               a.AttributeNumber = categoryNumber)
+        End Function
     End Class
 
     ''' <summary>

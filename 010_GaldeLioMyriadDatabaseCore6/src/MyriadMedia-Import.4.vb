@@ -338,6 +338,7 @@ Partial Public Class MyriadMedia
                 .Flags = .Flags Or ImportMediaFileParams.ImportFlags.ReadInformation
                 If (params.Flags And ImportTransportFileParams.ImportFlags.PreventCallbacks) <> 0 Then .Flags = .Flags Or ImportMediaFileParams.ImportFlags.PreventCallbacks
                 If (params.Flags And ImportTransportFileParams.ImportFlags.SetFileAttrTemporary) <> 0 Then .Flags = .Flags Or ImportMediaFileParams.ImportFlags.SetFileAttrTemporary
+                If (params.Flags And ImportTransportFileParams.ImportFlags.AutoTop) <> 0 Then .Flags = .Flags Or ImportMediaFileParams.ImportFlags.AutoTop
                 .NormaliseModeOverride = params.NormaliseModeOverride
                 .NormaliseOverridedB = params.NormaliseOverridedB
                 .Settings = params.Settings

@@ -1202,7 +1202,7 @@ Partial Public Class MyriadMedia
 	''' <summary>
 	''' The Force* settings of the import params override what was read from the file.
 	''' </summary>
-	Private Sub ApplyImportParamsToMediaItem(item As MediaItem, params As ImportMediaFileParams, importFileName As String)
+	Friend Sub ApplyImportParamsToMediaItem(item As MediaItem, params As ImportMediaFileParams, importFileName As String)
 		Dim s = params?.Settings
 		If item Is Nothing OrElse s Is Nothing Then Return
 		If s.ForceArtistNames IsNot Nothing AndAlso s.ForceArtistNames.Count > 0 Then
@@ -1268,6 +1268,23 @@ Partial Public Class MyriadMedia
 			If s.ForceCopyrightCustom3 > "" Then .Custom3 = s.ForceCopyrightCustom3
 			If s.ForceCopyrightCustom4 > "" Then .Custom4 = s.ForceCopyrightCustom4
 		End With
+	End Sub
+
+	''' <summary>
+	''' Reads the track metadata that comes with a music library download (the SourceFile element of
+	''' its AudioMetadata file, with the fields the library's track information carries) into the item.
+	''' Fields that are missing or empty leave the item as it is.
+	''' </summary>
+	Private Shared Sub PopulateFromIlmXml(item As MediaItem, sourceFileElement As XElement)
+		item.ItemTitle = ReadSettingFromXml(sourceFileElement, "SongTitle", item.ItemTitle)
+		Dim artistName = ReadSettingFromXml(sourceFileElement, "ArtistName", "")
+		If artistName > "" Then item.AddArtist(0, artistName)
+		item.AlbumTitle = ReadSettingFromXml(sourceFileElement, "AlbumTitle", item.AlbumTitle)
+		Dim releaseYear = ReadSettingFromXml(Of Integer)(sourceFileElement, "ReleaseYear", 0)
+		If releaseYear > 0 Then item.FirstReleaseYear = CShort(releaseYear)
+		item.IngestCategoryName = ReadSettingFromXml(sourceFileElement, "GenreName", item.IngestCategoryName)
+		If item.Copyright Is Nothing Then item.Copyright = New MediaCopyright
+		item.Copyright.ISRC = ReadSettingFromXml(sourceFileElement, "TrackISRC", item.Copyright.ISRC)
 	End Sub
 
 End Class

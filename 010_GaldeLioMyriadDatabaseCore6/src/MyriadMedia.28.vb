@@ -7,7 +7,7 @@ Imports GaldeLio.MyriadDatabaseCore6.Packets
 
 Partial Public Class MyriadMedia
 
-    Private Function IsMediaIdValid(mediaId As Integer) As Boolean
+    Public Function IsMediaIdValid(mediaId As Integer) As Boolean
         Return _MyriadDatabase IsNot Nothing AndAlso _MyriadDatabase.IsMediaIdValid(mediaId)
     End Function
 
@@ -47,6 +47,21 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' The full name of one preview part of an item: in the Previews folder beside its media, its
+    ''' id with the part ("-Intro", "-Extro"; the main body has none). Previews are Opus files.
+    ''' </summary>
+    Public Function GetPreviewFullFilename(mediaId As Integer, part As MyriadCore6.MediaFilePartFlags, transferFormat As MyriadCore6.MediaTransferFormatEnum) As String
+        Dim partSuffix As String = ""
+        Select Case part
+            Case MyriadCore6.MediaFilePartFlags.PreviewIntro
+                partSuffix = "-Intro"
+            Case MyriadCore6.MediaFilePartFlags.PreviewExtro
+                partSuffix = "-Extro"
+        End Select
+        Return IO.Path.Combine(_MyriadDatabase.FileLocations.GetMediaItemPreviewPath(mediaId), GetMediaItemFileTitle(mediaId) & partSuffix & ".opus")
+    End Function
+
+    ''' <summary>
     ''' The item's files in its media folder for the location: those named by its id, whatever
     ''' the extension. Empty when the folder can't be read.
     ''' </summary>
@@ -59,6 +74,14 @@ Partial Public Class MyriadMedia
             ReportError($"reading the files of media item {mediaId}", ex, silentMode, False)
             Return New List(Of String)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The full name of the item's audio file in its media folder for the location, "" when it
+    ''' has none.
+    ''' </summary>
+    Public Function ReadItemLocation(mediaId As Integer, locationType As DataLocations.LocationTypeEnum, silentMode As Boolean) As String
+        Return If(GetMediaItemFiles(mediaId, locationType, silentMode).FirstOrDefault(Function(f) Multimedia6.MultimediaMethods.GetAudioFormatTypeFromFileExtension(f) <> Multimedia6.AudioFormat.FormatTypeEnum.Unknown), "")
     End Function
 
     ''' <summary>

@@ -266,6 +266,7 @@ Partial Public Class MyriadMedia
             PreventCallbacks = &H4000
             DeleteOriginal = &H2
             SetFileAttrTemporary = &H40
+            AutoTop = &H100
         End Enum
 
         Public Overridable Property Flags As ImportFlags = ImportFlags.StraightImport

@@ -533,6 +533,7 @@ Partial Public Class MyriadMedia
       SimpleExport = 0
       PreventCallbacks = &H4000
       ExportCueFile = &H8000
+      UseMyriadAttributes = &H10000
     End Enum
 
   End Class

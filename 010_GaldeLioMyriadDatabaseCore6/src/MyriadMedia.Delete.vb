@@ -76,6 +76,23 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' Empties an item but keeps it: its files go to the recycle folder, as when it is deleted,
+    ''' and it is written back with no length. An id with no item succeeds at once.
+    ''' </summary>
+    Public Function RemoveItemContentAsync(mediaId As Integer) As Task(Of BooleanResult)
+        If Not IsMediaIdValid(mediaId) Then Return Task.FromResult(New BooleanResult(False) With {.FailMessage = My.Resources.MediaResources.InvalidMediaIdText})
+        Try
+            Dim item As MediaItem = ReadEntireItem(mediaId, True)
+            If item Is Nothing Then Return Task.FromResult(New BooleanResult(True))
+            RecycleItemFiles(mediaId, ModGeneral.Truncate(DateTime.UtcNow, TimeSpan.FromSeconds(1)), True)
+            item.TotalLength = TimeSpan.Zero
+            Return Task.FromResult(New BooleanResult(WriteItem(item, MediaItemAdditionalInfoEnum.AllInfo, WriteMediaItemFlags.BypassSecurity)))
+        Catch ex As Exception
+            Return Task.FromResult(New BooleanResult(False) With {.FailMessage = ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.DeletingMediaItem0Text, mediaId), ex, True, False)})
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The item's own files in its media folder: those named by its id, whatever the extension.
     ''' </summary>
     Private Function GetItemOwnFiles(mediaId As Integer) As List(Of String)

@@ -84,6 +84,25 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' As ReadItemTypeByMediaItem for the item of that id; when no such item exists, the type of the
+    ''' range holding the id (with Ranges among the sources), else an Unknown source.
+    ''' </summary>
+    Public Function ReadItemTypeByMediaId(mediaId As Integer, sources As ItemSourceFlags, mediaRanges As List(Of MediaRange)) As ReadItemTypeResult
+        Dim mediaItem As MediaItem = If(mediaId > 0, ReadItem(mediaId, True), Nothing)
+        If mediaItem IsNot Nothing Then Return ReadItemTypeByMediaItem(mediaItem, sources, mediaRanges)
+        Dim result As New ReadItemTypeResult With {.MediaId = mediaId, .ItemSource = ItemSourceFlags.Unknown}
+        If sources.HasFlag(ItemSourceFlags.Ranges) Then
+            Dim range = If(mediaRanges, ReadMediaRanges())?.FirstOrDefault(Function(r) r.StartId <= mediaId AndAlso mediaId <= r.EndId)
+            If range IsNot Nothing AndAlso range.ItemType <> MediaItemTypes.Unknown Then
+                result.ItemSource = ItemSourceFlags.Ranges
+                result.ItemType = range.ItemType
+                result.IsSweeper = range.IsSweeper
+            End If
+        End If
+        Return result
+    End Function
+
+    ''' <summary>
     ''' Replaces the stored ranges with these, in one transaction.
     ''' </summary>
     Public Shared Function WriteMediaRanges(connection As SqlConnection, ranges As IEnumerable(Of MediaRange)) As BooleanResult
@@ -145,6 +164,33 @@ Partial Public Class MyriadMedia
             Return New ObjectResult(Of List(Of Integer))(freeIds)
         Catch ex As Exception
             Return New ObjectResult(Of List(Of Integer))(CType(Nothing, List(Of Integer)), ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The ids from startId to endId that have a Media row, lowest first; a deleted item's
+    ''' tombstone counts only when includeDeletedItems is set. Nothing when the read fails.
+    ''' </summary>
+    Public Function ReadIdsInUse(startId As Integer, endId As Integer, includeDeletedItems As Boolean, silentMode As Boolean) As List(Of Integer)
+        Try
+            Dim usedIds As New List(Of Integer)
+            Using connection = _MyriadDatabase.GetNewDbConnection(False)
+                Using command As New SqlCommand("SELECT MediaId FROM [Media] WHERE MediaId BETWEEN @StartId AND @EndId" &
+                                                If(includeDeletedItems, "", " AND (ItemStatus IS NULL OR ItemStatus<>@Deleted)") & " ORDER BY MediaId", connection)
+                    command.Parameters.Add("@StartId", SqlDbType.Int).Value = startId
+                    command.Parameters.Add("@EndId", SqlDbType.Int).Value = endId
+                    command.Parameters.Add("@Deleted", SqlDbType.Int).Value = CInt(MediaItem.ItemStatusFlags.Deleted)
+                    Using reader = ExecuteReaderRetry(command, 5, 250)
+                        Do While reader.Read
+                            usedIds.Add(SafeItem(Of Integer)(reader, "MediaId", 0))
+                        Loop
+                    End Using
+                End Using
+            End Using
+            Return usedIds
+        Catch ex As Exception
+            ___BRDebug.ReportError($"reading the media ids in use from {startId} to {endId}", ex, silentMode, False)
+            Return Nothing
         End Try
     End Function
 
@@ -226,6 +272,71 @@ Partial Public Class MyriadMedia
             End Using
         Catch ex As Exception
             Return New ObjectResult(Of ReadItemStatusResult)(CType(Nothing, ReadItemStatusResult), ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The modification time, status, content type, guid and length of each of the items that
+    ''' exist; ids with no row are left out.
+    ''' </summary>
+    Public Async Function ReadItemsModifiedAsync(mediaIds As List(Of Integer)) As Task(Of ObjectResult(Of List(Of MediaItemsModifiedSinceResult)))
+        If mediaIds Is Nothing OrElse mediaIds.Count = 0 Then Return New ObjectResult(Of List(Of MediaItemsModifiedSinceResult))(New List(Of MediaItemsModifiedSinceResult))
+        Dim names = mediaIds.Select(Function(id, i) $"@Id{i}").ToList
+        Return Await ReadItemsModifiedInternalAsync($"MediaId IN ({String.Join(",", names)})",
+                                                    names.Select(Function(n, i) New SqlParameter(n, SqlDbType.Int) With {.Value = mediaIds(i)}))
+    End Function
+
+    ''' <summary>
+    ''' As ReadItemsModifiedAsync, for the items from startMediaId to endMediaId inclusive.
+    ''' </summary>
+    Public Function ReadItemsModifiedByRangeAsync(startMediaId As Integer, endMediaId As Integer) As Task(Of ObjectResult(Of List(Of MediaItemsModifiedSinceResult)))
+        Return ReadItemsModifiedSinceAsync(Nothing, startMediaId, endMediaId)
+    End Function
+
+    ''' <summary>
+    ''' As ReadItemsModifiedAsync, for the items modified at or after modifiedSinceUtc (every item
+    ''' when it is Nothing), within the id range when its bounds are given.
+    ''' </summary>
+    Public Function ReadItemsModifiedSinceAsync(modifiedSinceUtc As Date?, startMediaId As Integer?, endMediaId As Integer?) As Task(Of ObjectResult(Of List(Of MediaItemsModifiedSinceResult)))
+        Dim conditions As New List(Of String), params As New List(Of SqlParameter)
+        If modifiedSinceUtc.HasValue Then
+            conditions.Add("LastModifiedDateUtc>=@ModifiedSinceUtc")
+            params.Add(New SqlParameter("@ModifiedSinceUtc", SqlDbType.DateTime) With {.Value = modifiedSinceUtc.Value})
+        End If
+        If startMediaId.HasValue Then
+            conditions.Add("MediaId>=@StartId")
+            params.Add(New SqlParameter("@StartId", SqlDbType.Int) With {.Value = startMediaId.Value})
+        End If
+        If endMediaId.HasValue Then
+            conditions.Add("MediaId<=@EndId")
+            params.Add(New SqlParameter("@EndId", SqlDbType.Int) With {.Value = endMediaId.Value})
+        End If
+        Return ReadItemsModifiedInternalAsync(If(conditions.Count = 0, "1=1", String.Join(" AND ", conditions)), params)
+    End Function
+
+    Private Async Function ReadItemsModifiedInternalAsync(whereSql As String, params As IEnumerable(Of SqlParameter)) As Task(Of ObjectResult(Of List(Of MediaItemsModifiedSinceResult)))
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand($"SELECT MediaId, LastModifiedDateUtc, ItemStatus, ContentType, Guid, [Length] FROM [Media] WHERE {whereSql} ORDER BY MediaId", connection)
+                    command.Parameters.AddRange(params.ToArray)
+                    Dim items As New List(Of MediaItemsModifiedSinceResult)
+                    Using reader = Await ExecuteReaderRetryAsync(command, 5, 250)
+                        While Await reader.ReadAsync()
+                            items.Add(New MediaItemsModifiedSinceResult With {
+                                .MediaId = SafeItem(Of Integer)(reader, "MediaId", 0),
+                                .LastModifiedUtc = Date.SpecifyKind(SafeItem(Of Date)(reader, "LastModifiedDateUtc", Date.MinValue), DateTimeKind.Utc),
+                                .ItemStatus = SafeItem(Of MediaItem.ItemStatusFlags)(reader, "ItemStatus", MediaItem.ItemStatusFlags.None),
+                                .ContentType = SafeItem(Of MediaContentTypesEnum)(reader, "ContentType", Nothing),
+                                .Guid = SafeItem(Of Guid)(reader, "Guid", Guid.Empty),
+                                .TotalLength = TimeSpan.FromSeconds(SafeItem(Of Double)(reader, "Length", 0))})
+                        End While
+                    End Using
+                    Return New ObjectResult(Of List(Of MediaItemsModifiedSinceResult))(items)
+                End Using
+            End Using
+        Catch ex As Exception
+            Dim message = ___BRDebug.ReportError("reading the last modified information of media items from the database", ex, True, False)
+            Return New ObjectResult(Of List(Of MediaItemsModifiedSinceResult))(message, ex)
         End Try
     End Function
 

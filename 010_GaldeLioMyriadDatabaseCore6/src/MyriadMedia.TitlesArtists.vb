@@ -43,4 +43,45 @@ Partial Public Class MyriadMedia
         End Try
     End Function
 
+    ''' <summary>
+    ''' The artist groups ([ArtistGroups]), without those marked deleted unless asked for, each with
+    ''' its artists ([ArtistGroupArtists] joined to [Artists]) when readMembers is set.
+    ''' </summary>
+    Public Async Function ReadAllArtistGroupsAsync(includeDeleted As Boolean, readMembers As Boolean) As Task(Of ObjectResult(Of List(Of ArtistGroupInfo)))
+        Try
+            Dim groups As New Dictionary(Of Integer, ArtistGroupInfo)
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand("SELECT ArtistGroupId,ArtistGroupName,Guid,LastModifiedDateUtc,ItemStatus FROM [ArtistGroups] WHERE @includeDeleted=1 OR (ItemStatus & @deleted)=0 ORDER BY ArtistGroupName", connection)
+                    command.Parameters.Add("@includeDeleted", SqlDbType.Bit).Value = includeDeleted
+                    command.Parameters.Add("@deleted", SqlDbType.Int).Value = CInt(ItemStatusFlags.Deleted)
+                    Using reader = Await DatabaseMethods.ExecuteReaderRetryAsync(command)
+                        Do While Await reader.ReadAsync()
+                            Dim group As New ArtistGroupInfo(DatabaseMethods.SafeItem(reader, "ArtistGroupId", 0), DatabaseMethods.SafeItem(reader, "ArtistGroupName", "")) With {
+                                .Guid = DatabaseMethods.SafeItem(reader, "Guid", Guid.Empty),
+                                .LastModifiedDateTimeUtc = Date.SpecifyKind(DatabaseMethods.SafeItem(reader, "LastModifiedDateUtc", Date.MinValue), DateTimeKind.Utc),
+                                .ItemStatus = CType(DatabaseMethods.SafeItem(reader, "ItemStatus", 0), ItemStatusFlags),
+                                .Artists = New List(Of ArtistInfo)}
+                            groups(group.ArtistGroupId) = group
+                        Loop
+                    End Using
+                End Using
+                If readMembers AndAlso groups.Count > 0 Then
+                    Using command As New SqlCommand("SELECT [ArtistGroupArtists].ArtistGroupId,[Artists].ArtistId,[Artists].ArtistName FROM [ArtistGroupArtists] INNER JOIN [Artists] ON [Artists].ArtistId=[ArtistGroupArtists].ArtistId", connection)
+                        Using reader = Await DatabaseMethods.ExecuteReaderRetryAsync(command)
+                            Do While Await reader.ReadAsync()
+                                Dim group As ArtistGroupInfo = Nothing
+                                If groups.TryGetValue(DatabaseMethods.SafeItem(reader, "ArtistGroupId", 0), group) Then
+                                    group.Artists.Add(New ArtistInfo(DatabaseMethods.SafeItem(reader, "ArtistId", 0), DatabaseMethods.SafeItem(reader, "ArtistName", "")))
+                                End If
+                            Loop
+                        End Using
+                    End Using
+                End If
+            End Using
+            Return New ObjectResult(Of List(Of ArtistGroupInfo))(groups.Values.ToList)
+        Catch ex As Exception
+            Return New ObjectResult(Of List(Of ArtistGroupInfo))(ex) With {.FailMessage = ___BRDebug.ReportError("reading artist groups", ex, True, False)}
+        End Try
+    End Function
+
 End Class

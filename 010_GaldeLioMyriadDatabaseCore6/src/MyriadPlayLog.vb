@@ -108,7 +108,7 @@ Public Class MyriadPlayLog
                                 .ContentType = CType(SafeItem(Of Integer)(reader, "ContentType", 0), MediaContentTypesEnum),
                                 .PlayedLocationId = SafeItem(Of Integer)(reader, "PlayedLocationId", 0),
                                 .MyriadLoginName = SafeItem(reader, "MyriadLoginName", CType(Nothing, String)),
-                                .OnAirMode = CType(SafeItem(Of Integer)(reader, "OnAirMode", 0), OnAirModeFlags),
+                                .OnAirMode = CType(SafeItem(Of Integer)(reader, "OnAirMode", 0), PlayLogItem.OnAirModeFlags),
                                 .ListMode = SafeItem(Of Boolean)(reader, "ListMode", False),
                                 .PlayMode = CType(SafeItem(Of Integer)(reader, "PlayMode", 0), MediaPlayerState.PlayModeEnum),
                                 .SegmentType = CType(SafeItem(Of Integer)(reader, "SegmentType", 0), MediaPlayerState.SegmentTypeEnum),

@@ -142,7 +142,7 @@ Public Class Preferences
 
                 ' The whole template folder is copied, so a settings file inside it becomes
                 ' the new user's starting preferences when read below.
-                If CheckDirectoryIsValid(templatePath, True) = DirectoryResult.Success Then
+                If CheckDirectoryIsValid(templatePath, True) = CheckDirectoryResultsEnum.Success Then
                     Try
                         ' A failed copy is reported, but loading continues with whatever was
                         ' copied.

@@ -169,7 +169,7 @@ Public Class PublishLogHourToMixcloudMyriadTask
                 .LogHourStartUtc = _params.LogHourStartUtc,
                 .NumberOfHours = _params.PublishHourCount.ToRange(1, 3),
                 .StationId = _params.StationId,
-                .AudioFormat = New Multimedia6.AudioFormat(Multimedia6.AudioFormat.FormatTypeEnum.Mp3Hi, Multimedia6.AudioFormat.SamplerateEnum._44100, Multimedia6.AudioFormat.ChannelsEnum.Stereo, Multimedia6.AudioFormat.BitRateEnum._320),
+                .AudioFormat = New Multimedia6.AudioFormat(Multimedia6.AudioFormat.FormatTypeEnum.Mp3, Multimedia6.AudioFormat.SamplerateEnum._44100, Multimedia6.AudioFormat.ChannelsEnum.Stereo, Multimedia6.AudioFormat.BitRateEnum._320),
                 .DestinationType = LogHourMixdownMyriadTask.DestinationTypeEnum.File
             }
             audiofilepath = GetTempFilename(".mp3")

@@ -47,6 +47,28 @@ Partial Public Class ScheduledLogFile
 
     Public Delegate Sub ProgressEventEventHandler(ByVal percentComplete As Integer)
 
+    ''' <summary>
+    ''' Special entries of a drop list: a pause is any negative id, which AddMediaItem turns into
+    ''' the pause marker with id -2.
+    ''' </summary>
+    Public Enum ElementTypeEnum
+        Pause = -2
+    End Enum
+
+    ''' <summary>
+    ''' What an hour start item holds in Information (see ILog.HourStartItem).
+    ''' </summary>
+    Public Enum LogItemColumnEnum
+        QaeMode = 1
+    End Enum
+
+    ''' <summary>
+    ''' The value of the element's attribute; Nothing when it has none.
+    ''' </summary>
+    Private Shared Function ReadAttributeNoDefault(element As XElement, attributeName As String) As String
+        Return element?.Attribute(attributeName)?.Value
+    End Function
+
     Private Async Function LoadLogXMLAsync(ByVal xDoc As XDocument, ByVal fileName As String _
                                           , ByVal specificTime As TimeSpan, silentMode As Boolean) As Task(Of Boolean)
 
@@ -92,7 +114,7 @@ Partial Public Class ScheduledLogFile
                     ' specificTime.
                     If specificTime >= TimeSpan.Zero Then
                         Dim specificSectionTime As TimeSpan
-                        Dim selectedSection As XElement = s.Elements.Where(Function(l) ReadAttributeNoDefault(l, "type") = XmlTag.groupHourStart() _
+                        Dim selectedSection As XElement = s.Elements.Where(Function(l) ReadAttributeNoDefault(l, "type") = MediaEngCoreShared.GetItemTypeName(MyriadItemTypes.HourStart, ItemDescriptionTypeEnum.Xml) _
                                                                            ).Select(Function(l) l).FirstOrDefault
 
                         ' Leaving the Select here keeps bLoadThisSection False, so the whole
@@ -167,7 +189,7 @@ Partial Public Class ScheduledLogFile
                                 End If
                             End If
                         End With
-                        If li.ItemType = LogItemTypeEnum.NullItem Then Continue For
+                        If li.ItemType = MyriadItemTypes.Null Then Continue For
                         If AddLogItem(li, bLegacyFlag, True, silentMode) Then
                             bSuccess = True
                         End If

@@ -20,6 +20,74 @@ Partial Public Class ScheduledLogFile
     Private _MediaItems As MediaItems = New MediaItems()
     Private _LogItems As LogItems = New LogItems()
 
+    ''' <summary>
+    ''' The items as a Myriad main log in JSON (what LoadMyriadMainLogJsonAsync reads). With
+    ''' generaliseTimes, each item keeps only what scheduled it: its played and estimated times are
+    ''' left out.
+    ''' </summary>
+    Private Function WriteLogItemsToMMLJson(generaliseTimes As Boolean) As StringResult
+        Try
+            Dim items As List(Of LogItem) = _LogItems.ToList
+            If generaliseTimes Then
+                items = items.Select(Function(li) li.DeepCopy).ToList
+                For Each li In items
+                    li.PlayedDateTime = Date.MinValue
+                    li.EstimatedStartDateTimeUtc = Date.MinValue
+                Next
+            End If
+            Return New StringResult(JsonConvert.SerializeObject(items, Formatting.Indented))
+        Catch ex As Exception
+            Return New StringResult("", ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The items written in the given file format: a Myriad main log (pipe-separated lines, as
+    ''' LoadMyriadMainLogAsync reads them), its JSON form, or a Myriad advert log (one line per
+    ''' advert, at its break time). Any other format gives a failed result.
+    ''' </summary>
+    Public Function WriteLogItemsToString(generaliseTimes As Boolean, fileType As SaveLogFileTypeEnum) As StringResult
+        Try
+            Select Case fileType
+                Case SaveLogFileTypeEnum.MyriadMainLogJson
+                    Return WriteLogItemsToMMLJson(generaliseTimes)
+
+                Case SaveLogFileTypeEnum.MyriadMainLog
+                    Using writer As New StringWriter(Globalization.CultureInfo.InvariantCulture)
+                        Dim csvConfig As New CsvHelper.Configuration.CsvConfiguration(Globalization.CultureInfo.InvariantCulture) With {
+                            .HasHeaderRecord = False,
+                            .Delimiter = "|"
+                        }
+                        Using csvWriter As New CsvHelper.CsvWriter(writer, csvConfig)
+                            For Each li As LogItem In _LogItems
+                                Dim entry As New MyriadMainLogEntry
+                                If entry.SetFromLogItem(li, _LookupMediaIdViaExternalReference) AndAlso entry.LineType > "" Then
+                                    csvWriter.WriteRecord(entry)
+                                    csvWriter.NextRecord()
+                                End If
+                            Next
+                        End Using
+                        Return New StringResult(writer.ToString)
+                    End Using
+
+                Case SaveLogFileTypeEnum.MyriadAdvertLog
+                    Dim text As New Text.StringBuilder
+                    For Each li As LogItem In _LogItems.Where(Function(i) i.ItemType = MyriadItemTypes.Advert)
+                        Dim breakTime As String = li.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+                        Dim mediaReference As String = If(_LookupMediaIdViaExternalReference, li.MediaExternalReference, li.MediaId.ToString(Globalization.CultureInfo.InvariantCulture))
+                        Dim note As ItemNote = li.Notes?.FirstOrDefault
+                        text.AppendLine(Adverts.CreateMyriadAdRecFileLine(breakTime, "", mediaReference, li.ItemTitle, li.ExtSchedulerReference, li.ReferenceLength, note?.Notes, 0))
+                    Next
+                    Return New StringResult(text.ToString)
+
+                Case Else
+                    Return New StringResult("", String.Format(My.Resources.DatabaseResources.LogFileCouldNotBeRead0Text, fileType))
+            End Select
+        Catch ex As Exception
+            Return New StringResult("", ex)
+        End Try
+    End Function
+
     Private Function SaveLogItemsToMMLJson(fileName As String, generaliseTimes As Boolean, silentMode As Boolean) As Boolean
 
         If fileName = "" Then

@@ -226,4 +226,59 @@ Partial Public Class ScheduledLogFile
     End Function
 
 
+
+    ''' <summary>
+    ''' Reads an advert (break) log: each line that Adverts.GetLogFileItemAsync understands becomes an
+    ''' advert item whose ReferenceDateTimeUtc holds only the break time (the caller adds the date).
+    ''' With a specific hour (or the current or next one), only the breaks within that hour are read.
+    ''' </summary>
+    Private Async Function LoadAdvertLogAsync(fileName As String, silentMode As Boolean, currentOrNext As LoadPeriodEnum, specificHour As TimeSpan) As Task(Of Boolean)
+        Select Case currentOrNext
+            Case LoadPeriodEnum.Current
+                specificHour = New TimeSpan(Now.Hour, 0, 0)
+            Case LoadPeriodEnum.NextItems
+                specificHour = New TimeSpan((Now.Hour + 1) Mod 24, 0, 0)
+            Case LoadPeriodEnum.SpecificHour, LoadPeriodEnum.SpecificTime
+            Case Else
+                specificHour = TimeSpan.FromSeconds(-1)
+        End Select
+        Try
+            Dim anyAdded As Boolean = False
+            Dim cumulativeTime As TimeSpan = TimeSpan.Zero
+            For Each logFileLine In File.ReadAllLines(fileName, System.Text.Encoding.Default)
+                If String.IsNullOrWhiteSpace(logFileLine) Then Continue For
+                Dim advert = Await Adverts.GetLogFileItemAsync(logFileLine, _MyriadDatabase, _LookupMediaIdViaExternalReference)
+                ' A line whose time is relative runs on from the one before it.
+                Dim referenceTime As TimeSpan = If(advert.IsReferenceTimeCumulative, cumulativeTime + advert.ReferenceTime, advert.ReferenceTime)
+                If advert.IsReferenceTimeCumulative Then cumulativeTime = referenceTime
+                If referenceTime < TimeSpan.Zero OrElse (advert.MediaId <= 0 AndAlso String.IsNullOrWhiteSpace(advert.MediaExternalReference) AndAlso String.IsNullOrWhiteSpace(advert.AdvertTitle)) Then Continue For
+                If specificHour >= TimeSpan.Zero AndAlso TimeSpan.FromHours(Math.Floor(referenceTime.TotalHours)) <> specificHour Then Continue For
+                Dim li As New LogItem With {
+                    .ItemType = MyriadItemTypes.Advert,
+                    .MediaId = advert.MediaId,
+                    .MediaExternalReference = advert.MediaExternalReference,
+                    .ItemTitle = advert.AdvertTitle,
+                    .ForceItemSubTitle = advert.AdvertSubTitle,
+                    .ReferenceLength = advert.ReferenceLength,
+                    .ReferenceDateTimeUtc = Date.MinValue.Add(referenceTime),
+                    .ExtSchedulerReference = advert.SchedulerReference,
+                    .ItemStatus = If(advert.MediaId > 0, LogItemStatusEnum.Good, LogItemStatusEnum.PendingMedia)}
+                If advert.Notes > "" Then li.Notes.Add(New ItemNote(advert.Notes, NoteType.NotesTypeEnum.General))
+                If AddLogItem(li, advert.MediaId > 0, True, silentMode) Then anyAdded = True
+            Next
+            Return anyAdded
+        Catch ex As Exception
+            ReportError(String.Format(My.Resources.DatabaseResources.ReadingLogFileValueText, fileName), ex, silentMode, False)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' RCS XML logs are not read: the layout of such a file is not known here, so the load is refused.
+    ''' </summary>
+    Private Function LoadLogRCSXML(xDocument As XDocument, fileName As String, silentMode As Boolean) As Boolean
+        If Not silentMode Then Windows.MessageBox.Show(String.Format(My.Resources.DatabaseResources.LogFileCouldNotBeRead0Text, fileName), GetApplicationTitle(), Windows.MessageBoxButton.OK, Windows.MessageBoxImage.Exclamation)
+        Return False
+    End Function
+
 End Class

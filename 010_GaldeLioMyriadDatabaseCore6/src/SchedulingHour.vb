@@ -21,6 +21,7 @@ Friend Class SchedulingHour
 
     Public Property SimulcastLogItems As List(Of LogItem)
         Get
+            If _SimulcastLogItems Is Nothing AndAlso SimulcastLogFilesLocation IsNot Nothing Then _SimulcastLogItems = SimulcastLogFilesLocation.GetSimulcastImport(SimulcastLogFileHourDateTime)
             Return _SimulcastLogItems
         End Get
         Set(value As List(Of LogItem))

@@ -441,6 +441,10 @@ Public Class SearchMediaParams
         End Set
     End Property
 
+    Public Property SearchCopyright As Boolean
+    Public Property SearchNotes As Boolean
+    Public Property SearchYears As Boolean
+
     Private _SearchSourceReference As Boolean
     <DataMember>
     Public Property SearchSourceReference As Boolean

@@ -562,7 +562,7 @@ Public Class SharedSettings
                 Do
                     If (.SqlConnectionSettings.TestServerConnection(10, silentMode)) Then Exit Do
                     If waitForSqlServer Then
-                        Threading.Thread.Sleep(2000)
+                        System.Threading.Thread.Sleep(2000)
                     Else
                         If silentMode And reportMissingLocations Then
                             MessageBox.Show(String.Format(My.Resources.DatabaseResources.MyriadCouldNotConnectToSQLServerValueText, .SqlConnectionSettings.Description), GetApplicationTitle(), Windows.MessageBoxButton.OK, Windows.MessageBoxImage.Information)

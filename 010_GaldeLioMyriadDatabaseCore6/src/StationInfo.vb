@@ -5,6 +5,14 @@ Imports Newtonsoft.Json
 Imports System.ComponentModel
 
 ''' <summary>
+''' The outside playout systems a station can stand for.
+''' </summary>
+Public Enum ExternalStationTypeEnum
+    None = 0
+    PlayoutOneStation = 1
+End Enum
+
+''' <summary>
 ''' Station record whose setters raise PropertyChanged only when a value actually changes, with
 ''' the exceptions noted below.
 ''' </summary>
@@ -167,6 +175,22 @@ Public Class StationInfo
             If Not _StationType.Equals(value) Then
                 _StationType = value
                 NotifyPropertyChanged("StationType")
+            End If
+        End Set
+    End Property
+
+    Private _ExternalStationType As ExternalStationTypeEnum = ExternalStationTypeEnum.None
+    ''' <summary>
+    ''' The outside playout system the station stands for, None for a station of this database.
+    ''' </summary>
+    Public Property ExternalStationType As ExternalStationTypeEnum
+        Get
+            Return _ExternalStationType
+        End Get
+        Set(ByVal value As ExternalStationTypeEnum)
+            If Not _ExternalStationType.Equals(value) Then
+                _ExternalStationType = value
+                NotifyPropertyChanged("ExternalStationType")
             End If
         End Set
     End Property

@@ -65,6 +65,14 @@ Partial Public Class StationSettings
     Public Function GetNowPlayingBillboardFilename() As String
         Return GetNowPlayingBaseFilename() & ".xml"
     End Function
+    ''' <summary>
+    ''' The XML file that Weather Watcher exports this station's forecast to, beside the now playing
+    ''' files: "WeatherWatcher-Main-0007.xml" for DBName "Main" and StationId 7.
+    ''' </summary>
+    Public Function GetWeatherWatcherFilename() As String
+        If MyriadDatabase Is Nothing Then Return ""
+        Return System.IO.Path.Combine(MyriadDatabase.FileLocations.Stations, "WeatherWatcher-" & MyriadDatabase.DatabaseDescription.DBName & "-" & StationId.ToString("0000") & ".xml")
+    End Function
 
     Public Class QaeSettings
         Implements INotifyPropertyChanged

@@ -22,6 +22,9 @@ Public Enum LogItemFlagsEnum
     Locked = 4096
     HourEdited = 16384
     LegacyHourRunToTime = 32768
+    ' Set on an advert break placeholder once its adverts are filled in.
+    MediaItemCO = 65536
+    AdvertsFilled = 131072
 End Enum
 
 ''' <summary>
@@ -40,6 +43,11 @@ Public Enum LogItemStatusEnum
     UnknownExternalFile = 128
     ' A removed item is a soft-deleted one.
     Removed = SoftDeleted
+    ' A simulcast item whose media is in the schedule.
+    GoodInSchedule = Good
+    ' Slots a new clock leaves for the scheduler to fill: the links around an advert break and the break itself.
+    Advert_Break_Link_Pre_Advert_Break_SHOULD_BE_adgap_A_Single_Advert_Break = Bad
+    ADVERT_ADVERT_BREAK_TO_BE_CALCULATED = Bad
 End Enum
 
 ''' <summary>
@@ -69,4 +77,8 @@ Public Enum LogItemChainTypeEnum
     Sweep = 100
     ' A stop is a break in the chain.
     Break = [Stop]
+    ' One item runs on into the next.
+    Segue = Auto
+    ' The usual chain: one item runs on into the next.
+    Normal = Auto
 End Enum

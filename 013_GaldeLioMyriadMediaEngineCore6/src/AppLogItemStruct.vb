@@ -29,6 +29,13 @@ Public Structure AppLogItemStruct
 
         ResREST = 13
         GeneralApplication
+        System
+        Database
+        Application
+        AppLog
+        Information
+        Multimedia
+        Playout
     End Enum
 
     Sub New(sourceType As SourceTypeEnum, sourceInfo As String, details As String)

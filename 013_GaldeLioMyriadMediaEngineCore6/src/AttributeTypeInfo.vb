@@ -115,6 +115,15 @@ Public Class AttributeTypeInfo
         ActiveVoice = 89
         Model = 90
         Station = 91
+        ' The codes of an RCS Selector database that have no type of their own above.
+        StationCuts = 92
+        ArtistFormat = 93
+        MusicFormat = 94
+        Layout = 95
+        Rate = 96
+        <ComponentModel.Description("Gender")> ArtistGender = Gender
+        <ComponentModel.Description("Type")> ArtistType = Type
+        Unknown = Undefined
         <ComponentModel.Description("Region")> Regions = Region
 
         ' Types that only imports and the item's own records use.

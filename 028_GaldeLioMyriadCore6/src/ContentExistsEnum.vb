@@ -6,11 +6,12 @@ Public Enum ContentExistsEnum
     No = -1
     Yes = 10
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use, numbered on from the ones above; MediaItem sets Exists and
+    ' DoesNotExist where other callers read Yes, True and No, so those stand for the same values.
     Both = 11
     Confirmed = 12
-    DoesNotExist = 13
-    Exists = 14
+    DoesNotExist = No
+    Exists = Yes
     ExistsTrue = 15
     Found = 16
     MediaFile = 17
@@ -21,7 +22,7 @@ Public Enum ContentExistsEnum
     NotYetChecked = 22
     PermissionsDenied = 23
     Present = 24
-    [True] = 25
+    [True] = Yes
     True_Normal = 26
     True_SlowRead = 27
     Unchecked = 28

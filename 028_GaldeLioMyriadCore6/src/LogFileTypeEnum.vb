@@ -45,17 +45,18 @@ Public Enum LogFileTypeEnum
 
     WideOrbitAfrLog = &H4A7           '1191
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use, numbered on from the ones above. The names file detection gives
+    ' (by extension or content) stand for the formats the loader reads.
     Advertising = 1192
     ArchiveMyBroadcaster = 1193
     BCSLog = 1194
-    CsvIdLog = 1195
+    CsvIdLog = MyriadCsv
     Dpl = 1196
-    ErrorOrUnknown = 1197
+    ErrorOrUnknown = Unknown
     IdLog = 1198
-    Log = 1199
-    Mml = 1200
-    Mmlj = 1201
+    Log = MyriadMainLogXML
+    Mml = MyriadMainLogV1
+    Mmlj = MyriadMainLogV2
     MyBroadcasterLogCsv = 1202
     MyBroadcasterLogRCSXML = 1203
     MyriadAdvertsLog = 1204
@@ -70,11 +71,11 @@ Public Enum LogFileTypeEnum
     RCSBreaksXML = 1213
     RCSOnAirLog = 1214
     RCSXMLLog = 1215
-    Schedule = 1216
+    Schedule = MyriadMainLogXML
     ScheduleSchema = 1217
     Serial = 1218
-    SimianInternational = 1219
-    Sonar30 = 1220
+    SimianInternational = AdvertLog
+    Sonar30 = MusicLog
     SoundFirePdf = 1221
     XMLPlaylist = 1222
 

@@ -219,5 +219,7 @@ Public Enum MediaContentTypesEnum
     XiphVorbis = 32938
     _Audio = 32939
     Social = 32940
+    Station = 32941
+    MusicProvider = 32942
 
 End Enum

@@ -49,6 +49,7 @@ Public Enum SchedulableStatusEnum
     <ComponentModel.Description("Will not Schedule (No plays requested)")> NoRequestedPlays = 2
     <ComponentModel.Description("Will not Schedule (Held)")> InHeldCategory = 3
     <ComponentModel.Description("Will not Schedule (Not valid for today)")> NotValidForToday = 4
+    <ComponentModel.Description("")> NotSet = 5
 
 End Enum
 

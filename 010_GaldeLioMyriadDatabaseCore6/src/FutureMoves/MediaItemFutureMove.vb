@@ -136,11 +136,11 @@ Namespace FutureMoves
 					.Add(XmlFn.ToXElementCData(Description, "description"))
 
 				If MoveDateTimeUtc IsNot Nothing Then
-					.Add(XmlFn.ToXElement(MoveDateTimeUtc, "moveDateTimeUtc"))
+					.Add(XmlFn.ToXElement(MoveDateTimeUtc.Value, "moveDateTimeUtc"))
 				End If
 
 				If MovePlays IsNot Nothing Then
-					.Add(XmlFn.ToXElement(MovePlays, "movePlays"))
+					.Add(XmlFn.ToXElement(MovePlays.Value, "movePlays"))
 				End If
 
 				If Settings IsNot Nothing Then

@@ -438,7 +438,7 @@ Partial Public Class ImporterGroup
                                                             ' The modified time is only recorded when the
                                                             ' download constraint uses it, and it is stored as
                                                             ' local time.
-                                                            If Settings.DownloadConstraint = GroupSettings.DownloadConstraintEnum.LastModifiedDate Then
+                                                            If Settings.DownloadConstraint = GroupSettings.DownloadConstraintEnum.NewOrChanged Then
                                                                 Dim LastModified = New System.IO.FileInfo(csvItem.Filename).LastWriteTimeUtc
                                                                 csvFile = New FileInformation With {
                                                                             .AbsoluteOriginalPath = csvItem.Filename,
@@ -479,7 +479,7 @@ Partial Public Class ImporterGroup
                         ' progress object is created for this file.
                         If _UsingExternalProgress AndAlso Progress IsNot Nothing Then
                             Progress.MultiLineCaption = Localisation.My.Resources.GeneralResources.DownloadingEllipsisText
-                            DispatchService.Invoke(Sub() ResetControlForInputOf(pgsBar))
+                            DispatchService.Invoke(AddressOf Me.ClearActionList)
                         Else
                             Progress = New ProgressClass With {.MultiLineCaption = Localisation.My.Resources.GeneralResources.DownloadingEllipsisText}
                         End If
@@ -614,7 +614,7 @@ Partial Public Class ImporterGroup
 
                             ' Records a success within the time window only when every step for
                             ' this file succeeded.
-                            If Settings.CheckType = GroupSettings.CheckTypeEnum.CheckOnlyNewFiles AndAlso
+                            If Settings.CheckType = GroupSettings.CheckTypeEnum.Periodic AndAlso
                                     Settings.ConstrainCheckToTime Then
                                 _succeededInConstrainedTime = True
                             End If

@@ -286,7 +286,7 @@ Partial Public Class ImporterGroup
                             oMedia.MediaLength.SetStartAndEnd(TimeSpan.Zero, TimeSpan.Zero)
                             oMedia.CheckTimings()
                         End If
-                        _MyriadDatabase.Media.WriteItem(oMedia, MediaItemAdditionalInfoEnum.All, WriteMediaItemFlags.BypassSecurity Or WriteMediaItemFlags.SilentMode)
+                        _MyriadDatabase.Media.WriteItem(oMedia, MediaItemAdditionalInfoEnum.All, MyriadMedia.WriteMediaItemFlags.BypassSecurity Or MyriadMedia.WriteMediaItemFlags.SilentMode)
 
                         ' Saved images go back onto the restored item in their original order, and
                         ' their temporary copies are removed either way.
@@ -329,7 +329,7 @@ Partial Public Class ImporterGroup
                 ElseIf If(MultimediaMethods.ReadAudioFileLength(importItem.Filename)?.Result, TimeSpan.FromSeconds(-1)) < TimeSpan.Zero Then
                     bAllowImport = False
                     sNonImportReason = My.Resources.DatabaseResources.MediaHasNoContentText
-                ElseIf (oMediaType <> AudioFormat.FormatTypeEnum.Video) AndAlso
+                ElseIf (oMediaType <> AudioFormat.FormatTypeEnum.MfCompatible) AndAlso
                                        StringWillConvertToASCII(importItem.Filename) AndAlso
                                        (GetFileLength(importItem.Filename) > 4096) Then
                     'Not a valid transport file: NOW WE DO NEED TO READ THIS IN ADVANCE as it may contain multiple audio streams:
@@ -521,7 +521,7 @@ Partial Public Class ImporterGroup
                         oMedia.MediaLength.SetStartAndEnd(TimeSpan.Zero, TimeSpan.Zero)
                         oMedia.CheckTimings()
                     End If
-                    _MyriadDatabase.Media.WriteItem(oMedia, MediaItemAdditionalInfoEnum.All, WriteMediaItemFlags.BypassSecurity Or WriteMediaItemFlags.SilentMode)
+                    _MyriadDatabase.Media.WriteItem(oMedia, MediaItemAdditionalInfoEnum.All, MyriadMedia.WriteMediaItemFlags.BypassSecurity Or MyriadMedia.WriteMediaItemFlags.SilentMode)
 
                     For iCounter = 0 To lvaImagesToSave.Count - 1
                         'Need to import the media Image to the new item:

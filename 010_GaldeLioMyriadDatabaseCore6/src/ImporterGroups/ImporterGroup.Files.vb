@@ -15,7 +15,7 @@ Namespace ImporterGroups
         Private Function FilterNewFiles(fileList As IEnumerable(Of FileInformation)) As IEnumerable(Of FileInformation)
             If fileList Is Nothing Then Return New List(Of FileInformation)
             If Settings Is Nothing OrElse Settings.DownloadConstraint = GroupSettings.DownloadConstraintEnum.Everything Then Return fileList.ToList
-            Return fileList.Where(Function(f) Not FileIsInDALAndUpToDate(f.AbsoluteOriginalPath, f.LastModified)).ToList
+            Return fileList.Where(Function(f) Not FileIsInDALAndUpToDate(f.AbsoluteOriginalPath, f.LastModified) AndAlso Not FileIsInDALAndUpToDate(Reference & "-" & f.AbsoluteOriginalPath, f.LastModified)).ToList
         End Function
 
         ''' <summary>

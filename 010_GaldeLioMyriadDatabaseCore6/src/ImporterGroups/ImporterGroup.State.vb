@@ -28,6 +28,10 @@ Namespace ImporterGroups
         Private _NextMediaStorageSpaceCheckUtc As DateTime?
         Private _HasFlaggedNoMediaStorageAvailable As Boolean
         Private _succeededInConstrainedTime As Boolean
+        ''' <summary>
+        ''' The group's own log, set up when the group starts.
+        ''' </summary>
+        Public ReadOnly Property Logging As New MyriadMediaEngineCore6.AppLog
 
 #Region "Properties"
 
@@ -123,9 +127,9 @@ Namespace ImporterGroups
 #End Region
 
         ''' <summary>
-        ''' Adds a time-stamped line to the group's log and the trace.
+        ''' Adds a time-stamped line to the group's log and the trace, and hands the message back.
         ''' </summary>
-        Public Sub AddToLog(message As String)
+        Public Function AddToLog(message As String) As String
             Dim line As String = $"{DateTime.Now:yyyy-MM-dd HH:mm:ss} {message}"
             SyncLock Log
                 Log.Add(line)
@@ -133,7 +137,8 @@ Namespace ImporterGroups
             End SyncLock
             ___BRDebug.Append($"Importer '{GroupName}': {message}")
             NotifyPropertyChanged(NameOf(Log))
-        End Sub
+            Return message
+        End Function
 
 #Region "Countdown"
 

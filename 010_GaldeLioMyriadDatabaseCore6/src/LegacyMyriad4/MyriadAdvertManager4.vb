@@ -32,7 +32,7 @@ Public Class MyriadAdvertManager4
                 Else
                     Result = Result & "%20"
                 End If
-            ElseIf CheckString(Mid(SourceString, index, 1), CheckStringTypeEnum.AlphaNumeric) Then
+            ElseIf CheckString(Mid(SourceString, index, 1), Common6.CheckStringTypeEnum.AlphaNumeric) Then
                 Result = Result + Mid(SourceString, index, 1)
             Else
                 Result = Result + "%" + Asc(Mid(SourceString, index, 1)).ToString("X2")

@@ -310,7 +310,7 @@ Public Class MyriadDatabase4
 
                                                 Else
                                                     ' we use the new style default
-                                                    item.BackColor = MyriadDatabase.GetCategoryDefaultColours(itemType, lookupNumber)
+                                                    item.BackColor = MyriadDatabase.GetAttributeDefaultColor(itemType, attribType, lookupNumber)
                                                 End If
 
                                             Else

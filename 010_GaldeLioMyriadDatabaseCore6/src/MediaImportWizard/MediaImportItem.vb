@@ -11,11 +11,15 @@ Namespace MediaImportWizard
     ''' </summary>
     Public Class MediaImportItem
 
+        ''' <summary>
+        ''' OK is 0: an item the import brought in ends with no other status (Nothing). Success is
+        ''' the name the import's outcome gives OK.
+        ''' </summary>
         Public Enum StatusEnum
+            OK = 0
+            Success = OK
             Idle
             Waiting
-            OK
-            Success
             Failed
             ImportedWithErrors
             SomePropertyErrors
@@ -119,6 +123,7 @@ Namespace MediaImportWizard
 
         Public Property MediaId As Integer?
         Public Property CategoryName As String
+        Public Property SecondaryCategoryName As String
         Public Property ForceImage As String
         Public Property Copyright As New MediaCopyright
         Public Property CustomFields As Dictionary(Of Integer, String)

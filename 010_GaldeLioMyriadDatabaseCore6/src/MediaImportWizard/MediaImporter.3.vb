@@ -34,7 +34,7 @@ Namespace MediaImportWizard
                 importParams = New MyriadMedia.ImportMediaFileParams()
                 importTransportFileParams = New MyriadMedia.ImportTransportFileParams()
                 importResult = New MyriadMedia.ImportMediaFileResult()
-                isExternalPlayout = (_MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = PlayoutModeEnum.External)
+                isExternalPlayout = (_MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabasePlayoutModeEnum.External)
 
                 ' Each item's share of 100%, e.g. 4 items gives 25.0 each. With an empty list this
                 ' is Double division giving Infinity rather than an exception, and the loop never
@@ -307,14 +307,11 @@ continuePoint:
         End Function
 
         ''' <summary>
-        ''' The three list reads run on the thread pool alongside the category read while custom
-        ''' fields are awaited. Allowed extensions are worked out only after all of them finish.
+        ''' The category read runs while custom fields are awaited. Allowed extensions are worked
+        ''' out only after both finish.
         ''' </summary>
         Public Async Function InitialiseAsync() As Task
             Dim taskList As List(Of Task) = New List(Of Task) From {
-                Task.Run(Sub() Me.ReadDropboxFileList()),
-                Task.Run(Sub() ReadLinnCloudFullFileList()),
-                Task.Run(Sub() Me.ReadLinnCloudAlbumCodes()),
                 Me.ReadCategoriesAsync()
             }
 
@@ -324,6 +321,68 @@ continuePoint:
             Await Task.WhenAll(taskList.ToArray())
 
             Me.GetAllowedAudioExtensions()
+        End Function
+
+        ''' <summary>
+        ''' Sets the media file kinds that can be imported: the audio formats read directly, those
+        ''' decoded by the system's media codecs and, outside external playout, module packages.
+        ''' </summary>
+        Private Sub GetAllowedAudioExtensions()
+            Dim extensions As New List(Of String) From {".wav", ".mp3", ".mp2", ".ogg", ".wma", ".opus", ".flac", ".snd", ".aac", ".m4a", ".mp4"}
+            If Not Me.MyriadDatabase.DatabaseSettings.Media.IsDatabasePlayoutModeExternal Then extensions.Add(".zip")
+            Me.AllowedAudioExtensions = extensions.ToArray
+        End Sub
+
+        ''' <summary>
+        ''' Moves the item's source file into the Imported folder beside it, replacing a file of the
+        ''' same name there. A failure is noted in the item's result.
+        ''' </summary>
+        Private Sub MoveItemToImported(importItem As MediaImportItem)
+            If String.IsNullOrWhiteSpace(importItem.MediaFile) OrElse Not File.Exists(importItem.MediaFile) Then Return
+            Try
+                Dim importedFolder As String = Path.Combine(Path.GetDirectoryName(importItem.MediaFile), "Imported")
+                IO.Directory.CreateDirectory(importedFolder)
+                Dim destination As String = Path.Combine(importedFolder, Path.GetFileName(importItem.MediaFile))
+                If File.Exists(destination) Then File.Delete(destination)
+                File.Move(importItem.MediaFile, destination)
+            Catch ex As Exception
+                If importItem.Result Is Nothing Then importItem.Result = New MediaImportItem.ImportResult()
+                importItem.Result.Comments.Add(String.Format("The source file could not be moved to the Imported folder: {0}", ex.Message))
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Sets the item's custom fields from the list row's columns named like a custom field of the
+        ''' database (case ignored). Returns how many fields changed.
+        ''' </summary>
+        Private Function SetDynamicListFileProperties(importItem As MediaImportItem, resultItem As MediaItem) As Integer
+            Dim row = importItem.ListFileRow
+            If row?.ListFile Is Nothing OrElse Not HasItems(Me.CustomFields) Then Return 0
+            Dim changed As Integer
+            For Each cell In row.Cells
+                Dim header = row.ListFile.Headers.FirstOrDefault(Function(h) h.Index = cell.ColumnIndex)
+                If header Is Nothing OrElse String.IsNullOrWhiteSpace(cell.Value) Then Continue For
+                Dim fieldType = Me.CustomFields.FirstOrDefault(Function(f) String.Equals(f.Description, header.Caption, StringComparison.OrdinalIgnoreCase))
+                If fieldType Is Nothing Then Continue For
+                If resultItem.CustomFields Is Nothing Then resultItem.CustomFields = New Dictionary(Of Integer, String)
+                Dim current As String = Nothing
+                If Not resultItem.CustomFields.TryGetValue(fieldType.FieldType, current) OrElse current <> cell.Value Then
+                    resultItem.CustomFields(fieldType.FieldType) = cell.Value
+                    changed += 1
+                End If
+            Next
+            Return changed
+        End Function
+
+        ''' <summary>
+        ''' In external playout the audio stays where it is: the item is pointed at its source file.
+        ''' True when that changed the item.
+        ''' </summary>
+        Private Function ApplyForExternalPlayoutMode(importItem As MediaImportItem, resultItem As MediaItem) As Boolean
+            Dim sourceFile As String = importItem.ResolvedMediaFile
+            If String.IsNullOrWhiteSpace(sourceFile) OrElse String.Equals(resultItem.MediaLocation, sourceFile, StringComparison.OrdinalIgnoreCase) Then Return False
+            resultItem.MediaLocation = sourceFile
+            Return True
         End Function
 
     End Class

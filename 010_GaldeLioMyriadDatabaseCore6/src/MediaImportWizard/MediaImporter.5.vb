@@ -55,6 +55,9 @@ Partial Public Class MediaImporter
 										   Dim status As MediaImportItem.StatusEnum = MediaImportItem.StatusEnum.OK
 
 										   Dim settingsToNormalize = If(toSettingsType = CreateSummaryEnum.DestSettings, importItem.DestSettings, importItem.SourceSettings)
+										   importItem.WillOverwrite = False
+										   importItem.Status = status
+										   goodCount += 1
 									   End Sub
 
 
@@ -78,6 +81,26 @@ Partial Public Class MediaImporter
 	End Function
 
 #End Region
+
+	''' <summary>
+	''' Checks up to maxItems items (all when 0) and, when asked, allocates their destination media
+	''' ids. Status is CreatingSummary meanwhile and goes back to Idle.
+	''' </summary>
+	Public Async Function CreateSummaryAsync(toSettingsType As CreateSummaryEnum, findAttributes As Boolean, allocateMediaId As Boolean, maxItems As Integer) As Task
+		Status = ImporterStatusEnum.CreatingSummary
+		Try
+			Await CreateSummaryInternalAsync(toSettingsType, findAttributes, allocateMediaId, maxItems)
+		Finally
+			Status = ImporterStatusEnum.Idle
+		End Try
+	End Function
+
+	''' <summary>
+	''' Asks a running import to stop after the item it is on.
+	''' </summary>
+	Public Sub CancelImport()
+		If Status = ImporterStatusEnum.Importing Then Status = ImporterStatusEnum.Cancelling
+	End Sub
 
 #Region "Allocate Destination Media IDs"
 
@@ -340,7 +363,41 @@ Partial Public Class MediaImporter
 		WillOverwriteItemCount = willOverwriteCount
 	End Function
 
+	''' <summary>
+	''' For the overwrite-if-newer mode: OK when the id is free, or when the item's source file is
+	''' newer than the item already there (which the import then overwrites); else the id is in use.
+	''' </summary>
+	Private Function CheckIfItemWillOverwrite(importItem As MediaImportItem, mediaId As Integer) As MediaImportItem.StatusEnum
+		Dim existing = MyriadDatabase.Media.ReadLengthAndLastModified(mediaId)
+		If existing Is Nothing Then Return MediaImportItem.StatusEnum.OK
+		Dim sourceFile As String = importItem.ResolvedMediaFile
+		If sourceFile > "" AndAlso File.Exists(sourceFile) AndAlso File.GetLastWriteTimeUtc(sourceFile) > existing.LastModifiedUtc Then
+			importItem.WillOverwrite = True
+			Return MediaImportItem.StatusEnum.OK
+		End If
+		Return MediaImportItem.StatusEnum.DestMediaIdInUse
+	End Function
+
 #End Region
+
+	''' <summary>
+	''' Sets ErrorSummary: once ids are allocated, how many items have each status that keeps them
+	''' from importing; then how many have errors in their list file row.
+	''' </summary>
+	Private Sub CreateErrorSummary(idsAllocated As Boolean)
+		Dim lines As New List(Of String)
+		If HasItems(Me.Items) Then
+			If idsAllocated Then
+				Dim okStatuses = {MediaImportItem.StatusEnum.Idle, MediaImportItem.StatusEnum.Waiting, MediaImportItem.StatusEnum.OK, MediaImportItem.StatusEnum.Success}
+				For Each statusGroup In Me.Items.Where(Function(it) Not okStatuses.Contains(it.Status)).GroupBy(Function(it) it.Status).OrderBy(Function(g) g.Key)
+					lines.Add($"{statusGroup.Count}: {EnumDescription(statusGroup.Key)}")
+				Next
+			End If
+			Dim withParseErrors As Integer = Me.Items.Where(Function(it) HasItems(it.ParseErrors)).Count
+			If withParseErrors > 0 Then lines.Add($"{withParseErrors}: {My.Resources.DatabaseResources.ParseErrorsInListFileText}")
+		End If
+		ErrorSummary = If(lines.Count = 0, Nothing, String.Join(Environment.NewLine, lines))
+	End Sub
 
 #End Region
 

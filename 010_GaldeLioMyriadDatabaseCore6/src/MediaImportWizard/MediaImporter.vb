@@ -12,6 +12,32 @@ Namespace MediaImportWizard
 
 #Region "Report"
 
+        Private Const _reportCss As String = "<style>" &
+            "body{font-family:Segoe UI,Verdana,sans-serif;font-size:10pt;margin:0}" &
+            ".bannerTable{width:100%;background-color:#2b3a4a;border-collapse:collapse}" &
+            ".infoTable{margin:10px}.infoCaption{font-weight:bold;padding-right:10px}.infoValue{padding-left:5px}" &
+            "#reportTable{width:100%;border-collapse:collapse;margin:10px 0}" &
+            ".headers{font-weight:bold;background-color:#dde3ea;padding:4px;border-bottom:1px solid #999}" &
+            ".fileRow td{padding:3px 4px;vertical-align:top}.comment{font-style:italic;color:#555}" &
+            ".parseErrors{color:#a00}.spacerRow .spacerCell{height:4px;border-bottom:1px solid #ddd}" &
+            ".statusCol img{width:16px;height:16px}</style>"
+
+        ''' <summary>
+        ''' The banner logo: a blank placeholder image.
+        ''' </summary>
+        Private Const BR_LOGO_B64 As String = "data:image/png;base64,iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNkYPhfDwAChwGA60e6kgAAAABJRU5ErkJggg=="
+
+        ''' <summary>
+        ''' The status icons of the report rows: a green tick, an amber exclamation mark and a red cross.
+        ''' </summary>
+        Private Shared ReadOnly STATUS_OK_B64 As String = SvgDataUri("<svg xmlns='http://www.w3.org/2000/svg' viewBox='0 0 16 16'><circle cx='8' cy='8' r='7' fill='#2e8b3a'/><path d='M4 8l3 3 5-6' stroke='#fff' stroke-width='2' fill='none'/></svg>")
+        Private Shared ReadOnly STATUS_EXCL_64 As String = SvgDataUri("<svg xmlns='http://www.w3.org/2000/svg' viewBox='0 0 16 16'><circle cx='8' cy='8' r='7' fill='#e0a000'/><path d='M8 3v6M8 11v2' stroke='#fff' stroke-width='2'/></svg>")
+        Private Shared ReadOnly STATUS_FAIL_B64 As String = SvgDataUri("<svg xmlns='http://www.w3.org/2000/svg' viewBox='0 0 16 16'><circle cx='8' cy='8' r='7' fill='#c0302b'/><path d='M5 5l6 6M11 5l-6 6' stroke='#fff' stroke-width='2'/></svg>")
+
+        Private Shared Function SvgDataUri(svg As String) As String
+            Return "data:image/svg+xml;base64," & Convert.ToBase64String(Encoding.UTF8.GetBytes(svg))
+        End Function
+
 #Region "Xml"
 
         Public Sub GenerateReport()
@@ -21,7 +47,7 @@ Namespace MediaImportWizard
             If _Report Is Nothing Then
                 ' In play-only mode the audio conversion, normalisation, auto extro/top and
                 ' after-import rows are left out.
-                Dim playOnly As Boolean = _MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabaseSettings.PlayoutModeEnumeration.PlayOnly
+                Dim playOnly As Boolean = _MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabasePlayoutModeEnum.External
 
                 Dim sb As New StringBuilder
                 If Me.UpdateExistingMediaMode Then
@@ -84,7 +110,7 @@ Namespace MediaImportWizard
                     ' With AllocateFromStartMediaId and StartMediaId 5000, the cell reads
                     ' "<allocation description> from 5000". Other allocation types show only the
                     ' description.
-                    sb.AppendLine(String.Format("<tr><td>{0}:</td><td class='infoValue'>{1}</td></tr>", My.Resources.DatabaseResources.DestinationMediaTypeText, EnumDescription(Me.MediaAllocationType) & If(Me.MediaAllocationType = MediaIdAllocationEnum.AllocateFromStartMediaId, " from " & ToInvariantString(Me.StartMediaId), "")))
+                    sb.AppendLine(String.Format("<tr><td>{0}:</td><td class='infoValue'>{1}</td></tr>", My.Resources.DatabaseResources.DestinationMediaTypeText, EnumDescription(Me.MediaAllocationType) & If(Me.MediaAllocationType = MediaIdAllocationEnum.StartFromSpecificId, " from " & ToInvariantString(Me.StartMediaId), "")))
                     If Me.UseMediaIdOffset Then
                         sb.AppendLine(String.Format("<tr><td>{0}:</td><td class='infoValue'>{1}</td></tr>", My.Resources.DatabaseResources.MediaIdOffsetText, ToInvariantString(Me.MediaIdOffset)))
                     End If
@@ -151,11 +177,11 @@ Namespace MediaImportWizard
                         ' Every entry in ForceAttributes must be a SimpleItemAttribute, because
                         ' the cast throws InvalidCastException for any other type. Only the first
                         ' category attribute is used.
-                        Dim attrib As ItemAttribute = item.DestSettings.ForceAttributes.FirstOrDefault(Function(attr) CType(attr, SimpleItemAttribute).AttributeType = AttributeTypeInfo.AttributesTypeEnum.CategoryAttribute)
+                        Dim attrib As ItemAttribute = item.DestSettings.ForceAttributes.FirstOrDefault(Function(attr) CType(attr, SimpleItemAttribute).AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category)
                         If attrib IsNot Nothing Then
                             ' This lookup reads ForceItemType.Value, so ForceItemType must be set
                             ' on any item that carries a forced category attribute.
-                            Dim stationAttribute As StationAttribute = Me.MyriadDatabase.GetStationAttribute(_AttributesStationId, item.DestSettings.ForceItemType.Value, AttributeTypeInfo.AttributesTypeEnum.CategoryAttribute, CType(attrib, SimpleItemAttribute).AttributeNumber)
+                            Dim stationAttribute As StationAttribute = Me.MyriadDatabase.GetStationAttribute(_AttributesStationId, item.DestSettings.ForceItemType.Value, AttributeTypeInfo.AttributesTypeEnum.Category, CType(attrib, SimpleItemAttribute).AttributeNumber)
                             If stationAttribute IsNot Nothing Then
                                 categoryName = stationAttribute.Description
                                 categoryResolved = True
@@ -288,7 +314,7 @@ Namespace MediaImportWizard
         ''' it show up here without any notification.
         ''' </summary>
         Public Sub SetItems(items As List(Of MediaImportItem))
-            If Me.Status <> StatusEnum.Idle Then
+            If Me.Status <> ImporterStatusEnum.Idle Then
                 Throw New InvalidOperationException(My.Resources.DatabaseResources.MediaImporterBusyText)
             End If
             Me.Items = items

@@ -62,6 +62,7 @@ Public Enum NormalisationModeEnum
     <Description("Use the Media Range setting during playback")> MediaRange = -1
     <Description("Peak normalisation")> Peak = 0
     <Description("RMS normalisation")> RMS = 1
+    <Description("EBU R128 loudness normalisation")> EBUR128 = 2
 End Enum
 
 End Namespace

@@ -729,12 +729,12 @@ Public Class MyriadTaskStorage
                             Case MyriadTaskBase.TaskStatusEnum.Finished
                                 Dim notificationParams = Notifications.Manager.GetNotificationParamsFromString(Notifications.NotificationTypeEnum.MyriadTaskFinished,
                                                                             My.Resources.Resources.Notifications_MyriadTaskFinishedMessageJson,
-                                                                                   {taskInfo.ShortSummary, CInt(baseParams.LastStatus.Value), baseParams.LastResult})
+                                                                                   {taskInfo.ShortSummary, CStr(CInt(baseParams.LastStatus.Value)), baseParams.LastResult})
                                 _MyriadDatabase.NotificationManager.TriggerNotificationAsync(Notifications.NotificationTypeEnum.MyriadTaskFinished, taskInfo.Reference.ToInvariantString, notificationParams)
                             Case MyriadTaskBase.TaskStatusEnum.Cancelled, MyriadTaskBase.TaskStatusEnum.Faulted
                                 Dim notificationParams = Notifications.Manager.GetNotificationParamsFromString(Notifications.NotificationTypeEnum.MyriadTaskFailed,
                                                                             My.Resources.Resources.Notifications_MyriadTaskFailedMessageJson,
-                                                                                   {taskInfo.ShortSummary, CInt(baseParams.LastStatus.Value), baseParams.LastResult})
+                                                                                   {taskInfo.ShortSummary, CStr(CInt(baseParams.LastStatus.Value)), baseParams.LastResult})
                                 _MyriadDatabase.NotificationManager.TriggerNotificationAsync(Notifications.NotificationTypeEnum.MyriadTaskFailed, taskInfo.Reference.ToInvariantString, notificationParams)
                         End Select
                     End If

@@ -87,6 +87,35 @@ Namespace OneMusicApi
         <JsonProperty("name")> Public Property Name As String
         <JsonProperty("certainty")> Public Property Certainty As Double
         <JsonProperty("images")> Public Property Images As List(Of Image)
+        <JsonProperty("links")> Public Property Links As List(Of String)
+
+        ''' <summary>
+        ''' The title of the artist's encyclopedia page, from a link ".../wiki/Title"; Nothing when
+        ''' there is none.
+        ''' </summary>
+        Public Function GetWikipediaPage() As String
+            Return GetLinkPart("wikipedia.org", "/wiki/")
+        End Function
+
+        ''' <summary>
+        ''' The artist's Bluesky handle, from a link "https://bsky.app/profile/handle"; Nothing when
+        ''' there is none.
+        ''' </summary>
+        Public Function GetBlueskyHandle() As String
+            Return GetLinkPart("bsky.app", "/profile/")
+        End Function
+
+        Private Function GetLinkPart(host As String, pathStart As String) As String
+            If Links Is Nothing Then Return Nothing
+            For Each link As String In Links
+                Dim u As Uri = Nothing
+                If Uri.TryCreate(link, UriKind.Absolute, u) AndAlso u.Host.EndsWith(host, StringComparison.OrdinalIgnoreCase) AndAlso
+                   u.AbsolutePath.StartsWith(pathStart, StringComparison.OrdinalIgnoreCase) AndAlso u.AbsolutePath.Length > pathStart.Length Then
+                    Return Uri.UnescapeDataString(u.AbsolutePath.Substring(pathStart.Length).TrimEnd("/"c))
+                End If
+            Next
+            Return Nothing
+        End Function
     End Class
 
 End Namespace

@@ -207,6 +207,8 @@ Public Class ClockInfo
         SimpleClock
         AdvancedClock
         LogImportClock
+        ' A simple clock is the template that ConvertToAdvancedClock turns into an advanced one.
+        TemplateClock = SimpleClock
     End Enum
 
     Dim _ClockType As ClockTypeEnum

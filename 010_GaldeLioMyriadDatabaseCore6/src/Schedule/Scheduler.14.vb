@@ -23,7 +23,15 @@ Partial Public Class Scheduler
    ''' with no song slots, or if anything throws inside the outer Try. Cancellation returns Nothing
    ''' rather than throwing.
    ''' </summary>
-   Public Async Function ChooseItemsBasicAsync(ByVal params As ChooseItemsParams, ByVal ct As CancellationToken) As Task(Of LogItemsList)
+   ''' <summary>
+   ''' As ChooseItemsBasicAsync, but the clock is only copied into the hour: song and link slots stay
+   ''' for the category passes to fill (ChooseClockItemsParams.ScheduleCopyOnly).
+   ''' </summary>
+   Friend Function ScheduleCopyAsync(ByVal params As ChooseItemsParams, ByVal schedulePlus As Boolean, ByVal ct As CancellationToken) As Task(Of LogItemsList)
+      Return ChooseItemsBasicAsync(params, ct, True, schedulePlus)
+   End Function
+
+   Public Async Function ChooseItemsBasicAsync(ByVal params As ChooseItemsParams, ByVal ct As CancellationToken, Optional scheduleCopyOnly As Boolean = False, Optional schedulePlusMode As Boolean? = Nothing) As Task(Of LogItemsList)
 
       ___BRDebug.EnterMethod2(DebugMode.Method, "", "ChooseItemsBasicAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\Scheduling\Scheduler.vb", 1465)
 
@@ -219,10 +227,10 @@ Partial Public Class Scheduler
 
                            If routineLoopEntries IsNot Nothing Then
 
-                              ' Groups are matched on GroupName against ItemKey, ignoring case,
-                              ' and the first match wins. An unmatched item keeps its clock title,
-                              ' chain type and length.
-                              Dim lid As SplitGroup = routineLoopEntries.FirstOrDefault(Function(e) String.Equals(e.GroupName, newitemcopy.ItemKey, StringComparison.OrdinalIgnoreCase)) ' read from any of the shared lists - only centrally held splits are saved in the utility
+                              ' Groups are matched on the group id the item holds, and the first
+                              ' match wins. An unmatched item keeps its clock title, chain type
+                              ' and length.
+                              Dim lid As SplitGroup = routineLoopEntries.FirstOrDefault(AddressOf newitemcopy.LogItemMatchesSplitGroupPredicate) ' read from any of the shared lists - only centrally held splits are saved in the utility
                               If lid IsNot Nothing Then
                                  newitemcopy.ItemTitle = lid.GroupTitle
                                  If lid.IsSweeper Then
@@ -249,7 +257,7 @@ Partial Public Class Scheduler
             If params.DestinationDateTimeUtc.Equals(Date.MinValue) Then params.DestinationDateTimeUtc = params.DateTimeUtcToSeparateFrom 'use current time
 
             ' assign cache date to the new CCP Params class - needed for choosing items
-            Dim ccp As New ChooseClockItemsParams(params, ClockItems, localDeleteLog, IsSchedulePlusEnabled)
+            Dim ccp As New ChooseClockItemsParams(params, ClockItems, localDeleteLog, If(schedulePlusMode, IsSchedulePlusEnabled)) With {.ScheduleCopyOnly = scheduleCopyOnly}
 
             ' find the media with the oldest "last used date" in each attribute
             Dim srquery As String = GETCATEGORY_BY_MOSTRESTED_FIELDSQL
@@ -328,10 +336,12 @@ FOR XML PATH('a'),ROOT ('attrs')) as PerStationAttrs "
                Dim enabledAttributesInAdvancedItems As List(Of Integer) = Nothing
 
                If params.Clock.ClockType = ClockInfo.ClockTypeEnum.AdvancedClock Then
-                  ' For advanced clocks, only song attributes switched on in the clock's ItemSong
-                  ' entries are read. Element 2 holds the attribute number. This filter does not
-                  ' apply to links.
-                  enabledAttributesInAdvancedItems = (From i As LogItem In params.Clock.ClockItems Where i.ItemKey = AdvancedClockItemExtended.AddTypeEnum.ItemSong.ToString() AndAlso CBool(i.Information(4)) = True Select Convert.ToInt32(i.Information(2))).Distinct.ToList ' enabled cats are element 4
+                  ' For advanced clocks, only the song categories of the clock's song slots
+                  ' (dynamic song items, Information(2) holding the category) are read. A slot
+                  ' that picks its own category (a negative value) needs them all. This filter
+                  ' does not apply to links.
+                  enabledAttributesInAdvancedItems = (From i As LogItem In params.Clock.ClockItems Where i.ItemType = MyriadItemTypes.Song AndAlso IsInRange(i.MediaId, -1, 0) Select Convert.ToInt32(i.Information(2))).Distinct.ToList
+                  If enabledAttributesInAdvancedItems.Any(Function(c) c < 0) Then enabledAttributesInAdvancedItems = Nothing
                End If
 
                ' Advanced Clocks read the songs and links in one big read
@@ -339,7 +349,7 @@ FOR XML PATH('a'),ROOT ('attrs')) as PerStationAttrs "
 
                Dim combinedSongAttributesCriteria As List(Of KeyValuePair(Of Integer, PerAttributeCriteria)) = stationRules.Settings.GetAttributeTypeCriteria(CType(CategoryItemType, MyriadItemTypes), AttributeTypeInfo.AttributesTypeEnum.Main).
                                                                                                                    Where(Function(c) If(params.Clock.ClockType <> ClockInfo.ClockTypeEnum.AdvancedClock, True,
-                                                                                                                   If(CategoryItemType <> MediaItemTypes.Songs, True, enabledAttributesInAdvancedItems.Contains(c.Key)))).ToList
+                                                                                                                   If(CategoryItemType <> MediaItemTypes.Songs OrElse enabledAttributesInAdvancedItems Is Nothing, True, enabledAttributesInAdvancedItems.Contains(c.Key)))).ToList
 
                ' if there happen to be no items enabled for a category then remove them all in this read loop
                combinedSongAttributesCriteria.RemoveAll(Function(c) c.Value.Weighting <= 0)

@@ -403,7 +403,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
 					If .MediaId > 0 Then
 						If .MediaItem Is Nothing Then
 							.MediaItem = (Await _ScheduleStorage.MyriadDatabase.Media.ReadItemAsync(
-							  .MediaId, p.PlayoutLog.StationId, p.PlayoutLog.AttributesStationId))?.Result
+							  .MediaId, p.PlayoutLog.StationId, p.PlayoutLog.AttributesStationId, MediaItemAdditionalInfoEnum.BasicItemFullInfo + MediaItemAdditionalInfoEnum.ReadExtendedCodes, 0))?.Result
 						End If
 						MyriadLog.FillLogItemFromMediaItem(clockItem, .MediaItem, MediaItemTypes.Log,
 						  If(.MediaItem?.IsSweeper, MyriadLog.FillLogItemChainTypeEnum.FromSweeper,

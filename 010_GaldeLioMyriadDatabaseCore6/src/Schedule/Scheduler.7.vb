@@ -122,10 +122,10 @@ Namespace Schedule
             Public ChooseItemsProgress As ProgressItem
 
             ''' <summary>
-            ''' Keyed by the UTC hour from GetUtcDateTimeFromSequenceBase. ReadOnly keeps the same
-            ''' dictionary instance for the life of the params object.
+            ''' Keyed by the UTC hour from GetUtcDateTimeFromSequenceBase. The auto scheduler hands in
+            ''' its own dictionary of the hours being scheduled.
             ''' </summary>
-            Friend ReadOnly RelatedSchedulingHours As New Dictionary(Of DateTime, SchedulingHour)
+            Friend RelatedSchedulingHours As New Dictionary(Of DateTime, SchedulingHour)
 
             ''' <summary>
             ''' Keys are the UTC hour that GetUtcDateTimeFromSequenceBase gives, so only an exact

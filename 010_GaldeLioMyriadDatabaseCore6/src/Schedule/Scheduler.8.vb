@@ -15,6 +15,13 @@ Namespace Schedule
         ''' RejectedItem and set AlreadyHardRejected. It can also update the per-type history cache
         ''' and clamp the rule's NearestPlayCount.
         ''' </summary>
+        ''' <summary>
+        ''' Seconds between a scheduled play's estimated start and the time being tested, either way round.
+        ''' </summary>
+        Private Shared Function AdjustedTimeSeparationSeconds(itemPlay As LogItem, testDateTimeUtc As Date) As Double
+            Return Math.Abs((testDateTimeUtc - itemPlay.EstimatedStartDateTimeUtc).TotalSeconds)
+        End Function
+
         Private Async Function CheckItemAgainstHistoryAsync(sepRule As Rules.SeparationRule,
                                                       selectedCatItem As CategoryItem,
                                                       itemType As MyriadItemTypes,
@@ -408,7 +415,7 @@ Namespace Schedule
                             Dim itemHistoryInSeparation = (From itemPlay In listOfPlays
                                                            Where itemPlay.EstimatedStartDateTimeUtc <= schedulingTestTimeUtc
                                                            Select item = itemPlay,
-                                                               itemSeparationSeconds = _ScheduleStorage.MyriadDatabase.MyriadMediaEngine.AdjustedTimeSeparationSeconds(itemPlay, schedulingTestTimeUtc)).
+                                                               itemSeparationSeconds = AdjustedTimeSeparationSeconds(itemPlay, schedulingTestTimeUtc)).
                                 OrderBy(Function(a) a.itemSeparationSeconds).
                                 Select(Function(a) New With {a.item, a.itemSeparationSeconds}).FirstOrDefault
 
@@ -431,7 +438,7 @@ Namespace Schedule
                             Dim itemHistoryAdjacentInSeparation = (From itemPlay In listOfPlays
                                                                    Where itemPlay.EstimatedStartDateTimeUtc > schedulingTestTimeUtc
                                                                    Select item = itemPlay,
-                                                                       itemSeparationSeconds = _ScheduleStorage.MyriadDatabase.MyriadMediaEngine.AdjustedTimeSeparationSeconds(itemPlay, schedulingTestTimeUtc)).
+                                                                       itemSeparationSeconds = AdjustedTimeSeparationSeconds(itemPlay, schedulingTestTimeUtc)).
                                 OrderBy(Function(a) a.itemSeparationSeconds).
                                 Select(Function(a) New With {a.item, a.itemSeparationSeconds}).FirstOrDefault
 
@@ -544,7 +551,7 @@ Namespace Schedule
                             If itemHistoryPlaysInSeparationScheduled IsNot Nothing AndAlso itemHistoryPlaysInSeparationScheduled.Count <> 0 Then
                                 Dim itemHistoryInSeparation = (From itemPlay In itemHistoryPlaysInSeparationScheduled
                                                                Select item = itemPlay,
-                                                                   itemSeparationSeconds = _ScheduleStorage.MyriadDatabase.MyriadMediaEngine.AdjustedTimeSeparationSeconds(itemPlay, scheduleTestDateUtc)).
+                                                                   itemSeparationSeconds = AdjustedTimeSeparationSeconds(itemPlay, scheduleTestDateUtc)).
                                     OrderBy(Function(a) a.itemSeparationSeconds).
                                     Select(Function(a) New With {a.item, a.itemSeparationSeconds}).FirstOrDefault
                                 If itemHistoryInSeparation?.item IsNot Nothing Then
@@ -580,7 +587,7 @@ Namespace Schedule
                             If itemHistoryPlaysInSeparationScheduled IsNot Nothing AndAlso itemHistoryPlaysInSeparationScheduled.Count <> 0 Then
                                 Dim itemHistoryInSeparation = (From itemPlay In itemHistoryPlaysInSeparationScheduled
                                                                Select item = itemPlay,
-                                                                   itemSeparationSeconds = _ScheduleStorage.MyriadDatabase.MyriadMediaEngine.AdjustedTimeSeparationSeconds(itemPlay, scheduleTestDateUtc)).
+                                                                   itemSeparationSeconds = AdjustedTimeSeparationSeconds(itemPlay, scheduleTestDateUtc)).
                                     OrderBy(Function(a) a.itemSeparationSeconds).
                                     Select(Function(a) New With {a.item, a.itemSeparationSeconds}).FirstOrDefault
                                 If itemHistoryInSeparation?.item IsNot Nothing Then

@@ -192,7 +192,7 @@ ORDER BY
             clock.Settings.UseAutoAddLinkInterval = settings.UseAutoAddLinkInterval
             clock.Settings.AutoAddLinkInterval = settings.AutoAddLinkInterval
 
-            Dim StationSettings As StationSettings = Me._MyriadDatabase.GetStationSettings(clock.StationId)
+            Dim StationSettings As StationSettings = Me._MyriadDatabase.GetStationSettings(clock.StationId, True)
             Dim advertsDuration As TimeSpan = TimeSpan.FromMinutes(2)
             If StationSettings IsNot Nothing AndAlso StationSettings.Scheduling.EstimatedAdvertBreakDuration > TimeSpan.Zero Then
                 advertsDuration = StationSettings.Scheduling.EstimatedAdvertBreakDuration

@@ -115,6 +115,68 @@ Namespace Schedule
         End Function
 
         ''' <summary>
+        ''' Closes the gaps in a deck: keeps the current order and renumbers positions one spacing step apart
+        ''' </summary>
+        ''' <returns>True if successful</returns>
+        Public Async Function SquashDeckAsync(stationId As Integer, itemType As MediaItemTypes, categoryNumber As Integer, silentMode As Boolean) As Task(Of Boolean)
+
+            If _MyriadDatabase Is Nothing Then Return False
+
+            Try
+
+                Using cn = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+
+                    Dim newDeck As New List(Of Tuple(Of Integer, Integer))
+
+                    Using cmd As New SqlCommand("SELECT [MediaID] FROM [MediaDeck] WHERE StationId=@stationId AND ItemType=@itemType AND CategoryNumber=@categoryNumber ORDER BY Position", cn)
+
+                        cmd.Parameters.AddWithValue("@stationid", stationId)
+                        cmd.Parameters.AddWithValue("@itemType", CInt(itemType))
+                        cmd.Parameters.AddWithValue("@categoryNumber", categoryNumber)
+
+                        Using reader = Await DatabaseMethods.ExecuteReaderRetryAsync(cmd)
+
+                            Do While Await reader.ReadAsync()
+
+                                newDeck.Add(New Tuple(Of Integer, Integer)(CInt(reader("MediaId")), (newDeck.Count + 1) * DECK_ITEM_SPACING))
+
+                            Loop
+
+                        End Using
+
+                    End Using
+
+                    Return newDeck.Count = 0 OrElse Await UpdateDeckPositionsInternalAsync(cn, stationId, itemType, categoryNumber, newDeck, silentMode)
+
+                End Using
+
+            Catch ex As Exception
+
+                ReportError(String.Format(My.Resources.DatabaseResources.Squashing0DecksText, EnumDescription(itemType)), ex, silentMode)
+
+                Return False
+
+            End Try
+
+        End Function
+
+        ''' <summary>
+        ''' Runs the deck integrity check when the station's "...CategoryDecks.RebuildNeeded" setting asks for it
+        ''' (the check clears the setting once done)
+        ''' </summary>
+        Public Async Function CheckAndRebuildDeckIfNeededAsync(stationId As Integer, itemType As MediaItemTypes, silentMode As Boolean) As Task(Of Boolean)
+
+            If _MyriadDatabase Is Nothing Then Return False
+
+            Dim playoutLog As MyriadLog = _MyriadDatabase.GetSharedPlayoutLog(stationId, silentMode)
+
+            If playoutLog IsNot Nothing AndAlso playoutLog.StationSettings.NumericSetting($"{If(itemType = MediaItemTypes.Song, "Song", "Link")}CategoryDecks.RebuildNeeded", UpdateSettingFlags.RetainLowestValue) = 0 Then Return True
+
+            Return Await CheckDeckIntegrityAsync(stationId, itemType, silentMode)
+
+        End Function
+
+        ''' <summary>
         ''' Writes changes to the positions of deck items
         ''' </summary>
         ''' <param name="items">List of media IDs and their new positions to save</param>

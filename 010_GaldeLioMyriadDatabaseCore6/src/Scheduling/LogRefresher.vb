@@ -60,7 +60,7 @@ Namespace Scheduling
                     ' Only unplayed items of these six types are read, so played items and other
                     ' types are never refreshed. The type numbers are written with invariant
                     ' formatting so the culture can't change the SQL text.
-                    Dim logItemsClause = $" {Me.PlayoutLog.TableName}.[{NameOf(LogItem.ItemType)}] IN ({Join(Array.ConvertAll({MyriadItemTypes.Song, MyriadItemTypes.Spot, MyriadItemTypes.Promo, MyriadItemTypes.Jingle, MyriadItemTypes.Voicetrack, MyriadItemTypes.Image}, Function(v) v.ToInvariantString), ",")}) AND {Me.PlayoutLog.TableName}.[{NameOf(LogItem.PlayedDateUtc)}] IS NULL"
+                    Dim logItemsClause = $" {Me.PlayoutLog.TableName}.[{NameOf(LogItem.ItemType)}] IN ({Join(Array.ConvertAll({MyriadItemTypes.Song, MyriadItemTypes.Spot, MyriadItemTypes.Promo, MyriadItemTypes.Jingle, MyriadItemTypes.Voicetrack, MyriadItemTypes.Image}, Function(v) v.ToInvariantString), ",")}) AND {Me.PlayoutLog.TableName}.[PlayedDateUtc] IS NULL"
 
                     Dim currentDateUtc As Date = params.FirstHourUtc
                     Dim durationHours As Double = (params.LastHourUtc - params.FirstHourUtc).TotalHours

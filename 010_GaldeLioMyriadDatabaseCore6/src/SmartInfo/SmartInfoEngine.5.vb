@@ -102,7 +102,7 @@ Namespace SmartInfo
                 If isDebug Then
                     url &= $"&debug=1"
                 End If
-                infoJson = Await GetURLContentsAsStringAsync(url, ct)
+                infoJson = Await WebUtilitiesShared.GetURLContentsAsStringAsync(url, ct)
                 downloaded = True
             End If
 
@@ -207,7 +207,7 @@ Namespace SmartInfo
                     ' facts. A write failure is reported but does not change the result.
                     If downloaded Then
                         Try
-                            Dim done As Boolean = CreateDirectory(artistfolder, True)
+                            Dim done As Boolean = SharedMethods.CreateDirectory(artistfolder, True)
                             If done Then File.WriteAllText(artistinfofilepath, infoJson)
                         Catch ex As Exception
                             ___BRDebug.ReportError($"writing the downloaded ArtistInfo to local storage", ex, True, False)
@@ -284,7 +284,7 @@ Namespace SmartInfo
                     ' facts. A write failure is reported but does not change the result.
                     If downloaded Then
                         Try
-                            Dim done As Boolean = CreateDirectory(artistfolder, True)
+                            Dim done As Boolean = SharedMethods.CreateDirectory(artistfolder, True)
                             If done Then File.WriteAllText(artistinfofilepath, infoJson)
                         Catch ex As Exception
                             ___BRDebug.ReportError($"writing the downloaded ArtistInfo to local storage", ex, True, False)

@@ -277,7 +277,7 @@ Get_MB_ID:
                     End If
                 End If
                 If NeedsImageRefresh Then
-                    Await Me.Parent.Worker.Engine._MyriadDatabaseFull.Media.WriteItemLastUpdatedAsync(Me.Parent.Item.MediaId, Date.UtcNow, Me.Parent.Worker.UpdatedBy)
+                    Await Me.Parent.Worker.Engine._MyriadDatabaseFull.Media.WriteItemLastUpdatedAsync(Me.Parent.Item.MediaId, Date.UtcNow, True)
                 End If
             End If
             ' True means a search matched, even if nothing was written.

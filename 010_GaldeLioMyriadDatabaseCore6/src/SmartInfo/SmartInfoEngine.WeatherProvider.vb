@@ -9,7 +9,7 @@ Namespace SmartInfo
         ''' A new provider for the station's weather settings; Nothing when the station has no
         ''' weather provider, or one that has no reader here.
         ''' </summary>
-        Protected Overridable Function GetNewWeatherProvider(stationSettings As StationSettings) As IWeatherProvider
+        Friend Shared Function GetNewWeatherProvider(stationSettings As StationSettings) As IWeatherProvider
             If stationSettings?.Weather Is Nothing Then Return Nothing
             Select Case stationSettings.Weather.Provider
                 Case StationSettings.WeatherProviderEnum.UkMetOffice

@@ -91,7 +91,7 @@ Partial Public Class SmartInfoEngine
 
 			Dim OutOfPub As Boolean = Not SmartInfoEngines.RemoteEditServerMode
 
-			ExtractValue = DbCoreMethods.ProcessHtml(ExtractValue, Me.MyriadDatabaseBasic?.CurrentUser?.Preferences?.Layout?.ShowLargeFonts, New System.Windows.Media.FontFamily("Segoe UI"), OutOfPub)
+			ExtractValue = DbCoreMethods.ProcessHtml(ExtractValue, _MyriadDatabaseFull?.CurrentUser?.Preferences?.Layout?.ShowLargeFonts, New System.Windows.Media.FontFamily("Segoe UI"), OutOfPub)
 
 			If fullArticle Then
 				InfoToUse.WikipediaFullHtml = ExtractValue
@@ -228,7 +228,7 @@ Partial Public Class SmartInfoEngine
 			Return
 		End If
 
-		Dim ReturnInfo As BooleanResult = Await _MyriadDatabaseFull.Media.WriteArtistExternalInfoAsync(artistInfo.SelectedArtistId, GaldeLio.MyriadMediaEngineCore6.ArtistExternalInfo.ExternalInfoTypesEnum.WikipediaPage, artistInfo.BlueskyHandle)
+		Dim ReturnInfo As BooleanResult = Await _MyriadDatabaseFull.Media.WriteArtistExternalInfoAsync(artistInfo.SelectedArtistId, GaldeLio.MyriadMediaEngineCore6.ArtistExternalInfo.ExternalInfoTypesEnum.BlueskyHandle, artistInfo.BlueskyHandle)
 		If ReturnInfo.IsSuccess Then
 			artistInfo.BlueskyHandleSavedInDatabase = True
 		Else

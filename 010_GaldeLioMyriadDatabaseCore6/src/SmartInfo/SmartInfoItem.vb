@@ -865,7 +865,7 @@ Namespace SmartInfo
             ' ItemStatus is a bit field. An item without the Good bit is ignored entirely and
             ' leaves this item unchanged.
             If item Is Nothing OrElse
-            (item.ItemStatus And Statistics.LogItemStatusEnum.Good) = 0 Then
+            (item.ItemStatus And LogItemStatusEnum.Good) = 0 Then
                 Return
             End If
 

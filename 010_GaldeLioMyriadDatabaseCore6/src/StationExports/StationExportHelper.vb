@@ -57,6 +57,20 @@ Namespace StationExports
             Return ToInvariantString(logItem.MediaId)
         End Function
 
+        ''' <summary>
+        ''' The plain form of a log file: one line per good media item, of its start time (UTC or
+        ''' local), media field, title, artist and length in whole seconds, between delimiters.
+        ''' </summary>
+        Public Function GetPlainLogFileContents(logItems As List(Of LogItem), mediaAsExtRef As Boolean, exportAsUtc As Boolean, delimiter As String) As String
+            Dim builder As New System.Text.StringBuilder
+            For Each logItem In If(logItems, New List(Of LogItem))
+                If Not MyriadMediaEngineCore6.MediaEngCoreShared.IsMyriadTypeMediaItem(logItem.ItemType, False) OrElse logItem.ItemStatus <> LogItemStatusEnum.Good Then Continue For
+                Dim startTime As Date = If(exportAsUtc, logItem.EstimatedStartDateTimeUtc.ToUniversalTime, logItem.EstimatedStartDateTimeUtc.ToLocalTime)
+                builder.AppendLine(String.Join(delimiter, {startTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), GetMediaIdString(logItem, mediaAsExtRef), logItem.ItemTitle, logItem.ItemSubTitle, ToInvariantString(CInt(logItem.EffectiveMainLength.TotalSeconds))}))
+            Next
+            Return builder.ToString
+        End Function
+
     End Module
 
 End Namespace

@@ -153,7 +153,7 @@ Public Class StationExporter
       ' extra info any of them needs. When none asks for extra info, only basic display items for
       ' whole hours are read.
       If requireAdditionalInfoType > 0 Then
-        Dim result = Await playoutLog.ReadItemsAsync(startSequence, endSequence, requireAdditionalInfoType, Nothing, params.ReadLogProgress, ct)
+        Dim result = Await playoutLog.ReadItemsAsync(startSequence, endSequence, requireAdditionalInfoType, Nothing)
         If result Is Nothing Then
           Append($"No items read from the Log")
           Return New IntegerResult With {.FailMessage = My.Resources.DatabaseResources.NoItemsWereReadFromLogText}

@@ -30,6 +30,7 @@ Namespace Connections
         eEncoder = 112
         eOcpDisplayUnit = 113
         eRemoteDatabase = 114
+        AzureServiceBusOutgoing = 115
 
     End Enum
 

@@ -1019,5 +1019,86 @@ Namespace My.Resources
                         "toThisStationSetAllMediaItemsToHaveSameCategoryAttributesQuestionText", resourceCulture)
             End Get
         End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Cancel button.
+        '''</summary>
+        Public Shared ReadOnly Property CancelButtonText() As String
+            Get
+                Return ResourceManager.GetString("CancelButtonText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Hardware line.
+        '''</summary>
+        Public Shared ReadOnly Property HardwareLineText() As String
+            Get
+                Return ResourceManager.GetString("HardwareLineText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Ok button.
+        '''</summary>
+        Public Shared ReadOnly Property OkButtonText() As String
+            Get
+                Return ResourceManager.GetString("OkButtonText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Select artist or groups.
+        '''</summary>
+        Public Shared ReadOnly Property SelectArtistOrGroupsText() As String
+            Get
+                Return ResourceManager.GetString("SelectArtistOrGroupsText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Select hardware line button.
+        '''</summary>
+        Public Shared ReadOnly Property SelectHardwareLineButton() As String
+            Get
+                Return ResourceManager.GetString("SelectHardwareLineButton", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Select hardware line title.
+        '''</summary>
+        Public Shared ReadOnly Property SelectHardwareLineTitleText() As String
+            Get
+                Return ResourceManager.GetString("SelectHardwareLineTitleText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Value category kick hour.
+        '''</summary>
+        Public Shared ReadOnly Property ValueCategoryKickHourText() As String
+            Get
+                Return ResourceManager.GetString("ValueCategoryKickHourText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Value category shuffle hour.
+        '''</summary>
+        Public Shared ReadOnly Property ValueCategoryShuffleHourText() As String
+            Get
+                Return ResourceManager.GetString("ValueCategoryShuffleHourText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Value category shuffles.
+        '''</summary>
+        Public Shared ReadOnly Property ValueCategoryShuffles() As String
+            Get
+                Return ResourceManager.GetString("ValueCategoryShuffles", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

@@ -2644,5 +2644,41 @@ Namespace My.Resources
                 Return ResourceManager.GetString("YouMustEnterAddAtLeastOneConnectionText", resourceCulture)
             End Get
         End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Description under:.
+        '''</summary>
+        Public Shared ReadOnly Property DescriptionUnderColon() As String
+            Get
+                Return ResourceManager.GetString("DescriptionUnderColon", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Devices:.
+        '''</summary>
+        Public Shared ReadOnly Property DevicesColon() As String
+            Get
+                Return ResourceManager.GetString("DevicesColon", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Server address:.
+        '''</summary>
+        Public Shared ReadOnly Property ServerAddressColon() As String
+            Get
+                Return ResourceManager.GetString("ServerAddressColon", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Server address watermark.
+        '''</summary>
+        Public Shared ReadOnly Property ServerAddressWatermark() As String
+            Get
+                Return ResourceManager.GetString("ServerAddressWatermark", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

@@ -329,5 +329,266 @@ Namespace My.Resources
                 Return ResourceManager.GetString("YouMustSelectDatabaseConnectionToUseForThisReplicationText", resourceCulture)
             End Get
         End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Artist groups replication hint.
+        '''</summary>
+        Public Shared ReadOnly Property ArtistGroupsReplicationHintText() As String
+            Get
+                Return ResourceManager.GetString("ArtistGroupsReplicationHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Artist groups replication TT.
+        '''</summary>
+        Public Shared ReadOnly Property ArtistGroupsReplicationTT() As String
+            Get
+                Return ResourceManager.GetString("ArtistGroupsReplicationTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Artist groups replication.
+        '''</summary>
+        Public Shared ReadOnly Property ArtistGroupsReplicationText() As String
+            Get
+                Return ResourceManager.GetString("ArtistGroupsReplicationText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database settings replication hint.
+        '''</summary>
+        Public Shared ReadOnly Property DatabaseSettingsReplicationHintText() As String
+            Get
+                Return ResourceManager.GetString("DatabaseSettingsReplicationHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database settings replication TT.
+        '''</summary>
+        Public Shared ReadOnly Property DatabaseSettingsReplicationTT() As String
+            Get
+                Return ResourceManager.GetString("DatabaseSettingsReplicationTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Database type settings replication.
+        '''</summary>
+        Public Shared ReadOnly Property DatabaseTypeSettingsReplicationText() As String
+            Get
+                Return ResourceManager.GetString("DatabaseTypeSettingsReplicationText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Directory items replication hint.
+        '''</summary>
+        Public Shared ReadOnly Property DirectoryItemsReplicationHintText() As String
+            Get
+                Return ResourceManager.GetString("DirectoryItemsReplicationHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Directory settings replication hint.
+        '''</summary>
+        Public Shared ReadOnly Property DirectorySettingsReplicationHintText() As String
+            Get
+                Return ResourceManager.GetString("DirectorySettingsReplicationHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Directory type item list replication.
+        '''</summary>
+        Public Shared ReadOnly Property DirectoryTypeItemListReplicationText() As String
+            Get
+                Return ResourceManager.GetString("DirectoryTypeItemListReplicationText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Directory type replication TT.
+        '''</summary>
+        Public Shared ReadOnly Property DirectoryTypeReplicationTT() As String
+            Get
+                Return ResourceManager.GetString("DirectoryTypeReplicationTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Directory type settings replication.
+        '''</summary>
+        Public Shared ReadOnly Property DirectoryTypeSettingsReplicationText() As String
+            Get
+                Return ResourceManager.GetString("DirectoryTypeSettingsReplicationText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate all media.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateAllMediaText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateAllMediaText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate list changed media only.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateList_ChangedMediaOnly() As String
+            Get
+                Return ResourceManager.GetString("ReplicateList_ChangedMediaOnly", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate media detail.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateMediaDetailText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateMediaDetailText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate media hint.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateMediaHintText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateMediaHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate media TT.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateMediaTT() As String
+            Get
+                Return ResourceManager.GetString("ReplicateMediaTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate schedule hint.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateScheduleHintText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateScheduleHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate schedule log TT.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateScheduleLogTT() As String
+            Get
+                Return ResourceManager.GetString("ReplicateScheduleLogTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate schedule TT.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateScheduleTT() As String
+            Get
+                Return ResourceManager.GetString("ReplicateScheduleTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate schedule.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateScheduleText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateScheduleText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate scheduled log hint.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateScheduledLogHintText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateScheduledLogHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate scheduled log.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateScheduledLogText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateScheduledLogText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Replicate specified media only.
+        '''</summary>
+        Public Shared ReadOnly Property ReplicateSpecifiedMediaOnlyText() As String
+            Get
+                Return ResourceManager.GetString("ReplicateSpecifiedMediaOnlyText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Start at media.
+        '''</summary>
+        Public Shared ReadOnly Property StartAtMediaText() As String
+            Get
+                Return ResourceManager.GetString("StartAtMediaText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Station settings replication hint.
+        '''</summary>
+        Public Shared ReadOnly Property StationSettingsReplicationHintText() As String
+            Get
+                Return ResourceManager.GetString("StationSettingsReplicationHintText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Station settings replication TT.
+        '''</summary>
+        Public Shared ReadOnly Property StationSettingsReplicationTT() As String
+            Get
+                Return ResourceManager.GetString("StationSettingsReplicationTT", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Station settings replication.
+        '''</summary>
+        Public Shared ReadOnly Property StationSettingsReplicationText() As String
+            Get
+                Return ResourceManager.GetString("StationSettingsReplicationText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to To media.
+        '''</summary>
+        Public Shared ReadOnly Property ToMediaText() As String
+            Get
+                Return ResourceManager.GetString("ToMediaText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to What do you want to replicate.
+        '''</summary>
+        Public Shared ReadOnly Property WhatDoYouWantToReplicateText() As String
+            Get
+                Return ResourceManager.GetString("WhatDoYouWantToReplicateText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

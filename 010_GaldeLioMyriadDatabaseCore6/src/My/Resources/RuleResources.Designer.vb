@@ -1342,5 +1342,23 @@ Namespace My.Resources
                 Return ResourceManager.GetString("YouMustSelectStationRulesSetText", resourceCulture)
             End Get
         End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Criteria header.
+        '''</summary>
+        Public Shared ReadOnly Property CriteriaHeaderText() As String
+            Get
+                Return ResourceManager.GetString("CriteriaHeaderText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Ok.
+        '''</summary>
+        Public Shared ReadOnly Property OkText() As String
+            Get
+                Return ResourceManager.GetString("OkText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

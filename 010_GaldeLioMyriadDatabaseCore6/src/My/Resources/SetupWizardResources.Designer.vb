@@ -1045,5 +1045,32 @@ Namespace My.Resources
                         "ext", resourceCulture)
             End Get
         End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Connecting to garno bex....
+        '''</summary>
+        Public Shared ReadOnly Property ConnectingToGarnoBexEllipsisText() As String
+            Get
+                Return ResourceManager.GetString("ConnectingToGarnoBexEllipsisText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Do you know the garno bex API key for this station question.
+        '''</summary>
+        Public Shared ReadOnly Property DoYouKnowTheGarnoBexAPIKeyForThisStationQuestionText() As String
+            Get
+                Return ResourceManager.GetString("DoYouKnowTheGarnoBexAPIKeyForThisStationQuestionText", resourceCulture)
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Looks up a localized string similar to Login to garno bex.
+        '''</summary>
+        Public Shared ReadOnly Property LoginToGarnoBexText() As String
+            Get
+                Return ResourceManager.GetString("LoginToGarnoBexText", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

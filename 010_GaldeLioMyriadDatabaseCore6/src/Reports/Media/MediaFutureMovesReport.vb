@@ -42,7 +42,7 @@ Namespace Reports.Media
                     ' Play-count moves usually have no date, and this returns Nothing instead of
                     ' formatting one.
                     If MoveDateTimeLocal Is Nothing Then Return Nothing
-                    Return CType(New Converters.UtcToNiceLocalDateConverter().Convert(MoveDateTimeLocal, GetType(String), "Long", Nothing), String)
+                    Return CType(New Common6.UI.Converters.UtcToNiceLocalDateConverter().Convert(MoveDateTimeLocal, GetType(String), "Long", Nothing), String)
                 End Get
             End Property
             Public Property MovePlays As Integer?

@@ -57,7 +57,7 @@ ORDER BY MediaInfos.MediaId"
 					Using Cmd As New SqlCommand(CommandText, Conn)
 						Cmd.Parameters.AddWithValue("@MediaId", MediaId)
 						' The enum is sent as an integer to match the InfoType column.
-						Cmd.Parameters.AddWithValue("@InfoType", CInt(MediaInfoTypesEnum.ParentOfList))
+						Cmd.Parameters.AddWithValue("@InfoType", CInt(MediaItemInfo.InfoTypeEnum.RelatedItem))
 						Using R As SqlDataReader = Await Cmd.ExecuteReaderAsync()
 							While Await R.ReadAsync()
 								Dim RI As New MediaUsedByReportItem With {.SourceMediaId = Me.MediaId,

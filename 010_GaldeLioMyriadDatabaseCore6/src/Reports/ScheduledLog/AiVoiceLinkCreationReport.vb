@@ -108,7 +108,7 @@ Namespace Reports.ScheduledLog
                         ' The Date.MinValue hour gets the non-log caption instead of a formatted
                         ' time.
                         If thisHour > Date.MinValue Then
-                            reportItem.Caption = CStr(New UtcToNiceLocalDateTimeConverter().Convert(thisHour, Nothing, Nothing, Nothing))
+                            reportItem.Caption = CStr(New Publishing6.UtcToNiceLocalDateTimeConverter().Convert(thisHour, Nothing, Nothing, Nothing))
                         Else
                             reportItem.Caption = My.Resources.DatabaseResources.NonLogText
                         End If

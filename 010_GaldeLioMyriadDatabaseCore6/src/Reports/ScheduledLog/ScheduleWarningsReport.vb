@@ -70,11 +70,11 @@ Namespace Reports.ScheduledLog
                                     If li.MediaItem Is Nothing OrElse li.MediaItem.TotalLength <= TimeSpan.Zero Then
                                         Dim message As String = String.Format(DatabaseResources.MediaItem01IsScheduledToPlayMissingOrHasNoLengthText, li.MediaId, If(li.ItemTitle, ""))
                                         results.Add(New StationReportItem(Log.StationId, li.ItemSequence, HourStart.ToLocalTime.ToString("f"), message))
-                                    ElseIf li.MediaItem.ContentExists = TriState.TsNo Then
+                                    ElseIf li.MediaItem.ContentExists = ContentExistsEnum.No Then
                                         ' Missing content is not reported when the item has no
                                         ' content type and no location. Such an item is still not
                                         ' counted.
-                                        If Not (li.MediaItem.ContentType = ContentTypeEnum.None AndAlso String.IsNullOrWhiteSpace(li.MediaItem.MediaLocation)) Then
+                                        If Not (li.MediaItem.ContentType = CType(0, MediaContentTypesEnum) AndAlso String.IsNullOrWhiteSpace(li.MediaItem.MediaLocation)) Then
                                             Dim message As String = String.Format(DatabaseResources.MediaItem01IsScheduledToPlayHasNoContentText, li.MediaId, If(li.ItemTitle, ""))
                                             results.Add(New StationReportItem(Log.StationId, li.ItemSequence, HourStart.ToLocalTime.ToString("f"), message))
                                         End If

@@ -416,7 +416,7 @@ GROUP BY SequenceBase"
 
 			totalHoursDuration = Await GetTotalHoursDurationAsync(conn, mylog.StationInfo.StationId, defaultSequence, lastSequence)
 
-			Dim itemsOrdered As ObjectResult(Of ILog.ReadItemsResult) = Await mylog.ReadItemsAsync(defaultSequence, lastSequence, LogItemAdditionalInfoEnum.All, Nothing, Nothing, ct)
+			Dim itemsOrdered As ObjectResult(Of ILog.ReadItemsResult) = Await mylog.ReadItemsAsync(defaultSequence, lastSequence, LogItemAdditionalInfoEnum.All, Nothing)
 			items = itemsOrdered.Result?.LogItems
 		End Using
 

@@ -123,7 +123,7 @@ Public Class ScheduledLogDiscrepancyReport
                                 resultItem.ScheduledHour = entry.SequenceBaseDateTimeUtc.ToLocalTime.ToString("f")
                             End If
                             resultItem.Artist = entry.ItemSubTitle
-                            resultItem.ItemType = entry.Description(ItemDescriptionTypeEnum.Long)
+                            resultItem.ItemType = entry.ItemTypeDescription(ItemDescriptionTypeEnum.Long)
                             ' An unknown category attribute gives an empty category instead of
                             ' failing.
                             resultItem.Category = If(Me.MyriadDatabase.GetStationAttribute(Me.Log.AttributesStationId,

@@ -379,7 +379,7 @@ Namespace SmartInfo.Traffic
                     Try
                         Using highways_reader = XmlReader.Create(theUri)
 
-                            Dim syndicationFeed = SyndicationFeed.Load(highways_reader)
+                            Dim syndicationFeed As SyndicationFeed = SyndicationFeed.Load(highways_reader)
 
                             ' Closing here releases the download before processing starts. The
                             ' Using still disposes the reader if loading throws.

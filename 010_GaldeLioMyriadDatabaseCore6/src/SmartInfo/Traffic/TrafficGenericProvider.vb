@@ -100,7 +100,7 @@ Namespace SmartInfo.Traffic
 
                 Dim incidents As New List(Of TrafficIncident)
                 Try
-                    For Each item In feed.Items
+                    For Each item As SyndicationItem In feed.Items
                         With item
                             ' An absent title becomes "", so the IndexOf and EndsWith checks below
                             ' never see Nothing.

@@ -160,7 +160,7 @@ Namespace SmartInfo.Weather
                         End Using
                     Catch ex As Exception
                         ' A failed feed is logged and left out, and the other feeds still report.
-                        DebugMode.Append2($"Error loading Weather from URL {url}: {ex.Message}")
+                        ___BRDebug.Append2(___BRDebug.DebugMode, $"Error loading Weather from URL {url}: {ex.Message}")
                     End Try
                 End Sub
 
@@ -206,7 +206,7 @@ Namespace SmartInfo.Weather
                     Result.WeatherHeadline = $"{Me.ProviderLongCaption}"
                 End If
             Catch ex As Exception
-                DebugMode.Append2($"Error reading Weather from {Me.ProviderLongCaption}: {ex.Message}")
+                ___BRDebug.Append2(___BRDebug.DebugMode, $"Error reading Weather from {Me.ProviderLongCaption}: {ex.Message}")
             End Try
 
             Return Result

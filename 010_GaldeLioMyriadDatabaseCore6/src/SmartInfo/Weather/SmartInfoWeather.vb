@@ -333,7 +333,7 @@ Namespace SmartInfo.Weather
                 Return Nothing
             End If
             ' The same path is used for loading and in the error message.
-            Dim wsFilename = settings.Weather(settings)
+            Dim wsFilename = settings.GetWeatherWatcherFilename
             Dim asbFilename = settings.GetNowPlayingBillboardFilename
 
             Try

@@ -49,7 +49,7 @@ Namespace StationExports.GenericText
                     fixedWidth = True
                 Case GenericTextStationExportSettings.GenericTextTypeEnum.MediaFieldOnly
                     For Each logItem As LogItem In _LogItems
-                        If IsMyriadTypeMediaItem(logItem.ItemType, False) AndAlso logItem.ItemStatus = LogItemStatusEnum.Good Then
+                        If MediaEngCoreShared.IsMyriadTypeMediaItem(logItem.ItemType, False) AndAlso logItem.ItemStatus = LogItemStatusEnum.Good Then
                             Dim mediaField As String = GetMediaIdString(logItem, _MediaAsExtRef)
                             ' In VB, Nothing compares equal to "", so this skips both null and
                             ' empty IDs. The result can be an empty string.
@@ -89,7 +89,7 @@ Namespace StationExports.GenericText
                 columns.Artist = logItem.ItemSubTitle
                 ' CInt uses banker's rounding: 182.5 s gives 182 and 183.5 s gives 184.
                 columns.LengthSeconds = CInt(logItem.EffectiveMainLength.TotalSeconds)
-                columns.LengthString = TrimmedTime(logItem.EffectiveMainLength, TrimTimeParts.LMinsSecs)
+                columns.LengthString = TrimmedTime(logItem.EffectiveMainLength, GaldeLio.Common6.TrimTimeParts.LMinsSecs)
                 ' A missing media item or intro gives 0.
                 columns.IntroLength = CInt(If(logItem.MediaItem?.Intro?.Length.TotalSeconds, 0))
                 columns.ChainType = logItem.ChainTypeDescription(ItemDescriptionTypeEnum.Short)
@@ -104,7 +104,7 @@ Namespace StationExports.GenericText
                     Case Else
                         ' Any other item is written only if it is a good media item. An AudioFile
                         ' with MediaId 0 is dropped.
-                        If IsMyriadTypeMediaItem(logItem.ItemType, False) AndAlso logItem.ItemStatus = LogItemStatusEnum.Good AndAlso (logItem.ItemType <> MyriadItemTypes.AudioFile OrElse logItem.MediaId <> 0) Then
+                        If MediaEngCoreShared.IsMyriadTypeMediaItem(logItem.ItemType, False) AndAlso logItem.ItemStatus = LogItemStatusEnum.Good AndAlso (logItem.ItemType <> MyriadItemTypes.AudioFile OrElse logItem.MediaId <> 0) Then
                             columns.MediaField = GetMediaIdString(logItem, _MediaAsExtRef)
                         Else
                             Continue For

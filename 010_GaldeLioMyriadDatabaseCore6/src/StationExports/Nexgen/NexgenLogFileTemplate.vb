@@ -1,0 +1,23 @@
+Imports GaldeLio.MyriadCore6
+
+Namespace StationExports.Nexgen
+    ''' <summary>
+    ''' The log that NexgenStationExport writes, in plain form: a comma between the columns of each
+    ''' good media item.
+    ''' </summary>
+    Friend Class NexgenLogFileTemplate
+        Private ReadOnly _LogItems As List(Of LogItem)
+        Private ReadOnly _MediaAsExtRef As Boolean
+        Private ReadOnly _ExportAsUtc As Boolean
+
+        Public Sub New(logItems As List(Of LogItem), mediaAsExtRef As Boolean, exportAsUtc As Boolean)
+            _LogItems = logItems
+            _MediaAsExtRef = mediaAsExtRef
+            _ExportAsUtc = exportAsUtc
+        End Sub
+
+        Public Function TransformText() As String
+            Return GetPlainLogFileContents(_LogItems, _MediaAsExtRef, _ExportAsUtc, ",")
+        End Function
+    End Class
+End Namespace
