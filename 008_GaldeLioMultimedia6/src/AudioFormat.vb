@@ -131,6 +131,11 @@ Public Class AudioFormat
         <System.ComponentModel.Description("Linear PCM Wave (.wav)")> <EnumFunctions.EnumOrderAttribute(Order:=1)> RawAudio = Wav
         ''' <summary>The formats a chooser offers unless told otherwise: the main formats.</summary>
         <System.ComponentModel.Description("Main Formats")> <EnumFunctions.EnumOrderAttribute(Order:=99)> [Default] = All
+        ' Format sets the choosers and import filters name.
+        <System.ComponentModel.Description("Main Formats")> <EnumFunctions.EnumOrderAttribute(Order:=99)> Audio = All
+        <System.ComponentModel.Description("Other supported Formats")> <EnumFunctions.EnumOrderAttribute(Order:=98)> Other = MfCompatible
+        <System.ComponentModel.Description("Other supported Formats")> <EnumFunctions.EnumOrderAttribute(Order:=98)> IMPORT_READABLE_CONTAINER = MfCompatible
+        <System.ComponentModel.Description("All Formats")> <EnumFunctions.EnumOrderAttribute(Order:=100)> AllAudio = All Or MfCompatible
     End Enum
 
     ''' <summary>

@@ -40,7 +40,7 @@ Public Class CueFileReader
 
         Dim result As New List(Of MediaNowPlayingItem)
         Dim item As MediaNowPlayingItem = Nothing
-        Dim cueFormat As CueSheetFormatEnum
+        Dim cueFormat As CueSheetFormatEnum = CueSheetFormatEnum.None
 
         While True
             Dim str = Await reader.ReadLineAsync()
@@ -162,12 +162,14 @@ Public Class CueFileReader
                             ' START and END carry TimeSpan text and apply only to the ITEM
                             ' dialect.
                             If cueFormat <> CueSheetFormatEnum.GaldeLioItemType Then Continue While
-                            If Not TimeSpan.TryParse(value, item.Start) Then Continue While
-                            item.Start = Max(item.Start, TimeSpan.Zero)
+                            Dim parsedStart As TimeSpan
+                            If Not TimeSpan.TryParse(value, parsedStart) Then Continue While
+                            item.Start = Max(parsedStart, TimeSpan.Zero)
                         Case "END"
                             If cueFormat <> CueSheetFormatEnum.GaldeLioItemType Then Continue While
-                            If Not TimeSpan.TryParse(value, item.End) Then Continue While
-                            item.End = Max(item.End, TimeSpan.Zero)
+                            Dim parsedEnd As TimeSpan
+                            If Not TimeSpan.TryParse(value, parsedEnd) Then Continue While
+                            item.End = Max(parsedEnd, TimeSpan.Zero)
                         Case "CUE"
                             ' The CUE value is in milliseconds.
                             item.Start = TimeSpan.FromMilliseconds(Val(value))

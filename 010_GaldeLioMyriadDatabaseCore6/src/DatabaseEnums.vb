@@ -69,6 +69,14 @@ Public Enum AiVoiceLinkStatusEnum
     PendingMediaGeneration = 1
     Failed = 32768
     Ready = 65536
+
+    ' Names the voice link editor uses: a script with tags still to fill is generated in full, a
+    ' finished script waits for its media, and validated media is ready.
+    Autogenerate = PendingScriptGeneration
+    ScriptOnly = PendingMediaGeneration
+    FileGeneratedValidated = Ready
+    ScriptMediaAudioValidated = Ready
+    DoesntExist = Failed
 End Enum
 
 ''' <summary>

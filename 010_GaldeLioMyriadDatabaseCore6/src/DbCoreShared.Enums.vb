@@ -32,6 +32,8 @@ Partial Public Class DbCoreShared
         Automated = 24
         Automation = Automated
         PlayoutDefaultList = 25
+        Stopped = 26
+        Uninitialised = 27
     End Enum
 
     Public Enum FavouritesTypeEnum

@@ -17,6 +17,8 @@ End Enum
 Public Enum VtPlaceholderMultiStationModeEnum
     SingleStation = 0
     SplitStations = 1
+    Auto = 2
+    Personalize = 3
 End Enum
 
 Public Enum VtPlaceholderMediaIdModeEnum

@@ -26,6 +26,8 @@ Public Structure EventNotificationStructure
         SegueEditor
         AutoPlayerView
         HtmlDisplayView
+        MediaEngine
+        RequestJumpToMediaItem
     End Enum
 
     Public Source As SourceEnum

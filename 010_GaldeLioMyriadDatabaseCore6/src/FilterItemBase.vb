@@ -186,3 +186,15 @@ Public Class FilterStationAttribute
     Public ReadOnly Property Attribute As StationAttribute
 
 End Class
+
+''' <summary>
+''' The root of a filter tree: its Items are the top-level nodes the tree view shows.
+''' </summary>
+Public Class FilterTreeRoot
+    Inherits FilterItemBase
+
+    Public Sub ClearItems()
+        Items.Clear()
+    End Sub
+
+End Class

@@ -50,6 +50,8 @@ Public Class GenerateAiVoiceLinksMyriadTask
         Public Enum GenerateModeEnum
             SingleItem
             DateRange
+            ' The scheduled task's name: it creates the links over its range of the log.
+            Create = DateRange
         End Enum
 
         Public GenerateMode As GenerateModeEnum

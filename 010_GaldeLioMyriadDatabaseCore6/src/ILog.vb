@@ -385,6 +385,7 @@ Public Interface ILog
     Function SetAllItemsInHourChainTypeAsync(startSequence As LogItemSequence, newChainType As LogItemChainTypeEnum, silentMode As Boolean) As Task(Of Boolean)
     Function GetBulkChangeManager(reason As LogBulkChangeManager.BulkChangeManagerReasonEnum) As LogBulkChangeManager
     Sub BeginBulkChange(reason As LogBulkChangeManager.BulkChangeManagerReasonEnum)
+    ReadOnly Property IsBulkChangeActive As Boolean
     Sub FinishBulkChange(reason As LogBulkChangeManager.BulkChangeManagerReasonEnum)
     ''' <summary>
     ''' Passed ByRef to UpdateHourStartTimes. Because this is a Structure, any values the
@@ -440,6 +441,15 @@ Public Interface ILog
         HoursScheduled = 7
         BulkTimingUpdate = 8
         VoiceLinksUpdated = 9
+        Add = HourAdded
+        AddHour = HourAdded
+        RemoveHour = HourDeleted
+        AddingHour = 10
+        LogHoursLoaded = 11
+        LogNew = 12
+        InsertHours = HourAdded
+        DeleteHours = HourDeleted
+        RebuildHours = HoursScheduled
     End Enum
     ''' <summary>
     ''' As with HoursChangeTypeEnum, 0 is not a member, so an unset ChangeType is
@@ -468,6 +478,21 @@ Public Interface ILog
         MediaItemUpdated = 17
         UnSchedulingItem = 18
         RequestPositionChanged = 19
+        Added = WriteNew
+        AddItem = WriteNew
+        Updated = WriteExisting
+        PlayingState = PlayingStateChanged
+        PlayedInformation = PlayedStateChanged
+        EstimatedStartDateTime = StartTimeUpdated
+        RemoveItem = Deleted
+        GroupAction = 20
+        ItemStatus = 21
+        ItemTitle = 22
+        LockDuration = 23
+        PlaceItem = 24
+        SplitBreak = 25
+        SplitChange = 26
+        UnplaceItem = 27
     End Enum
 
     ''' <summary>
@@ -544,7 +569,7 @@ Public Interface ILog
     Function CopyItem(sourceReference As Integer, copyToBeforeSequence As LogItemSequence, allowEmptyHourCreation As Boolean, silentMode As Boolean) As Boolean
     Function MoveLogItem(itemSequence As LogItemSequence, moveToBeforeSequence As LogItemSequence, allowEmptyHourCreation As Boolean, silentMode As Boolean) As LogItemSequence
     Function GetNewLogItemFromMediaItem(mediaItem As MediaItem) As LogItem
-    Sub LogActionToHistory(eventId As ScheduledLogEventIdsEnum, firstReference As String, secondReference As String, notes As String, status As Directory6.DirectoryEventStatusEnum)
+    Sub LogActionToHistory(eventId As ScheduledLogEventIdsEnum, firstReference As String, secondReference As String, notes As String, Optional status As Directory6.DirectoryEventStatusEnum = Directory6.DirectoryEventStatusEnum.None)
     Sub LogActionWithDatesToHistory(eventId As ScheduledLogEventIdsEnum, dateTime1Utc As Date, dateTime2Utc As Date, notes As String, status As Directory6.DirectoryEventStatusEnum)
     Sub LogActionWithDatesToHistory(eventId As ScheduledLogEventIdsEnum, dateTime1Utc As Date, dateTime2Utc As Date, notes As String, isSystemEvent As Boolean, status As Directory6.DirectoryEventStatusEnum)
     Sub LogActionWithDatesToHistory(eventId As ScheduledLogEventIdsEnum, dateTime1Utc As Date, dateTime2Utc As Date, firstReference As String, secondReference As String, notes As String, isSystemEvent As Boolean, status As Directory6.DirectoryEventStatusEnum)

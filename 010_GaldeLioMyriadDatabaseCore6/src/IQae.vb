@@ -5,6 +5,10 @@ Public Interface IQae
     ''' Change mode
     ''' </summary>
     Function ChangeModeAsync(params As ChangeModeParams) As Task(Of Boolean)
+    Sub ChangeToStandbyMode(reason As ChangeModeReasonEnum, clearNonRunningItems As Boolean)
+    Function CheckOverridePlayerCommand(playerNo As Integer, ByRef playerMode As GaldeLio.MyriadMediaEngineCore6.MediaPlayerState.StatusEnum) As Boolean
+    Property SharedSettings As SharedSettings
+    Property AppCallback As IAppCallback
 
     ''' <summary>
     ''' Reasons are given explicit numbers. A new reason should take a new number rather than reuse
@@ -27,6 +31,11 @@ Public Interface IQae
         LogEnd = 13                 'stopped because end of log reached
         StationClosed = 14          'stopped because station was closed (log player closing)
         TransferringToComputer = 15     'mode changed because control is transferring to another computer
+        Cue = 16
+        NoItemsAvailable = 17
+        Play = 18
+        QaeError = 19
+        ScheduleSwitch = 20
     End Enum
 
     Class ChangeModeParams

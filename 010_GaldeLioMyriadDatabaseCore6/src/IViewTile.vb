@@ -7,6 +7,8 @@ Option Infer On
 ''' RestartTile and StopTile drive the tile's life.
 ''' </summary>
 Public Interface IViewTile
+    Inherits System.ComponentModel.INotifyPropertyChanged
+
     ReadOnly Property MetricsWatcher As GaldeLio.Common6.Metrics.ViewWatcher
     ReadOnly Property TileTitle As String
     ''' <summary>

@@ -146,6 +146,8 @@ Public Class LocationInfo
         ' Rows written before SoftwareType existed hold NULL: they are Playout's.
         RadioSoftware = Playout
 
+        Scheduling = Schedule
+        Undefined = 503
     End Enum
 
     Private _SoftwareType As SoftwareTypeEnum

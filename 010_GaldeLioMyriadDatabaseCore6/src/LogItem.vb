@@ -1038,6 +1038,7 @@ Imports Newtonsoft.Json.Converters
         None = 0
         Fade = 1
         Stretch = 16
+        Trim = 17
     End Enum
     Private _AutoTrimMode As AutoTrimModeEnum = AutoTrimModeEnum.None
 
@@ -2757,4 +2758,6 @@ End Class
 ''' </summary>
 Public Enum LogItemInformationEnum
     MaximumPlayCount = LogItem.INFORMATION_ARRAYSIZE
+    SplitMinDuration = 1
+    SplitMaxDuration = 2
 End Enum

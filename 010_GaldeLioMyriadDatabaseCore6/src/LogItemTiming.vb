@@ -126,6 +126,28 @@ Public Structure LogItemSequence
 
   End Function 'IsBefore
 
+  ''' <summary>
+  ''' Before the given sequence within the same hour (sequence base); an item of another hour is not.
+  ''' </summary>
+  Public Function IsBeforeSameSequenceBase(ByVal testSequence As LogItemSequence) As Boolean
+    Return (Me._SequenceBase = testSequence.SequenceBase) AndAlso (Me._SequenceIndex < testSequence.SequenceIndex)
+  End Function
+
+  ''' <summary>
+  ''' In the given hour (sequence base) or a later one.
+  ''' </summary>
+  Public Function IsAfterSameSequenceBase(ByVal testSequenceBase As Integer) As Boolean
+    Return (Me._SequenceBase >= testSequenceBase)
+  End Function
+
+  Public Shared Operator =(ByVal left As LogItemSequence, ByVal right As LogItemSequence) As Boolean
+    Return left.Equals(right)
+  End Operator
+
+  Public Shared Operator <>(ByVal left As LogItemSequence, ByVal right As LogItemSequence) As Boolean
+    Return Not left.Equals(right)
+  End Operator
+
   Public Function IsInRange(ByVal startSequence As LogItemSequence, ByVal endSequence As LogItemSequence) As Boolean
 
     ' A reversed range is accepted by swapping its ends. Both ends are inclusive, so with start
@@ -226,6 +248,9 @@ Public Class LogItemTiming
     SaveNeeded
     SaveFailed
     SaveSuccess
+    PendingSave = SaveNeeded
+    Saved = SaveSuccess
+    [Error] = SaveFailed
   End Enum
 
 #Region " Public Classes "
@@ -463,6 +488,14 @@ Public Class LogItemTiming
   Public HasPlayed As Boolean
   Public PlayedLength As TimeSpan
   Public ItemTitle As String = ""
+  ''' <summary>
+  ''' The title under the name the play engine's trace uses.
+  ''' </summary>
+  Public ReadOnly Property ItemName As String
+    Get
+      Return Me.ItemTitle
+    End Get
+  End Property
   Public MediaItemTiming As MediaItemTimingClass
   Public AutoTrimMode As LogItem.AutoTrimModeEnum
   Public AutoTrim As TimeSpan

@@ -101,6 +101,40 @@ Partial Public Class MyriadDatabase
         End Try
     End Function
 
+    ''' <summary>
+    ''' Finds the location of this machine and software type, or adds it under the default name,
+    ''' and stamps its version, addresses and last use. Gives the location's id.
+    ''' </summary>
+    Public Async Function RegisterLocationAsync(params As RegisterLocationParams) As Task(Of IntegerResult)
+        Try
+            Using connection = Await GetNewDbConnectionAsync(False)
+                Dim locationId As Integer = 0
+                Using find As New SqlCommand("SELECT TOP 1 LocationId FROM Locations WHERE NetworkName=@NetworkName AND SoftwareType=@SoftwareType ORDER BY LocationId", connection)
+                    find.Parameters.Add("@NetworkName", SqlDbType.NVarChar).Value = params.MachineName
+                    find.Parameters.Add("@SoftwareType", SqlDbType.Int).Value = params.SoftwareType
+                    Dim found = Await find.ExecuteScalarAsync
+                    If found IsNot Nothing AndAlso Not IsDBNull(found) Then locationId = CInt(found)
+                End Using
+                Dim ips As Object = If(params.OverrideIPAddresses?.Any, "{" & String.Join(",", params.OverrideIPAddresses) & "}", DirectCast(DBNull.Value, Object))
+                Dim sql = If(locationId > 0,
+                    "UPDATE Locations SET ApplicationVersion=@ApplicationVersion, LastUsedUtc=@LastUsedUtc, IPAddresses=ISNULL(@IPAddresses, IPAddresses) WHERE LocationId=@LocationId; SELECT @LocationId",
+                    "INSERT INTO Locations (LocationName, NetworkName, SoftwareType, ApplicationVersion, LastUsedUtc, IPAddresses) VALUES (@LocationName, @NetworkName, @SoftwareType, @ApplicationVersion, @LastUsedUtc, @IPAddresses); SELECT CAST(SCOPE_IDENTITY() AS int)")
+                Using write As New SqlCommand(sql, connection)
+                    write.Parameters.Add("@LocationId", SqlDbType.Int).Value = locationId
+                    write.Parameters.Add("@LocationName", SqlDbType.NVarChar).Value = If(String.IsNullOrWhiteSpace(params.DefaultLocationName), params.MachineName, params.DefaultLocationName)
+                    write.Parameters.Add("@NetworkName", SqlDbType.NVarChar).Value = params.MachineName
+                    write.Parameters.Add("@SoftwareType", SqlDbType.Int).Value = params.SoftwareType
+                    write.Parameters.Add("@ApplicationVersion", SqlDbType.NVarChar).Value = If(params.AppVersionString, "")
+                    write.Parameters.Add("@LastUsedUtc", SqlDbType.DateTime).Value = DateTime.UtcNow
+                    write.Parameters.Add("@IPAddresses", SqlDbType.NVarChar).Value = ips
+                    Return New IntegerResult(CInt(Await write.ExecuteScalarAsync))
+                End Using
+            End Using
+        Catch ex As Exception
+            Return New IntegerResult(ex)
+        End Try
+    End Function
+
 #End Region
 
 #Region " SplitGroup "

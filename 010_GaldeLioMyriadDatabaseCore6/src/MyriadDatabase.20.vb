@@ -300,4 +300,49 @@ Partial Public Class MyriadDatabase
     End Try
   End Function
 
+  ''' <summary>
+  ''' Writes one of the database's own connections to [DatabaseConnections]: the row with its type
+  ''' and number is replaced, so a new connection is added and an existing one updated.
+  ''' </summary>
+  Public Async Function WriteDatabaseConnectionAsync(Of T As SettingsBase)(item As T) As Task(Of BooleanResult)
+    Try
+      Using cn = Await GetNewDbConnectionAsync(False)
+        Dim sql = "DELETE FROM [DatabaseConnections] WHERE [ConnectionType]=@ConnectionType AND [ConnectionNumber]=@ConnectionNumber; " &
+                  "INSERT INTO [DatabaseConnections] ([ConnectionType],[ConnectionNumber],[ComputerAddress],[ComputerPort],[Description],[IsEnabled],[Settings]) " &
+                  "VALUES (@ConnectionType,@ConnectionNumber,@ComputerAddress,@ComputerPort,@Description,@IsEnabled,@Settings)"
+        Using cm As New SqlCommand(sql, cn)
+          cm.Parameters.Add("@ConnectionType", SqlDbType.Int).Value = CInt(item.ConnectionType)
+          cm.Parameters.Add("@ConnectionNumber", SqlDbType.Int).Value = item.ConnectionNumber
+          cm.Parameters.Add("@ComputerAddress", SqlDbType.NVarChar).Value = If(item.ComputerAddress, "")
+          cm.Parameters.Add("@ComputerPort", SqlDbType.Int).Value = item.ComputerPort
+          cm.Parameters.Add("@Description", SqlDbType.NVarChar).Value = If(item.Description, "")
+          cm.Parameters.Add("@IsEnabled", SqlDbType.Bit).Value = item.IsEnabled
+          cm.Parameters.Add("@Settings", SqlDbType.NVarChar).Value = If(item.GetSettingsString(), "")
+          Await cm.ExecuteNonQueryAsync()
+        End Using
+      End Using
+      Return BooleanResult.TrueResult()
+    Catch ex As Exception
+      Return New BooleanResult(ex) With {.FailMessage = ReportError($"writing the database connection {item?.Summary}", ex, True)}
+    End Try
+  End Function
+
+  ''' <summary>
+  ''' Removes one of the database's own connections from [DatabaseConnections].
+  ''' </summary>
+  Public Async Function DeleteDatabaseConnectionAsync(connectionType As MyriadCore6.Connections.ConnectionTypeEnum, connectionNumber As Integer) As Task(Of BooleanResult)
+    Try
+      Using cn = Await GetNewDbConnectionAsync(False)
+        Using cm As New SqlCommand("DELETE FROM [DatabaseConnections] WHERE [ConnectionType]=@ConnectionType AND [ConnectionNumber]=@ConnectionNumber", cn)
+          cm.Parameters.Add("@ConnectionType", SqlDbType.Int).Value = CInt(connectionType)
+          cm.Parameters.Add("@ConnectionNumber", SqlDbType.Int).Value = connectionNumber
+          Await cm.ExecuteNonQueryAsync()
+        End Using
+      End Using
+      Return BooleanResult.TrueResult()
+    Catch ex As Exception
+      Return New BooleanResult(ex) With {.FailMessage = ReportError($"deleting the database connection {connectionNumber} of type {connectionType}", ex, True)}
+    End Try
+  End Function
+
 End Class

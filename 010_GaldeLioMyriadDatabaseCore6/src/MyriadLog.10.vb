@@ -483,7 +483,7 @@ Partial Public Class MyriadLog
     End Function
 
     Public Sub LogActionToHistory(eventId As SecurityLogging.ScheduledLogEventIdsEnum, firstReference As String,
-                                  secondReference As String, notes As String, status As DirectoryEventStatusEnum) Implements ILog.LogActionToHistory
+                                  secondReference As String, notes As String, Optional status As DirectoryEventStatusEnum = DirectoryEventStatusEnum.None) Implements ILog.LogActionToHistory
 
         ' Without a database this records nothing and raises no error.
         If _MyriadDatabase IsNot Nothing Then

@@ -115,14 +115,14 @@ Partial Public Class MyriadLog
 
     ''' <summary>
     ''' The cache is cleared first, so settings of Nothing leave it empty. Otherwise it holds one
-    ''' entry per MyriadItemTypes value. A repeated enum value would make Add throw.
+    ''' entry per MyriadItemTypes value; the other names of a member share its entry.
     ''' </summary>
     Protected Friend Sub CacheItemTypeDetails()
         MyriadItemTypeDetailsDictionary.Clear()
         If StationSettings IsNot Nothing Then
             Dim itemTypeDetailsDict As New Dictionary(Of MyriadItemTypes, MyriadItemTypeDetailsClass)
             For Each itemtype As MyriadItemTypes In [Enum].GetValues(GetType(MyriadItemTypes))
-                itemTypeDetailsDict.Add(itemtype, StationSettings.GetMyriadItemTypeDetails(itemtype))
+                itemTypeDetailsDict(itemtype) = StationSettings.GetMyriadItemTypeDetails(itemtype)
             Next
             MyriadItemTypeDetailsDictionary.AddRange(itemTypeDetailsDict)
         End If

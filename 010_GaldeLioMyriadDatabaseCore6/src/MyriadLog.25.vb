@@ -92,6 +92,7 @@ Partial Public Class MyriadLog
         sweeper_items = ForceToSweeper
         songs_adv = UseStationSettings
         [Nothing] = UseStationSettings
+        None = LeaveIntact
     End Enum
 
     Public Delegate Sub PreviewHourStartTimesUpdatedEventHandler(sender As MyriadLog, e As MyriadLog.HourStartTimesUpdatedEventArgs)

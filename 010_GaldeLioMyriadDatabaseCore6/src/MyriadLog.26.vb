@@ -19,7 +19,7 @@ Partial Public Class MyriadLog
     ''' True while at least one bulk change is open; views and the audio engine hold back their
     ''' per-item reloads until the last one finishes.
     ''' </summary>
-    Public ReadOnly Property IsBulkChangeActive As Boolean
+    Public ReadOnly Property IsBulkChangeActive As Boolean Implements ILog.IsBulkChangeActive
         Get
             Return _BulkChangeCount > 0
         End Get

@@ -318,6 +318,13 @@ WHERE MediaScheduling.MediaId = Media.MediaId  AND MediaScheduling.StationId=@At
     End Function
 
     ''' <summary>
+    ''' The split groups and breaks between two sequences, for the play engine's split lengths.
+    ''' </summary>
+    Public Function ReadSplitItems(ByVal startSequence As LogItemSequence, ByVal endSequence As LogItemSequence, silentMode As Boolean) As LogItems
+        Return ReadItems(startSequence, endSequence, LogItemAdditionalInfoEnum.None, $"[ItemType] IN ({CInt(MyriadItemTypes.Group)}, {CInt(MyriadItemTypes.Break)})", silentMode)
+    End Function
+
+    ''' <summary>
     ''' This reads numberItems items from startSequence with no end sequence. Only a count of
     ''' exactly 0 is rejected.
     ''' </summary>

@@ -598,6 +598,12 @@ Partial Public Class MyriadLog
     End Function
 
     ''' <summary>
+    ''' The words a generated script puts before the next item ("Coming up next is" in
+    ''' GetAiVoiceLinkScriptTemplate), for editors that reword them before sending a script on.
+    ''' </summary>
+    Public Shared ReadOnly Property NextItemPrefixes As String() = {"Coming up next is "}
+
+    ''' <summary>
     ''' A tagged script from the Params' probabilities: 0 leaves a part out, 1 puts it in half the
     ''' time, 2 or more always. A script is never empty: the next song stands in.
     ''' </summary>

@@ -18,6 +18,15 @@ Partial Public Class MyriadMedia
 #Region "IMedia"
 
     ''' <summary>
+    ''' Moves the item to another id: copies it there, then deletes the source. A failed copy
+    ''' leaves the source as it was.
+    ''' </summary>
+    Public Async Function MoveItemAsync(sourceMediaId As Integer, destMediaId As Integer, Optional progress As ProgressClass = Nothing, Optional silentMode As Boolean = False) As Task(Of Boolean)
+        If Not Await CopyItemAsync(sourceMediaId, destMediaId, progress, silentMode) Then Return False
+        Return Await DeleteItemAsync(sourceMediaId, progress, silentMode)
+    End Function
+
+    ''' <summary>
     ''' Overwrites the destination item. Returns False at the first failed step, and True only when
     ''' the record, any advert lines and any files have been copied.
     ''' </summary>

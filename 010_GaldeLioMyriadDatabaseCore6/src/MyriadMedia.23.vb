@@ -13,7 +13,7 @@ Partial Public Class MyriadMedia
     ''' Requests ILikeMusic song information as specified by the provided song ID.
     ''' </summary>
     ''' <param name="ilmId">The ILike Music song ID to get information for.</param>
-    Public Async Function RequestIlmTrackInfoAsync(ilmId As IlmTrackIdentifier, ct As CancellationToken) As Task(Of ObjectResult(Of AssetsResultDto))
+    Public Async Function RequestIlmTrackInfoAsync(ilmId As IlmTrackIdentifier, Optional ct As CancellationToken = Nothing) As Task(Of ObjectResult(Of AssetsResultDto))
         If ilmId IsNot Nothing Then
             ' The cache key joins album and track with a hyphen, so album 123, track 4 is stored
             ' under "123-4".
@@ -61,7 +61,7 @@ Partial Public Class MyriadMedia
     ''' </summary>
     ''' <param name="query">The search query.</param>
     ''' <param name="params">The search parameters.</param>
-    Public Async Function RequestIlmTrackSearchAsync(query As String, params As SearchCommercialParameters, ct As CancellationToken) As Task(Of ObjectResult(Of List(Of AssetsResultDto)))
+    Public Async Function RequestIlmTrackSearchAsync(query As String, params As SearchCommercialParameters, Optional ct As CancellationToken = Nothing) As Task(Of ObjectResult(Of List(Of AssetsResultDto)))
         If Not String.IsNullOrWhiteSpace(query) Then
             Dim ensureIlmResult = Await EnsureIlmClientAsync()
             If Not ensureIlmResult.Result Then Return New ObjectResult(Of List(Of AssetsResultDto))(ensureIlmResult)

@@ -90,6 +90,12 @@ Partial Public Class MyriadMedia
         TreatDestMediaItemAsEmpty = 2 ^ 8
         WriteMetadataToFile = 2 ^ 13
         SilentMode = 2 ^ 15
+        ' Named by the news capture's writes: the notes are written with the types they hold, and
+        ' the item is written as it stands.
+        UpdateNotes = 2 ^ 16
+        PreventNoteTypeReset = 2 ^ 17
+        ItemIntegrityIgnore = 2 ^ 18
+        WriteMetadata = WriteMetadataToFile
     End Enum
 
     <Flags()>
@@ -99,6 +105,7 @@ Partial Public Class MyriadMedia
         ''' Same bit value (8) as WriteMediaItemFlags.InhibitAutoUpdateLastModified.
         ''' </summary>
         InhibitAutoUpdateLastModified = 2 ^ 3
+        ReplicationUpdate = 2 ^ 4
     End Enum
 
     Public Enum MediaFieldInUseEnum
@@ -107,6 +114,7 @@ Partial Public Class MyriadMedia
         InUseInSongs
         InUseInGroup
         NotInUse
+        NoneButCanEditTobOnlyShowTitle
     End Enum
 
     <Flags()>

@@ -40,6 +40,9 @@ Partial Public Class MyriadMedia
             SetFileAttrTemporary = &H40
             ForceAutoExtro = &H80
             AutoTop = &H100
+            SetAudioOutcuesToTop = AutoTop
+            ForceImportToMp3 = &H200
+            SkipReadingExistingItemDetailsInfo = &H400
         End Enum
 
         ''' <summary>

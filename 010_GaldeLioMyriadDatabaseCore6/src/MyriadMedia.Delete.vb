@@ -141,4 +141,23 @@ Partial Public Class MyriadMedia
         End Try
     End Function
 
+    ''' <summary>
+    ''' Removes the links of news stories to the item from the news database the connection
+    ''' string names.
+    ''' </summary>
+    Public Shared Async Function DeleteNewsStoryMediaAttachmentFromDatabaseAsync(newsConnectionString As String, mediaId As Integer) As Task(Of BooleanResult)
+        Try
+            Using connection As New SqlConnection(newsConnectionString)
+                Await connection.OpenAsync
+                Using command As New SqlCommand("DELETE FROM [StoryMedia] WHERE [MediaId]=@MediaId", connection)
+                    command.Parameters.Add("@MediaId", SqlDbType.Int).Value = mediaId
+                    Await command.ExecuteNonQueryAsync
+                End Using
+            End Using
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Return New BooleanResult(ex)
+        End Try
+    End Function
+
 End Class

@@ -19,6 +19,14 @@ Public Class QaeState
 
     Public Property CurrentHourDateTimeUtc As Date
 
+    ''' <summary>
+    ''' The show of the current hour, from its hour start item.
+    ''' </summary>
+    Public Property CurrentHourShowReference As String = ""
+    Public Property CurrentHourShowName As String = ""
+    Public Property CurrentHourShowTitle As String = ""
+    Public Property CurrentHourShowPresenters As List(Of Integer)
+
     Public Property MainItemSequence As LogItemSequence
     Public Property MainItemEndDateTimeUtc As Date
     Public Property MainItemTimePlayed As TimeSpan

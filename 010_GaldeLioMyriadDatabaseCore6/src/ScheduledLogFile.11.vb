@@ -43,6 +43,7 @@ Partial Public Class ScheduledLogFile
         NextItems
         SpecificTime
         SpecificHour
+        Day
     End Enum
 
     Public Delegate Sub ProgressEventEventHandler(ByVal percentComplete As Integer)

@@ -11,8 +11,8 @@ Public Class SettingsReader
         If table Is Nothing Then Throw New ArgumentNullException("table")
         _table = table
 
-        If _nameIndex < 0 OrElse _nameIndex >= table.Columns.Count Then Throw New ArgumentOutOfRangeException("nameIndex")
-        If _valueIndex < 0 OrElse _valueIndex >= table.Columns.Count Then Throw New ArgumentOutOfRangeException("valueIndex")
+        If nameIndex < 0 OrElse nameIndex >= table.Columns.Count Then Throw New ArgumentOutOfRangeException("nameIndex")
+        If valueIndex < 0 OrElse valueIndex >= table.Columns.Count Then Throw New ArgumentOutOfRangeException("valueIndex")
 
         _nameIndex = nameIndex
         _valueIndex = valueIndex

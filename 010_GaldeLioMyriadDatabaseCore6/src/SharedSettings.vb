@@ -496,6 +496,11 @@ Public Class SharedSettings
         Success = -1
         NoSettingsFound = 0
         LocationError = 1
+        ' Names the programs use: a full load, defaults in place of a missing file, and a user
+        ' who cancelled the settings.
+        Loaded = Success
+        LoadedDefaults = NoSettingsFound
+        Cancel = 2
     End Enum
 
     ''' <summary>
@@ -507,6 +512,8 @@ Public Class SharedSettings
         BasicErrors = 1
         ReportMissingLocations = 2
         AllErrors = 65535
+        None = SilentMode
+        All = AllErrors
     End Enum
 
     Public Function ValidateSettings(reportingLevel As LoadProfileReportingLevelFlags, waitForSqlServer As Boolean) As LoadSettingsResultEnum

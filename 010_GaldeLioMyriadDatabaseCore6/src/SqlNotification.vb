@@ -35,6 +35,18 @@ Public Class SqlNotification
         Public ReadOnly Property Sql As String
         Public ReadOnly Property Parameters As List(Of NotificationParameter)
 
+        ''' <summary>
+        ''' The query under the name the play engine uses, which may rewrite it before the watch starts.
+        ''' </summary>
+        Public Property CommandString As String
+            Get
+                Return _Sql
+            End Get
+            Set(value As String)
+                _Sql = value
+            End Set
+        End Property
+
         Public Sub New(sql As String, parameters As List(Of NotificationParameter))
             Me.Sql = sql
             Me.Parameters = If(parameters, New List(Of NotificationParameter))

@@ -452,6 +452,8 @@ Partial Class StationSettings
             ''' MRC != Myriad, it's just a tool to do splits and other basic functions. MRC vs MME, which is better?  MME more scalable, more features.
             ''' </summary>
             RemoteSplitMaster = 4
+            Local = LocalSplits
+            MySQL = 5
         End Enum
 
 

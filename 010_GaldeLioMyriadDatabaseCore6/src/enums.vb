@@ -25,6 +25,11 @@ Public Enum LogItemFlagsEnum
     ' Set on an advert break placeholder once its adverts are filled in.
     MediaItemCO = 65536
     AdvertsFilled = 131072
+    DoNotDrop = NotDroppable
+    AutoGenned = 262144
+    PlayAudioEvenWhenNotAllowed = 524288
+    DefaultCollisionFlags = HourScheduled Or HourAdvertsMerged
+    DoesntWantAdvertLogMergeAtItsHourStart = 1048576
 End Enum
 
 ''' <summary>
@@ -48,6 +53,9 @@ Public Enum LogItemStatusEnum
     ' Slots a new clock leaves for the scheduler to fill: the links around an advert break and the break itself.
     Advert_Break_Link_Pre_Advert_Break_SHOULD_BE_adgap_A_Single_Advert_Break = Bad
     ADVERT_ADVERT_BREAK_TO_BE_CALCULATED = Bad
+    EverPlayed = Played
+    Scheduled = 256
+    Current = Good
 End Enum
 
 ''' <summary>
@@ -60,12 +68,22 @@ Public Enum LogItemFailureCodeFlags
     <ComponentModel.Description("AI script generation failed, check User History for details")> AiScriptGenerationFailed = 256
     <ComponentModel.Description("AI audio/media generation failed, check User History for details")> AiMediaGenerationFailed = 512
     <ComponentModel.Description("Command failed, check User History for details")> CommandFailed = 4096
+    CommandProcessing = 8192
 End Enum
 
 Public Enum LogItemPlayingStateEnum
     None = 0
     Cued = 10
     Playing = 20
+    NotPlayed = None
+    NeverPlayed = None
+    FullyCued = Cued
+    NowPlaying = Playing
+    PreCueCueingNextItem = 30
+    PlayCommRequestedOrStarted = 40
+    StartingEarlyNext = 50
+    Completed = 60
+    NotArmed = 70
 End Enum
 
 Public Enum LogItemChainTypeEnum
@@ -81,4 +99,9 @@ Public Enum LogItemChainTypeEnum
     Segue = Auto
     ' The usual chain: one item runs on into the next.
     Normal = Auto
+    Sweeper = Sweep
+    Split = 150
+    Bin = 200
+    GoodNext = 250
+    UseSweeperSet = 300
 End Enum

@@ -76,12 +76,12 @@ Public Class EditAiVoiceLinkWindow
         End Set
     End Property
 
-    Private _StationEnabler As Stations.StationEnablerCodeInfo
-    Public Property StationEnabler() As Stations.StationEnablerCodeInfo
+    Private _StationEnabler As MyriadDatabaseCore6.Stations.StationEnablerCodeInfo
+    Public Property StationEnabler() As MyriadDatabaseCore6.Stations.StationEnablerCodeInfo
         Get
             Return _StationEnabler
         End Get
-        Set(ByVal value As Stations.StationEnablerCodeInfo)
+        Set(ByVal value As MyriadDatabaseCore6.Stations.StationEnablerCodeInfo)
             If _StationEnabler Is Nothing OrElse Not _StationEnabler.Equals(value) Then
                 _StationEnabler = value
                 NotifyPropertyChanged("StationEnabler")

@@ -121,7 +121,7 @@ Partial Public Class MediaBrowserView
         End Set
     End Property
 
-    Public Property StationSettings As StationSettings Implements IViewTileStation.StationSettings
+    Public Property StationSettings As StationSettings
         Get
             Return _StationSettings
         End Get
@@ -247,7 +247,7 @@ Partial Public Class MediaBrowserView
     Private Sub ME_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' WPF formats bound values such as LastStartTime as en-US unless Language is set.
         ' Using the thread culture makes them follow the user's regional settings.
-        Language = Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Language = Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
     End Sub
 
     ''' <summary>

@@ -27,7 +27,7 @@ Public Class MediaPlayersWindow
     Private Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' WPF formats bound values as en-US unless Language is set, so this follows the thread's
         ' current culture.
-        Language = XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Language = XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
         ' Loaded can run more than once; the flag keeps the control-box removal to the first time.
         If Not _BoxesRemoved Then
             _BoxesRemoved = True
@@ -37,7 +37,7 @@ Public Class MediaPlayersWindow
 
     Private Sub MediaPlayersWindow_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         ' The tile is stopped while MediaEngine is still set, then the engine is released.
-        MediaPlayersViewControl.StopTile()
+        MediaPlayersViewControl.StopTile(True)
         MediaPlayersViewControl.MediaEngine = Nothing
     End Sub
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)

@@ -185,7 +185,7 @@ End Sub
         With _MediaRecorder
             Dim caption As String = ""
             ' Only the Locked status shows a caption. Any other status clears it.
-            If .Status = MediaDeviceBase.StatusEnum.Locked Then
+            If .Status = MediaDeviceBase.StatusBaseEnum.Locked Then
                 caption = My.Resources.DatabaseResources.LockedColonText & caption
             End If
             OverlayCaption = caption
@@ -390,7 +390,7 @@ End Sub
         With _MediaRecorder
             If .ClosingInProgress Then Return False
             Select Case .Status
-                Case MediaDeviceBase.StatusEnum.Locked
+                Case MediaDeviceBase.StatusBaseEnum.Locked
                     Return False
                 Case MediaRecorderAudio.StatusEnum.Recording, MediaRecorderAudio.StatusEnum.Closed, MediaRecorderAudio.StatusEnum.Resuming, MediaRecorderAudio.StatusEnum.Pausing
                     Return True
@@ -412,7 +412,7 @@ End Sub
                     .ResumeRecording(MediaRecorderAudio.RecorderEventArgs.ActionSourceEnum.MediaRecorderViewModel)
                 Case MediaRecorderAudio.StatusEnum.Recording
                     CloseByUser()
-                Case MediaDeviceBase.StatusEnum.Locked
+                Case MediaDeviceBase.StatusBaseEnum.Locked
                     ''NOOP
             End Select
         End With
@@ -428,7 +428,7 @@ End Sub
         If _MediaRecorder Is Nothing Then Return False
         With _MediaRecorder
             If .MediaItem Is Nothing OrElse Not .MediaItem.HasLength Then Return False
-            If .Status = MediaDeviceBase.StatusEnum.Locked Then Return False
+            If .Status = MediaDeviceBase.StatusBaseEnum.Locked Then Return False
             If .Status = MediaRecorderAudio.StatusEnum.Resuming Or .Status = MediaRecorderAudio.StatusEnum.Pausing Then Return False
         End With
         Return True

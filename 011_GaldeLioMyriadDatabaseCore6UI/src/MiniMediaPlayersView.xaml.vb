@@ -58,7 +58,7 @@ Partial Public Class MiniMediaPlayersView
 
     Public Property MyriadDatabase As MyriadDatabase Implements IViewTileDatabase.MyriadDatabase
 
-    Public Property AppCallback As IAppCallback Implements IViewTile.AppCallback
+    Public Property AppCallback As IAppCallback Implements IViewTileDatabase.AppCallback
 
     Public Property CurrentUser As MyriadUser Implements IViewTile.CurrentUser
         Get
@@ -167,7 +167,7 @@ Partial Public Class MiniMediaPlayersView
     End Property
 
     Private _AttributesStationId As Integer
-    Public Property AttributesStationId As Integer Implements IViewTileStation.AttributeStationId
+    Public Property AttributesStationId As Integer Implements IViewTileStation.AttributesStationId
         Get
             Return _AttributesStationId
         End Get

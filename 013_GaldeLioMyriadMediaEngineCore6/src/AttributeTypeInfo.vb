@@ -125,6 +125,7 @@ Public Class AttributeTypeInfo
         <ComponentModel.Description("Type")> ArtistType = Type
         Unknown = Undefined
         <ComponentModel.Description("Region")> Regions = Region
+        <ComponentModel.Description("NewsCategory")> News = NewsCategory
 
         ' Types that only imports and the item's own records use.
         MusicTemplate = 100
@@ -149,6 +150,31 @@ Public Class AttributeTypeInfo
         versionInfo = 118
         UserDefined = 119
         util = 120
+        ItemType = Type
+        MusicStyle = Type
+        ' Names the database screens use: the positional attributes as the log's Information
+        ' slots name them, the import sheets' codes, and the characteristics.
+        <ComponentModel.Description("Type")> Group = Type
+        <ComponentModel.Description("Gender")> SubCategory = Gender
+        <ComponentModel.Description("Era")> SubGroup = Era
+        <ComponentModel.Description("Category")> AudioItems = Category
+        <ComponentModel.Description("Type")> SCHT = Type
+        <ComponentModel.Description("Gender")> SCHG = Gender
+        <ComponentModel.Description("Era")> SCHE = Era
+        <ComponentModel.Description("Tag")> Characteristic = Tag
+        <ComponentModel.Description("Energy")> SCHC5 = Energy
+        <ComponentModel.Description("Tempo")> SCHTE = Tempo
+        <ComponentModel.Description("Texture")> SCHTX = Texture
+        <ComponentModel.Description("Mood")> SCHMO = Mood
+        <ComponentModel.Description("Burnout")> SCHBU = Burnout
+        <ComponentModel.Description("Energy")> EnergyAttribute = Energy
+        <ComponentModel.Description("Tempo")> TempoAttribute = Tempo
+        <ComponentModel.Description("Texture")> TextureAttribute = Texture
+        <ComponentModel.Description("Mood")> MoodAttribute = Mood
+        None = Undefined
+        UnCategorised = Undefined
+        Unformatted = Undefined
+        Bookends = 121
     End Enum
 
     Public Property AttributeType As AttributesTypeEnum

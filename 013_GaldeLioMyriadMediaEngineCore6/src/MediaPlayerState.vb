@@ -727,6 +727,9 @@ Public Class MediaPlayerState
 			''' <summary>No particular source.</summary>
 			None = 2
 			Unknown = None
+			Automation = System
+			ByUser = User
+			Detect = System
 		End Enum
 
 		''' <summary>
@@ -771,6 +774,26 @@ Public Class MediaPlayerState
 			' Ducking not preview or cue
 			DuckingChanged = 32769
 			MutingChanged = 32785
+			Close = Closed
+			CueItem = Cued
+			PlayItem = Playing
+
+			' Names the player views use for the actions above, and the actions they add.
+			Play = Playing
+			Pause = Paused
+			MediaLoaded = Cued
+			PositionReport = PositionNotification
+			AudioOutputMuteToggle = MutingChanged
+			ChangeActiveMedia = PlayingListItemChange
+			ConnectionLost = ConnectionStateDisconnected
+			ConnectionRetrying = ConnectionStateConnectRetryWait
+			Reconnecting = ConnectionStateConnecting
+			None = 40960
+			Create = 40961
+			StatusReport = 40962
+			DeviceDisconnected = 40963
+			MediaItemPreviewLoadComplete = 40964
+			StartPreviewLoop = 40965
 		End Enum
 
 	End Class
@@ -845,6 +868,11 @@ Public Class MediaPlayerState
 		PreExtroFirst = PreExtroFirstStage
 		<Description("Near extro")>
 		PreExtroSecond = PreExtroSecondStage
+		<Description("During intro")>
+		Intro = DuringIntro
+		<Description("Approaching extro")>
+		PreSegue = PreExtroFirstStage
+		Segue = Extro
 	End Enum
 
 	Public Enum StatusEnum
@@ -854,6 +882,15 @@ Public Class MediaPlayerState
 		Paused = 48
 		Playing = 4096
 		Locked = 255
+		' Names the player views use for the states above.
+		MediaUnknown = Closed
+		MediaLoading = Open
+		MediaPaused = Paused
+		MediaPlaying = Playing
+		MediaLockedAction = Locked
+		LoadedAndPaused = Paused
+		Any = 4097
+		Unloading = 4098
 	End Enum
 
 	Public Enum VolumeChangeReasonEnum
@@ -876,6 +913,7 @@ Public Class MediaPlayerState
 		' Members the callers use, numbered on from the ones above.
 		PlayEntireItem
 		Null
+		[Default] = PlayAll
 	End Enum
 
 End Class

@@ -1060,12 +1060,22 @@ Public Class MediaRecorderAudio
             Abandoned = 8193
             RequestRecord = 12288
             CurrentSectionChanged = 16385
+            ' Names the recorder views use for the actions above, and the actions they add.
+            RecordingStarted = Recording
+            Resumed = Resuming
+            ClosedAndSaved = Saved
+            ClosedAndAbandoned = Abandoned
+            Created = 20481
+            SourceUpdated = 20482
+            RecordingStatusChange = 20483
         End Enum
 
         Public Enum ActionSourceEnum As Integer
             System = 0
             User = 1
             SegueEditor = 2
+            Recorder = System
+            MediaRecorderViewModel = User
         End Enum
     End Class
 
@@ -1089,6 +1099,12 @@ Public Class MediaRecorderAudio
         PreExtroSecondStage = 5
         <Description("After extro")>
         PostExtro = 6
+        ' Names the recorder views use: a recording starts, runs its intro, then its outro and
+        ' fade.
+        Start = PreIntro
+        Intro = DuringIntro
+        Outro = PostExtro
+        FadeDown = 7
     End Enum
 
     ''' <summary>
@@ -1101,6 +1117,9 @@ Public Class MediaRecorderAudio
         WaitingForLevel = 256
         Recording = 4096
         Locked = 255
+        ' Passing states the recorder views show while a pause or resume takes effect.
+        Pausing = 4098
+        Resuming = 4097
     End Enum
 
 #End Region

@@ -70,6 +70,14 @@ Public Class NoteType
         MedleyNoteType = 1021
         MessageNoteType = 1022
         PortionNumber = 1023
+        ''' <summary>The text of the news story the item belongs to.</summary>
+        News = 1024
+        <Description("News")> Story = News
+        ' Names the log and notes editors use.
+        <Description("Presenter")> Notes = Presenter
+        <Description("Presenter")> PresenterNotes = Presenter
+        <Description("Presenter")> NotesPresenterNotes = Presenter
+        <Description("Live read")> LiveRead = 1025
     End Enum
     Private _NoteType As NotesTypeEnum
     Public Property NotesType() As NotesTypeEnum

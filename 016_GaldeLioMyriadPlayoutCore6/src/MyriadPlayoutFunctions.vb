@@ -273,6 +273,8 @@ End Class
 ''' </summary>
 Public Class QaeLogItemViewModel : Inherits LogItemViewModel : Implements IDisposable
 
+    Private _QaeItem As QaeBaseItem
+
     Public Property QaeItem As QaeBaseItem
         Get
             Return Me._QaeItem

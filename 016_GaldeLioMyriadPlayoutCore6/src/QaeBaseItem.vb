@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadMediaEngineCore6
 
@@ -425,6 +426,22 @@ Partial Public MustInherit Class QaeBaseItem
     Protected Sub CueNextItemNeeded(reason As CueNextItemNeededReasonEnum, currentItemMayBeShort As Boolean)
         If IsNextItemCued Then Return
         RaiseStateChange(New StateChangeEventArgs(StateChangeEventArgs.ChangeTypeEnum.CueNext) With {.CurrentItemMayBeShort = currentItemMayBeShort})
+    End Sub
+
+    ''' <summary>
+    ''' The next item went away: its slot is pre-cued again with whatever now follows.
+    ''' </summary>
+    Public Sub RePreCueNextItem()
+        IsNextItemPreCued = False
+        PreCueNextItemNeeded(CueNextItemNeededReasonEnum.ItemStartedDoCue)
+    End Sub
+
+    ''' <summary>
+    ''' The next item went away: its slot is cued again with whatever now follows.
+    ''' </summary>
+    Public Sub ReCueNextItem()
+        IsNextItemCued = False
+        CueNextItemNeeded(CueNextItemNeededReasonEnum.ItemStartedDoCue, False)
     End Sub
 
     Protected Sub StartNextItemNeeded(reason As StartNextItemNeededReasonEnum)

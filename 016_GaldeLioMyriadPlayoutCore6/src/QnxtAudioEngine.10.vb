@@ -685,7 +685,7 @@ Partial Public Class QnxtAudioEngine
                             Next
 
                             If addedLogItems.Count > 0 Then
-                                Dim notificationParams = Manager.GetNotificationParams(NotificationTypeEnum.AutoFillLogSucceeded, {If(fillerStationInfo IsNot Nothing, fillerStationInfo.StationName, StationId), LogItemSequence.GetUtcDateTimeFromSequenceBase(mainItemSeq.SequenceBase).ToLocalTime.ToString, addedLogItems.Count})
+                                Dim notificationParams = Manager.GetNotificationParams(NotificationTypeEnum.AutoFillLogSucceeded, {If(fillerStationInfo IsNot Nothing, fillerStationInfo.StationName, CStr(StationId)), LogItemSequence.GetUtcDateTimeFromSequenceBase(mainItemSeq.SequenceBase).ToLocalTime.ToString, CStr(addedLogItems.Count)})
                                 myrLoc.NotificationManager.TriggerNotificationAsync(NotificationTypeEnum.AutoFillLogSucceeded, If(fillerStationInfo IsNot Nothing, fillerStationInfo.FamilySettingsStationId, StationId), notificationParams)
                             End If
 
@@ -1027,7 +1027,7 @@ Partial Public Class QnxtAudioEngine
                                                 droppedItem.SaveStatus = LogItemTiming.SaveStatusEnum.PendingSave
                                                 changesWereMade = True
                                                 Dim droppedLength As TimeSpan = TimeSpan.FromSeconds(impactLength)
-                                                logText = $"Dropped {droppedItem.ToString} - Pass " & dropPass & " - " & ModGeneral.TrimmedTime(droppedLength, TrimTimeParts.HoursMinsSecsHundredths)
+                                                logText = $"Dropped {droppedItem.ToString} - Pass " & dropPass & " - " & ModGeneral.TrimmedTime(droppedLength, Common6.TrimTimeParts.HoursMinsSecsHundredths)
                                                 Append(logText)
                                                 excessTime -= droppedLength
                                                 timeRemainInLog -= droppedLength
@@ -1045,7 +1045,7 @@ Partial Public Class QnxtAudioEngine
                                                     preRollItem.ItemStatus = preRollItem.ItemStatus Or LogItemStatusEnum.Dropped
                                                     preRollItem.SaveStatus = LogItemTiming.SaveStatusEnum.PendingSave
                                                     changesWereMade = True
-                                                    logText = $"Also Dropped pre-roll link item {preRollItem.ToString} - Pass " & dropPass & " which accounted for " & ModGeneral.TrimmedTime(TimeSpan.FromSeconds(droppableRun.LinkPreRollLength), TrimTimeParts.HoursMinsSecsHundredths)
+                                                    logText = $"Also Dropped pre-roll link item {preRollItem.ToString} - Pass " & dropPass & " which accounted for " & ModGeneral.TrimmedTime(TimeSpan.FromSeconds(droppableRun.LinkPreRollLength), Common6.TrimTimeParts.HoursMinsSecsHundredths)
                                                     Append(logText)
                                                     preRollItem = Nothing
                                                 End If

@@ -119,7 +119,7 @@ Partial Public Class QnxtAudioEngine
 					 MyriadDatabaseCore6.ILog.ItemChangeTypeEnum.LockDuration
 					' These should NOT fall into that category, as we need to process those still
 				Case Else
-					RefreshActiveItemsDelayAsync(True)
+					RequestUpdateActiveItems(True)
 			End Select
 		End If
 
@@ -280,8 +280,8 @@ Partial Public Class QnxtAudioEngine
 					qi.ActualLength = qsb.EffectiveLength
 					' Durations are stored as seconds, so a 90-second shortest length is stored as
 					' 90.
-					qi.Information(LogItem.InformationTypeEnum.SplitMinDuration) = qsb.ShortestLength.TotalSeconds
-					qi.Information(LogItem.InformationTypeEnum.SplitMaxDuration) = qsb.LongestLength.TotalSeconds
+					qi.Information(LogItemInformationEnum.SplitMinDuration) = qsb.ShortestLength.TotalSeconds
+					qi.Information(LogItemInformationEnum.SplitMaxDuration) = qsb.LongestLength.TotalSeconds
 					' Unlike the split group case, the whole status is replaced, and only the
 					' first matching Split item is changed, including the main item.
 					qi.ItemStatus = If(qsb.EffectiveLength.TotalSeconds > 0, LogItemStatusEnum.Good, LogItemStatusEnum.Bad)
@@ -304,8 +304,8 @@ Partial Public Class QnxtAudioEngine
 					qi = qaeBase.LogItem
 					qi.ItemTitle = qgx.GroupTitle
 					qi.ActualLength = qgx.EffectiveLength
-					qi.Information(LogItem.InformationTypeEnum.SplitMinDuration) = qgx.ShortestLength.TotalSeconds
-					qi.Information(LogItem.InformationTypeEnum.SplitMaxDuration) = qgx.LongestLength.TotalSeconds
+					qi.Information(LogItemInformationEnum.SplitMinDuration) = qgx.ShortestLength.TotalSeconds
+					qi.Information(LogItemInformationEnum.SplitMaxDuration) = qgx.LongestLength.TotalSeconds
 					' The status is changed as flags, so other bits survive. Not binds before And,
 					' and And before Or, so a positive length clears Bad and sets Good. For
 					' example, Bad plus another flag becomes Good plus that flag.

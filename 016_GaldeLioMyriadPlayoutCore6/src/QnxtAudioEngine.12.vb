@@ -190,7 +190,7 @@ Partial Public Class QnxtAudioEngine
 
 				' Only an OutputEnded event that matches a HardwareImmediately end trigger on the
 				' item at position 0 starts the next item.
-				If qaeItem.LogItem.EndTriggers.Any(Function(i) e = HardCoreClient6.HardwareEvent.OutputEnded AndAlso i.TriggerSource = LogItem.EndTrigger.TriggerSources.HardwareImmediately AndAlso i.HardwareLineID = index) Then
+				If qaeItem.LogItem.EndTriggers.Any(Function(i) i.TriggerType = LogItem.EndTrigger.TriggerTypeEnum.Hardware AndAlso e.NewState = i.HWLineState AndAlso i.HWLineNumber = index) Then
 					Try
 						Await GoPressedAsync(QaeGoReasonEnum.HardwareEndTrigger)
 					Catch

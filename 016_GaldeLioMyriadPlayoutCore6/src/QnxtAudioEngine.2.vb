@@ -118,18 +118,18 @@ Partial Public Class QnxtAudioEngine
     Private Sub AddItemToActiveItems(item As QaeBaseItem)
         Const _METHOD As String = "QnxtAudioEngine.AddItemToActiveItems"
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
 
         If item Is Nothing Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="no item supplied"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="no item supplied"))
             Return
         End If
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
 
         ' Duplicates are ignored, so each item appears in the list at most once.
         If _ActiveItems.Contains(item) Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Already in active items list"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Already in active items list"))
             Return
         End If
 
@@ -139,17 +139,17 @@ Partial Public Class QnxtAudioEngine
 
         End Try
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
     End Sub
 
     Private Sub ReplaceActiveItem(index As Integer, newItem As QaeBaseItem)
         Const _METHOD As String = "QnxtAudioEngine.ReplaceActiveItem"
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True, message:=$"index: {index}"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True, message:=$"index: {index}"))
 
         ' Valid indexes run from 0 to ItemsCount - 1. Anything else is logged and ignored.
         If index < 0 Or index >= _ActiveItems.ItemsCount Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="invalid index number"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="invalid index number"))
             Return
         End If
 
@@ -159,21 +159,21 @@ Partial Public Class QnxtAudioEngine
 
         End Try
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
 
     End Sub
 
     Public Sub RemoveItemFromActiveItems(item As QaeBaseItem)
         Const _METHOD As String = "QnxtAudioEngine.RemoveItemFromActiveItems"
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
 
         If item Is Nothing Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="No item supplied"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="No item supplied"))
             Return
         End If
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
 
         ' An item that is not active may still be linked as the SecondaryQaeItem of an active
         ' item. Clearing that link stops active items from referring to it.
@@ -183,7 +183,7 @@ Partial Public Class QnxtAudioEngine
                     an_item.SecondaryQaeItem = Nothing
                 End If
             Next
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Item is not in active items list"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Item is not in active items list"))
             Return
         End If
 
@@ -193,7 +193,7 @@ Partial Public Class QnxtAudioEngine
 
         End Try
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
 
     End Sub
 
@@ -227,24 +227,24 @@ Partial Public Class QnxtAudioEngine
     Private Sub AddItemToCompletedItems(item As QaeBaseItem)
         Const _METHOD As String = "QnxtAudioEngine.AddItemToCompletedItems"
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
 
         If item Is Nothing Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="no item supplied"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="no item supplied"))
             Return
         End If
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
 
         'dummy items do not need to be moved on
         If TypeOf item Is QaeWaitingForGoItem Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Dummy item, so no work to do"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Dummy item, so no work to do"))
             Return
         End If
 
         ' Each item is held at most once in the completing list.
         If _CompletingItems.Contains(item) Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Already in completing items list"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Already in completing items list"))
             Return
         End If
 
@@ -254,23 +254,23 @@ Partial Public Class QnxtAudioEngine
 
         End Try
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
     End Sub
 
     Private Sub RemoveItemFromCompletedItems(item As QaeBaseItem)
         Const _METHOD As String = "QnxtAudioEngine.RemoveItemFromCompletedItems"
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodEntry:=True))
 
         If item Is Nothing Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="No item supplied"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="No item supplied"))
             Return
         End If
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodDetails:=True, message:=$"Item: {item.ToString()}"))
 
         If Not _CompletingItems.Contains(item) Then
-            BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Item is not in completing items list"))
+            QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Item is not in completing items list"))
             Return
         End If
 
@@ -280,7 +280,7 @@ Partial Public Class QnxtAudioEngine
 
         End Try
 
-        BRDebug(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Engine, _METHOD, methodExit:=True, message:="Success"))
 
     End Sub
 
@@ -347,7 +347,7 @@ Partial Public Class QnxtAudioEngine
     Public Sub ChangeToStandbyMode(ByVal reason As IQae.ChangeModeReasonEnum, clearNonRunningItems As Boolean) Implements IQae.ChangeToStandbyMode
         Const _METHOD As String = "QnxtAudioEngine.ChangeToStandbyMode"
 
-        BRDebug(New DebugMessage(DebugMode.Summary, _METHOD, methodEntry:=True, message:=$"reason: {reason.ToString()}"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Summary, _METHOD, methodEntry:=True, message:=$"reason: {reason.ToString()}"))
 
         ' This stays True for the whole mode change and is reset just before the method exits.
         _IsChangingMode = True
@@ -379,14 +379,14 @@ Partial Public Class QnxtAudioEngine
             ' The restore runs only when such an item gave a positive SequenceBase.
             If fromItemSequence.SequenceBase > 0 Then
                 Dim _reason As String = "Removing AutoFade and Restoring from " & fromItemSequence.ToString
-                BRDebug(New DebugMessage(DebugMode.Summary, _METHOD, methodDetails:=True, message:=_reason))
+                QaeDebug.Write(New DebugMessage(DebugMode.Summary, _METHOD, methodDetails:=True, message:=_reason))
                 RemoveAutoFadeAndRestoreDroppedAsync(fromItemSequence, FullLog.StationSettings.AutoTrim.DeleteAutoFilledItemsFromLiveHours, True)
             End If
 
             ClearFallbackListOnEngineAsync()
         End If
 
-        BRDebug(New DebugMessage(DebugMode.Summary, _METHOD, methodDetails:=True, message:="Clear QAE Lists"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Summary, _METHOD, methodDetails:=True, message:="Clear QAE Lists"))
 
         ' This must come after the restore above, because the restore start point is read from
         ' the active items.
@@ -397,7 +397,7 @@ Partial Public Class QnxtAudioEngine
         ProcessMarkDoneQueueAsync()
 
 
-        BRDebug(New DebugMessage(DebugMode.Summary, _METHOD, methodDetails:=True, message:="Raising ModeChangedEvent"))
+        QaeDebug.Write(New DebugMessage(DebugMode.Summary, _METHOD, methodDetails:=True, message:="Raising ModeChangedEvent"))
         ' The event is raised after the lists are cleared, so listeners see standby with the
         ' lists already emptied.
         RaiseEvent ModeChangedEvent(Me, New ModeChangedEventArgs(QaeModeEnum.Standby, reason))
@@ -410,7 +410,7 @@ Partial Public Class QnxtAudioEngine
         DispatchService.Invoke(Sub() Me.RecalculateTimingCommand.RaiseCanExecuteChanged())
         _IsChangingMode = False
         Console.WriteLine(String.Format(My.Resources.PlayoutStringResources.QaeModeChangedTo0Text, QaeModeEnum.Standby))
-        BRDebug(New DebugMessage(DebugMode.Summary, _METHOD, methodExit:=True))
+        QaeDebug.Write(New DebugMessage(DebugMode.Summary, _METHOD, methodExit:=True))
     End Sub
 
 End Class

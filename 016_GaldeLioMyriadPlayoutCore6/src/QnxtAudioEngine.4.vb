@@ -157,7 +157,7 @@ Partial Public Class QnxtAudioEngine
         ' 11:00 UTC.
         Dim sendFromSequence As DateTime = firstItem.LogItem.SequenceBaseDateTimeUtc.AddHours(1)
         Dim includeFirstItem As Boolean = True
-        Dim sendFromItem As ItemKey = firstItem.LogItem.ItemSequence
+        Dim sendFromItem As LogItemSequence = firstItem.LogItem.ItemSequence
 
         ' A first item with a reference of 0 is left out of the list, which then needs at
         ' least a second item.
@@ -178,6 +178,21 @@ Partial Public Class QnxtAudioEngine
         End If
 
         Dim result = Await Task.Run(Async Function() As Task(Of Boolean)
+                                        ' The items the engine holds, then the log from the next hour on: what the
+                                        ' remote engine plays by itself should it lose this engine.
+                                        Dim fallbackList As New MediaList
+                                        For Each qaeItem In _ActiveItems.Items.Skip(If(includeFirstItem, 0, 1))
+                                            If qaeItem.LogItem?.MediaItem IsNot Nothing Then fallbackList.AddItem(qaeItem.LogItem.MediaItem)
+                                        Next
+                                        Dim readResult = Await Log.ReadItemsAsync(MyriadLog.GetSequenceWithHourStartIndex(sendFromSequence),
+                                                                                  MyriadLog.GetSequenceWithLastIndex(sendFromSequence),
+                                                                                  LogItemAdditionalInfoEnum.MediaItem, "")
+                                        If readResult?.Result?.LogItems IsNot Nothing Then
+                                            For Each logItem In readResult.Result.LogItems
+                                                If logItem.MediaItem IsNot Nothing Then fallbackList.AddItem(logItem.MediaItem)
+                                            Next
+                                        End If
+                                        Return Await _MediaEngine.RemoteMediaEngineClient.SetFallbackMediaListAsync(fallbackList)
                                     End Function)
 
         _SendingFallbackListToEngine = False
@@ -231,6 +246,9 @@ Partial Public Class QnxtAudioEngine
         ' A missing mode is treated as None.
         If Not newMode.HasValue Then newMode = QaeModeEnum.None
         Await Task.Run(Async Function() As Task(Of Boolean)
+                           Return Await ChangeModeAsync(New IQae.ChangeModeParams With {.NewMode = newMode.Value,
+                                                                                       .StartSequence = If(_QaeState IsNot Nothing, _QaeState.MainItemSequence, Nothing),
+                                                                                       .Reason = IQae.ChangeModeReasonEnum.Command})
                        End Function)
         ___BRDebug.ExitMethod2(DebugMode.QAE, "")
     End Sub

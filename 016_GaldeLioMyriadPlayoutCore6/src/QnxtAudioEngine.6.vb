@@ -182,7 +182,7 @@ Partial Public Class QnxtAudioEngine
 				Else
 					' Start after specific player completes
 					Dim searchPlayer = (From p In loadedPlayers
-										Where p.Index = startAfterPlayer).FirstOrDefault
+										Where p.PositionIndex = startAfterPlayer).FirstOrDefault
 					If searchPlayer?.State?.MediaItem Is Nothing Then
 					Else
 						Dim alternatePreviousLogItem As New LogItem(0)

@@ -87,7 +87,7 @@ Partial Public Class QnxtAudioEngine
 
             Dim itemTypes() As Long = {32, 6, 0, 31, 25, 24} 'last two are weather
 
-            filter = $"([ItemStatus]={CInt(LogItem.ItemStatusEnum.Current)} AND [ItemType] NOT IN ({String.Join(",", itemTypes)}))"
+            filter = $"([ItemStatus]={CInt(LogItemStatusEnum.Current)} AND [ItemType] NOT IN ({String.Join(",", itemTypes)}))"
 
             ' Cartwall items pass whatever their status or type. All other items must be Current
             ' and outside the excluded types.
@@ -160,7 +160,7 @@ Partial Public Class QnxtAudioEngine
 
                             ' Non-dated means none of the DefaultCollisionFlags bits are set. This
                             ' only counts when advert scheduling or import is enabled.
-                            Dim isNonDatedAdvert As Boolean = (sectionItem.ItemFlags And LogItem.LogItemFlagsEnum.DefaultCollisionFlags) = 0 AndAlso _Log.StationSettings.IsAdvertScheduleOrImportEnabled()
+                            Dim isNonDatedAdvert As Boolean = (sectionItem.ItemFlags And LogItemFlagsEnum.DefaultCollisionFlags) = 0 AndAlso _Log.StationSettings.IsAdvertScheduleOrImportEnabled()
 
                             If itemIsInTheNextHourAtLeast OrElse isNonDatedAdvert Then
                                 ' the section ends in this hour or the next one, but not far enough in the future

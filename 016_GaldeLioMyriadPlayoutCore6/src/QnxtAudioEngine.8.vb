@@ -206,7 +206,7 @@ Partial Public Class QnxtAudioEngine
                     ' The media must have a length and a known content status, or the item is
                     ' skipped.
                     If tmpLi.MediaId <> 0 AndAlso tmpLi.MediaItem IsNot Nothing Then
-                        If tmpLi.MediaItem.HasLength = True And tmpLi.MediaItem.ContentExists <> MediaItem.ContentExistsStatus.NotKnown Then
+                        If tmpLi.MediaItem.HasLength = True And tmpLi.MediaItem.ContentExists <> ContentExistsEnum.Unknown Then
                         Else
                             doSomething = False
                         End If
@@ -219,7 +219,7 @@ Partial Public Class QnxtAudioEngine
                     If MediaEngCoreShared.IsMyriadTypeMediaItem(currentLogItem.ItemType, False) AndAlso
                     Not (tmpLi.MediaId = 0 And tmpLi.ItemReference > "") Then
                         If tmpLi.MediaId <> 0 AndAlso tmpLi.MediaItem IsNot Nothing Then
-                            If tmpLi.MediaItem.HasLength = True And tmpLi.MediaItem.ContentExists <> MediaItem.ContentExistsStatus.NotKnown Then
+                            If tmpLi.MediaItem.HasLength = True And tmpLi.MediaItem.ContentExists <> ContentExistsEnum.Unknown Then
                             Else
                                 doSomething = False
                             End If

@@ -153,13 +153,18 @@ Partial Public Class QnxtAudioEngine
         RaiseEvent ActiveItemLogItemUpdatedEvent(sender, e)
     End Sub
 
-    Private Async Function UpdateQaeItemPlayingStateAsync(item As QaeBaseItem, state As LogItemPlayingStateEnum, updateNowPlaying As Boolean) As Task
-        If item?.LogItem Is Nothing Then Return
+    ''' <summary>
+    ''' False when the item has none, or the log refused the new state.
+    ''' </summary>
+    Private Async Function UpdateQaeItemPlayingStateAsync(item As QaeBaseItem, state As LogItemPlayingStateEnum, updateNowPlaying As Boolean) As Task(Of Boolean)
+        If item?.LogItem Is Nothing Then Return False
         item.LogItem.PlayingState = state
+        Dim written As Boolean = True
         If FullLog IsNot Nothing AndAlso item.LogItem.Reference > 0 AndAlso (_OnAirControl Is Nothing OrElse _OnAirControl.IsController) Then
-            Await FullLog.SetItemPlayingStateAsync(item.LogItem.ItemSequence, state, SharedSettings.LocationId)
+            written = Await FullLog.SetItemPlayingStateAsync(item.LogItem.ItemSequence, state, SharedSettings.LocationId)
         End If
         If updateNowPlaying Then UpdateNowPlayingInformationAsync(True, False, UpdateReasonEnum.UpdatingActiveItemsList)
+        Return written
     End Function
 
 #End Region
@@ -329,7 +334,7 @@ Partial Public Class QnxtAudioEngine
                         Dim item = _ActiveItems.MainItem
                         If item?.LogItem Is Nothing OrElse FullLog Is Nothing Then Return
                         Dim newChainType As LogItemChainTypeEnum = If(item.LogItem.ChainType = LogItemChainTypeEnum.Stop, LogItemChainTypeEnum.Auto, LogItemChainTypeEnum.Stop)
-                        FullLog.ChangeChainType(item.LogItem.ItemSequence, newChainType, SilentMode)
+                        Dim unused = FullLog.SetItemChainTypeAsync(item.LogItem.ItemSequence, newChainType, SilentMode)
                     End Sub)
             End If
             Return _ToggleCurrentItemChainTypeCommand

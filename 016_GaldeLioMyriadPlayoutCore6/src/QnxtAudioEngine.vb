@@ -356,7 +356,7 @@ Partial Public Class QnxtAudioEngine
     End Property
 
     Private _PlayoutSettings As PlayoutSettingsCore
-    Public Property PlayoutSettings As PlayoutSettingsCore Implements IQae.PlayoutSettings
+    Public Property PlayoutSettings As PlayoutSettingsCore
         Get
             Return _PlayoutSettings
         End Get

@@ -158,7 +158,7 @@ Public Enum MediaContentTypesEnum
     MutePartsVideo = 32877
     Myriad = 32878
     News = 32879
-    None = 32880
+    None = 0 ' no content type: the value of an item whose type is not set
     Normal = 32881
     OtherMedia = 32882
     Playlist = 32883

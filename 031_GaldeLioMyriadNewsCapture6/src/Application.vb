@@ -326,7 +326,7 @@ Partial Public Class Application
     SetMainSplashAction("Loading shared settings...")
     Dim ss = New SharedSettings
 
-    Dim ssReadResult = ss.LoadProfile(profileName, Reporting:=If(CmdLineSilent, LoadProfileReportingLevelFlags.None, LoadProfileReportingLevelFlags.All))
+    Dim ssReadResult = ss.LoadProfile(profileName, False, If(CmdLineSilent, LoadProfileReportingLevelFlags.None, LoadProfileReportingLevelFlags.All))
 
     ' This relies on the order of the enum. A result below or equal to LoadedDefaults, other than
     ' Loaded, opens the settings window. A result above LoadedDefaults is returned unchanged as a
@@ -886,7 +886,7 @@ Partial Public Class Application
 
       Dim machineName = MyriadDatabaseCore6.AzureMethods.AzureStorage.GetEffectiveMachineName()
       Dim defaultLocationName = MyriadDatabaseCore6.AzureMethods.AzureStorage.GetDefaultLocationName("NewsCapture")
-      Dim softwareType = LocationInfo.SoftwareTypeEnum.NewsCapture6
+      Dim softwareType = LocationInfo.SoftwareTypeEnum.NewsCapture
 
       If (String.IsNullOrWhiteSpace(defaultLocationName)) Then
         defaultLocationName = $"{EnumDescription(softwareType)} on {machineName}"
@@ -1099,7 +1099,7 @@ Partial Public Class Application
 
     ' Now connect to services.
 
-    LoggingBasePath = SharedSettings.FileLocations.GetLogPath(MyriadDatabaseCore6.SharedSettings.FileLocationsClass.LogPathTypeEnum.NewsCapture)
+    LoggingBasePath = SharedSettings.FileLocations.GetLogPath(MyriadDatabaseCore6.SharedSettings.FileLocationsClass.LogPathTypeEnum.News6)
 
     NewsDbCoreShared.InitHtmlHelper()
     ' capture engine is dependent on shared settings, news database and shared logger.

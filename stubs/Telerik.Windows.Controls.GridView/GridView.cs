@@ -81,7 +81,7 @@ namespace Telerik.Windows.Controls
 
     public class GridViewDataColumn : GridViewColumn
     {
-        public BindingBase DataMemberBinding { get; set; }
+        public Binding DataMemberBinding { get; set; }
         public Type DataType { get; set; }
 
         protected override FrameworkElement GenerateElement(DataGridCell cell, object dataItem)

@@ -10,6 +10,8 @@ Namespace Media
 Public Enum ShiftTypeEnum
     Kick = 0
     Shuffle = 1
+    Kicks = Kick
+    Shuffles = Shuffle
 End Enum
 
 End Namespace

@@ -24,6 +24,60 @@ Partial Public Class MediaImporter
 
 #Region " Public Methods "
 
+  ''' <summary>
+  ''' Adds what the wizard was given to the items to import: each row of a list file (Excel, CSV,
+  ''' TSV or text), with its media file and id from the columns mapped to them, and any other
+  ''' entry (an audio file, or an "ILM:"/"POOL:" reference) as one item. Result is how many items
+  ''' were added; a cancelled load adds what was read before it stopped.
+  ''' </summary>
+  Public Async Function AddFilesAsync(files As IEnumerable(Of String), silentMode As Boolean, Optional ct As System.Threading.CancellationToken = Nothing) As Task(Of IntegerResult)
+    Dim newItems As New List(Of MediaImportItem)
+    For Each entry In If(files, Enumerable.Empty(Of String))
+      If ct.IsCancellationRequested Then Exit For
+      If String.IsNullOrWhiteSpace(entry) Then Continue For
+      Dim listFile As ListFileBase = Nothing
+      Select Case Path.GetExtension(entry).ToLowerInvariant
+        Case ".xls", ".xlsx"
+          listFile = Await LoadFromXlsAsync(New FileInfo(entry), silentMode)
+        Case ".csv", ".tsv"
+          listFile = Await LoadFromCsvAsync(New FileInfo(entry), silentMode)
+        Case ".txt"
+          listFile = Await LoadFromTxtAsync(New FileInfo(entry), silentMode)
+      End Select
+      If listFile Is Nothing Then
+        newItems.Add(New MediaImportItem With {.MediaFile = entry})
+        Continue For
+      End If
+      Dim cellOf = Function(row As ListFileRow, fieldId As MediaImportSourceSettings.MediaItemFieldId) As String
+                     Dim header = listFile.Headers.FirstOrDefault(Function(h) h.FieldId.HasValue AndAlso h.FieldId.Value = fieldId)
+                     If header Is Nothing Then Return Nothing
+                     Return row.Cells.FirstOrDefault(Function(c) c.ColumnIndex = header.Index)?.Value
+                   End Function
+      For Each row In listFile.Rows
+        If ct.IsCancellationRequested Then Exit For
+        row.ListFile = listFile
+        Dim item As New MediaImportItem With {.ListFileRow = row, .MediaFile = cellOf(row, MediaImportSourceSettings.MediaItemFieldId.FileNameId)}
+        Dim mediaId As Integer
+        If Integer.TryParse(cellOf(row, MediaImportSourceSettings.MediaItemFieldId.MediaIdId), mediaId) Then item.SourceSettings.MediaId = mediaId
+        Dim title = cellOf(row, MediaImportSourceSettings.MediaItemFieldId.TitleId)
+        If title > "" Then item.SourceSettings.ForceItemTitle = title
+        newItems.Add(item)
+      Next
+    Next
+    If newItems.Count > 0 Then
+      AddItems(newItems)
+      NotifyPropertyChanged("ImportItemCount")
+    End If
+    Return New IntegerResult With {.Result = newItems.Count}
+  End Function
+
+  ''' <summary>
+  ''' The wizards' form: silentMode is taken for the summary's messages, which it shows none of.
+  ''' </summary>
+  Public Function CreateSummaryAsync(toSettingsType As CreateSummaryEnum, findAttributes As Boolean, allocateMediaId As Boolean, silentMode As Boolean, maxItems As Integer) As Task
+    Return CreateSummaryAsync(toSettingsType, findAttributes, allocateMediaId, maxItems)
+  End Function
+
 #End Region
 
 #Region " Private Methods "

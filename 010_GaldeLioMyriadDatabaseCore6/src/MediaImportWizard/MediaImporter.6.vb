@@ -207,6 +207,10 @@ Namespace MediaImportWizard
         Public Enum CreateSummaryEnum
             SourceSettings = 0
             DestSettings = 1
+            ' The import wizard allocates ids from the source settings; the update wizard copies
+            ' them into the destination settings first.
+            AllocatingDestinationMediaIds = SourceSettings
+            UpdateMediaInfo = DestSettings
         End Enum
 
     End Class

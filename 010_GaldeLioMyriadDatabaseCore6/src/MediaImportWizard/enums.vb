@@ -32,6 +32,15 @@ Public Enum MediaIdAllocationEnum
     <Description("Use the Cut Id")> UseCutId = 2
     <Description("Automatically assign from the Item Type")> AutoFromItemType = 3
     <Description("Find existing Media item via External Reference")> FindByExternalReference = 4
+
+    ' Names the wizards use for the members above; the saved preference keeps the number.
+    VeryFirstAvailable = AutoFromItemType
+    StartAtVal = StartFromSpecificId
+    ItemTitle = UseFilename
+    ' No allocation chosen yet (the update wizard starts from it).
+    Unknown = -1
+    ContinueFromLastSkippingGapsOfOne = 5
+    ContinueFromLastSkippingGapsOfN = 6
 End Enum
 
 Public Enum ConvertAudioTypeEnum
@@ -53,6 +62,7 @@ Public Enum OverwriteModeEnum
     <Description("Do not overwrite existing items")> None = 0
     <Description("Overwrite if the file is newer")> OverwriteIfNewer = 1
     <Description("Overwrite all existing items")> OverwriteAll = 2
+    Overwrite = OverwriteAll
 End Enum
 
 ''' <summary>

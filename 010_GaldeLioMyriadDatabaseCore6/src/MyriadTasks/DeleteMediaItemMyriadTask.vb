@@ -20,6 +20,9 @@ Namespace MyriadTasks
         Public Enum DeleteTypeEnum
             <Description("Delete a single Media Item")> [Single] = 0
             <Description("Delete all Media Items specified in a list file")> Multiple = 1
+            ' Names the task view uses; the list file's ids must lie in the range.
+            SingleMedia = [Single]
+            Range = Multiple
         End Enum
 
         Private _params As DeleteMediaItemMyriadTaskParams

@@ -30,6 +30,8 @@ Namespace MyriadTasks
         Public Enum ExportModeEnum
             <Description("Export to a Media File")> MediaFile
             <Description("Export to a Transport File")> TransportFile
+            ' The task view's name: media files are exported into a folder.
+            Folder = MediaFile
         End Enum
 
         Public Class ExportMediaItemTaskParams

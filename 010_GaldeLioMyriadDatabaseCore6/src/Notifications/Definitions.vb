@@ -84,6 +84,8 @@ Namespace Notifications
         ' News Update events
         NewsItemPublished = Constants.NEWS_NOTIFICATIONTYPE_BASE                   ' An album was published for a date containing news
         NewsArchiveFailed = Constants.NEWS_NOTIFICATIONTYPE_BASE + 2              ' An album was closed but the archiving failed
+        <System.ComponentModel.Description("A story marked with the 'Important' priority is captured")> Ntf400101ImportantStory = Constants.NEWS_NOTIFICATIONTYPE_BASE + 101
+        <System.ComponentModel.Description("A story marked with the 'Flash' priority is captured")> Ntf400102FlashStory = Constants.NEWS_NOTIFICATIONTYPE_BASE + 102
 
         ' Myriad tasks
         MyriadTaskFailed = Constants.MYRIADTASK_NOTIFICATIONTYPE_BASE               ' Dedicated to any MyriadTasks that have string notification type	
@@ -103,6 +105,9 @@ Namespace Notifications
         <System.ComponentModel.Description("Myriad Schedule: Myriad removed old hours to be replaced")> ScheduleOverwritingHours = 109145
         <System.ComponentModel.Description("Myriad Schedule: User removed scheduled hours")> ScheduleUserRemovedHours = 109149
         <System.ComponentModel.Description("Myriad Schedule: User scheduled Adverts")> ScheduleUserScheduledAdverts = 109151
+        <System.ComponentModel.Description("Myriad Playout: Log auto-filled")> AutoFillLogSucceeded = 105101
+        <System.ComponentModel.Description("Myriad Playout: Active items list reducing")> ActiveItemsListReducing = 105111
+        <System.ComponentModel.Description("Myriad Playout: Sending log update failed")> SendLogUpdateFailed = 105121
 
     End Enum
 

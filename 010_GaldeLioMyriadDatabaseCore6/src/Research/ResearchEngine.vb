@@ -429,7 +429,7 @@ Namespace Research
       ''' Marks votes Disabled when settings turn them off or there is no station information.
       ''' Otherwise it ends at Results, with per-period errors held in ErrorText.
       ''' </summary>
-      Public Async Function ReadVoteDataAsync(research As MediaItemResearch, params As ResearchItemParams, ct As CancellationToken) As Task
+      Public Async Function ReadVoteDataAsync(research As MediaItemResearch, params As ResearchItemParams, Optional ct As CancellationToken = Nothing) As Task
          If ct.IsCancellationRequested Then Exit Function
 
 
@@ -562,7 +562,7 @@ Namespace Research
       ''' Ends at Disabled without a view model, NoResults without a valid item or history, and
       ''' Results after counting.
       ''' </summary>
-      Public Async Function ReadTotalPlaysDataAsync(research As MediaItemResearch, params As ResearchItemParams, ct As CancellationToken) As Task
+      Public Async Function ReadTotalPlaysDataAsync(research As MediaItemResearch, params As ResearchItemParams, Optional ct As CancellationToken = Nothing) As Task
          If research Is Nothing OrElse research.MediaItemViewModel Is Nothing Then
             If research IsNot Nothing Then research.NumberPlaysInfoLevel = ResearchInformationLevelEnum.Disabled
             Exit Function

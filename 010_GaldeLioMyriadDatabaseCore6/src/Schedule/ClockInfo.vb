@@ -209,6 +209,7 @@ Public Class ClockInfo
         LogImportClock
         ' A simple clock is the template that ConvertToAdvancedClock turns into an advanced one.
         TemplateClock = SimpleClock
+        AutoGen = 3
     End Enum
 
     Dim _ClockType As ClockTypeEnum

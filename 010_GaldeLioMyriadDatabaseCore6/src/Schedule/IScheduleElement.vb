@@ -8,6 +8,7 @@ Namespace Schedule
             Clock
             ClockAssignmentSet
             StationRules
+            ClockAssignments = ClockAssignmentSet
         End Enum
 
         ReadOnly Property ElementReference As Integer

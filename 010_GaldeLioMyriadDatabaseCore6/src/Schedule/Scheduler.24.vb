@@ -67,6 +67,9 @@ Partial Public Class Scheduler
         ItemAlbumNearestPlayHistory = 356
         ItemAlbumHourProtection = 371
         ItemAlbumNearestPlayHourProtection = 376
+        Play = 377
+        PlaysByArtists = 378
+        PlaysYesterdayTomorrow = 379
     End Enum
 
 End Class

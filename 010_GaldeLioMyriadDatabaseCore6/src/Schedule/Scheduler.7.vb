@@ -104,6 +104,7 @@ Namespace Schedule
                 Log
                 MediaList
                 InstantTrack
+                HourConstruction
             End Enum
 
             Public ExpectedUse As ExpectedUseEnum = ExpectedUseEnum.Log

@@ -32,6 +32,7 @@ Namespace Schedule
             None
             WriteInfoOnly = &H1 << 1
             InhibitAutoUpdateLastModified = &H1 << 3
+            Guids = &H1 << 4
         End Enum
 
         Public Enum ScheduleElementTypeEnum

@@ -91,7 +91,7 @@ Namespace Reports
         Private Sub PlayLogsReportWindow_Initialized(sender As Object, e As EventArgs) Handles MyBase.Initialized
             ' Setting Language from the thread culture makes WPF bindings format dates and numbers
             ' in the user's culture rather than the default en-US.
-            MyBase.Language = XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+            MyBase.Language = XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
         End Sub
 
 

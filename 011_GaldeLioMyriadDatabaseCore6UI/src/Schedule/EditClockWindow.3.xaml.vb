@@ -381,11 +381,11 @@ Namespace Schedule
 
 #Region "Rules Tab"
 
-		Public Property AllStationRules As List(Of Rules.StationRulesInformation)
+		Public Property AllStationRules As List(Of StationRulesInformation)
 			Get
 				Return _AllStationRules
 			End Get
-			Set(value As List(Of Rules.StationRulesInformation))
+			Set(value As List(Of StationRulesInformation))
 				If _AllStationRules Is Nothing OrElse (Not _AllStationRules.Equals(value)) Then
 					_AllStationRules = value
 					NotifyPropertyChanged(NameOf(AllStationRules))
@@ -438,11 +438,11 @@ Namespace Schedule
 		End Property
 
 
-		Public Property SelectedStationRules As Rules.StationRules
+		Public Property SelectedStationRules As StationRules
 			Get
 				Return _SelectedStationRules
 			End Get
-			Set(value As Rules.StationRules)
+			Set(value As StationRules)
 				' A null field is always replaced, even by Nothing. The command refresh lets the
 				' edit button re-check RulesReference > 0 for the new selection.
 				If _SelectedStationRules Is Nothing OrElse (Not _SelectedStationRules.Equals(value)) Then

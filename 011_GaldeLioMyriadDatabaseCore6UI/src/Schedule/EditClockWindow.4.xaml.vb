@@ -77,7 +77,7 @@ Partial Public Class EditClockWindow
             End If
         End Sub
 
-        Public Property RuleSet As Rules.RuleSet
+        Public Property RuleSet As MyriadDatabaseCore6.Schedule.Rules.RuleSet
 
         Friend Sub UpdateChartDataPoint()
             With ChartDataPoint

@@ -147,7 +147,7 @@ Namespace Scheduling
             If range Is Nothing Then Return
             ' Week start comes from the current culture, so This Week and Next Week start on
             ' Monday or Sunday depending on the user's locale.
-            Dim first_day_of_week As DayOfWeek = Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.FirstDayOfWeek
+            Dim first_day_of_week As DayOfWeek = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.FirstDayOfWeek
             Dim first_day_of_this_week As DateTime
             With DateTime.Today
                 ' DayOfWeek.Sunday is 0. For a Monday-start week, today minus first-day would be

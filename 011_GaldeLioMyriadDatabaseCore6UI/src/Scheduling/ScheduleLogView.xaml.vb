@@ -71,7 +71,7 @@ Partial Public Class ScheduleLogView
 #End Region
 
 #Region "properties"
-    Public Property MyriadDatabase As MyriadDatabase
+    Public Property MyriadDatabase As MyriadDatabase Implements IViewTileDatabase.MyriadDatabase
         Get
             Return _MyriadDatabase
         End Get
@@ -170,7 +170,7 @@ Partial Public Class ScheduleLogView
     Private _StationInfoViewModel As StationInfoViewModel
 
 
-    Public Property CurrentUser As MyriadUser
+    Public Property CurrentUser As MyriadUser Implements IViewTile.CurrentUser
         Get
             Return _CurrentUser
         End Get
@@ -183,7 +183,7 @@ Partial Public Class ScheduleLogView
     End Property
     Private _CurrentUser As MyriadUser
 
-    Public Property AppCallback As IAppCallback
+    Public Property AppCallback As IAppCallback Implements IViewTileDatabase.AppCallback
         Get
             Return _AppCallback
         End Get

@@ -256,7 +256,7 @@ Namespace Replication
         ''' Returns an IntegerResult; WriteClockAsync and WriteClockAssignmentSetAsync follow the
         ''' same pattern with Storage.WriteFlags.
         ''' </summary>
-        Function WriteStationRulesAsync(rules As StationRules, flags As Storage.WriteFlags) _
+        Function WriteStationRulesAsync(rules As StationRules, flags As Schedule.Storage.WriteFlags) _
         As Task(Of IntegerResult)
 
         '26/04/2018 - defining the default station rule scheme
@@ -275,7 +275,7 @@ Namespace Replication
         Function ReadClockAsync(clockReference As Integer, attributesStationId As Integer, expandClockInClock As Boolean) _
         As Task(Of ObjectResult(Of Clock))
 
-        Function WriteClockAsync(clock As Clock, flags As Storage.WriteFlags) _
+        Function WriteClockAsync(clock As Clock, flags As Schedule.Storage.WriteFlags) _
         As Task(Of IntegerResult)
 
 #End Region
@@ -288,7 +288,7 @@ Namespace Replication
         Function ReadClockAssignmentSetAsync(setReference As Integer, stationId As Integer) _
         As Task(Of ObjectResult(Of ClockAssignmentSet))
 
-        Function WriteClockAssignmentSetAsync(assignmentSet As ClockAssignmentSet, flags As Storage.WriteFlags) _
+        Function WriteClockAssignmentSetAsync(assignmentSet As ClockAssignmentSet, flags As Schedule.Storage.WriteFlags) _
         As Task(Of IntegerResult)
 
         '06/06/2018 - can now set a Clock Assignment Set as the default

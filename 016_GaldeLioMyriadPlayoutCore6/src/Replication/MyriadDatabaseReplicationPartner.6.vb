@@ -26,7 +26,7 @@ Namespace Replication
 #Region "rules"
 
 
-    Public Async Function WriteStationRulesAsync(ByVal rules As GaldeLio.MyriadDatabaseCore6.Schedule.Rules.StationRules, ByVal flags As GaldeLio.MyriadDatabaseCore6.Schedule.Storage.WriteFlags) As System.Threading.Tasks.Task(Of GaldeLio.Common6.IntegerResult) Implements GaldeLio.MyriadDatabaseCore6.Replication.IReplicationPartner.WriteStationRulesAsync
+    Public Async Function WriteStationRulesAsync(ByVal rules As GaldeLio.MyriadDatabaseCore6.Schedule.Rules.StationRules, ByVal flags As GaldeLio.MyriadDatabaseCore6.Schedule.Storage.WriteFlags) As System.Threading.Tasks.Task(Of GaldeLio.Common6.IntegerResult) Implements IReplicationPartner.WriteStationRulesAsync
 
       ' The write below is synchronous, so this already-completed await never yields and the
       ' caller's thread does the storage work.
@@ -84,7 +84,7 @@ Namespace Replication
 
     End Function
 
-    Public Async Function WriteClockAsync(ByVal clock As GaldeLio.MyriadDatabaseCore6.Schedule.Clock, ByVal flags As GaldeLio.MyriadDatabaseCore6.Schedule.Storage.WriteFlags) As System.Threading.Tasks.Task(Of GaldeLio.Common6.IntegerResult) Implements GaldeLio.MyriadDatabaseCore6.Replication.IReplicationPartner.WriteClockAsync
+    Public Async Function WriteClockAsync(ByVal clock As GaldeLio.MyriadDatabaseCore6.Schedule.Clock, ByVal flags As GaldeLio.MyriadDatabaseCore6.Schedule.Storage.WriteFlags) As System.Threading.Tasks.Task(Of GaldeLio.Common6.IntegerResult) Implements IReplicationPartner.WriteClockAsync
 
       ' The write below is synchronous, so this already-completed await never yields and the
       ' caller's thread does the storage work.
@@ -108,7 +108,7 @@ Namespace Replication
 
 #Region "clock assignment sets"
 
-    Public Async Function ReadClockAssignmentSetInfosAsync(ByVal stationId As Integer, ByVal includeDeleted As Boolean) As Task(Of ObjectResult(Of List(Of ClockAssignmentSetInfo))) Implements GaldeLio.MyriadDatabaseCore6.Replication.IReplicationPartner.ReadClockAssignmentSetInfosAsync
+    Public Async Function ReadClockAssignmentSetInfosAsync(ByVal stationId As Integer, ByVal includeDeleted As Boolean) As Task(Of ObjectResult(Of List(Of ClockAssignmentSetInfo))) Implements IReplicationPartner.ReadClockAssignmentSetInfosAsync
 
       Dim clockAssignmentSetInfos As List(Of ClockAssignmentSetInfo)
 

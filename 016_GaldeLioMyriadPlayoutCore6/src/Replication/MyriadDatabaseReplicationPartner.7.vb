@@ -4,7 +4,6 @@ Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.MyriadLog
 Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports GaldeLio.MyriadPlayoutCore6.Connections.RES
-Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports System.Threading
 Namespace Replication
 Partial Public Class MyriadDatabaseReplicationPartner

@@ -22,7 +22,7 @@ Namespace Replication
         ''' A missing _ResClient means no link. In that case every method here returns a failed
         ''' result with the not-connected text instead of throwing.
         ''' </summary>
-        Public Async Function ReadActiveStationAttributesAsync(stationId As Integer) As Task(Of ObjectResult(Of List(Of MyriadDatabaseBase.AttributeType))) Implements IReadOnlyStationDatabase.ReadActiveStationAttributesAsync
+        Public Async Function ReadActiveStationAttributesAsync(stationId As Integer) As Task(Of ObjectResult(Of List(Of MyriadDatabaseBase.AttributeType))) Implements IReplicationPartner.ReadActiveStationAttributesAsync
 
             'Check we're connected
             If _ResClient Is Nothing Then Return New ObjectResult(Of List(Of MyriadDatabaseBase.AttributeType))() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -31,7 +31,7 @@ Namespace Replication
 
         End Function
 
-        Public Async Function ReadActiveChildAttributesForParentAttributeAsync(params As ReadActiveChildAttributesParams) As Task(Of ObjectResult(Of List(Of Integer))) Implements IReadOnlyStationDatabase.ReadActiveChildAttributesForParentAttributeAsync
+        Public Async Function ReadActiveChildAttributesForParentAttributeAsync(params As ReadActiveChildAttributesParams) As Task(Of ObjectResult(Of List(Of Integer))) Implements IReplicationPartner.ReadActiveChildAttributesForParentAttributeAsync
 
             'Check we're connected
             If _ResClient Is Nothing Then Return New ObjectResult(Of List(Of Integer))() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -40,7 +40,7 @@ Namespace Replication
 
         End Function
 
-        Public Async Function ReadAttributeTypesAsync() As Task(Of ObjectResult(Of List(Of AttributeTypeInfo))) Implements IReadOnlyStationDatabase.ReadAttributeTypesAsync
+        Public Async Function ReadAttributeTypesAsync() As Task(Of ObjectResult(Of List(Of AttributeTypeInfo))) Implements IReplicationPartner.ReadAttributeTypesAsync
 
             'Check we're connected
             If _ResClient Is Nothing Then Return New ObjectResult(Of List(Of AttributeTypeInfo))() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -49,7 +49,7 @@ Namespace Replication
 
         End Function
 
-        Public Async Function ReadStationAttributesLastModifiedDateAsync() As Task(Of DateTimeResult) Implements IReadOnlyStationDatabase.ReadStationAttributesLastModifiedDateAsync
+        Public Async Function ReadStationAttributesLastModifiedDateAsync() As Task(Of DateTimeResult) Implements IReplicationPartner.ReadStationAttributesLastModifiedDateAsync
 
             'Check we're connected
             If _ResClient Is Nothing Then Return New DateTimeResult With {.FailMessage = GeneralResources.NotConnectedText}
@@ -62,7 +62,7 @@ Namespace Replication
         ''' Each nullable argument is forwarded unchanged, so any filtering on null values happens
         ''' in the client.
         ''' </summary>
-        Public Async Function ReadStationAttributesAsync(stationId As Integer?, itemType As MediaItemTypes?, attributeType As Integer?) As Task(Of ObjectResult(Of List(Of StationAttribute))) Implements IReadOnlyStationDatabase.ReadStationAttributesAsync
+        Public Async Function ReadStationAttributesAsync(stationId As Integer?, itemType As MediaItemTypes?, attributeType As Integer?) As Task(Of ObjectResult(Of List(Of StationAttribute))) Implements IReplicationPartner.ReadStationAttributesAsync
 
             'Check we're connected
             If _ResClient Is Nothing Then Return New ObjectResult(Of List(Of StationAttribute))() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -79,7 +79,7 @@ Namespace Replication
         ''' The caller supplies the last-modified date, so it can match a value read from elsewhere.
         ''' This method does not stamp the current time itself.
         ''' </summary>
-        Public Async Function WriteStationAttributesAsync(stationId As Integer, allAttributes As List(Of StationAttribute), setLastModifiedDateUtc As Date) As Task(Of BooleanResult) Implements IWriteOnlyStationDatabase.WriteStationAttributesAsync
+        Public Async Function WriteStationAttributesAsync(stationId As Integer, allAttributes As List(Of StationAttribute), setLastModifiedDateUtc As Date) As Task(Of BooleanResult) Implements IReplicationPartner.WriteStationAttributesAsync
 
             'Check we're connected
             If _ResClient Is Nothing Then Return New BooleanResult() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -94,7 +94,7 @@ Namespace Replication
         ''' Always fails, even when a link exists, and never contacts the remote side. The group
         ''' name is ignored.
         ''' </summary>
-        Public Async Function ReadMediaSyncLastCheckedDateAsync(groupName As String) As Task(Of DateTimeResult) Implements IReadOnlyMediaSyncDatabase.ReadMediaSyncLastCheckedDateAsync
+        Public Async Function ReadMediaSyncLastCheckedDateAsync(groupName As String) As Task(Of DateTimeResult) Implements IReplicationPartner.ReadMediaSyncLastCheckedDateAsync
 
             ' Awaits an already completed task so this Async method contains an Await and still
             ' finishes without waiting.

@@ -47,7 +47,7 @@ Partial Public Class ResReplicationPartner
     End Function
 
     Private _DatabaseSettings As DatabaseSettings
-    Public ReadOnly Property DatabaseSettings As DatabaseSettings Implements IReplicationSource.DatabaseSettings
+    Public ReadOnly Property DatabaseSettings As DatabaseSettings Implements IReplicationPartner.DatabaseSettings
         Get
             Return _DatabaseSettings
         End Get
@@ -56,7 +56,7 @@ Partial Public Class ResReplicationPartner
     Public Property CanDownloadContent As Boolean = False
     Public Property CanUploadContent As Boolean = False
 
-    Public Function GetMaxMediaId() As Integer Implements IReplicationSource.GetMaxMediaId
+    Public Function GetMaxMediaId() As Integer Implements IReplicationPartner.GetMaxMediaId
         ' Requires _DatabaseSettings and its Media to be set; otherwise this throws a
         ' NullReferenceException.
         Return _DatabaseSettings.Media.MaxMediaId
@@ -67,33 +67,33 @@ Partial Public Class ResReplicationPartner
     ''' directly instead of faulting a task. The Async forwarders below capture such errors in their
     ''' task.
     ''' </summary>
-    Public Function WriteStationRulesAsync(ByVal rules As StationRules, ByVal flags As WriteFlags) As Task(Of IntegerResult) Implements IReplicationTarget.WriteStationRulesAsync
+    Public Function WriteStationRulesAsync(ByVal rules As StationRules, ByVal flags As WriteFlags) As Task(Of IntegerResult) Implements IReplicationPartner.WriteStationRulesAsync
         Return _ResClient.WriteStationRulesAsync(rules, flags)
     End Function
-    Public Function WriteClockAsync(ByVal clock As Schedule.Clock, ByVal flags As WriteFlags) As Task(Of IntegerResult) Implements IReplicationTarget.WriteClockAsync
+    Public Function WriteClockAsync(ByVal clock As Schedule.Clock, ByVal flags As WriteFlags) As Task(Of IntegerResult) Implements IReplicationPartner.WriteClockAsync
         Return _ResClient.WriteClockAsync(clock, flags)
     End Function
 
-    Public Async Function ReadDatabaseSettingsAsync() As Task(Of ObjectResult(Of DatabaseSettings)) Implements IReplicationTarget.ReadDatabaseSettingsAsync
+    Public Async Function ReadDatabaseSettingsAsync() As Task(Of ObjectResult(Of DatabaseSettings)) Implements IReplicationPartner.ReadDatabaseSettingsAsync
         Return Await _ResClient.ReadDatabaseSettingsAsync()
     End Function
 
-    Public Async Function WriteDatabaseSettingsAsync(ByVal settings As DatabaseSettings, ByVal params As IDatabaseSr.WriteDatabaseSettingsParams) As Task(Of BooleanResult) Implements IReplicationTarget.WriteDatabaseSettingsAsync
+    Public Async Function WriteDatabaseSettingsAsync(ByVal settings As DatabaseSettings, ByVal params As IDatabaseSr.WriteDatabaseSettingsParams) As Task(Of BooleanResult) Implements IReplicationPartner.WriteDatabaseSettingsAsync
         Return Await _ResClient.WriteDatabaseSettingsAsync(settings, params)
     End Function
 
-    Public Async Function ReadMediaRangesAsync() As Task(Of ObjectResult(Of List(Of MediaRange))) Implements IReplicationTarget.ReadMediaRangesAsync
+    Public Async Function ReadMediaRangesAsync() As Task(Of ObjectResult(Of List(Of MediaRange))) Implements IReplicationPartner.ReadMediaRangesAsync
         Return Await _ResClient.ReadMediaRangesAsync()
     End Function
-    Public Async Function WriteMediaRangesAsync(ByVal ranges As List(Of MediaRange)) As Task(Of BooleanResult) Implements IReplicationTarget.WriteMediaRangesAsync
+    Public Async Function WriteMediaRangesAsync(ByVal ranges As List(Of MediaRange)) As Task(Of BooleanResult) Implements IReplicationPartner.WriteMediaRangesAsync
         Return Await _ResClient.WriteMediaRangesAsync(ranges)
     End Function
 
-    Public Async Function ReadStationSettingsAsync(ByVal stationId As Integer) As Task(Of ObjectResult(Of StationSettings)) Implements IReplicationTarget.ReadStationSettingsAsync
+    Public Async Function ReadStationSettingsAsync(ByVal stationId As Integer) As Task(Of ObjectResult(Of StationSettings)) Implements IReplicationPartner.ReadStationSettingsAsync
         Return Await _ResClient.GetStationSettingsAsync(stationId)
     End Function
 
-    Public Async Function WriteStationSettingsAsync(ByVal settings As StationSettings) As Task(Of BooleanResult) Implements IReplicationTarget.WriteStationSettingsAsync
+    Public Async Function WriteStationSettingsAsync(ByVal settings As StationSettings) As Task(Of BooleanResult) Implements IReplicationPartner.WriteStationSettingsAsync
         Return Await _ResClient.WriteStationSettingsAsync(settings)
     End Function
 

@@ -22,6 +22,10 @@ Namespace Splits
             PriorityLength = breakDuration
         End Sub
 
+        ''' <summary>
+        ''' The break's id, which split items of the log carry as their SplitSequence.
+        ''' </summary>
+        Property SplitId As Integer
         Property BreakDateTimeUtc As DateTime
         Property ShortestLength As TimeSpan
         Property LongestLength As TimeSpan

@@ -107,7 +107,7 @@ Partial Public Class NewsDatabase
 							For Each NewsMedia As StoryMediaAttachment In ReadStory.MediaAttachments
 								' Every attachment sharing a MediaId receives the same media
 								' details.
-								Dim FoundMedia = (From a In MediaItems.Result Where a.Reference = NewsMedia.MediaId).FirstOrDefault
+								Dim FoundMedia = (From a In MediaItems.Result Where a.MediaId = NewsMedia.MediaId).FirstOrDefault
 								If FoundMedia IsNot Nothing Then
 									'Update the media attachment with the length, title & artist
 									NewsMedia.Duration = FoundMedia.MediaLength.Length

@@ -131,7 +131,7 @@ Namespace MyriadNewsDatabaseCore6.Database
                     If mediaId <= 0 Then Continue For
 
                     'Is the Original Media Id already within the archive range?
-                    If MyriadMedia.IsMediaIdInRange(
+                    If IsInRange(
                         mediaId,
                         DatabaseSettings.ArchiveAudioRangeStart,
                         DatabaseSettings.ArchiveAudioRangeEnd) Then

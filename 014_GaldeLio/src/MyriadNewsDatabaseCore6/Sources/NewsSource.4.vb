@@ -55,9 +55,9 @@ Namespace MyriadNewsDatabaseCore6.Sources
                     .Settings.ForceItemTitle = .Settings.ForceExternalReference
                     Progress.MultiLineCaption = $"Importing {remoteFilename}..."
                     For Each sa In NewsDatabase.MyriadDatabase.StationsAttributes.
-                        Where(Function(v) v.Key = MyriadDatabaseCore6.StationAttribute.StationAttributeTypes.News)
+                        Where(Function(v) v.Value.Any(Function(a) a.AttributeType = AttributeTypeInfo.AttributesTypeEnum.News))
                         Dim foundAttr = sa.Value.
-                        Where(Function(v) v.ID.Equals(Configuration.DefaultAudioCategory)).
+                        Where(Function(v) v.AttributeType = AttributeTypeInfo.AttributesTypeEnum.News AndAlso v.AttributeNumber.Equals(Configuration.DefaultAudioCategory)).
                         FirstOrDefault
                         If foundAttr IsNot Nothing Then
                             .Settings.AddForceAttribute(foundAttr)

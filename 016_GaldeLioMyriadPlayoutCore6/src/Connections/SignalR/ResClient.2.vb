@@ -7,11 +7,9 @@ Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadCore6.Connections.RES
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.Interfaces
 Imports GaldeLio.MyriadDatabaseCore6.NodeRef
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports Newtonsoft.Json
 
 Namespace Connections.SignalR
@@ -20,8 +18,7 @@ Partial Public Class ResClient
 
 #Region "Interface Implementations"
     Public Async Function ReadContactsAsync(params As IConnectionBase.ReadContactsParams) _
-        As Task(Of ObjectResult(Of List(Of FilteredContact))) _
-            Implements IConnectionBase.ReadContactsAsync
+        As Task(Of ObjectResult(Of List(Of FilteredContact)))
 
         If _HubProxy Is Nothing Then
             Return New ObjectResult(Of List(Of FilteredContact)) With {
@@ -42,8 +39,7 @@ Partial Public Class ResClient
     End Function
 
     Public Async Function WriteContactAsync(contact As Contact, params As DirectoryDatabase.WriteParams) _
-    As Task(Of IntegerResult) _
-        Implements IConnectionBase.WriteContactAsync
+    As Task(Of IntegerResult)
 
         If _HubProxy Is Nothing Then
             Return New IntegerResult() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -61,7 +57,7 @@ Partial Public Class ResClient
 
     Public Async Function _
         ReadUserParametersAsync(contactReference As Integer) As _
-        Task(Of ObjectResult(Of DirectoryDatabase.UserParameters)) Implements IConnectionBase.ReadUserParametersAsync
+        Task(Of ObjectResult(Of DirectoryDatabase.UserParameters))
         If _HubProxy Is Nothing Then
             Return New ObjectResult(Of DirectoryDatabase.UserParameters) With {
                 .FailMessage = GeneralResources.NotConnectedText
@@ -91,8 +87,7 @@ Partial Public Class ResClient
 
     Public Async Function _
         ReadMediaItemAsync(mediaId As Integer, additionalInfo As MyriadCore6.MediaItemAdditionalInfoEnum,
-                           useReadCache As Boolean) As Task(Of ObjectResult(Of MyriadMediaEngineCore6.MediaItem)) _
-        Implements IConnectionBase.ReadMediaItemAsync
+                           useReadCache As Boolean) As Task(Of ObjectResult(Of MyriadMediaEngineCore6.MediaItem))
         If _HubProxy Is Nothing Then
             Return New ObjectResult(Of MyriadMediaEngineCore6.MediaItem) With {
                 .FailMessage = GeneralResources.NotConnectedText
@@ -114,7 +109,7 @@ Partial Public Class ResClient
     End Function
 
     Public Async Function WriteUserParametersAsync(userParameters As DirectoryDatabase.UserParameters) _
-    As Task(Of BooleanResult) Implements IConnectionBase.WriteUserParametersAsync
+    As Task(Of BooleanResult)
 
         If _HubProxy Is Nothing Then
             Return New BooleanResult() With {.FailMessage = GeneralResources.NotConnectedText}
@@ -132,7 +127,7 @@ Partial Public Class ResClient
 
     Public Async Function _
     TombstoneContactAsync(contactReference As Integer, params As DirectoryDatabase.TombstoneParams) _
-    As Task(Of BooleanResult) Implements IConnectionBase.TombstoneContactAsync
+    As Task(Of BooleanResult)
 
         If _HubProxy Is Nothing Then
             Return New BooleanResult() With {.FailMessage = GeneralResources.NotConnectedText}

@@ -6,8 +6,6 @@ Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadCore6
 
 Imports GaldeLio.MyriadPlayoutCore6.My.Resources
-Imports GaldeLio.MyriadPlayoutCore6.My.Resources
-Imports GaldeLio.MyriadPlayoutCore6.My.Resources
 Imports SearchMediaResults = GaldeLio.MyriadDatabaseCore6.Media.IMedia.SearchMediaResults
 Imports ImportMediaFileParams = GaldeLio.MyriadDatabaseCore6.MyriadMedia.ImportMediaFileParams
 Imports ImportTransportFileParams = GaldeLio.MyriadDatabaseCore6.MyriadMedia.ImportTransportFileParams

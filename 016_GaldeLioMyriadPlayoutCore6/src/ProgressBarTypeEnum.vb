@@ -1,0 +1,6 @@
+''' <summary>
+''' How a favourites pad shows the progress of a playing item.
+''' </summary>
+Public Enum ProgressBarTypeEnum
+    Undefined = 0
+End Enum
