@@ -53,7 +53,7 @@ Public Class BRRegistry
         End Try
     End Function
 
-    Public Shared Function ReadDWord(hive As HiveConstants, keyName As String, valueName As String, defaultValue As Integer) As Integer
+    Public Shared Function ReadDWord(hive As HiveConstants, keyName As String, valueName As String, Optional defaultValue As Integer = 0) As Integer
         Try
             Using key As RegistryKey = GetHive(hive).OpenSubKey(keyName, False)
                 If key Is Nothing Then Return defaultValue

@@ -812,7 +812,7 @@ Public Class Metrics
             Dim combinedEvent = GetEventPrefix() & eventName
             Global.GaldeLio.Common6.Metrics.SharedTrackEvent(_Tc, combinedEvent, Me.GetObjectCombinedProperties(Nothing), Me.GetObjectCombinedMetrics(Nothing))
         End Sub
-        Public Sub TrackEvent(eventName As String, properties As IDictionary(Of String, String), metrics As IDictionary(Of String, Double))
+        Public Sub TrackEvent(eventName As String, properties As IDictionary(Of String, String), Optional metrics As IDictionary(Of String, Double) = Nothing)
             If Global.GaldeLio.Common6.Metrics.Settings Is Nothing Then Global.GaldeLio.Common6.Metrics.InitSettings()
             If Global.GaldeLio.Common6.Metrics.Settings.IsEnabled = False Then Exit Sub
             If Not Global.GaldeLio.Common6.Metrics._IsInitialized Then Exit Sub

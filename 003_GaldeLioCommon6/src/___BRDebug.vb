@@ -1321,6 +1321,18 @@ Public Class ___BRDebug
 
     End Sub
 
+    ''' <summary>
+    ''' Appends the calling method's name, and the message where one is given, at the given level,
+    ''' leaving the indent as it is.
+    ''' </summary>
+    Public Shared Sub WriteLine(ByVal mode As DebugMode, Optional ByVal message As String = Nothing)
+        If _DebugEnabled AndAlso Not (_DebugMode < mode) Then
+            Dim mInfo As System.Reflection.MethodBase = New System.Diagnostics.StackTrace().GetFrame(1).GetMethod()
+            Dim strTitle As String = mInfo.ReflectedType.Name + "." + mInfo.Name + If(String.IsNullOrEmpty(message), "", " " + message)
+            ___BRDebug.Append(strTitle, mode)
+        End If
+    End Sub
+
     ''' ----------------------------------------------------------------------
     ''' <summary>
     ''' Append the ENTER-prefixed entry tag to the log, as appropriate

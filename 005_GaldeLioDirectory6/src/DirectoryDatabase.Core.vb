@@ -317,11 +317,11 @@ Partial Public Class DirectoryDatabase
         Return Date.MinValue
     End Function
 
-    Private Sub WriteContactCategoriesLastModifiedDate(lastModifiedUtc As Date)
+    Public Sub WriteContactCategoriesLastModifiedDate(lastModifiedUtc As Date)
         WriteSettingValue("ContactCategoriesLastModified", lastModifiedUtc.ToString("o"))
     End Sub
 
-    Private Sub WriteSecurityGroupsLastModifiedDate(lastModifiedUtc As Date)
+    Public Sub WriteSecurityGroupsLastModifiedDate(lastModifiedUtc As Date)
         WriteSettingValue("SecurityGroupsLastModified", lastModifiedUtc.ToString("o"))
     End Sub
 

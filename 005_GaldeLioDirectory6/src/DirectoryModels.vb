@@ -20,6 +20,14 @@ End Enum
 ''' <summary>
 ''' Outcome of a logged event, as stored in the Status column of Events.
 ''' </summary>
+''' <summary>
+''' Application areas of directory events that the programs log outside the data layer's own areas
+''' (SecurityLogging.AppAreaIdsEnum, 1 to 5).
+''' </summary>
+Public Enum DirectoryEventTypeEnum
+    DatabaseSettingsChanged = 6
+End Enum
+
 Public Enum DirectoryEventStatusEnum
     None = 0
     Success = 1
@@ -582,6 +590,22 @@ Public Class DirectorySettings
             SetValue(value)
         End Set
     End Property
+
+    ''' <summary>
+    ''' Takes the sign-in settings (multi-factor authentication and LDAP) from the settings given,
+    ''' so that a copy from another database keeps this database's own.
+    ''' </summary>
+    Public Sub CopyAuthSettings(source As DirectorySettings)
+        If source Is Nothing Then Return
+        IsMFAEnabled = source.IsMFAEnabled
+        IsMFAEnabledLocalAuth = source.IsMFAEnabledLocalAuth
+        IsMFAEnabledRemoteAuth = source.IsMFAEnabledRemoteAuth
+        IsMFARequiredRemoteAuth = source.IsMFARequiredRemoteAuth
+        IsLDAPEnabled = source.IsLDAPEnabled
+        LDAPHost = source.LDAPHost
+        LDAPPort = source.LDAPPort
+        LDAPRoot = source.LDAPRoot
+    End Sub
 
     ''' <summary>
     ''' The names of the stored settings, one row each in the Settings table.

@@ -439,6 +439,7 @@ Public Class PeakFile
         OpenDestFileFail = -10
         Cancelled = -255
         FileNoError = Ok
+        None = Ok
     End Enum
 
     Private _LastErrorCode As PeakFileErrorEnum

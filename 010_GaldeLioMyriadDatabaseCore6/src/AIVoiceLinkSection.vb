@@ -125,6 +125,7 @@ Public Class AiVoiceLinkSection
     Public Enum SectionTypeEnum
         Script
         NextItemMarker
+        StartNextItem = NextItemMarker
         ''' <summary>The name some callers give Script: a section of text spoken in its voice.</summary>
         VoiceSection = Script
     End Enum

@@ -40,7 +40,7 @@ Public Class CueFileReader
 
         Dim result As New List(Of MediaNowPlayingItem)
         Dim item As MediaNowPlayingItem = Nothing
-        Dim cueFormat As CueSheetFormatEnum = CueSheetFormatEnum.None
+        Dim cueFormat As CueSheetFormatEnum
 
         While True
             Dim str = Await reader.ReadLineAsync()

@@ -660,7 +660,7 @@ scrollbar-track-color: #2b2b2b;"
     ''' <typeparam name="T"></typeparam>
     ''' <param name="child"></param>
     ''' <returns></returns>
-    Friend Function FindParentViewTile(Of T As IViewTile)(ByVal child As Windows.DependencyObject) As T
+    Public Function FindParentViewTile(Of T As IViewTile)(ByVal child As Windows.DependencyObject) As T
         ' get parent item
         Dim parentObject As Windows.DependencyObject = Windows.Media.VisualTreeHelper.GetParent(child)
 

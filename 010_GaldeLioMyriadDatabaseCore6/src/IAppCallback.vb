@@ -16,6 +16,8 @@ Public Interface IAppCallback
     ''' </summary>
     Enum RequestProgressBarStyleEnum
         MultiLine = 1
+        ' A single-line bar.
+        Standard = 0
     End Enum
 
     ''' <summary>

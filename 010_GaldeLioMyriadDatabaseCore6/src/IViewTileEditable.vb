@@ -5,6 +5,9 @@ Imports GaldeLio.MyriadMediaEngineCore6
 Public Interface IViewTileEditable
     Inherits IViewTileStation, IViewTileDatabase
 
+    Property IsBusy As Boolean
+    Property ShowDeletedItems As Boolean
+
     Event EditItem(sender As IViewTileEditable, e As EditItemEventArgs)
     ''' <summary>
     ''' Item is typed Object so subclasses can carry a boxed id, a view model or a schedule

@@ -5,6 +5,8 @@ Public Interface IViewTileReplication
     Inherits IViewTileStation, IViewTileDatabase, IViewTileDirectory
 
     Event ReplicateItem(sender As IViewTileReplication, e As ReplicateItemEventArgs)
+    Property ReplicateToRemoteCommand As Prism.Commands.DelegateCommand
+    Property ReplicateFromRemoteCommand As Prism.Commands.DelegateCommand
     Class ReplicateItemEventArgs : Inherits IViewTileEditable.EditItemEventArgs
         ''' <summary>
         ''' Neither constructor sets this, so it keeps the enum's zero value until assigned.

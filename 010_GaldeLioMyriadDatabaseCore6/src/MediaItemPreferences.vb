@@ -108,6 +108,32 @@ Public Class MediaItemPreferences
         End Set
     End Property
 
+    Private _ImportWizardSetItemType As Boolean = False
+    Public Property ImportWizardSetItemType() As Boolean
+        Get
+            Return Me._ImportWizardSetItemType
+        End Get
+        Set(ByVal value As Boolean)
+            If Not Object.Equals(Me._ImportWizardSetItemType, value) Then
+                Me._ImportWizardSetItemType = value
+                Me.NotifyPropertyChanged("ImportWizardSetItemType")
+            End If
+        End Set
+    End Property
+
+    Private _ImportWizardItemType As MyriadCore6.MediaItemTypes = MyriadCore6.MediaItemTypes.Song
+    Public Property ImportWizardItemType() As MyriadCore6.MediaItemTypes
+        Get
+            Return Me._ImportWizardItemType
+        End Get
+        Set(ByVal value As MyriadCore6.MediaItemTypes)
+            If Not Object.Equals(Me._ImportWizardItemType, value) Then
+                Me._ImportWizardItemType = value
+                Me.NotifyPropertyChanged("ImportWizardItemType")
+            End If
+        End Set
+    End Property
+
     Public Overrides Sub GetPreferenceMetrics(props As Dictionary(Of String, String), metrics As Dictionary(Of String, Double))
         metrics.Add("LastImportFilterIndex", Me.LastImportFilterIndex)
         metrics.Add("ImportWizardSkipFirstPage", CInt(Me.ImportWizardSkipFirstPage))

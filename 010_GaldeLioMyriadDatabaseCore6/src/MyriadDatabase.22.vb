@@ -17,7 +17,7 @@ Partial Public Class MyriadDatabase
 #Region "Where the database is and who uses it"
 
     Public Property MediaEngineSettings As MediaEngineSettings
-    Public Property FileLocations As SharedSettings.FileLocationsClass
+    Public Overrides Property FileLocations As SharedSettings.FileLocationsClass
 
     Private _MyriadTasksStorage As MyriadTasks.MyriadTaskStorage
     Public ReadOnly Property MyriadTasksStorage As MyriadTasks.MyriadTaskStorage
@@ -51,7 +51,7 @@ Partial Public Class MyriadDatabase
     ''' </summary>
     Public ReadOnly Property DatabaseName As String = ""
 
-    Public ReadOnly Property DatabaseDescription As New DatabaseDescription With {.DatabaseType = DatabaseDescription.DatabaseTypeEnum.MyriadDB5}
+    Public Overrides ReadOnly Property DatabaseDescription As New DatabaseDescription With {.DatabaseType = DatabaseDescription.DatabaseTypeEnum.MyriadDB5}
 
     ''' <summary>
     ''' True when the server is an Azure SQL server (its address ends database.windows.net).

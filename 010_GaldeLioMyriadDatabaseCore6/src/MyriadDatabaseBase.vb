@@ -99,6 +99,24 @@ Public MustInherit Class MyriadDatabaseBase
 
 #End Region
 
+#Region "Where the database is"
+
+    ''' <summary>
+    ''' The shared file locations; Nothing where a database has none of its own.
+    ''' </summary>
+    Public Overridable Property FileLocations As SharedSettings.FileLocationsClass
+
+    ''' <summary>
+    ''' What the database is; Nothing where a database has no description of its own.
+    ''' </summary>
+    Public Overridable ReadOnly Property DatabaseDescription As DatabaseDescription
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+#End Region
+
 #Region "Stations"
 
     Public MustOverride ReadOnly Property Stations As Dictionary(Of Integer, StationInfo) Implements IMyriadDatabaseBase.Stations

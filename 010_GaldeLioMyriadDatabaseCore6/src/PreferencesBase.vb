@@ -219,4 +219,22 @@ Public MustInherit Class PreferencesBase
         End Set
     End Property
 
+    ''' <summary>
+    ''' A custom preference as stored, Nothing when none is; setting it stores the value (Nothing
+    ''' removes it).
+    ''' </summary>
+    <XmlIgnore()>
+    Public Property CustomPreference(preferenceName As String) As String
+        Get
+            Return CustomPreference(preferenceName, CType(Nothing, String))
+        End Get
+        Set(ByVal value As String)
+            If value Is Nothing Then
+                _CustomPreferences.Remove(preferenceName)
+            Else
+                _CustomPreferences.Item(preferenceName) = value
+            End If
+        End Set
+    End Property
+
 End Class

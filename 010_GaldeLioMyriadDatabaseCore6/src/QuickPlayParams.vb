@@ -8,8 +8,8 @@ Public Class QuickPlayParams
     End Sub
     Public Sub New(item As MediaItem,
                    playMode As QuickPlayMediaModeEnum,
-                   source As PlayMediaSourceEnum,
-                   playerOrder As PlayerOrderSettings.ItemTypesEnum)
+                   Optional source As PlayMediaSourceEnum = PlayMediaSourceEnum.Unknown,
+                   Optional playerOrder As PlayerOrderSettings.ItemTypesEnum = PlayerOrderSettings.ItemTypesEnum.Empty)
         ' MyClass binds this call to this class's five-argument constructor with no engine, so
         ' ForcePlayerIndex stays at 0 and the database stays unset.
         MyClass.New(Nothing, item, playMode, source, playerOrder)

@@ -17,4 +17,6 @@ Public Enum QuickPlayMediaModeEnum
     FullItem = 0
     Extro = 1
     Hook = 2
+    ''' <summary>The whole item, stopping when its end is reached.</summary>
+    StopWhenEndReached = FullItem
 End Enum

@@ -127,6 +127,30 @@ Public Class SqlNotification
         End Try
     End Function
 
+    ''' <summary>
+    ''' Takes the query to watch and starts the database's listener; the query itself is run now
+    ''' only with startNotification, else by StartNotificationAsync or StartNotificationDelayed.
+    ''' </summary>
+    Public Function SetupNotification(params As NotificationParams, startNotification As Boolean) As Boolean
+        _Params = params
+        Try
+            SqlDependency.Start(_ConnectionString)
+        Catch ex As Exception
+            ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.StartingSqlNotificationsForDatabaseValueErrorText, _Name), ex, _SilentMode)
+            Return False
+        End Try
+        If startNotification Then StartNotificationDelayed(0)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Starts watching the query after the delay, without waiting for it.
+    ''' </summary>
+    Public Async Sub StartNotificationDelayed(delayMilliseconds As Integer)
+        If delayMilliseconds > 0 Then Await Task.Delay(delayMilliseconds)
+        Await StartNotificationAsync()
+    End Sub
+
     Public Sub StopNotification()
         _Stopped = True
         If _Dependency IsNot Nothing Then RemoveHandler _Dependency.OnChange, AddressOf Dependency_OnChange

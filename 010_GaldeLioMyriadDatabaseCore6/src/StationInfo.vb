@@ -160,6 +160,14 @@ Public Class StationInfo
         ''' </summary>
         <Description("Split Player")>
         SplitPlayer = 501
+        Station = Playout
+        UserProfile = 601
+        ''' <summary>
+        ''' No type: every station.
+        ''' </summary>
+        All = -1
+        RadioStation = Playout
+        SpaceSimulator = 701
     End Enum
 
     Private _StationType As StationTypeEnum = StationTypeEnum.Playout

@@ -21,6 +21,8 @@ Partial Public Class StationSettings
             Azure = 2
             ElevenLabs = 3
             Google = 4
+            LocalNeuralAI = Local
+            MicrosoftAzure = Azure
         End Enum
 
         ''' <summary>

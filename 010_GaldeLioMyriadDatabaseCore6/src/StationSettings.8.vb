@@ -110,6 +110,18 @@ Partial Public Class StationSettings
         End Set
     End Property
 
+    ''' <summary>
+    ''' A text setting by name, as Item.
+    ''' </summary>
+    Public Property StringSetting(name As String, defaultValue As String) As String
+        Get
+            Return Item(name, defaultValue)
+        End Get
+        Set(value As String)
+            Item(name, defaultValue) = value
+        End Set
+    End Property
+
     Private Shared Function NewSettingsTable() As DataTable
         Dim table As New DataTable
         table.Columns.Add("Item", GetType(String))

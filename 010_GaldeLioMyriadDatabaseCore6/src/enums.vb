@@ -50,6 +50,9 @@ Public Enum LogItemStatusEnum
     Removed = SoftDeleted
     ' A simulcast item whose media is in the schedule.
     GoodInSchedule = Good
+    ' A clock line with or without media.
+    HasMedia = Good
+    NoMedia = Bad
     ' Slots a new clock leaves for the scheduler to fill: the links around an advert break and the break itself.
     Advert_Break_Link_Pre_Advert_Break_SHOULD_BE_adgap_A_Single_Advert_Break = Bad
     ADVERT_ADVERT_BREAK_TO_BE_CALCULATED = Bad
@@ -104,4 +107,11 @@ Public Enum LogItemChainTypeEnum
     Bin = 200
     GoodNext = 250
     UseSweeperSet = 300
+    ' The clock editor's names: a walk, or a new item that ignores what follows, stops; a
+    ' recurring or synchronised item runs on; a fixed-duration item sweeps.
+    Walk = [Stop]
+    Ignores = [Stop]
+    Recurring = Auto
+    Synchronisation = Auto
+    FixedDuration = Sweep
 End Enum

@@ -596,7 +596,7 @@ Public Class CLReplicateMyriadTaskView : Implements INotifyPropertyChanged, IMyr
     Private Async Function LoadInformationAsync() As Task
 
         ' Schedule-plus features show if any station has the ScheduleEditing feature.
-        Dim r = Await _MyriadDatabase.ReadAnyFeaturesEnabledStationsAsync(additionalFeatures:=EnablerCodeFeaturesFlags.ScheduleEditing)
+        Dim r = Await _MyriadDatabase.ReadAnyFeaturesEnabledStationsAsync(StationInfo.StationTypeEnum.Playout, EnablerCodeFeaturesFlags.ScheduleEditing)
         ShowSchedulePlusFeatures = r?.Result?.FirstOrDefault IsNot Nothing
 
         ' Only active RemoteSchedule connections are offered.

@@ -507,8 +507,8 @@ Public Class DbCoreUIShared
 		Dim mlv = TryCast(sender, LogItemViewModel)
 		' Assumes the view model holds a LogItem.
 		If mlv IsNot Nothing Then Return mlv.LogItem.MediaItem
-		Dim mfv = TryCast(sender, FavouriteItemViewModel)
-		If mfv IsNot Nothing Then Return mfv.MediaItem
+		' A favourite (the playout core's FavouriteItemViewModel, which this part cannot see) is a
+		' MediaItemViewModel, so the test above returns its media item.
 
 		Return Nothing
 	End Function

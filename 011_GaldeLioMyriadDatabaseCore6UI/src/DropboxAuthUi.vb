@@ -55,12 +55,12 @@ Public Class DropboxAuthUi
             locWindow.CodeVerifier = codeVerifier
             Dim authResult = locWindow.ShowDialog()
             If authResult = True Then
-                groupSettings.DropboxAccessToken = locWindow.AccessToken
-                groupSettings.DropboxRefreshToken = locWindow.RefreshToken
-                groupSettings.DropboxAccountId = locWindow.AccountId
+                groupSettings.AccessToken = locWindow.AccessToken
+                groupSettings.RefreshToken = locWindow.RefreshToken
+                groupSettings.AccountId = locWindow.AccountId
                 ' TokenExpires is taken as seconds from now. Example: 14400 gives an expiry
                 ' four hours ahead, stored as UTC.
-                groupSettings.DropboxTokenExpiryUtc = Now.AddSeconds(locWindow.TokenExpires).ToUniversalTime
+                groupSettings.TokenExpiryUtc = Now.AddSeconds(locWindow.TokenExpires).ToUniversalTime
                 ' The tokens go into groupSettings before this call. If the call fails, the
                 ' catch returns False while the new tokens stay in groupSettings.
                 Await helper.InitialiseAsync(groupSettings, appName, True, "YOUR_DROPBOX_APP_KEY", "YOUR_DROPBOX_APP_SECRET", groupSettings.IncludeSubDirectories)

@@ -153,6 +153,7 @@ Public Enum TrimTimeParts As Integer
   ''' Combined members are the Or of single bits, e.g. MinsSecs 6 = Mins 4 + Secs 2.
   ''' </summary>
   MinsSecs = 6
+  MinutesAndSeconds = MinsSecs
   MinsSecsHundredths = 7
   HoursMins = 12
   HoursMinsSecs = 14

@@ -175,6 +175,8 @@ Public Class AttributeTypeInfo
         UnCategorised = Undefined
         Unformatted = Undefined
         Bookends = 121
+        ''' <summary>The attribute types of the station's own lists: every type, as the readers' filters take it.</summary>
+        Normal = All
     End Enum
 
     Public Property AttributeType As AttributesTypeEnum

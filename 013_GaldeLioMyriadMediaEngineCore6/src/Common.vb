@@ -106,7 +106,7 @@ Namespace Global.GaldeLio
 	''' <summary>
 	'''     Common helper methods that are used by more than one component.
 	''' </summary>
-	Public Class Helpers
+	Friend Class Helpers
 
 		Public Sub New()
 

@@ -585,6 +585,13 @@ Public Class ArtistInfo
         End Set
     End Property
 
+    ''' <summary>
+    ''' The artist's id in the artist catalogue shared between databases; Nothing where none is known,
+    ''' so that only artists that both have one are matched by it.
+    ''' </summary>
+    <DataMember(EmitDefaultValue:=False)>
+    Public Property ArtistCrmId As Guid?
+
     Public Sub New()
     End Sub
 

@@ -49,6 +49,8 @@ Public MustInherit Class MediaDeviceBase
         WaitingForLevel = 256 'Cued and the microphone audio level is above the play curtain level with the vuMeter connected between the cued microphone and the master output
         Running = 4096 'Started either by PlayCommand or because Crossfaded or undefined PlayMode_TS and LiveAutoMode_TS automatically selected
         Locked = 255
+        ' A stopped device has closed its media.
+        Stopped = Closed
     End Enum
 
 

@@ -107,6 +107,9 @@ Public Class MediaEngCoreShared
         Splits
         ''' <summary>Player started from an autoplayer rule</summary>
         AutoPlayer
+        MediaList
+        AnyNonUser
+        ScheduledLog = LogView
     End Enum
 
     Public Enum LoggingLevelEnum

@@ -24,6 +24,8 @@ Public Class PlayerOrderSettings
         VoiceLink = 9
         AutoHook = 21
         NewsAudio = 42
+        Unknown = Empty
+        Preview = PreviewItem
     End Enum
 
     Public Event PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged

@@ -275,12 +275,12 @@ LEFT OUTER JOIN Artists AS Artists_3 ON Songs.ArtistNumber3 = Artists_3.ArtistNu
 								For mediaIdIndex As Integer = 0 To _MediaIds.Count - 1
 									If Not Progress Is Nothing Then
 										If Progress.MultiLine Then
-											Progress.AddAction(String.Format(My.Resources.DatabaseResources.UpdatingMediaItem0EllipsisText, _MediaIds(mediaIdIndex)))
+											Progress.AddAction(String.Format(MyriadDatabaseCore6.My.Resources.DatabaseResources.UpdatingMediaItem0EllipsisText, _MediaIds(mediaIdIndex)))
 										Else
 											' This is a percentage of items started. For example,
 											' index 3 of 12 gives 25.
 											Progress.CurrentActionProgress = CDbl(mediaIdIndex) / CDbl(_MediaIds.Count) * 100
-											Progress.CurrentActionCaption = String.Format(My.Resources.DatabaseResources.UpdatingMediaItem0EllipsisText, _MediaIds(mediaIdIndex))
+											Progress.CurrentActionCaption = String.Format(MyriadDatabaseCore6.My.Resources.DatabaseResources.UpdatingMediaItem0EllipsisText, _MediaIds(mediaIdIndex))
 										End If
 									End If
 

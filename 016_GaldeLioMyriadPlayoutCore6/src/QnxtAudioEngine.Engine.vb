@@ -450,7 +450,7 @@ Partial Public Class QnxtAudioEngine
                     Async Function() As Task(Of Boolean)
                         log.AutoPlaceAiVoiceLink(logItem, voiceLink, logItems?.ToList())
                         Dim generated = Await log.GenerateAiVoiceLinkMediaAsync(logItem, voiceLink, Nothing)
-                        Return generated IsNot Nothing AndAlso generated.IsSuccess
+                        Return generated?.Result IsNot Nothing
                     End Function)}
             End Function)
         Try

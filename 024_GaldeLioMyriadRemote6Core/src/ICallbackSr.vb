@@ -1,6 +1,6 @@
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadDatabaseCore6.ILog
+Imports ItemChangeTypeEnum = GaldeLio.MyriadDatabaseCore6.ILog.ItemChangeTypeEnum
 Imports GaldeLio.MyriadDatabaseCore6.MyriadTasks
 Imports GaldeLio.MyriadDatabaseCore6.News
 Imports GaldeLio.MyriadDatabaseCore6.News.Database

@@ -1,6 +1,6 @@
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6.PlayHistory
-Imports GaldeLio.MyriadDatabaseCore6.IPlayLog
+Imports ReadDisplayItemsParams = GaldeLio.MyriadDatabaseCore6.IPlayLog.ReadDisplayItemsParams
 Imports GaldeLio.MyriadMediaEngineCore6.PlayHistory
 Imports System.Threading.Tasks
 Imports GaldeLio.MyriadDatabaseCore6.PlayHistory

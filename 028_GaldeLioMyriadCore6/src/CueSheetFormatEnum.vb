@@ -15,7 +15,7 @@ Public Enum CueSheetFormatEnum
     CueSheetRCSBD = 8
     GaldeLioItemType = 9
     NoCueSheet = 10
-    None = 11
+    None = Unknown
     REAPER = 12
     ecLog = 13
 

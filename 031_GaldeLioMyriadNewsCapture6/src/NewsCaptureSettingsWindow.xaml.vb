@@ -61,7 +61,7 @@ Public Class NewsCaptureSettingsWindow
     ''' nothing is written while they are invalid; any failure returns and leaves the dialog open.
     ''' </summary>
     Private Sub OkButton_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles OkButton.Click
-        If _SharedSettings.ValidateSettings(MyriadDatabaseCore6.SharedSettings.LoadProfileReportingLevelFlags.All) <> MyriadDatabaseCore6.SharedSettings.ValidateSettingsResults.OK Then
+        If _SharedSettings.ValidateSettings(MyriadDatabaseCore6.SharedSettings.LoadProfileReportingLevelFlags.All, False) <> MyriadDatabaseCore6.SharedSettings.LoadSettingsResultEnum.Success Then
             Return
         End If
         ' Capture settings are saved only when they exist and were edited. A failed save returns

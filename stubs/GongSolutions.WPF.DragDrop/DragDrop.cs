@@ -15,7 +15,7 @@ namespace GongSolutions.Wpf.DragDrop
 {
     public static class DragDrop
     {
-        private const string DataFormat = "GongSolutions.Wpf.DragDrop";
+        public static readonly DataFormat DataFormat = DataFormats.GetDataFormat("GongSolutions.Wpf.DragDrop");
 
         public static readonly DependencyProperty IsDragSourceProperty = DependencyProperty.RegisterAttached(
             "IsDragSource", typeof(bool), typeof(DragDrop), new PropertyMetadata(false, OnIsDragSourceChanged));
@@ -120,7 +120,7 @@ namespace GongSolutions.Wpf.DragDrop
                 handler.StartDrag(info);
                 if (info.Effects == DragDropEffects.None || info.Data == null)
                     return;
-                var data = new DataObject(DataFormat, info);
+                var data = new DataObject(DataFormat.Name, info);
                 var result = System.Windows.DragDrop.DoDragDrop(info.VisualSource, data, info.Effects);
                 if (result == DragDropEffects.None)
                     handler.DragCancelled();
@@ -135,7 +135,7 @@ namespace GongSolutions.Wpf.DragDrop
 
         private static DropInfo CreateDropInfo(object sender, DragEventArgs e)
         {
-            var dragInfo = e.Data.GetDataPresent(DataFormat) ? (DragInfo)e.Data.GetData(DataFormat) : null;
+            var dragInfo = e.Data.GetDataPresent(DataFormat.Name) ? (DragInfo)e.Data.GetData(DataFormat.Name) : null;
             return new DropInfo((UIElement)sender, e, dragInfo);
         }
 

@@ -214,14 +214,32 @@ End Class
 ''' </summary>
 Public Class AudioMonitorApplicationSettings
     Public Property IsEnabled As Boolean = False
+    Public Property Filename As String = ""
+    Public Property Arguments As String = ""
 
     Public Function GetXml(name As String) As XElement
-        Return New XElement(name, XmlFn.ToXElement(IsEnabled, "isEnabled"))
+        Return New XElement(name, XmlFn.ToXElement(IsEnabled, "isEnabled"), XmlFn.ToXElement(Filename, "filename"), XmlFn.ToXElement(Arguments, "arguments"))
     End Function
 
     Public Sub SetXml(x As XElement)
         If x Is Nothing Then Return
         IsEnabled = x.ReadXmlValue("isEnabled", IsEnabled)
+        Filename = x.ReadXmlValue("filename", Filename)
+        Arguments = x.ReadXmlValue("arguments", Arguments)
     End Sub
+
+    ''' <summary>
+    ''' Starts the program when it is enabled and named; False when it is not run or fails to start.
+    ''' </summary>
+    Public Async Function ExecuteAsync(silentMode As Boolean) As Task(Of Boolean)
+        If Not IsEnabled OrElse String.IsNullOrWhiteSpace(Filename) Then Return False
+        Try
+            Await Task.Run(Sub() Process.Start(New ProcessStartInfo(Filename, If(Arguments, "")) With {.UseShellExecute = True}))
+            Return True
+        Catch ex As Exception
+            ___BRDebug.ReportError(ex.Message, ex, silentMode)
+            Return False
+        End Try
+    End Function
 End Class
 End Namespace

@@ -26,6 +26,7 @@ Public Class AudioMonitorSource
         ExternalMixerSource
         LoopbackCapture
         Stream
+        ExternalMixer = ExternalMixerSource
     End Enum
 
     Private _SourceType As SourceTypeEnum = SourceTypeEnum.LoopbackCapture

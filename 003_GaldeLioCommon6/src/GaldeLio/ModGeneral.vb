@@ -888,6 +888,12 @@ Imports System.Text.RegularExpressions
         Public Function Max(ByVal currentValue As Int64, ByVal maxValue As Int64) As Int64
             Return Math.Max(currentValue, maxValue)
         End Function
+        ''' <summary>
+        ''' The whole part of the value, the fraction dropped towards zero.
+        ''' </summary>
+        Public Function TruncateToInt32(ByVal value As Double) As Integer
+            Return CInt(Math.Truncate(value))
+        End Function
         <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Integer, minValue As Integer, maxValue As Integer) As Integer
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)

@@ -10,6 +10,8 @@ Namespace FutureMoves
 Public Enum FutureMoveStatusEnum
     Pending
     Completed
+    ' A move that is set and waiting to run.
+    Current = Pending
 End Enum
 
 End Namespace

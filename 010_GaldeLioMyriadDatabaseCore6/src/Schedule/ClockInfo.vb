@@ -210,6 +210,11 @@ Public Class ClockInfo
         ' A simple clock is the template that ConvertToAdvancedClock turns into an advanced one.
         TemplateClock = SimpleClock
         AutoGen = 3
+        ' The clock editor's kinds: a normal clock is an advanced one.
+        Normal = AdvancedClock
+        RichBandCategories = 4
+        Rotation = 5
+        ShowClock = 6
     End Enum
 
     Dim _ClockType As ClockTypeEnum

@@ -6,6 +6,11 @@ Namespace Schedule
 
         Public Property ElementReference() As Integer
 
+        ''' <summary>
+        ''' The element's name, where the source gives one.
+        ''' </summary>
+        Public Property ElementName As String
+
         Public Property LastModifiedUtc As Date
 
         Public Property ItemStatus As ItemStatusFlags

@@ -33,6 +33,8 @@ Namespace Schedule
             WriteInfoOnly = &H1 << 1
             InhibitAutoUpdateLastModified = &H1 << 3
             Guids = &H1 << 4
+            ' Writing without InhibitAutoUpdateLastModified updates the last modified time.
+            UpdateLastModifiedTime = None
         End Enum
 
         Public Enum ScheduleElementTypeEnum
@@ -48,6 +50,16 @@ Namespace Schedule
             ClocksWithRules
             <Description("Clock Assignments")>
             ClockAssignmentSets
+            Clock = Clocks
+            ClockAssignmentSet = ClockAssignmentSets
+            ClockTemplate
+            DaySchedule
+            Clock_SchedulePlus
+            ClockForecast
+            ScheduleTracklist
+            ScheduleRuleset
+            ScheduleEvent
+            ScheduleTrackEntry
         End Enum
 
     End Class

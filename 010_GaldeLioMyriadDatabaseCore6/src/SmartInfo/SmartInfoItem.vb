@@ -1124,6 +1124,11 @@ Namespace SmartInfo
             Loading = 2
             Results = 4
             Disabled = 10
+            ' Names the lookup windows use for the same states.
+            NotAvailable = None
+            Waiting = Loading
+            NotFound = NoResults
+            Found = Results
         End Enum
 
         'notes

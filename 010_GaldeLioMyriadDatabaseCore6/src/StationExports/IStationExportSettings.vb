@@ -43,5 +43,6 @@ Public Enum StationExportSupportedFeaturesFlags
     LogExportFileLocations = 1 << 9
     LogExportSupportsUtc = 1 << 12
     CanUseFolderAsLogDestination = 1 << 13
+    HasLogExportFileLocations = LogExportFileLocations
 End Enum
 End Namespace

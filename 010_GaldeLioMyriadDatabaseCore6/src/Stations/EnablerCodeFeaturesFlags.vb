@@ -28,5 +28,10 @@ Public Enum EnablerCodeFeaturesFlags
     AnywhereSync = 1 << 15
     MultiStationVoiceTracking = 1 << 16
     ListenerRequests = 1 << 17
+    AiVoiceLink = AIVoiceLinks
+    ScheduleEditing = SchedulePlus
+    DaypartSplitting = SplitGroups
+    FutureMoves = 1 << 18
+    VoiceTrackPlaceHolderCartPlus = 1 << 19
 End Enum
 End Namespace

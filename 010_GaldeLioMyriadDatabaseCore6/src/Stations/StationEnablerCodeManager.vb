@@ -10,7 +10,7 @@ Namespace Stations
     ''' License manager tied to one station of one database. Each instance checks or renews only
     ''' that station's enabler code.
     ''' </summary>
-    Friend Class StationEnablerCodeManager
+    Public Class StationEnablerCodeManager
         Inherits Licensing6.LicenseManager
 
         ''' <summary>

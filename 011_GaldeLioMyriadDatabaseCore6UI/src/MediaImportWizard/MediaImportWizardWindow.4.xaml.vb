@@ -146,7 +146,7 @@ Partial Public Class MediaImportWizardWindow
                                            ' The count shown is the number of matches so far. It
                                            ' is set before the cancel check, so the last figure
                                            ' stays visible after a cancel.
-                                           progress.ProgressMessage = My.Resources.DatabaseResources.SearchingForFilesText & " (" & importFileList.Count & ")"
+                                           progress.CurrentActionCaption = My.Resources.DatabaseResources.SearchingForFilesText & " (" & importFileList.Count & ")"
                                            If Me._LoadingListCts?.Token.IsCancellationRequested = True Then
                                                Exit For
                                            End If

@@ -133,7 +133,7 @@ Public Class CopyrightReportWindow
             .Filter = "CSV File (*.csv)|*.csv"
             ' FilterIndex is 1-based; seed 1 selects the CSV filter.
             .FilterIndex = IIf(seed = -1, 1, seed)
-            If forFile > "" Then If ___BRGeneral.CheckDirectoryIsValid(forFile, True) = ___Constants.AllOK Then .InitialDirectory = forFile
+            If forFile > "" Then If ___BRGeneral.CheckDirectoryIsValid(forFile, True) = CheckDirectoryResultsEnum.Success Then .InitialDirectory = forFile
             .Title = My.Resources.GeneralResources.ExportToWhichFileQuestionText
             .OverwritePrompt = True
             .FileName = "*.csv"

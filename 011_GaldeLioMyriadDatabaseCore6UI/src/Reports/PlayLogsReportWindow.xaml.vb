@@ -160,7 +160,7 @@ Namespace Reports
             ' An initial folder is applied only when it is non-empty and passes directory
             ' validation.
             If UserFolderLocation > "" Then
-                If CheckDirectoryIsValid(UserFolderLocation, True) = ValidatePathErrorMessageEnum.Pass Then
+                If CheckDirectoryIsValid(UserFolderLocation, True) = CheckDirectoryResultsEnum.Success Then
                     dg.InitialDirectory = UserFolderLocation
                 End If
             End If
@@ -258,7 +258,7 @@ Namespace Reports
             End If
 
             If UserFolderLocation > "" Then
-                If CheckDirectoryIsValid(UserFolderLocation, True) = ValidatePathErrorMessageEnum.Pass Then
+                If CheckDirectoryIsValid(UserFolderLocation, True) = CheckDirectoryResultsEnum.Success Then
                     dg.InitialDirectory = UserFolderLocation
                 End If
             End If

@@ -160,6 +160,7 @@ Partial Public Class EditClockWindow
         StartAndFinishItems = 64
         SongCats = 256
         LinkCats = 512
+        IsNowClock = 1024
     End Enum
 
 

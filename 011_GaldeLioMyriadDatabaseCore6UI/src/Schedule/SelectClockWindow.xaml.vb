@@ -31,6 +31,7 @@ Partial Public Class SelectClockWindow
    Public Enum ClockSelectionTypeEnum
       Manual
       ExistingClock
+      NewClock
    End Enum
 
    Dim _AvailableClocks As List(Of ClockItem)

@@ -251,7 +251,7 @@ Public Class EditVTPlaceholderWindow
     Public Async Function LoadInformationAsync() As Task(Of Boolean)
         Dim initTasks As New List(Of Task)
 
-        Dim stationEnablerInfo As Stations.StationEnablerCodeInfo = Await _MyriadDatabase.ReadStationEnablerCodeAsync(StationId, False, False, False)
+        Dim stationEnablerInfo As MyriadDatabaseCore6.Stations.StationEnablerCodeInfo = Await _MyriadDatabase.ReadStationEnablerCodeAsync(StationId, False, False, False)
         ' Missing station enabler info is treated as multi-station voice tracking being disabled.
         ShowMultiStationVtOptions = If(stationEnablerInfo?.MultiStationVoiceTracking, False)
 

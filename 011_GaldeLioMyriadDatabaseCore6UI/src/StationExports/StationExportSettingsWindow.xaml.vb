@@ -52,7 +52,7 @@ Public Class StationExportSettingsWindow
 
     Private Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
         If String.IsNullOrWhiteSpace(Settings.Description) Then
-            MessageBox.Show(GeneralResources.PleaseEnterADescriptionForThisConnectionText, Global.___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(GeneralResources.PleaseEnterADescriptionForThisConnectionText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
 
@@ -64,7 +64,7 @@ Public Class StationExportSettingsWindow
                         Settings.LogFilesLocation.FtpHost = $"ftp://{Settings.LogFilesLocation.FtpHost}"
                     End If
                     If Not (Settings.LogFilesLocation.FtpHost.StartsWith("ftp://", StringComparison.InvariantCultureIgnoreCase) OrElse Settings.LogFilesLocation.FtpHost.StartsWith("ftps://", StringComparison.InvariantCultureIgnoreCase)) Then
-                        MessageBox.Show(GeneralResources.OnlyTheFtpOrFtpsProtocolsAreSupportedToConnectToAnFTPServerText, Global.___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                        MessageBox.Show(GeneralResources.OnlyTheFtpOrFtpsProtocolsAreSupportedToConnectToAnFTPServerText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                         Exit Sub
                     End If
             End Select
@@ -75,7 +75,7 @@ Public Class StationExportSettingsWindow
         ' In Visual Basic, Nothing compares equal to "", so both an empty result and Nothing count
         ' as no errors.
         If settingsString > "" Then
-            MessageBox.Show(String.Format(DatabaseResources.ThisExportHasNotBeenFullyConfiguredErrorsText, vbCrLf, settingsString), Global.___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            MessageBox.Show(String.Format(DatabaseResources.ThisExportHasNotBeenFullyConfiguredErrorsText, vbCrLf, settingsString), ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If
 
@@ -265,9 +265,9 @@ Public Class StationExportSettingsWindow
         If Not String.IsNullOrWhiteSpace(loadProfile) Then
             Using cursorWait As New WaitCursor
                 Dim LoadSettings As New SharedSettings
-                Dim loadResult As SharedSettings.LoadProfileResultEnum = LoadSettings.LoadProfile(loadProfile, False, SharedSettings.LoadProfileReportingLevelFlags.All)
+                Dim loadResult As SharedSettings.LoadSettingsResultEnum = LoadSettings.LoadProfile(loadProfile, False, SharedSettings.LoadProfileReportingLevelFlags.All)
                 ' Any load result other than None leaves LocalDatabases as it was.
-                If loadResult <> SharedSettings.LoadProfileResultEnum.None Then Exit Sub
+                If loadResult <> SharedSettings.LoadSettingsResultEnum.Success Then Exit Sub
                 Try
                     LocalDatabases = ReadAllDatabaseDescriptions(LoadSettings.FileLocations.SqlConnectionSettings.ConnectionString, DatabaseDescription.DatabaseTypeEnum.MyriadMediaDatabase, 0, False)
                     ' When the database name is blank, the first database in the list is chosen.

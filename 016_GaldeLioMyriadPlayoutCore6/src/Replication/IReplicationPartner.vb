@@ -239,7 +239,7 @@ Namespace Replication
         ''' modifiedSinceUtc is nullable, so Nothing is a valid argument.
         ''' </summary>
         Function ReadScheduleItemsModifiedSinceAsync(stationId As Integer, itemType As IScheduleElement.ScheduleElementType,
-                                                     modifiedSinceUtc? As Date) _
+                                                     Optional modifiedSinceUtc? As Date = Nothing) _
         As Task(Of ObjectResult(Of List(Of ScheduleItemsModifiedSinceResult)))
 
 #End Region

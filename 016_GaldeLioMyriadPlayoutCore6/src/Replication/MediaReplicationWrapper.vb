@@ -17,7 +17,7 @@ Public Class MediaReplicationWrapper
     Public ReplicationPartner As IReplicationPartner
 
 
-    Public Async Function ReadItemAsync(mediaId As Integer, stationId As Integer, attributesStationId As Integer, additionalInfo As MediaItemAdditionalInfoEnum, extraInfo As MediaItemExtraInfoEnum, useReadCache As Boolean) As Task(Of ObjectResult(Of MediaItem)) Implements IMedia.ReadItemAsync
+    Public Async Function ReadItemAsync(mediaId As Integer, stationId As Integer, attributesStationId As Integer, additionalInfo As MediaItemAdditionalInfoEnum, extraInfo As MediaItemExtraInfoEnum, Optional useReadCache As Boolean = True) As Task(Of ObjectResult(Of MediaItem)) Implements IMedia.ReadItemAsync
         ' Only mediaId, additionalInfo and useReadCache reach the partner; the station and
         ' extra-info arguments are not passed on.
         Return Await ReplicationPartner.ReadMediaItemAsync(mediaId, additionalInfo, useReadCache)
@@ -35,7 +35,7 @@ Public Class MediaReplicationWrapper
     End Function
 
     Public Async Function ReadItemsRangeAsync(firstMediaId As Integer, lastMediaId As Integer, attributesStationId As Integer, populateMissingSequences As Boolean, additionalInfo As MediaItemAdditionalInfoEnum, silentMode As Boolean) As Task(Of MediaItems) Implements IMedia.ReadItemsRangeAsync
-        Dim res As ObjectResult(Of MediaItems) = Await ReplicationPartner.ReadMediaItemsRange(firstMediaId, lastMediaId, attributesStationId, populateMissingSequences, additionalInfo)
+        Dim res As ObjectResult(Of MediaItems) = Await ReplicationPartner.ReadMediaItemsRange(firstMediaId, lastMediaId, populateMissingSequences, attributesStationId, additionalInfo, MediaItemExtraInfoEnum.None)
         ' A null result gives a null message, which compares as not greater than "", so no box
         ' appears. A failure message shows only when silentMode is off.
         If (res?.FailAndExceptionMessage > "") And (silentMode = False) Then MessageBox.Show(res.FailAndExceptionMessage, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)

@@ -10,12 +10,12 @@ Namespace Replication
     Implements IReplicationPartner
 
 
-    Public Async Function ReadMediaItemAsync(mediaId As Integer, additionalInfo As MediaItemAdditionalInfoEnum, useReadCache As Boolean) As Task(Of ObjectResult(Of MediaItem))
+    Public Async Function ReadMediaItemAsync(mediaId As Integer, additionalInfo As MediaItemAdditionalInfoEnum, useReadCache As Boolean) As Task(Of ObjectResult(Of MediaItem)) Implements IReplicationPartner.ReadMediaItemAsync
       Dim result = Await MyriadDatabase.Media.ReadItemAsync(mediaId, 0, 0, additionalInfo, MediaItemExtraInfoEnum.None, useReadCache)
       Return result
     End Function
 
-    Public Async Function WriteMediaItemAsync(mediaItem As MediaItem, additionalInfo As MediaItemAdditionalInfoEnum, flags As WriteMediaItemFlags) As Task(Of BooleanResult)
+    Public Async Function WriteMediaItemAsync(mediaItem As MediaItem, additionalInfo As MediaItemAdditionalInfoEnum, flags As WriteMediaItemFlags) As Task(Of BooleanResult) Implements IReplicationPartner.WriteMediaItemAsync
       ' The write runs synchronously on the caller's thread; the awaited completed task only
       ' fulfils the Async signature, and exceptions still surface through the returned task.
       Await Task.CompletedTask
@@ -23,7 +23,7 @@ Namespace Replication
       Return result
     End Function
 
-    Public Async Function ReadEntireMediaItemAsync(mediaId As Integer) As Task(Of ObjectResult(Of MediaItem))
+    Public Async Function ReadEntireMediaItemAsync(mediaId As Integer) As Task(Of ObjectResult(Of MediaItem)) Implements IReplicationPartner.ReadEntireMediaItemAsync
       Dim result = Await MyriadDatabase.Media.ReadEntireItemAsync(mediaId)
       Return result
     End Function

@@ -12,19 +12,19 @@ Partial Public Class MyriadDatabaseReplicationPartner
 	Public Async Function ReadAllArtistsAsync(isInUse As MyriadMedia.MediaFieldInUseEnum) As Task(Of ObjectResult(Of List(Of ArtistInfo))) Implements IReplicationPartner.ReadAllArtistsAsync
 		' Each member forwards to MyriadDatabase.Media and returns its result object unchanged,
 		' failures included. There are no checks, retries or mapping here.
-		ReadAllArtistsAsync = Await MyriadDatabase.Media.ReadAllArtistsAsync(isInUse)
+		Return Await MyriadDatabase.Media.ReadAllArtistsAsync(isInUse)
 	End Function
 
 	Public Async Function ReadOrInsertArtistNameAsync(artistName As String) As Task(Of IntegerResult) Implements IReplicationPartner.ReadOrInsertArtistNameAsync
-		ReadOrInsertArtistNameAsync = Await MyriadDatabase.Media.ReadOrInsertArtistNameAsync(artistName)
+		Return Await MyriadDatabase.Media.ReadOrInsertArtistNameAsync(artistName)
 	End Function
 
 	Public Async Function ReadAllArtistGroupsAsync(includeDeleted As Boolean, readMembers As Boolean) As Task(Of ObjectResult(Of List(Of ArtistGroupInfo))) Implements IReplicationPartner.ReadAllArtistGroupsAsync
-		ReadAllArtistGroupsAsync = Await MyriadDatabase.Media.ReadAllArtistGroupsAsync(includeDeleted, readMembers)
+		Return Await MyriadDatabase.Media.ReadAllArtistGroupsAsync(includeDeleted, readMembers)
 	End Function
 
 	Public Async Function WriteArtistGroupAsync(info As ArtistGroupInfo, flags As MyriadMedia.WriteArtistGroupFlags) As Task(Of IntegerResult) Implements IReplicationPartner.WriteArtistGroupAsync
-		WriteArtistGroupAsync = Await MyriadDatabase.Media.WriteArtistGroupAsync(info, flags)
+		Return Await MyriadDatabase.Media.WriteArtistGroupAsync(info, flags)
 	End Function
 
 	''' <summary>
@@ -32,7 +32,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
 	''' </summary>
 	Public Async Function ReadMediaItemsModifiedByRangeAsync(startMediaId As Integer, endMediaId As Integer) As Task(Of ObjectResult(Of List(Of MediaItemsModifiedSinceResult))) Implements IReplicationPartner.ReadMediaItemsModifiedByRangeAsync
 		' The bounds are neither checked nor reordered here.
-		ReadMediaItemsModifiedByRangeAsync = Await MyriadDatabase.Media.ReadItemsModifiedByRangeAsync(startMediaId, endMediaId)
+		Return Await MyriadDatabase.Media.ReadItemsModifiedByRangeAsync(startMediaId, endMediaId)
 	End Function
 
 	''' <summary>
@@ -41,7 +41,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
 	Public Async Function ReadMediaItemsModifiedSinceAsync(modifiedSinceUtc? As Date, startMediaId? As Integer, endMediaId? As Integer) As Task(Of ObjectResult(Of List(Of MediaItemsModifiedSinceResult))) Implements IReplicationPartner.ReadMediaItemsModifiedSinceAsync
 		' Nothing in any argument is passed on as it is, so what an unset time or bound means is
 		' decided by MyriadDatabase.Media.
-		ReadMediaItemsModifiedSinceAsync = Await MyriadDatabase.Media.ReadItemsModifiedSinceAsync(modifiedSinceUtc, startMediaId, endMediaId)
+		Return Await MyriadDatabase.Media.ReadItemsModifiedSinceAsync(modifiedSinceUtc, startMediaId, endMediaId)
 	End Function
 
 	''' <summary>
@@ -51,7 +51,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
 		' The file-info read is synchronous and runs on the caller's thread. Awaiting an already
 		' completed task never yields, but lets this method meet the async interface.
 		Await Task.CompletedTask
-		ReadMediaItemFileInfoAsync = MyriadDatabase.Media.ReadMediaItemFileInfo(mediaId)
+		Return MyriadDatabase.Media.ReadMediaItemFileInfo(mediaId)
 	End Function
 End Class
 End Namespace

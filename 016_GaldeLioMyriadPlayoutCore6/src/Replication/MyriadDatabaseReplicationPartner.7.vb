@@ -12,7 +12,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
     ''' On success, the caller receives the set's own SetReference rather than the storage result.
     ''' On failure, the storage failure is passed through.
     ''' </summary>
-    Public Async Function WriteClockAssignmentSetAsync(assignmentSet As ClockAssignmentSet, flags As Schedule.Storage.WriteFlags) As Task(Of IntegerResult) Implements IReplicationPartner.WriteClockAssignmentSetAsync
+    Public Async Function WriteClockAssignmentSetAsync(assignmentSet As Schedule.ClockAssignmentSet, flags As Schedule.Storage.WriteFlags) As Task(Of IntegerResult) Implements IReplicationPartner.WriteClockAssignmentSetAsync
         Dim result = Await MyriadDatabase.ScheduleStorage.WriteClockAssignmentSetAsync(assignmentSet, flags)
         If result.Result Then
             Return New IntegerResult(assignmentSet.SetReference)

@@ -7,7 +7,7 @@ Imports GaldeLio.Directory6
 Namespace Replication
     Partial Public Class MyriadDatabaseReplicationPartner
         Implements IReplicationPartner
-        Public Property MyriadUser As MyriadUser
+        Public Property MyriadUser As MyriadUser Implements IReplicationPartner.MyriadUser
 
         Public ReadOnly MyriadDatabase As MyriadDatabase
         Public ReadOnly DirectoryDatabase As DirectoryDatabase
@@ -17,7 +17,7 @@ Namespace Replication
             Me.DirectoryDatabase = directoryDatabase
         End Sub
 #End Region
-        Public Function GetResVersion() As ObjectResult(Of RemoteApplicationVersion)
+        Public Function GetResVersion() As ObjectResult(Of RemoteApplicationVersion) Implements IReplicationPartner.GetResVersion
             Return New ObjectResult(Of RemoteApplicationVersion)
         End Function
 

@@ -1,6 +1,7 @@
 Imports System.Threading
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6.Connections
+Imports GaldeLio.MyriadCore6.Replication
 Imports GaldeLio.MyriadDatabaseCore6
 
 Namespace Replication
@@ -12,10 +13,13 @@ Namespace Replication
     ''' </summary>
     Partial Public Class ReplicationClient
 
+        Private ReadOnly _Metrics As New Common6.Metrics.ObjectWatcher(Me)
+
         Public Sub New(localReplication As IReplicationPartner, remoteReplication As IReplicationPartner, localStationId As Integer)
             Me.LocalReplication = localReplication
             Me.RemoteReplication = remoteReplication
             Me.LocalStationId = localStationId
+            Me.AttrStationId = localStationId
         End Sub
 
 #Region "Properties"
@@ -23,6 +27,11 @@ Namespace Replication
         Public ReadOnly Property LocalReplication As IReplicationPartner
         Public ReadOnly Property RemoteReplication As IReplicationPartner
         Public Property LocalStationId As Integer
+
+        ''' <summary>
+        ''' The station whose attributes the local station's items are read with: its own unless set.
+        ''' </summary>
+        Public Property AttrStationId As Integer
 
         ''' <summary>
         ''' What to replicate and in which direction.
@@ -87,6 +96,17 @@ Namespace Replication
 #End Region
 
 #Region "Replicate"
+
+        ''' <summary>
+        ''' Which side must take the other's copy, by when each was last modified; times within the same
+        ''' second count as the same, as the two databases may store them with different precision.
+        ''' </summary>
+        Private Shared Function GetChangeNeeded(localLastModifiedUtc As Date, remoteLastModifiedUtc As Date) As ChangeNeededEnum
+            Dim difference As TimeSpan = localLastModifiedUtc - remoteLastModifiedUtc
+            If difference >= TimeSpan.FromSeconds(1) Then Return ChangeNeededEnum.UploadRequired
+            If difference <= TimeSpan.FromSeconds(-1) Then Return ChangeNeededEnum.DownloadRequired
+            Return ChangeNeededEnum.NoChange
+        End Function
 
         ''' <summary>
         ''' Runs the replication the actions ask for: stations first, then artist groups, then the

@@ -33,7 +33,7 @@ Partial Public Class ResReplicationPartner
     ''' </summary>
     Public Async Function ReadScheduleItemsModifiedSinceAsync(ByVal stationId As Integer, _
                                                               ByVal itemType As IScheduleElement.ScheduleElementType, _
-                                                              ByVal modifiedSinceUtc As Date?) As Task(Of ObjectResult(Of List(Of ScheduleItemsModifiedSinceResult))) _
+                                                              Optional ByVal modifiedSinceUtc As Date? = Nothing) As Task(Of ObjectResult(Of List(Of ScheduleItemsModifiedSinceResult))) _
                                                               Implements IReplicationPartner.ReadScheduleItemsModifiedSinceAsync
 
         Dim resData As ObjectResult(Of List(Of ScheduleItemsModifiedSinceResult)) = Await _ResClient.ReadScheduleItemsModifiedSinceAsync(stationId, itemType, modifiedSinceUtc)

@@ -42,7 +42,7 @@ Partial Public Class ResReplicationPartner
         IsMyriadAnywhere = _ResClient.ServerAddress.IndexOf(".cloudplayout.example", StringComparison.InvariantCultureIgnoreCase) > 0
     End Sub
 
-    Public Function GetResVersion() As ObjectResult(Of RemoteApplicationVersion)
+    Public Function GetResVersion() As ObjectResult(Of RemoteApplicationVersion) Implements IReplicationPartner.GetResVersion
         Return New ObjectResult(Of RemoteApplicationVersion)(_ResClient?.ResApplicationVersion)
     End Function
 
@@ -53,8 +53,8 @@ Partial Public Class ResReplicationPartner
         End Get
     End Property
 
-    Public Property CanDownloadContent As Boolean = False
-    Public Property CanUploadContent As Boolean = False
+    Public Property CanDownloadContent As Boolean = False Implements IReplicationPartner.CanDownloadContent
+    Public Property CanUploadContent As Boolean = False Implements IReplicationPartner.CanUploadContent
 
     Public Function GetMaxMediaId() As Integer Implements IReplicationPartner.GetMaxMediaId
         ' Requires _DatabaseSettings and its Media to be set; otherwise this throws a
@@ -98,14 +98,13 @@ Partial Public Class ResReplicationPartner
     End Function
 
     ''' <summary>
-    ''' Not part of IReplicationPartner; only callers holding this concrete type can open a station
-    ''' or close the database.
+    ''' The station is opened, and the database closed, on the server.
     ''' </summary>
-    Public Async Function OpenStationAsync(ByVal stationId As Integer) As Task(Of BooleanResult)
+    Public Async Function OpenStationAsync(ByVal stationId As Integer) As Task(Of BooleanResult) Implements IReplicationPartner.OpenStationAsync
         Return Await _ResClient.OpenStationAsync(stationId)
     End Function
 
-    Public Async Function CloseDatabaseAsync() As Task(Of VoidResult)
+    Public Async Function CloseDatabaseAsync() As Task(Of VoidResult) Implements IReplicationPartner.CloseDatabaseAsync
         Return Await _ResClient.CloseDatabaseAsync()
     End Function
 

@@ -96,7 +96,7 @@ Namespace Splits
             If AllSplitManagers.TryGetValue(externalReference, result) Then Return result
 
             ' A null database gives null settings and ends in Nothing below.
-            Dim settings = database?.GetStationSettings(stationID)
+            Dim settings = database?.GetStationSettings(stationID, True)
             ' Covers both missing station settings and settings without a Split section.
             If settings?.Split Is Nothing Then Return Nothing
             Select Case settings.Split.SplitType

@@ -16,11 +16,12 @@ Namespace Replication
 
         ' Members the callers use, numbered on from the ones above.
         DownloadRequired = 5
-        LocalNewerChange = 6
         NoChange = 7
-        NoChangeNeeded = 8
-        RemoteNewerChange = 9
         UploadRequired = 10
+        ' The same three outcomes under the names the artist group pass uses.
+        LocalNewerChange = UploadRequired
+        NoChangeNeeded = NoChange
+        RemoteNewerChange = DownloadRequired
 
     End Enum
 

@@ -377,6 +377,15 @@ Namespace Schedule.Rules
             <Description("Link Last/Next Weekday Separation")> LinkLastNextWeekdaySeparation = LINK_RULES_BASE + 13
             <Description("Link Last/Next Weekend Separation")> LinkLastNextWeekendSeparation = LINK_RULES_BASE + 14
             <Description("Link Nearest Play Separation (Dynamic Dayparting)")> LinkNearestPlaySeparation = LINK_RULES_BASE + 16
+            ' The rule editors' names for the separations above.
+            TrackTitleSeparationDays = SongTitleSeparation
+            TrackArtistSeparationDays = SongArtistSeparation
+            LinkSeparationDays = LinkSeparation
+            TrackTitleSeparationDaysAdjacent = SongTitleAdjacentDaySeparation
+            TrackArtistSeparationDaysAdjacent = SongArtistAdjacentDaySeparation
+            ' A separation for item types with no rule base of their own: SMS, and any other.
+            <Description("SMS Separation")> SmsSeparation = 90011
+            <Description("Separation")> SameAnyTime = 11
             <Description("Link Hour Protection")> LinkHourProtection = LINK_RULES_BASE + 21
             <Description("Link Previous/Next day (plus X) Hour Protection")> LinkAdjacentDayHourProtection = LINK_RULES_BASE + 22
             <Description("Link Last/Next Weekday Hour Protection")> LinkLastNextWeekdayHourProtection = LINK_RULES_BASE + 23

@@ -275,6 +275,17 @@ Namespace SmartInfo.Traffic
             Important = 3
             Urgent = 4
             Essential = 5
+            ' Names the priority colour converters use, level for level.
+            None = Other
+            Negligible = Information
+            Low = Information
+            Minor = Routine
+            Normal = Routine
+            Moderate = Important
+            High = Important
+            Significant = Urgent
+            Critical = Urgent
+            Major = Essential
         End Enum
         ''' <summary>
         ''' The numeric values set the order in which types appear in a report.

@@ -2625,5 +2625,32 @@ Namespace My.Resources
                 Return ResourceManager.GetString("YourLogsHaveBeenSentUsingSelectedOptionsText", resourceCulture)
             End Get
         End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Table name.
+        '''</summary>
+        Friend ReadOnly Property TableNameText() As String
+            Get
+                Return ResourceManager.GetString("TableNameText", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Index name.
+        '''</summary>
+        Friend ReadOnly Property IndexNameText() As String
+            Get
+                Return ResourceManager.GetString("IndexNameText", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to Fragmentation.
+        '''</summary>
+        Friend ReadOnly Property FragmentationText() As String
+            Get
+                Return ResourceManager.GetString("FragmentationText", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace

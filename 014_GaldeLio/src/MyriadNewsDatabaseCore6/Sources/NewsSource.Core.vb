@@ -156,8 +156,10 @@ Partial Public Class NewsSource
             Status = StatusEnum.SourceIsInvalid
             Return
         End If
-        Configuration.LoadProcessedStoryList(Configuration.ProcessedStoryListFilename)
-        Configuration.LoadProcessedAudioList(Configuration.ProcessedAudioListFileName)
+        ' The lists of stories and audio already captured are kept beside the settings file.
+        Dim listsBase As String = IO.Path.Combine(NewsDatabase.FileLocations.News, "Sources", IO.Path.GetFileNameWithoutExtension(ConfigurationFile))
+        Configuration.LoadProcessedStoryList(listsBase & ".dsl")
+        Configuration.LoadProcessedAudioList(listsBase & ".dal")
         Await Configuration.TextConfiguration.InitialiseAsync(Me)
         If Configuration.AudioConfiguration IsNot Nothing Then Await Configuration.AudioConfiguration.InitialiseAsync(Me)
         _Started = True

@@ -3,6 +3,7 @@ Imports System.Globalization
 Imports System.Reflection
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6.Connections
+Imports GaldeLio.MyriadCore6.CoreClasses
 Imports GaldeLio.MyriadCore6.Connections.Responses
 Imports Microsoft.AspNet.SignalR.Client
 Imports Newtonsoft.Json.Linq
@@ -56,6 +57,11 @@ Namespace Connections.SignalR
         Protected _HubProxy As IHubProxy
         Protected _ApplicationType As ClientApplicationTypeEnum
         Protected _MultiStationId As Integer = -1
+        ''' <summary>
+        ''' The split station a connection was asked for by its external reference; cleared when a
+        ''' station is asked for by id.
+        ''' </summary>
+        Protected _SplitExternalReference As String
 
         Private _ServerAddress As String
         Private _DisconnectRequested As Boolean
@@ -92,6 +98,27 @@ Namespace Connections.SignalR
         ''' calls start from.
         ''' </summary>
         Public Property ResolvedServerBasePath As String
+
+        ''' <summary>
+        ''' The address last connected to, as given.
+        ''' </summary>
+        Public ReadOnly Property ServerAddress As String
+            Get
+                Return _ServerAddress
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The server's version, as it reported it once connected; Nothing when it reported none.
+        ''' </summary>
+        Public Property RemoteApplicationVersion As ApplicationVersion
+
+        ''' <summary>
+        ''' The id of the hub connection, which the server's web calls take as the session.
+        ''' </summary>
+        Public Function GetConnectionId() As String
+            Return _Connection?.ConnectionId
+        End Function
 
         Private _ConnectionState As ConnectionStateEnum = ConnectionStateEnum.Closed
 

@@ -26,7 +26,7 @@ Namespace Connections.SignalR
                 params.Progress.AddAction(My.Resources.PlayoutStringResources.RemoteCheckCreateTransportFileEllipsisText)
                 ' Only created when a progress sink exists; write-progress events then drive the
                 ' current action's bar.
-                writeProgressHandler = Sub(sender, e) params.Progress.CurrentActionProgress = e.Progress
+                writeProgressHandler = Sub(sender, e) params.Progress.CurrentActionProgress = e.ProgressPercentage
             End If
             Try
                 Dim r As ConversionProgress
