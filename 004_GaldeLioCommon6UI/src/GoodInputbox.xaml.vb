@@ -57,8 +57,8 @@ Public Class GoodInputbox
     ''' <summary>
     ''' Asks the question over the window that holds owner.
     ''' </summary>
-    Public Overloads Shared Function Show(ByVal owner As DependencyObject, ByVal question As String, ByRef answer As String, ByVal defaultAnswer As String, ByVal title As String, ByVal parameters As GoodInputBoxParams) As Boolean
-        Dim box As New GoodInputbox With {.Parameters = parameters, .PromptText = question, .Title = title, .AnswerText = defaultAnswer}
+    Public Overloads Shared Function Show(ByVal owner As DependencyObject, ByVal question As String, ByRef answer As String, ByVal defaultAnswer As String, ByVal title As String, Optional ByVal parameters As GoodInputBoxParams = Nothing) As Boolean
+        Dim box As New GoodInputbox With {.Parameters = If(parameters, New GoodInputBoxParams), .PromptText = question, .Title = title, .AnswerText = defaultAnswer}
         DialogOwner.SetOwner(box, owner)
 
         If box.ShowDialog() = True Then

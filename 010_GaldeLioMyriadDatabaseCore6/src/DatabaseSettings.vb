@@ -881,6 +881,7 @@ Public Class DatabaseSettings
             Artist = 1
             Title = 2
             ISRC = 5
+            ISRCSearch = ISRC
         End Enum
 
 #Region "Generic media settings"

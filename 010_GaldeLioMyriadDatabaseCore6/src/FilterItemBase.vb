@@ -185,6 +185,11 @@ Public Class FilterStationAttribute
 
     Public ReadOnly Property Attribute As StationAttribute
 
+    ''' <summary>
+    ''' Whether the attribute's media items have been read into Items.
+    ''' </summary>
+    Public Property ItemsLoaded As Boolean
+
 End Class
 
 ''' <summary>

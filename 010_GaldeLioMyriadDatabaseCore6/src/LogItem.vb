@@ -22,7 +22,7 @@ Imports Newtonsoft.Json.Converters
     ''' Setters call this after the field is written, so handlers read the new value. The name
     ''' is not checked against real members.
     ''' </summary>
-    Protected Friend Sub NotifyPropertyChanged(ByVal propName As String)
+    Public Sub NotifyPropertyChanged(ByVal propName As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
     End Sub
 

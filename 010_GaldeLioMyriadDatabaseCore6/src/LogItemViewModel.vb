@@ -16,7 +16,7 @@ Public Class LogItemViewModel
     ''' <summary>
     ''' Nothing as the name tells listeners that every property changed.
     ''' </summary>
-    Protected Sub NotifyPropertyChanged(propName As String)
+    Public Sub NotifyPropertyChanged(Optional propName As String = Nothing)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
     End Sub
 

@@ -73,6 +73,31 @@ Public Class MediaItemViewModel
         End Set
     End Property
 
+    ' Whether the item's view colours it by its item type and by its category, as a log item's does.
+    Private _UseItemTypeColors As Boolean = True
+    Public Property UseItemTypeColors As Boolean
+        Get
+            Return _UseItemTypeColors
+        End Get
+        Set(value As Boolean)
+            If _UseItemTypeColors = value Then Return
+            _UseItemTypeColors = value
+            NotifyPropertyChanged(NameOf(UseItemTypeColors))
+        End Set
+    End Property
+
+    Private _UseCategoryColors As Boolean
+    Public Property UseCategoryColors As Boolean
+        Get
+            Return _UseCategoryColors
+        End Get
+        Set(value As Boolean)
+            If _UseCategoryColors = value Then Return
+            _UseCategoryColors = value
+            NotifyPropertyChanged(NameOf(UseCategoryColors))
+        End Set
+    End Property
+
     <DataMember> Public Property StationId As Integer
     <DataMember> Public Property AttributesStationId As Integer
     Public Property ItemTypeInfo As MyriadItemTypeDetailsClass

@@ -726,6 +726,8 @@ Partial Public Class MyriadLog
                 Throw New InvalidOperationException("AI GPT settings are not configured in Station Settings")
         End Select
 
+        ' The station's downloaded system prompt comes first.
+        systemPrompt = $"{ReadAiSystemPromptFromFile()} {systemPrompt}".Trim()
         If settings.RequestGptTranslation AndAlso settings.GptTranslationLanguage > "" Then
             systemPrompt = $"{systemPrompt} Write the answer in {settings.GptTranslationLanguage}.".Trim()
         End If

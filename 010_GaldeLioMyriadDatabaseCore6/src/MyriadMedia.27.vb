@@ -96,6 +96,17 @@ Partial Public Class MyriadMedia
         PreventNoteTypeReset = 2 ^ 17
         ItemIntegrityIgnore = 2 ^ 18
         WriteMetadata = WriteMetadataToFile
+        ' Names the media editor's writes use: the defaults (the old version is recycled, which
+        ' keeps it), no popups, no modified date, past the security check; then its own requests.
+        DefaultValue = None
+        KeepPreviousVersion = None
+        NoPopup = SilentMode
+        NoModifiedDate = InhibitAutoUpdateLastModified
+        Bypass = BypassSecurity
+        UpdateExistingItemsOnly = 2 ^ 19
+        DontGetIngestCategoryFilename = 2 ^ 20
+        DoNotSaveRelatedData = 2 ^ 21
+        OnlyCheckDuplicateLibraryAndMediaItemKeys = 2 ^ 22
     End Enum
 
     <Flags()>

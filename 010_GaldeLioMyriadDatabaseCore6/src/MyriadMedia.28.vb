@@ -47,6 +47,21 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' The full name of an item's media file without its extension, in its media folder for the
+    ''' location.
+    ''' </summary>
+    Public Function GetMediaItemBaseFilename(mediaId As Integer, Optional locationType As DataLocations.LocationTypeEnum = DataLocations.LocationTypeEnum.Primary) As String
+        Return GetMediaItemBasePath(mediaId, locationType) & "\" & GetMediaItemFileTitle(mediaId)
+    End Function
+
+    ''' <summary>
+    ''' The peak (waveform) file of an item's media file in the primary audio format.
+    ''' </summary>
+    Public Function GetPeakFilename(mediaId As Integer) As String
+        Return Multimedia6.PeakFile.GetPeakFilename(GetItemFilename(mediaId, _MyriadDatabase.DatabaseSettings.Media.PrimaryAudioFormat.FormatType))
+    End Function
+
+    ''' <summary>
     ''' The full name of one preview part of an item: in the Previews folder beside its media, its
     ''' id with the part ("-Intro", "-Extro"; the main body has none). Previews are Opus files.
     ''' </summary>

@@ -43,6 +43,12 @@ Partial Public Class MyriadMedia
             SetAudioOutcuesToTop = AutoTop
             ForceImportToMp3 = &H200
             SkipReadingExistingItemDetailsInfo = &H400
+            ' Names the media editor's imports use.
+            ImportAudio = ReadInformation
+            ImportAutoTop = AutoTop
+            DeleteFileAfterImport = DeleteOriginal
+            ImportCheckWavePrecision = &H800
+            ImportSetNeedsRefresh = &H1000
         End Enum
 
         ''' <summary>
@@ -270,6 +276,7 @@ Partial Public Class MyriadMedia
             DeleteOriginal = &H2
             SetFileAttrTemporary = &H40
             AutoTop = &H100
+            ImportSetNeedsRefresh = &H1000
         End Enum
 
         Public Overridable Property Flags As ImportFlags = ImportFlags.StraightImport

@@ -168,6 +168,7 @@ Public Class StationInfo
         All = -1
         RadioStation = Playout
         SpaceSimulator = 701
+        System = Playout
     End Enum
 
     Private _StationType As StationTypeEnum = StationTypeEnum.Playout

@@ -597,7 +597,7 @@ Public Class EditAiVoiceLinkWindow
                 ' hour after this item as context. Example: an item at 14:00 reads 13:00 to 15:00.
                 ' Otherwise the list stays Nothing.
                 If LogItem.SequenceBase > 0 Then
-                    logList = Await Log.ReadDisplayItemsForHoursAsync(GetSequenceBaseFromUtcDateTime(LogItem.SequenceBaseDateTimeUtc.AddHours(-1)), GetSequenceBaseFromUtcDateTime(LogItem.SequenceBaseDateTimeUtc.AddHours(1)), False, Nothing, Nothing, True)
+                    logList = Await Log.ReadDisplayItemsForHoursAsync(LogItemSequence.GetSequenceBaseFromUtcDateTime(LogItem.SequenceBaseDateTimeUtc.AddHours(-1)), LogItemSequence.GetSequenceBaseFromUtcDateTime(LogItem.SequenceBaseDateTimeUtc.AddHours(1)), False, Nothing, Nothing, True)
                 End If
 
                 Dim useExistingScriptAndJustUpdateKeywords As Boolean = False
@@ -705,7 +705,7 @@ Public Class EditAiVoiceLinkWindow
                 Next
                 script &= vbCrLf & "Create a script using the above information that will be used between songs."
 
-                Dim cancellationSource As New Threading.CancellationTokenSource
+                Dim cancellationSource As New System.Threading.CancellationTokenSource
                 Dim response As String = Await _Log.GetOpenAiChatResponseAsync(settings, script, "", True, Nothing, cancellationSource.Token)
 
                 ' The undo snapshot is taken only after a response arrives, so a failed request
@@ -914,7 +914,7 @@ Public Class EditAiVoiceLinkWindow
             Return
         End If
 
-        Dim result As BooleanResult = Await _Log.MyriadDatabase.Media.DeleteItemAsync(AiVoiceLink.MediaId, Nothing, New Media.DeleteItemParams(MyriadMedia.WriteMediaItemFlags.None))
+        Dim result As BooleanResult = Await _Log.MyriadDatabase.Media.DeleteItemAsync(AiVoiceLink.MediaId, Nothing, New MyriadDatabaseCore6.Media.DeleteItemParams(MyriadMedia.WriteMediaItemFlags.None))
         If result?.FailOrExceptionMessage > "" Then
             MessageBox.Show(String.Format("{0}", result?.FailMessage), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
         Else
@@ -985,7 +985,7 @@ Public Class EditAiVoiceLinkWindow
             End If
 
             ' The template is cloned so later edits do not change the shared template list.
-            Dim newTemplate As AiVoiceLinkTemplateInformation = CloneEx(item)
+            Dim newTemplate As AiVoiceLinkTemplateInformation = CloneObject.CloneEx(item)
 
             ' With multiple sections the template's sections are appended. Otherwise they are
             ' flattened into the first section, replacing its text. Example: "A" and "B" becomes

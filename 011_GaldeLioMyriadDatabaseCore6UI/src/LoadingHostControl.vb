@@ -6,7 +6,7 @@ Imports System.Windows.Threading
 Public Class LoadingHostControl
     Inherits ContentControl
 
-    Public Shared Property ShowOverlayProperty As Object = DependencyProperty.Register(
+    Public Shared ReadOnly ShowOverlayProperty As DependencyProperty = DependencyProperty.Register(
         "ShowOverlay", GetType(Boolean), GetType(LoadingHostControl),
         New PropertyMetadata(True))
 
@@ -19,7 +19,7 @@ Public Class LoadingHostControl
         End Set
     End Property
 
-    Public Shared Property LoadingTextProperty As Object = DependencyProperty.Register(
+    Public Shared ReadOnly LoadingTextProperty As DependencyProperty = DependencyProperty.Register(
         "LoadingText", GetType(String), GetType(LoadingHostControl),
         New PropertyMetadata("Loading..."))
 

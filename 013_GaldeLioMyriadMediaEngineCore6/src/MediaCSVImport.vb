@@ -99,6 +99,7 @@ End Class
         UncroppedImage = Standard
         Small = SmallThumbNail
         Medium = MediumThumbnail
+        ArtistPicture = Standard
         StretchToFitSquare
         CropSquare
         CropThumbnail

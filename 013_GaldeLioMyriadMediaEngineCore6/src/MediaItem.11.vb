@@ -9,6 +9,13 @@ Partial Public Class MediaItem
     Implements System.ComponentModel.INotifyPropertyChanged
 
     ''' <summary>
+    ''' What kind of media an item held when its media is taken away (a recording abandoned).
+    ''' </summary>
+    Public Enum MediaDispositionEnum
+        Prerecorded
+    End Enum
+
+    ''' <summary>
     ''' Fills only fields the item has not already set. The result is Failed when the cart chunk has
     ''' no version, SimpleMetadata by default, and AdvancedMetadata when the tag text holds
     ''' mediaItem XML, the producer id matches, or an m:Media element is found. Cart chunk string

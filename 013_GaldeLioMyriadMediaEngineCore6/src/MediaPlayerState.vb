@@ -730,6 +730,11 @@ Public Class MediaPlayerState
 			Automation = System
 			ByUser = User
 			Detect = System
+			Local = System
+			Program = System
+			FromEditor = User
+			FromUser = User
+			NotSet = None
 		End Enum
 
 		''' <summary>
@@ -794,6 +799,7 @@ Public Class MediaPlayerState
 			DeviceDisconnected = 40963
 			MediaItemPreviewLoadComplete = 40964
 			StartPreviewLoop = 40965
+			Disable = Locked
 		End Enum
 
 	End Class
@@ -891,6 +897,16 @@ Public Class MediaPlayerState
 		LoadedAndPaused = Paused
 		Any = 4097
 		Unloading = 4098
+		' Names the media editor uses: nothing loaded, loading, ready to play, playing, paused.
+		None = Closed
+		ValueNone = Closed
+		Unknown = Closed
+		Empty = Closed
+		Idle = Closed
+		Opening = Open
+		Ready = Cued
+		Play = Playing
+		Pause = Paused
 	End Enum
 
 	Public Enum VolumeChangeReasonEnum

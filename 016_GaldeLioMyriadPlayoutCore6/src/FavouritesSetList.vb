@@ -18,6 +18,11 @@ Public Class FavouritesSetList
     <DataMember(Name:="setType")>
     Public Property SetType As DbCoreShared.FavouritesTypeEnum
 
+    ''' <summary>
+    ''' False for the sets read from another computer, which are shown and not changed here.
+    ''' </summary>
+    Public Property IsEditable As Boolean = True
+
     Private _Items As ObservableCollection(Of FavouritesSetListItem)
     <DataMember(Name:="items")>
     Public Property Items As ObservableCollection(Of FavouritesSetListItem)

@@ -11,6 +11,20 @@ Public Class QaeItems
     Friend ReadOnly _List As New List(Of QaeBaseItem)
     Private ReadOnly _Lock As New Object
 
+    Public Sub New()
+        Me.New(True)
+    End Sub
+
+    ''' <summary>
+    ''' isLocal is False for the items a remote playout reports, which this computer shows and
+    ''' does not play.
+    ''' </summary>
+    Public Sub New(isLocal As Boolean)
+        Me.IsLocal = isLocal
+    End Sub
+
+    Public ReadOnly Property IsLocal As Boolean
+
     ''' <summary>
     ''' The same items, for the views to bind to.
     ''' </summary>

@@ -25,6 +25,12 @@ Public Class PSQAudioEditorAx
         <Description("Play through")> PlayToEnd = 2
         ' ReSharper disable once UnusedMember.Global
         <Description("Play looped")> PlayLooped = 3
+        ' Names the editor's callers use: a selection, a from-to range and the edit mode play the
+        ' selected part; precise play starts on the point sought and plays through.
+        Selection = NormalPlay
+        psFromTo = NormalPlay
+        Edit = NormalPlay
+        precise = PlayToEnd
     End Enum
 
     Public Enum PSQAudioEditorStatus
@@ -80,6 +86,16 @@ Public Class PSQAudioEditorAx
         Recording = Record
         Paused = Pause
         Busy = 65
+        saeStop = None
+        Empty = None
+        Unknown = None
+        NoSoundfileExists = None
+        psEDITOR_IS_PLAY = Play
+        psEDITOR_IS_PAUSE = Pause
+        PSQAudioEditorStatusPlay = Play
+        ' The cue and full-edit modes have a sound open and idle.
+        PSQAE_MODE_CUE = Open
+        PSQAE_MODE_FULLEDIT = Open
     End Enum
 
     Public ReadOnly Property Editor() As AxAudioEditor2

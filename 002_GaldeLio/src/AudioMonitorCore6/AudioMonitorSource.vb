@@ -26,7 +26,6 @@ Public Class AudioMonitorSource
         ExternalMixerSource
         LoopbackCapture
         Stream
-        ExternalMixer = ExternalMixerSource
     End Enum
 
     Private _SourceType As SourceTypeEnum = SourceTypeEnum.LoopbackCapture

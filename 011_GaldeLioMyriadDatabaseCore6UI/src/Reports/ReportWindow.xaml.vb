@@ -2,6 +2,7 @@ Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.Threading
 Imports System.Windows.Controls
+Imports System.Windows.Data
 Imports GaldeLio.MyriadDatabaseCore6.Reports
 
 ''' <summary>
@@ -62,6 +63,57 @@ Public Class ReportWindow
         End Set
     End Property
     Private _IsPrintable As Boolean = True
+
+    ''' <summary>
+    ''' Setting a caption shows the results' first (or second) column under it.
+    ''' </summary>
+    Public Property FirstColumnCaption As String
+        Get
+            Return _FirstColumnCaption
+        End Get
+        Set(value As String)
+            _FirstColumnCaption = value
+            SetCaptionColumn(0, value, NameOf(ReportItem.FirstColumn))
+        End Set
+    End Property
+    Private _FirstColumnCaption As String
+
+    Public Property SecondColumnCaption As String
+        Get
+            Return _SecondColumnCaption
+        End Get
+        Set(value As String)
+            _SecondColumnCaption = value
+            SetCaptionColumn(1, value, NameOf(ReportItem.SecondColumn))
+        End Set
+    End Property
+    Private _SecondColumnCaption As String
+
+    Private Sub SetCaptionColumn(index As Integer, caption As String, fieldName As String)
+        Dim column = ResultsRadGrid.Columns.OfType(Of Telerik.Windows.Controls.GridViewDataColumn).FirstOrDefault(Function(c) TypeOf c.DataMemberBinding Is Binding AndAlso CType(c.DataMemberBinding, Binding).Path?.Path = fieldName)
+        If column Is Nothing Then
+            column = New Telerik.Windows.Controls.GridViewDataColumn With {.DataMemberBinding = New Binding(fieldName)}
+            ResultsRadGrid.Columns.Insert(Math.Min(index, ResultsRadGrid.Columns.Count), column)
+        End If
+        column.Header = caption
+    End Sub
+
+    ''' <summary>
+    ''' A grid of hours (a day a row, an hour a cell) shown in the cell grid, not the list.
+    ''' </summary>
+    Public Property HourGridMode As Boolean
+        Get
+            Return _HourGridMode
+        End Get
+        Set(value As Boolean)
+            If _HourGridMode <> value Then
+                _HourGridMode = value
+                If value Then ResultsRadGrid.Columns.Clear()
+                NotifyPropertyChanged(NameOf(HourGridMode))
+            End If
+        End Set
+    End Property
+    Private _HourGridMode As Boolean
 
     Private Async Sub ReportWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         _Cts = New CancellationTokenSource

@@ -137,7 +137,7 @@ Partial Public Class EditClockWindow
                 ' Any category without a rule set gets a new empty one, which is added to the
                 ' clock itself and not just to this view.
                 If SongCategory.RuleSet Is Nothing Then
-                    SongCategory.RuleSet = New Rules.RuleSet(MyriadItemTypes.SongTrack, Rules.RuleSet.SetTypeEnum.CategorySettings, CType(Clock, ClockInfo).ClockReference, Weighting.ItemCategory)
+                    SongCategory.RuleSet = New MyriadDatabaseCore6.Schedule.Rules.RuleSet(MyriadItemTypes.SongTrack, MyriadDatabaseCore6.Schedule.Rules.RuleSet.SetTypeEnum.CategorySettings, CType(Clock, ClockInfo).ClockReference, Weighting.ItemCategory)
                     Clock.SongCategoryRules.Add(Weighting.ItemCategory, SongCategory.RuleSet)
                 End If
 
@@ -172,7 +172,7 @@ Partial Public Class EditClockWindow
                 Clock.LinkCategoryRules.TryGetValue(Weighting.ItemCategory, LinkCategory.RuleSet)
 
                 If LinkCategory.RuleSet Is Nothing Then
-                    LinkCategory.RuleSet = New Rules.RuleSet(MyriadItemTypes.LinkTrack, Rules.RuleSet.SetTypeEnum.CategorySettings, CType(Clock, ClockInfo).ClockReference, Weighting.ItemCategory)
+                    LinkCategory.RuleSet = New MyriadDatabaseCore6.Schedule.Rules.RuleSet(MyriadItemTypes.LinkTrack, MyriadDatabaseCore6.Schedule.Rules.RuleSet.SetTypeEnum.CategorySettings, CType(Clock, ClockInfo).ClockReference, Weighting.ItemCategory)
                     Clock.LinkCategoryRules.Add(Weighting.ItemCategory, LinkCategory.RuleSet)
                 End If
 

@@ -172,6 +172,7 @@ Namespace Schedule
 									End If
 
 									statAttr.Items.AddRange(mediaItemFilters)
+									statAttr.ItemsLoaded = True
 								End Using
 							End If
 							statAttr = Nothing

@@ -87,9 +87,17 @@ Namespace Splits
             AddHandler player.SplitGroupNotification, AddressOf Player_SplitGroupNotification
             AddHandler player.SplitAdvertBreakNotification, AddressOf Player_SplitAdvertBreakNotification
             AddHandler player.StatusChanged, AddressOf Player_StatusChanged
+            If TypeOf player Is RemoteSplitMaster Then AddHandler DirectCast(player, RemoteSplitMaster).SplitBreaksInformationReceived, AddressOf Master_SplitBreaksInformationReceived
             UpdateSplitStatus()
             Return True
         End Function
+
+        ''' <summary>
+        ''' The lengths a remote split master sends back for RequestSplitBreakLengthsAsync.
+        ''' </summary>
+        Private Sub Master_SplitBreaksInformationReceived(sender As RemoteSplitMaster, e As SplitBreakInfoEventArgs)
+            RaiseEvent SplitBreaksInformation(Me, e)
+        End Sub
 
         Public Sub RemoveAllRemoteSplitMasters() Implements ISplitManager.RemoveAllRemoteSplitMasters
             Dim masters As List(Of SplitPlayerBase)
@@ -101,17 +109,28 @@ Namespace Splits
                 RemoveHandler master.SplitGroupNotification, AddressOf Player_SplitGroupNotification
                 RemoveHandler master.SplitAdvertBreakNotification, AddressOf Player_SplitAdvertBreakNotification
                 RemoveHandler master.StatusChanged, AddressOf Player_StatusChanged
+                RemoveHandler DirectCast(master, RemoteSplitMaster).SplitBreaksInformationReceived, AddressOf Master_SplitBreaksInformationReceived
             Next
             UpdateSplitStatus()
         End Sub
 
+        ''' <summary>
+        ''' The manager's own cue and play raise Opened and Playing once for all its players; the
+        ''' players' other notifications (ending, completed, dumped, failed) are raised as the manager's.
+        ''' </summary>
         Private Sub Player_SplitGroupNotification(sender As SplitPlayerBase, e As SplitGroupNotificationEventArgs)
+            If IsRaisedByManager(e.NotificationType) Then Return
             RaiseEvent SplitGroupNotification(Me, e)
         End Sub
 
         Private Sub Player_SplitAdvertBreakNotification(sender As SplitPlayerBase, e As SplitBreakNotificationEventArgs)
+            If IsRaisedByManager(e.NotificationType) Then Return
             RaiseEvent SplitBreakNotification(Me, e)
         End Sub
+
+        Private Shared Function IsRaisedByManager(notificationType As ISplitManager.NotificationTypeEnum) As Boolean
+            Return notificationType = ISplitManager.NotificationTypeEnum.Opened OrElse notificationType = ISplitManager.NotificationTypeEnum.Playing
+        End Function
 
         Private Sub Player_StatusChanged(sender As SplitPlayerBase, e As EventArgs)
             UpdateSplitStatus()
@@ -150,6 +169,26 @@ Namespace Splits
 #End Region
 
 #Region "Split groups"
+
+        ''' <summary>
+        ''' The split group ranges of the first player that holds any.
+        ''' </summary>
+        Public Function GetSplitGroupRanges() As List(Of SplitGroupRange)
+            Return SplitPlayers.Where(Function(p) p.IsSplitGroupsEnabled).Select(Function(p) p.SplitGroupRanges.ToList).FirstOrDefault(Function(r) r.Count > 0)
+        End Function
+
+        ''' <summary>
+        ''' Every split group the players hold, once each by group id.
+        ''' </summary>
+        Public Function GetSplitGroupsInformation() As List(Of SplitGroup)
+            Dim groups As New Dictionary(Of Integer, SplitGroup)
+            For Each player In SplitPlayers.Where(Function(p) p.IsSplitGroupsEnabled)
+                For Each group In player.SplitGroups.Values.ToList
+                    If Not groups.ContainsKey(group.GroupId) Then groups.Add(group.GroupId, group)
+                Next
+            Next
+            Return groups.Values.ToList
+        End Function
 
         ''' <summary>
         ''' Reports the groups asked for with what the players hold of them, through

@@ -29,6 +29,7 @@ Namespace DataLocations
         Permanent = Primary
         Network = Primary
         Import = Primary
+        libraryLocation = Primary
 
     End Enum
 

@@ -19,6 +19,13 @@ Public Class ElevenLabsVoiceSettings
     Private _Stability As Integer = 50
     Private _StyleExaggeration As Integer = 0
 
+    ''' <summary>
+    ''' The settings a voice has when none are stored: the initial values above.
+    ''' </summary>
+    Public Shared Function CreateDefault() As ElevenLabsVoiceSettings
+        Return New ElevenLabsVoiceSettings
+    End Function
+
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
     Protected Friend Sub NotifyPropertyChanged(propName As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))

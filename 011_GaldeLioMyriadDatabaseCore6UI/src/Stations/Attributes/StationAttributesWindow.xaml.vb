@@ -1306,8 +1306,8 @@ Partial Public Class StationAttributesWindow
           Next
 
           For Each si In _AllStationsPerItemTypeAttributes
-            For Each attributes In si.Value
-              For Each attrInfo In attributes.Items
+            For Each itemTypeAttributes In si.Value
+              For Each attrInfo In itemTypeAttributes.Items
                 For Each sa In attrInfo.Attributes
                   If String.IsNullOrWhiteSpace(sa.Attribute.Description) Then
                     ' Blank - need to remove any saved in the db as they were blanked out by the user

@@ -84,6 +84,11 @@ Public Interface ISplitManager
         PlayEnding
         Completed
         LogChanged
+        ' Names the split views give these notifications.
+        SplitBreakDataUpdate = LogChanged
+        SplitBreakPlay = Played
+        SplitBreakInforamtion = Completed
+        SplitPlayerStartStop = Playing
     End Enum
 
     Sub RemoveAllRemoteSplitMasters()

@@ -111,7 +111,7 @@ Namespace Connections.SignalR
             If Me._HubProxy Is Nothing Then Return False
             ' Counted after the proxy check but before the call, so a dump that fails or is
             ' refused still adds one. Interlocked keeps concurrent calls from losing an increment.
-            Threading.Interlocked.Increment(Me._QaeDumpCount)
+            System.Threading.Interlocked.Increment(Me._QaeDumpCount)
             Try
                 result = Await Me._HubProxy.Invoke(Of BooleanResult)("QaeDumpItem", itemIndex, dumpType)
                 If result IsNot Nothing Then Return result.Result

@@ -57,14 +57,36 @@ Namespace Connections.SignalR
         ''' </summary>
         Public ReadOnly Property ActiveStation As StationInfo
 
-        Public ReadOnly Property CurrentUser As MyriadUser
+        Private _CurrentUser As MyriadUser
+        Public Property CurrentUser As MyriadUser
+            Get
+                Return _CurrentUser
+            End Get
+            Private Set(value As MyriadUser)
+                _CurrentUser = value
+                NotifyPropertyChanged(NameOf(CurrentUser))
+            End Set
+        End Property
 
-        Public ReadOnly Property QaeState As QaeState
+        Private _QaeState As QaeState
+        Public Property QaeState As QaeState
+            Get
+                Return _QaeState
+            End Get
+            Private Set(value As QaeState)
+                _QaeState = value
+                NotifyPropertyChanged(NameOf(QaeState))
+            End Set
+        End Property
 
-        Public ReadOnly Property SmartInfo As SmartInfoItem
+        Public Property SmartInfo As SmartInfoItem
             Get
                 Return _SmartInfo
             End Get
+            Private Set(value As SmartInfoItem)
+                _SmartInfo = value
+                NotifyPropertyChanged(NameOf(SmartInfo))
+            End Set
         End Property
 
 #End Region
