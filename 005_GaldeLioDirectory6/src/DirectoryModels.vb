@@ -50,6 +50,7 @@ End Enum
 ''' </summary>
 Public Enum DirectoryMasterApplicationEnum
     AudioIngester = 1
+    MyriadEdit = 2
 End Enum
 
 ''' <summary>

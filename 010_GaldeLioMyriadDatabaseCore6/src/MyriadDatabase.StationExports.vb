@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Threading
 Imports System.Threading.Tasks
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.StationExports
@@ -21,7 +20,7 @@ Partial Public Class MyriadDatabase
     ''' The station's exports in reference order; an export of a type this version does not know is
     ''' left out.
     ''' </summary>
-    Public Async Function ReadStationExportsAsync(stationId As Integer, ct As CancellationToken?) As Task(Of ObjectResult(Of List(Of IStationExportSettings)))
+    Public Async Function ReadStationExportsAsync(stationId As Integer, silentMode As Boolean) As Task(Of ObjectResult(Of List(Of IStationExportSettings)))
         Try
             Using connection = Await GetNewDbConnectionAsync(False)
                 If connection Is Nothing Then Return New ObjectResult(Of List(Of IStationExportSettings)) With {.FailMessage = My.Resources.DatabaseResources.NoDatabaseObjectText}
@@ -29,7 +28,7 @@ Partial Public Class MyriadDatabase
                     command.Parameters.Add("@StationId", SqlDbType.Int).Value = stationId
                     command.Parameters.Add("@Prefix", SqlDbType.NVarChar).Value = StationExportPrefix & "%"
                     Dim exports As New List(Of IStationExportSettings)
-                    Using reader = Await command.ExecuteReaderAsync(If(ct, CancellationToken.None))
+                    Using reader = Await command.ExecuteReaderAsync()
                         While Await reader.ReadAsync()
                             Dim reference As Integer
                             If Not Integer.TryParse(DatabaseMethods.SafeItem(reader, "Item", "").Substring(StationExportPrefix.Length), reference) Then Continue While
@@ -47,7 +46,7 @@ Partial Public Class MyriadDatabase
                 End Using
             End Using
         Catch ex As Exception
-            Return New ObjectResult(Of List(Of IStationExportSettings)) With {.Exception = ex}
+            Return New ObjectResult(Of List(Of IStationExportSettings))(Nothing, ReportError("reading the station's exports", ex, silentMode))
         End Try
     End Function
 
@@ -56,7 +55,7 @@ Partial Public Class MyriadDatabase
     ''' </summary>
     Public Async Function WriteNewStationExportAsync(export As IStationExportSettings) As Task(Of IntegerResult)
         If export Is Nothing Then Return New IntegerResult(0, My.Resources.DatabaseResources.NoDatabaseObjectText)
-        Dim existing = Await ReadStationExportsAsync(export.StationId, Nothing)
+        Dim existing = Await ReadStationExportsAsync(export.StationId, True)
         If existing?.FailOrExceptionMessage() > "" Then Return New IntegerResult(0, existing.FailOrExceptionMessage())
         Dim reference As Integer = If(existing.Result.Any, existing.Result.Max(Function(e) e.Reference), 0) + 1
         Dim settings = GetStationSettings(export.StationId, True)
@@ -70,7 +69,7 @@ Partial Public Class MyriadDatabase
     ''' fully set up. The enabler codes carry no export formats, so no format is refused by licence.
     ''' </summary>
     Public Async Function CheckStationExportFormatsEntitlementsAsync(stationId As Integer) As Task(Of BooleanResult)
-        Dim exports = Await ReadStationExportsAsync(stationId, Nothing)
+        Dim exports = Await ReadStationExportsAsync(stationId, True)
         If exports?.FailOrExceptionMessage() > "" Then Return New BooleanResult(False, exports.FailOrExceptionMessage())
         Dim problems = exports.Result.Where(Function(e) e.IsEnabled AndAlso e.GetSettingsErrors() > "").Select(Function(e) $"{e.Description}: {e.GetSettingsErrors()}").ToList()
         If problems.Any Then Return New BooleanResult(False, String.Join(vbCrLf, problems))

@@ -132,4 +132,13 @@ Public Class MediaLoopTiming
   Public Overrides Function GetHashCode() As Integer
     Return MyBase.GetHashCode()
   End Function
+
+  ''' <summary>
+  ''' True when another loop's range shares time with this one (touching ends do not); a loop
+  ''' never overlaps itself.
+  ''' </summary>
+  Public Function Overlaps(other As MediaLoopTiming) As Boolean
+    If other Is Nothing OrElse other Is Me Then Return False
+    Return Start < other.End AndAlso other.Start < [End]
+  End Function
 End Class

@@ -879,6 +879,9 @@ Public Class MediaPlayerState
 		<Description("Approaching extro")>
 		PreSegue = PreExtroFirstStage
 		Segue = Extro
+		' The media editor's names: before the intro, and the body between intro and extro.
+		Pre = PreIntro
+		[Loop] = MainSection
 	End Enum
 
 	Public Enum StatusEnum
@@ -907,6 +910,7 @@ Public Class MediaPlayerState
 		Ready = Cued
 		Play = Playing
 		Pause = Paused
+		Finished = Closed
 	End Enum
 
 	Public Enum VolumeChangeReasonEnum

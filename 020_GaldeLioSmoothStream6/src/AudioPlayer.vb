@@ -18,6 +18,7 @@ Partial Public Class AudioPlayer
     Public Enum SmxVersionEnum
         Smx6 = 6
         Version6 = Smx6
+        SmxVersion6 = Smx6
     End Enum
 
     Public Enum StatusEnum

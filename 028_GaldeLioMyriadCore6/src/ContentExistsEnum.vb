@@ -13,7 +13,7 @@ Public Enum ContentExistsEnum
     DoesNotExist = No
     Exists = Yes
     ExistsTrue = 15
-    Found = 16
+    Found = Yes
     MediaFile = 17
     NA = 18
     [New] = 19

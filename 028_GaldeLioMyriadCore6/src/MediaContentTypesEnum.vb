@@ -221,5 +221,7 @@ Public Enum MediaContentTypesEnum
     Social = 32940
     Station = 32941
     MusicProvider = 32942
+    ' The media editor's name for a playlist reference, whose related items come per station.
+    RadioTestItem = Audio_PlaylistRef
 
 End Enum

@@ -10,6 +10,7 @@ namespace LanviVia
 	{
 		DEFAULT = 0,
 		auFormatTypeUnknown = DEFAULT,
+		ftDefault = DEFAULT,
 		saePCM = 1,
 		saeMP2 = 2,
 		saeMP3 = 3,

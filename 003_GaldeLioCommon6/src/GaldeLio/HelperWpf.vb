@@ -50,12 +50,14 @@ Public Module HelperWpf
         Return System.BitConverter.ToInt32(bytes, 0)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToRgb(ByRef color As System.Windows.Media.Color) As Integer
         ' The high byte is forced to 0, so the result is &H00RRGGBB and never negative.
         Dim bytes() As Byte = New Byte() {color.B, color.G, color.R, 0}
         Return System.BitConverter.ToInt32(bytes, 0)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToRgbReversed(ByRef color As System.Windows.Media.Color) As Integer
         ' Red lands in the low byte, giving &H00BBGGRR, the layout of a Win32 COLORREF.
         Dim bytes() As Byte = New Byte() {color.R, color.G, color.B, 0}

@@ -34,8 +34,42 @@ Namespace Schedule
                 If Not _ClockType.Equals(value) Then
                     _ClockType = value
                     NotifyPropertyChanged("ClockType")
-
+                    NotifyPropertyChanged(NameOf(IsGoalBased))
+                    NotifyPropertyChanged(NameOf(IsStructuredEmpty))
+                    NotifyPropertyChanged(NameOf(IsStructured))
                 End If
+            End Set
+        End Property
+
+        ' The add new clock dialog's three choices of ClockType: a goal-based (simple) clock, or a
+        ' structured (advanced) one that starts empty or with the default lines.
+        <Newtonsoft.Json.JsonIgnore>
+        Public Property IsGoalBased As Boolean
+            Get
+                Return ClockType = NewClockTypeEnum.Simple
+            End Get
+            Set(value As Boolean)
+                If value Then ClockType = NewClockTypeEnum.Simple
+            End Set
+        End Property
+
+        <Newtonsoft.Json.JsonIgnore>
+        Public Property IsStructuredEmpty As Boolean
+            Get
+                Return ClockType = NewClockTypeEnum.AdvancedEmpty
+            End Get
+            Set(value As Boolean)
+                If value Then ClockType = NewClockTypeEnum.AdvancedEmpty
+            End Set
+        End Property
+
+        <Newtonsoft.Json.JsonIgnore>
+        Public Property IsStructured As Boolean
+            Get
+                Return ClockType = NewClockTypeEnum.AdvancedPopulated
+            End Get
+            Set(value As Boolean)
+                If value Then ClockType = NewClockTypeEnum.AdvancedPopulated
             End Set
         End Property
 

@@ -114,7 +114,7 @@ Public Class AddNewClockWindow
             ' The choice is saved only on OK. Closing any other way leaves the stored preference
             ' unchanged. Setting DialogResult first is fine because the window closes only after
             ' this handler returns.
-            If CurrentUser IsNot Nothing Then CurrentUser.Preferences.ScheduleEdit.CustomPreference("AddNewClockSettings", Nothing) = JsonConvert.SerializeObject(Me.NewClockSettings)
+            If CurrentUser IsNot Nothing Then CurrentUser.Preferences.ScheduleEdit.CustomPreference("AddNewClockSettings", "") = JsonConvert.SerializeObject(Me.NewClockSettings)
         End If
 
 

@@ -146,7 +146,7 @@ Namespace Schedule.Rules
           ' With virtual categories on, the virtual category is appended to the song category
           ' list. It then gets goals, criteria and a rule set like a real category.
           If VirtualCategoriesEnabled AndAlso itemType = MediaItemTypes.Song AndAlso attributeType = AttributeTypeInfo.AttributesTypeEnum.Category Then
-            stationAttributes.Add(GetNewVirtualCategoryStationAttribute(stationAttributesId, itemType))
+            stationAttributes.Add(DbCoreShared.GetNewVirtualCategoryStationAttribute(stationAttributesId, itemType))
           End If
 
           For Each stationAttribute In stationAttributes
@@ -202,7 +202,7 @@ Namespace Schedule.Rules
       ' node is picked.
       Dim result As New VirtualCategoryViewModel() With {.ItemType = itemType, .AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category, .IntegerTag = SelectedNodeTypeEnum.SongVirtualCategorySelectionCriteria}
       With result
-        Dim virtualCatDetails As New AttributeDetails(GetNewVirtualCategoryStationAttribute(Me.StationInfo.StationId, itemType))
+        Dim virtualCatDetails As New AttributeDetails(DbCoreShared.GetNewVirtualCategoryStationAttribute(Me.StationInfo.StationId, itemType))
         virtualCatDetails.Attribute.Description = RuleResources.VirtualCategoryRulesText
 
         Dim criteriaEntry As PerAttributeCriteria = Nothing
@@ -835,11 +835,11 @@ Namespace Schedule.Rules
             attributeTypes.AddRange({AttributeTypeInfo.AttributesTypeEnum.Type, AttributeTypeInfo.AttributesTypeEnum.Gender, AttributeTypeInfo.AttributesTypeEnum.Era})
           End If
           attributeTypes.AddRange({AttributeTypeInfo.AttributesTypeEnum.Energy, AttributeTypeInfo.AttributesTypeEnum.Tempo, AttributeTypeInfo.AttributesTypeEnum.Texture, AttributeTypeInfo.AttributesTypeEnum.Mood, AttributeTypeInfo.AttributesTypeEnum.Burnout, AttributeTypeInfo.AttributesTypeEnum.Tag})
-          For Each attributeType In attributeTypes
+          For Each attrType In attributeTypes
             Dim minMaxSelectedNodeType = SelectedNodeTypeEnum.None
             Dim followSelectedNodeType = SelectedNodeTypeEnum.None
             Dim typeViewModel As AttributeTypeViewModel = Nothing
-            Select Case attributeType
+            Select Case attrType
               Case AttributeTypeInfo.AttributesTypeEnum.Type
                 minMaxSelectedNodeType = If(itemType = MediaItemTypes.Song, SelectedNodeTypeEnum.SongTypesMinMax, SelectedNodeTypeEnum.LinkTypesMinMax)
                 followSelectedNodeType = If(itemType = MediaItemTypes.Song, SelectedNodeTypeEnum.SongTypesFollow, SelectedNodeTypeEnum.LinkTypesFollow)
@@ -890,12 +890,12 @@ Namespace Schedule.Rules
 
               ' Only Type, Gender and Era set a follow node type, so only they get a follow rules
               ' caption.
-              If Not attributeType = AttributeTypeInfo.AttributesTypeEnum.Tag And followSelectedNodeType <> SelectedNodeTypeEnum.None Then
+              If Not attrType = AttributeTypeInfo.AttributesTypeEnum.Tag And followSelectedNodeType <> SelectedNodeTypeEnum.None Then
                 Dim followTypes As New FilterItemCaption(String.Format(RuleResources.ValueFollowRulesText, typeViewModel.AttributeType.ToString), followSelectedNodeType)
                 If Not Me._CurrentUser Is Nothing Then
                   ' The key combines item and attribute type, for example
                   ' "RulesEditorSongTypeFollowRulesIsExpanded", matching the key saved on closing.
-                  followTypes.IsExpanded = CBool(Me._CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType}{attributeType}FollowRulesIsExpanded", True))
+                  followTypes.IsExpanded = CBool(Me._CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType}{attrType}FollowRulesIsExpanded", True))
                 End If
                 With followTypes
                   Dim ruleType = followSelectedNodeType
@@ -1225,7 +1225,7 @@ Namespace Schedule.Rules
         Await Task.Delay(1500, _UpdateVirtualCategoryItemsResultsDelayedCts.Token)
         ' START NEW SEARCH
         UpdateVirtualCategoryItemsResultsAsync(True)
-      Catch ex As Threading.Tasks.TaskCanceledException
+      Catch ex As System.Threading.Tasks.TaskCanceledException
       Catch ex As Exception
       End Try
     End Sub
