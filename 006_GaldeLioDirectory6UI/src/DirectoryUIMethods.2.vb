@@ -14,4 +14,10 @@ Partial Public Class DirectoryUIMethods
         window.ShowDialog()
     End Function
 
+    Public Shared Sub SetDebugMode(config As DebugConfig)
+        If config Is Nothing Then Exit Sub
+        ___BRDebug.InitDebug(config, True)
+        ___BRDebug.Append("Directory UI Initialised", DebugMode.Directory, DebugIndent.None)
+    End Sub
+
 End Class

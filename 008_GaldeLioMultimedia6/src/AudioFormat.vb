@@ -97,6 +97,7 @@ Public Class AudioFormat
         <System.ComponentModel.Description("Snd file")> <EnumFunctions.EnumOrderAttribute(Order:=6)> Snd = 256
         <System.ComponentModel.Description("Other supported Formats")> <EnumFunctions.EnumOrderAttribute(Order:=98)> MfCompatible = 32768
         <System.ComponentModel.Description("Main Formats")> <EnumFunctions.EnumOrderAttribute(Order:=99)> All = Wav + Mp3 + Opus
+        <System.ComponentModel.Description("Main Formats")> <EnumFunctions.EnumOrderAttribute(Order:=99)> _AllExportable = All
         ''' <summary>
         ''' Other names the callers give these formats: a broadcast wave is a wave file and PCM
         ''' is linear PCM wave; the file extension alone tells no broadcast MP3 from a plain one.

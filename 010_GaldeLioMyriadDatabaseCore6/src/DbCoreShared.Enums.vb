@@ -34,6 +34,8 @@ Partial Public Class DbCoreShared
         PlayoutDefaultList = 25
         Stopped = 26
         Uninitialised = 27
+        ' An item in a plain hour, outside any section with its own mode.
+        Hour = None
     End Enum
 
     Public Enum FavouritesTypeEnum

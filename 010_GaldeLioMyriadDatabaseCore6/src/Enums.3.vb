@@ -12,6 +12,8 @@ Public Enum VtPlaceholderDurationModeEnum
     MatchFirstItemDuration = 3
     TypicalDuration = RecommendedDuration
     FixedDuration = SpecificDuration
+    ' The duration a recording may not exceed.
+    MaximumDuration = SpecificDuration
 End Enum
 
 Public Enum VtPlaceholderMultiStationModeEnum
@@ -19,12 +21,16 @@ Public Enum VtPlaceholderMultiStationModeEnum
     SplitStations = 1
     Auto = 2
     Personalize = 3
+    ' Several stations share the placeholder: one voice track each.
+    Enabled = SplitStations
+    SeparateVtForEachStationWithoutAudioData = SplitStations
 End Enum
 
 Public Enum VtPlaceholderMediaIdModeEnum
     NextAvailableMediaId = 0
     SpecificMediaId = 1
     FixedMediaId = SpecificMediaId
+    ExistingMediaId = SpecificMediaId
 End Enum
 
 ''' <summary>

@@ -28,6 +28,9 @@ Public Structure EventNotificationStructure
         HtmlDisplayView
         MediaEngine
         RequestJumpToMediaItem
+        GAC
+        LogViewControl = LogView
+        PlayoutMain
     End Enum
 
     Public Source As SourceEnum

@@ -65,6 +65,10 @@ Public Class FilterItemBase
         End Set
     End Property
 
+    ''' <summary>
+    ''' A node of the media library's "search results" tree, built from the last search.
+    ''' </summary>
+    Public Property IsSearchResults As Boolean
     Public Property IntegerTag As Integer
     Public Property Tag As Object
     Public Property ItemCount As Integer
@@ -189,6 +193,44 @@ Public Class FilterStationAttribute
     ''' Whether the attribute's media items have been read into Items.
     ''' </summary>
     Public Property ItemsLoaded As Boolean
+
+End Class
+
+''' <summary>
+''' All the attributes of one type, of media items of one type.
+''' </summary>
+Public Class FilterAttributeType
+    Inherits FilterItemBase
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(itemType As MediaItemTypes, attributeType As AttributeTypeInfo)
+        MyBase.New(attributeType?.Description)
+        _ItemType = itemType
+        _AttributeType = attributeType
+    End Sub
+
+    Public ReadOnly Property ItemType As MediaItemTypes
+    Public ReadOnly Property AttributeType As AttributeTypeInfo
+
+End Class
+
+''' <summary>
+''' The current user's own range of media ids.
+''' </summary>
+Public Class FilterMyMedia
+    Inherits FilterItemBase
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(caption As String)
+        MyBase.New(caption)
+    End Sub
+
+    Public Property StartId As Integer
+    Public Property EndId As Integer
 
 End Class
 

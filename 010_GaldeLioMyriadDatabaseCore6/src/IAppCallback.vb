@@ -18,6 +18,15 @@ Public Interface IAppCallback
         MultiLine = 1
         ' A single-line bar.
         Standard = 0
+        ShowCancelButton = 2
+        ' Names the media views use for a single-line bar.
+        IndeterminateStriped = Standard
+        Marquee = Standard
+        _Standard = Standard
+        Embedded = Standard
+        ProgressBar = Standard
+        Indeterminate = Standard
+        ShowNumbers = 4
     End Enum
 
     ''' <summary>
@@ -35,6 +44,11 @@ Public Interface IAppCallback
     ''' </summary>
     ''' <param name="stationId"></param>
     Function GetMediaEngine(stationId As Integer) As MediaEngine
+
+    ''' <summary>
+    ''' Finds where a media item's file is before a player opens it.
+    ''' </summary>
+    Function ResolveMediaLocationAsync(sender As MediaPlayerBase, item As MediaItem) As Task
 
     ''' <summary>
     ''' Raise media library quick play method for the app.
@@ -82,6 +96,14 @@ Public Interface IAppCallback
         Inherits EventArgs
         Public ReportOrigin As Reports.ReportBase 'Can be used by caller's method to scope how item is actioned
         Public Item As Reports.ReportItem
+        ''' <summary>Set by the handler that opened a window for the item.</summary>
+        Public Handled As Boolean
+        ''' <summary>The item, under the name the Schedule program's handler reads.</summary>
+        Public ReadOnly Property ReportItem As Object
+            Get
+                Return Item
+            End Get
+        End Property
     End Class
     ''' <summary>
     ''' Report items are opened through this delegate, which the host exposes as a read-only

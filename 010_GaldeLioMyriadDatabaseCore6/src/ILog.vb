@@ -450,6 +450,14 @@ Public Interface ILog
         InsertHours = HourAdded
         DeleteHours = HourDeleted
         RebuildHours = HoursScheduled
+        HoursAdded = HourAdded
+        HoursRemoved = HourDeleted
+        Reallocate = 13
+        ReallocatedAfterHoursRemoved = 14
+        AutoAddHoursEvent = 15
+        UserAddHours = 16
+        Undo = 17
+        Any = 18
     End Enum
     ''' <summary>
     ''' As with HoursChangeTypeEnum, 0 is not a member, so an unset ChangeType is
@@ -493,6 +501,23 @@ Public Interface ILog
         SplitBreak = 25
         SplitChange = 26
         UnplaceItem = 27
+        Inserted = WriteNew
+        ItemInserted = WriteNew
+        ItemDeleted = Deleted
+        ItemMoved = Moved
+        ChainTypeChanged = ChainType
+        PlayedValuesChanged = PlayedStateChanged
+        EstimatedStartedDateTimeChanged = StartTimeUpdated
+        ActualLengthChanged = LengthUpdated
+        SplitBreakValuesChanged = SplitBreakLengthUpdated
+        LogCleared = 28
+        LogItemsUpdated = 29
+        UnPlayed = 30
+        Played = 31
+        EstimationOverridden = 32
+        ItemReplaced = 33
+        ItemsReordered = 34
+        SplitGroupAdded = 35
     End Enum
 
     ''' <summary>

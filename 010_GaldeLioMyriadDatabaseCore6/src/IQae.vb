@@ -36,6 +36,15 @@ Public Interface IQae
         Play = 18
         QaeError = 19
         ScheduleSwitch = 20
+        ' The segue editor's preview engine: stopped by its stop button, when a recording
+        ' stopped, when the recording played to its end, or when an item failed to play.
+        StopButton = 21
+        RecordingStopped = 22
+        RECPLAYEND = 23
+        CliFailedToPlay = 24
+        SegueEditor_SegueReset = 25
+        JumpToLiveNotRunning = 26
+        OldChangeModeMessage = 27
     End Enum
 
     Class ChangeModeParams

@@ -148,6 +148,8 @@ Public Class LocationInfo
 
         Scheduling = Schedule
         Undefined = 503
+        ' The Configuration program's playout settings: files and keys as Playout's.
+        Windows = 504
     End Enum
 
     Private _SoftwareType As SoftwareTypeEnum

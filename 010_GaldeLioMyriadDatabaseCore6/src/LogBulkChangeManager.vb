@@ -9,6 +9,11 @@ Public Class LogBulkChangeManager
         SwappingItems
         SegueEditor
         Remote
+        ' The segue editor saving its segue.
+        SaveSegue = SegueEditor
+        EasyMultipleItemEdit = 7
+        EasyMultipleItemEditSkipUndo = 8
+        EditLog = 9
     End Enum
 
     ''' <summary>

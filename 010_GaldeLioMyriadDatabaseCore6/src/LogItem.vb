@@ -38,6 +38,9 @@ Imports Newtonsoft.Json.Converters
         Restored = 4
         Replaced = 5
         SegEdited = 6
+        ' The segue editor changed the item's volume points.
+        PointsChangedSegueEditor = SegEdited
+        ItemReplaced = Replaced
     End Enum
 
     ''' <summary>Used to link individual voice items with scheduled requests</summary>
@@ -1039,6 +1042,7 @@ Imports Newtonsoft.Json.Converters
         Fade = 1
         Stretch = 16
         Trim = 17
+        NotTrimmed = None
     End Enum
     Private _AutoTrimMode As AutoTrimModeEnum = AutoTrimModeEnum.None
 

@@ -148,6 +148,23 @@ Public Structure LogItemSequence
     Return Not left.Equals(right)
   End Operator
 
+  ' Sequences order by hour base, then by index within the hour.
+  Public Shared Operator <(ByVal left As LogItemSequence, ByVal right As LogItemSequence) As Boolean
+    Return left.IsBefore(right)
+  End Operator
+
+  Public Shared Operator >(ByVal left As LogItemSequence, ByVal right As LogItemSequence) As Boolean
+    Return left.IsAfter(right)
+  End Operator
+
+  Public Shared Operator <=(ByVal left As LogItemSequence, ByVal right As LogItemSequence) As Boolean
+    Return Not left.IsAfter(right)
+  End Operator
+
+  Public Shared Operator >=(ByVal left As LogItemSequence, ByVal right As LogItemSequence) As Boolean
+    Return left.IsAtLeast(right)
+  End Operator
+
   Public Function IsInRange(ByVal startSequence As LogItemSequence, ByVal endSequence As LogItemSequence) As Boolean
 
     ' A reversed range is accepted by swapping its ends. Both ends are inclusive, so with start

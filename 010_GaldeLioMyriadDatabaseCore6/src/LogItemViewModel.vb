@@ -57,6 +57,30 @@ Public Class LogItemViewModel
         End Get
     End Property
 
+    ''' <summary>
+    ''' The log item's type (Empty while there is no item) and reference (0).
+    ''' </summary>
+    Public ReadOnly Property ItemType As MyriadItemTypes
+        Get
+            Return If(_LogItem?.ItemType, MyriadItemTypes.Empty)
+        End Get
+    End Property
+
+    Public ReadOnly Property LogReference As Integer
+        Get
+            Return If(_LogItem Is Nothing, 0, _LogItem.Reference)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Only items that play have a transition to the next item.
+    ''' </summary>
+    Public ReadOnly Property HasChainType As Boolean
+        Get
+            Return _LogItem IsNot Nothing AndAlso MediaEngCoreShared.IsMyriadTypePlayable(_LogItem.ItemType, True)
+        End Get
+    End Property
+
     Public ReadOnly Property EstimatedStartDateTime As Date
         Get
             Return If(_LogItem Is Nothing, Date.MinValue, _LogItem.EstimatedStartDateTimeUtc.ToLocalTime)

@@ -71,6 +71,50 @@ Public Class MediaImporterViewModel
         End Set
     End Property
 
+    ' The importer's values that the wizards watch by name; their changes come through
+    ' _Importer_PropertyChanged under the same names.
+    Public ReadOnly Property GoodItemCount As Integer
+        Get
+            Return If(_Importer?.GoodItemCount, 0)
+        End Get
+    End Property
+
+    Public ReadOnly Property BadItemCount As Integer
+        Get
+            Return If(_Importer?.BadItemCount, 0)
+        End Get
+    End Property
+
+    Public ReadOnly Property MediaAllocationType As MediaImportWizard.MediaIdAllocationEnum
+        Get
+            Return If(_Importer?.MediaAllocationType, MediaImportWizard.MediaIdAllocationEnum.Unknown)
+        End Get
+    End Property
+
+    Public ReadOnly Property ItemTitling As MediaImportWizard.MediaImportItem.ItemTitlingEnum
+        Get
+            Return If(_Importer?.ItemTitling, MediaImportWizard.MediaImportItem.ItemTitlingEnum.FromFile)
+        End Get
+    End Property
+
+    Public ReadOnly Property Separator1 As String
+        Get
+            Return _Importer?.Separator1
+        End Get
+    End Property
+
+    Public ReadOnly Property Separator2 As String
+        Get
+            Return _Importer?.Separator2
+        End Get
+    End Property
+
+    Public ReadOnly Property Status As MediaImportWizard.ImporterStatusEnum
+        Get
+            Return If(_Importer?.Status, MediaImportWizard.ImporterStatusEnum.Idle)
+        End Get
+    End Property
+
     Private Sub _Importer_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles _Importer.PropertyChanged
         ' Passes the importer's property name on unchanged, so bindings to a same-named
         ' property on this view model refresh.

@@ -152,6 +152,79 @@ Public Class MediaItemViewModel
         End Get
     End Property
 
+    ''' <summary>
+    ''' The descriptions of the item's other attributes, as the media report lists them.
+    ''' </summary>
+    Public ReadOnly Property FirstTypeAttributeName As String
+        Get
+            Return TypeAttribute?.Description
+        End Get
+    End Property
+    Public ReadOnly Property FirstGenderAttributeName As String
+        Get
+            Return GenderAttribute?.Description
+        End Get
+    End Property
+    Public ReadOnly Property FirstEraAttributeName As String
+        Get
+            Return EraAttribute?.Description
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Whether the item has an attribute of each type, as the library's search results tree asks.
+    ''' </summary>
+    Public ReadOnly Property HasCategoryAttribute As Boolean
+        Get
+            Return _CategoryAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasTypeAttribute As Boolean
+        Get
+            Return TypeAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasGenderAttribute As Boolean
+        Get
+            Return GenderAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasEraAttribute As Boolean
+        Get
+            Return EraAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasTagAttributes As Boolean
+        Get
+            Return TagAttributes IsNot Nothing AndAlso TagAttributes.Count > 0
+        End Get
+    End Property
+    Public ReadOnly Property HasEnergyAttribute As Boolean
+        Get
+            Return EnergyAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasTempoAttribute As Boolean
+        Get
+            Return TempoAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasTextureAttribute As Boolean
+        Get
+            Return TextureAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasMoodAttribute As Boolean
+        Get
+            Return MoodAttribute IsNot Nothing
+        End Get
+    End Property
+    Public ReadOnly Property HasBurnoutAttribute As Boolean
+        Get
+            Return BurnoutAttribute IsNot Nothing
+        End Get
+    End Property
+
     Public ReadOnly Property ItemTitle As String
         Get
             Return _MediaItem?.ItemTitle

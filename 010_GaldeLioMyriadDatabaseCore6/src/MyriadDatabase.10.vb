@@ -92,6 +92,14 @@ Partial Public Class MyriadDatabase
     End Function
 
 
+    ''' <summary>
+    ''' The location registered under the id; Nothing when it isn't there or can't be read.
+    ''' </summary>
+    Public Async Function ReadLocationInfoAsync(locationId As Integer, silentMode As Boolean) As Task(Of LocationInfo)
+        Dim all = Await ReadLocationInfosAsync(Nothing, Nothing, silentMode)
+        Return all?.FirstOrDefault(Function(l) l.LocationId = locationId)
+    End Function
+
     Public Async Function ReadLocationInfosAsync(params As MyriadDatabase.ReadLocationParams) As Task(Of List(Of LocationInfo))
 #If (MYRIADSERVERPLATFORM <> "NET5") AndAlso DEBUG
         Debug.EnterMethod()

@@ -246,6 +246,16 @@ ELSE
   End Function
 
   ''' <summary>
+  ''' The stations read at open, ordered by name ("Name") or else by id, the enabled ones only when
+  ''' enabledOnly is set.
+  ''' </summary>
+  Public Function GetStationList(orderBy As String, enabledOnly As Boolean) As List(Of StationInfo)
+    Dim list = Stations.Values.Where(Function(s) Not enabledOnly OrElse s.IsEnabled)
+    If String.Equals(orderBy, "Name", StringComparison.OrdinalIgnoreCase) Then Return list.OrderBy(Function(s) s.StationName).ToList
+    Return list.OrderBy(Function(s) s.StationId).ToList
+  End Function
+
+  ''' <summary>
   ''' Unlike the ID lookups, this does not load an empty cache. It returns Nothing for an unknown
   ''' ID.
   ''' </summary>

@@ -25,6 +25,12 @@ Partial Public Class MyriadDatabase
         Genre = 2
         ImportFromMusic1 = 100
         ImportFromIxdeLin = 200
+        ' Names the Schedule program's setup wizard uses: its two built-in sets in the order it
+        ' offers them (by rotation, by genre), then the imports from Ixde Lin and from Music1.
+        [ReadOnly] = Rotation
+        ReadWrite = Genre
+        NaturalData = ImportFromIxdeLin
+        CategoryTextFile = ImportFromMusic1
     End Enum
 
     ''' <summary>

@@ -185,6 +185,16 @@ Partial Public Class MyriadDatabase
         End Set
     End Property
     Private _MyriadMedia As MyriadMedia
+    ''' <summary>
+    ''' The suite's public data service, as this database uses it (artist group collections).
+    ''' </summary>
+    Public ReadOnly Property PublicData As MyriadPublicData
+        Get
+            If _PublicData Is Nothing Then _PublicData = New MyriadPublicData(Me)
+            Return _PublicData
+        End Get
+    End Property
+    Private _PublicData As MyriadPublicData
     Public Overrides ReadOnly Property MediaBasic As Media.IMedia
         Get
             ' This returns the same object as Media, typed as the base interface.

@@ -55,6 +55,11 @@ Public MustInherit Class MyriadDatabaseBase
             CurrentlyRecording
             NextFewItems
             Remainder
+            ' The segue editor's: a segue item's audio is needed soon; a voice link just
+            ' recorded or added is sent as it is being recorded.
+            Premaster = NextFewItems
+            AudioFileOnly = CurrentlyRecording
+            AddOrUpdate = CurrentlyRecording
         End Enum
 
         Public MediaItem As MediaItem
@@ -95,6 +100,12 @@ Public MustInherit Class MyriadDatabaseBase
     End Function
 
     Public MustOverride Function CheckMediaItemsSyncedAsync(items As List(Of SyncMediaItemsStruct), checkType As CheckItemsSyncTypeEnum) As Task(Of Boolean)
+    ''' <summary>
+    ''' Checks the items and queues those whose audio is missing here.
+    ''' </summary>
+    Public Function CheckMediaItemsSyncedAsync(items As List(Of SyncMediaItemsStruct)) As Task(Of Boolean)
+        Return CheckMediaItemsSyncedAsync(items, CheckItemsSyncTypeEnum.AddToQueue)
+    End Function
     Public MustOverride Function CheckMediaItemFileLastModifiedDateAsync(mediaId As Integer) As Task
 
 #End Region

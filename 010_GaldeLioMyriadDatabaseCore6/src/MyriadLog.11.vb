@@ -226,6 +226,11 @@ Partial Public Class MyriadLog
 
             StartBeforeItem
             StartAfterItem
+            ' The segue editor's cases: the sweeper is to be voiced over, it runs past the end
+            ' of the item, or it plays from the item's extro to the start of the next.
+            ToBeVoiced
+            WillOverRun
+            ExtroToStartOfNextItem
         End Enum
 
         Public SweeperImpact As TimeSpan
@@ -260,6 +265,7 @@ Partial Public Class MyriadLog
             UserRemoved
             Overwriting
             RemoveOldEntries
+            DeleteThisHour = UserRemoved
         End Enum
 
         Public Property StationId As Integer?

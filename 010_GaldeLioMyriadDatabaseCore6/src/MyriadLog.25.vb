@@ -93,6 +93,12 @@ Partial Public Class MyriadLog
         songs_adv = UseStationSettings
         [Nothing] = UseStationSettings
         None = LeaveIntact
+        ' The segue editor's names: the chain type follows the media (its sweeper flag and
+        ' the station's setting), or is not set, leaving the item's own.
+        MediaBased = UseStationSettings
+        DoNotSet = LeaveIntact
+        Ignore = LeaveIntact
+        ResetToDefault = UseStationSettings
     End Enum
 
     Public Delegate Sub PreviewHourStartTimesUpdatedEventHandler(sender As MyriadLog, e As MyriadLog.HourStartTimesUpdatedEventArgs)

@@ -107,6 +107,16 @@ Partial Public Class MyriadMedia
         DontGetIngestCategoryFilename = 2 ^ 20
         DoNotSaveRelatedData = 2 ^ 21
         OnlyCheckDuplicateLibraryAndMediaItemKeys = 2 ^ 22
+        ' The segue editor's writes of a voice link it recorded: the item is new, and its peak
+        ' waveform is to be checked for silence.
+        NewItem = TreatDestMediaItemAsEmpty
+        DetectBlankPeakWaveform = 2 ^ 23
+        ' A voice link recording abandoned: its audio is taken out of the local cache.
+        DeleteFromCache = 2 ^ 24
+        ' The media library's deletes: one by the user online, and the mass delete of items
+        ' already checked against the user's rights.
+        OnlineStatus = 2 ^ 25
+        IgnorePermissions = BypassSecurity
     End Enum
 
     <Flags()>
@@ -117,6 +127,8 @@ Partial Public Class MyriadMedia
         ''' </summary>
         InhibitAutoUpdateLastModified = 2 ^ 3
         ReplicationUpdate = 2 ^ 4
+        ' A group restored from an export keeps its own last-modified time.
+        Restore = InhibitAutoUpdateLastModified
     End Enum
 
     Public Enum MediaFieldInUseEnum
@@ -126,6 +138,11 @@ Partial Public Class MyriadMedia
         InUseInGroup
         NotInUse
         NoneButCanEditTobOnlyShowTitle
+        ' The names the item title view's choices use.
+        AllField = All
+        PrimaryField = InUse
+        FilterField = InUseInSongs
+        NotActivatedField = NotInUse
     End Enum
 
     <Flags()>

@@ -91,6 +91,13 @@ Partial Public Class MyriadMedia
       PacketItemsChanged
       PacketWritten
       PacketDeleted
+      ' The names the media report uses: an item imported, written or deleted.
+      AddMedia = ImportMediaFile
+      ModifyMedia = WriteMediaItem
+      DisableMedia = ItemDeleted
+      ' The names the pad uses: an item written, and a rotating item's next to play chosen.
+      _FlagBase = WriteMediaItem
+      MediaSelectRelatedMediaItemIndex = RotatingItemNextToPlayChanged
     End Enum
 
     Public Sub New()

@@ -21,7 +21,7 @@ Partial Public Class MyriadMedia
                     Await command.ExecuteNonQueryAsync()
                 End Using
             End Using
-            RaiseEvent ActionEvent(Me, New MyriadMediaActionEventArgs(mediaId, MyriadMediaEventArgsBase.ActionFlags.RotatingItemNextToPlayChanged))
+            RaiseEvent ActionEvent(Me, New MyriadMediaActionEventArgs(mediaId, MyriadMediaEventArgsBase.ActionFlags.RotatingItemNextToPlayChanged) With {.ParamValue = nextIndex})
             Return True
         Catch ex As Exception
             ReportError(My.Resources.DatabaseResources.OpeningConnectionToDatabaseToUpdateRotatingItemNextToPlayInfoText, ex, True, False)

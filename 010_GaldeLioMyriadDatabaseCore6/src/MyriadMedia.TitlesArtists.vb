@@ -167,4 +167,148 @@ Partial Public Class MyriadMedia
         End Try
     End Function
 
+    ''' <summary>
+    ''' The item titles ([ItemTitles]): all of them, those media items use, or those none uses.
+    ''' </summary>
+    Public Async Function ReadAllItemTitlesAsync(isInUse As MediaFieldInUseEnum) As Task(Of ObjectResult(Of List(Of ItemTitleInfo)))
+        Dim sql As String = "SELECT ItemTitleId,ItemTitle FROM [ItemTitles]"
+        Select Case isInUse
+            Case MediaFieldInUseEnum.InUse, MediaFieldInUseEnum.InUseInSongs, MediaFieldInUseEnum.InUseInGroup
+                sql &= " WHERE EXISTS (SELECT 1 FROM [Media] WHERE [Media].ItemTitleId=[ItemTitles].ItemTitleId)"
+            Case MediaFieldInUseEnum.NotInUse
+                sql &= " WHERE NOT EXISTS (SELECT 1 FROM [Media] WHERE [Media].ItemTitleId=[ItemTitles].ItemTitleId)"
+        End Select
+        Try
+            Dim titles As New List(Of ItemTitleInfo)
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand(sql & " ORDER BY ItemTitle", connection)
+                    Using reader = Await DatabaseMethods.ExecuteReaderRetryAsync(command)
+                        Do While Await reader.ReadAsync()
+                            titles.Add(New ItemTitleInfo(DatabaseMethods.SafeItem(reader, "ItemTitleId", 0), DatabaseMethods.SafeItem(reader, "ItemTitle", "")))
+                        Loop
+                    End Using
+                End Using
+            End Using
+            Return New ObjectResult(Of List(Of ItemTitleInfo))(titles)
+        Catch ex As Exception
+            Return New ObjectResult(Of List(Of ItemTitleInfo))(ex) With {.FailMessage = ___BRDebug.ReportError("reading item titles", ex, True, False)}
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Gives a title a new text; every item with that title shows it.
+    ''' </summary>
+    Public Function RenameItemTitleAsync(info As ItemTitleInfo) As Task(Of BooleanResult)
+        Return ExecuteTitleArtistCommandAsync("UPDATE [ItemTitles] SET ItemTitle=@Name WHERE ItemTitleId=@Id", info.ItemTitleId, ModGeneral.StringLeft(If(info.ItemTitle, ""), 250).Trim, $"renaming item title {info.ItemTitle}")
+    End Function
+
+    ''' <summary>
+    ''' Gives an artist a new name; every item by that artist shows it.
+    ''' </summary>
+    Public Function RenameArtistAsync(info As ArtistInfo) As Task(Of BooleanResult)
+        Return ExecuteTitleArtistCommandAsync("UPDATE [Artists] SET ArtistName=@Name WHERE ArtistId=@Id", info.ArtistId, ModGeneral.StringLeft(If(info.ArtistName, ""), 250).Trim, $"renaming artist {info.ArtistName}")
+    End Function
+
+    ''' <summary>
+    ''' Removes an artist, its links to media items and its places in artist groups.
+    ''' </summary>
+    Public Function DeleteArtistAsync(artistId As Integer, artistName As String) As Task(Of BooleanResult)
+        Return ExecuteTitleArtistCommandAsync("DELETE FROM [MediaArtists] WHERE ArtistId=@Id; DELETE FROM [ArtistGroupArtists] WHERE ArtistId=@Id; DELETE FROM [Artists] WHERE ArtistId=@Id", artistId, Nothing, $"deleting artist {artistName}")
+    End Function
+
+    ''' <summary>
+    ''' Removes an artist group and its list of artists.
+    ''' </summary>
+    Public Function DeleteArtistGroupAsync(artistGroupId As Integer) As Task(Of BooleanResult)
+        Return ExecuteTitleArtistCommandAsync("DELETE FROM [ArtistGroupArtists] WHERE ArtistGroupId=@Id; DELETE FROM [ArtistGroups] WHERE ArtistGroupId=@Id", artistGroupId, Nothing, $"deleting artist group {artistGroupId}")
+    End Function
+
+    ''' <summary>
+    ''' Adds an artist to a group (once), and marks the group modified unless the flags keep its time.
+    ''' </summary>
+    Public Function AddArtistToArtistGroupAsync(artistGroupId As Integer, artistId As Integer, flags As WriteArtistGroupFlags) As Task(Of BooleanResult)
+        Return ExecuteArtistGroupMemberCommandAsync("IF NOT EXISTS (SELECT 1 FROM [ArtistGroupArtists] WHERE ArtistGroupId=@GroupId AND ArtistId=@ArtistId) INSERT INTO [ArtistGroupArtists] (ArtistGroupId,ArtistId) VALUES (@GroupId,@ArtistId)",
+                                                    artistGroupId, artistId, flags)
+    End Function
+
+    ''' <summary>
+    ''' Takes an artist out of a group, and marks the group modified unless the flags keep its time.
+    ''' </summary>
+    Public Function RemoveArtistFromArtistGroupAsync(artistGroupId As Integer, artistId As Integer, flags As WriteArtistGroupFlags) As Task(Of BooleanResult)
+        Return ExecuteArtistGroupMemberCommandAsync("DELETE FROM [ArtistGroupArtists] WHERE ArtistGroupId=@GroupId AND ArtistId=@ArtistId", artistGroupId, artistId, flags)
+    End Function
+
+    ''' <summary>
+    ''' Deletes every artist that no media item and no artist group uses; returns how many.
+    ''' </summary>
+    Public Async Function DeleteAllUnusedArtistsAsync() As Task(Of IntegerResult)
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand("DELETE FROM [Artists] WHERE NOT EXISTS (SELECT 1 FROM [MediaArtists] WHERE [MediaArtists].ArtistId=[Artists].ArtistId) AND NOT EXISTS (SELECT 1 FROM [ArtistGroupArtists] WHERE [ArtistGroupArtists].ArtistId=[Artists].ArtistId)", connection)
+                    Return New IntegerResult(Await command.ExecuteNonQueryAsync())
+                End Using
+            End Using
+        Catch ex As Exception
+            Return New IntegerResult(0, ex) With {.FailMessage = ___BRDebug.ReportError("deleting the unused artists", ex, True, False)}
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Moves the items and group places of each artist onto the destination artist, then deletes
+    ''' the others; returns how many artists were merged.
+    ''' </summary>
+    Public Async Function MergeArtistsAsync(artists As List(Of ArtistInfo), destinationArtist As ArtistInfo) As Task(Of IntegerResult)
+        Dim merged As Integer = 0
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                For Each artist In artists.Where(Function(a) a.ArtistId <> destinationArtist.ArtistId)
+                    Using command As New SqlCommand("UPDATE [MediaArtists] SET ArtistId=@DestId WHERE ArtistId=@Id AND NOT EXISTS (SELECT 1 FROM [MediaArtists] m WHERE m.MediaId=[MediaArtists].MediaId AND m.ArtistId=@DestId); " &
+                                                    "DELETE FROM [MediaArtists] WHERE ArtistId=@Id; " &
+                                                    "UPDATE [ArtistGroupArtists] SET ArtistId=@DestId WHERE ArtistId=@Id AND NOT EXISTS (SELECT 1 FROM [ArtistGroupArtists] g WHERE g.ArtistGroupId=[ArtistGroupArtists].ArtistGroupId AND g.ArtistId=@DestId); " &
+                                                    "DELETE FROM [ArtistGroupArtists] WHERE ArtistId=@Id; DELETE FROM [Artists] WHERE ArtistId=@Id", connection)
+                        command.Parameters.Add("@Id", SqlDbType.Int).Value = artist.ArtistId
+                        command.Parameters.Add("@DestId", SqlDbType.Int).Value = destinationArtist.ArtistId
+                        Await DatabaseMethods.ExecuteNonQueryRetryAsync(command, 5, 250)
+                    End Using
+                    merged += 1
+                Next
+            End Using
+            Return New IntegerResult(merged)
+        Catch ex As Exception
+            Return New IntegerResult(merged, ex) With {.FailMessage = ___BRDebug.ReportError($"merging artists into {destinationArtist.ArtistName}", ex, True, False)}
+        End Try
+    End Function
+
+    Private Async Function ExecuteTitleArtistCommandAsync(sql As String, id As Integer, name As String, action As String) As Task(Of BooleanResult)
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand(sql, connection)
+                    command.Parameters.Add("@Id", SqlDbType.Int).Value = id
+                    If name IsNot Nothing Then command.Parameters.Add("@Name", SqlDbType.NVarChar).Value = name
+                    Await DatabaseMethods.ExecuteNonQueryRetryAsync(command, 5, 250)
+                End Using
+            End Using
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Return New BooleanResult(False) With {.FailMessage = ___BRDebug.ReportError(action, ex, True, False)}
+        End Try
+    End Function
+
+    Private Async Function ExecuteArtistGroupMemberCommandAsync(sql As String, artistGroupId As Integer, artistId As Integer, flags As WriteArtistGroupFlags) As Task(Of BooleanResult)
+        Dim keepLastModified As Boolean = (flags And (WriteArtistGroupFlags.ReplicationUpdate Or WriteArtistGroupFlags.InhibitAutoUpdateLastModified)) <> 0
+        Try
+            Using connection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+                Using command As New SqlCommand(sql & If(keepLastModified, "", "; UPDATE [ArtistGroups] SET LastModifiedDateUtc=@Now WHERE ArtistGroupId=@GroupId"), connection)
+                    command.Parameters.Add("@GroupId", SqlDbType.Int).Value = artistGroupId
+                    command.Parameters.Add("@ArtistId", SqlDbType.Int).Value = artistId
+                    command.Parameters.Add("@Now", SqlDbType.DateTime).Value = Date.UtcNow
+                    Await DatabaseMethods.ExecuteNonQueryRetryAsync(command, 5, 250)
+                End Using
+            End Using
+            Return New BooleanResult(True)
+        Catch ex As Exception
+            Return New BooleanResult(False) With {.FailMessage = ___BRDebug.ReportError($"changing the artists of artist group {artistGroupId}", ex, True, False)}
+        End Try
+    End Function
+
 End Class

@@ -30,6 +30,7 @@ Partial Public Class ScheduledLogFile
         ReaperProject
         AuditionCC
         HindenburgBroadcaster
+        [Default] = MyriadMainLog
     End Enum
 
     Public Enum LoadPeriodEnum

@@ -1913,4 +1913,28 @@ Public Class SearchMediaParams
             NotifyPropertyChanged("CancellationToken")
         End Set
     End Property
+    ''' <summary>
+    ''' Every attribute of the search's station, as the search screens list them.
+    ''' </summary>
+    Public Property AllAttributes As ObservableCollection(Of StationAttribute)
+
+    ''' <summary>
+    ''' Whether the search screens offer the characteristics (energy to burnout), and the tags.
+    ''' </summary>
+    Public Property CanSearchCharacteristics As Boolean = True
+    Public Property CanSearchTags As Boolean = True
+
+    ''' <summary>
+    ''' Turns every advanced filter (each Use... switch but the ordering) off and drops the
+    ''' required attributes; the text search stays as it is.
+    ''' </summary>
+    Public ReadOnly Property ResetFiltersCommand As New Prism.Commands.DelegateCommand(AddressOf ResetFilters)
+
+    Private Sub ResetFilters()
+        For Each useSwitch In GetType(SearchMediaParams).GetProperties().Where(Function(p) p.Name.StartsWith("Use") AndAlso p.PropertyType Is GetType(Boolean) AndAlso p.CanWrite AndAlso
+                                                                                    p.Name <> NameOf(UseOrderByMostRested))
+            useSwitch.SetValue(Me, False)
+        Next
+        AlternativeAttributes = Nothing
+    End Sub
 End Class

@@ -501,6 +501,17 @@ Public Class SharedSettings
         Loaded = Success
         LoadedDefaults = NoSettingsFound
         Cancel = 2
+        ' Names the Configuration program uses: settings that didn't validate, and none to load.
+        ProblemsWithSettingsFile = LocationError
+        CannotReadSettings = LocationError
+        CannotLoadSettings = NoSettingsFound
+        ' Names the Schedule program uses: a profile never saved, a full load from either place,
+        ' a load that failed, and a user who cancelled.
+        NeverSaved = NoSettingsFound
+        LoadedFromCustomLocation = Success
+        LoadedFromExistingLocation = Success
+        Failed = LocationError
+        Cancelled = Cancel
     End Enum
 
     ''' <summary>
@@ -514,6 +525,8 @@ Public Class SharedSettings
         AllErrors = 65535
         None = SilentMode
         All = AllErrors
+        ' Basic errors only, without the missing locations (the Configuration program's first load).
+        Warnings = BasicErrors
     End Enum
 
     Public Function ValidateSettings(reportingLevel As LoadProfileReportingLevelFlags, waitForSqlServer As Boolean) As LoadSettingsResultEnum

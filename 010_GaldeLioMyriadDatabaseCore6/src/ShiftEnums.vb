@@ -8,6 +8,10 @@ Option Infer On
 Public Enum ReadDisplayItemsInfoEnum
     Basic = 0
     MediaAttributes = 1
+    ' The log view's names: active items with basic info, or all with their attributes.
+    None = Basic
+    ActiveOnly = Basic
+    All = MediaAttributes
 End Enum
 
 ''' <summary>
@@ -19,4 +23,6 @@ Public Enum QuickPlayMediaModeEnum
     Hook = 2
     ''' <summary>The whole item, stopping when its end is reached.</summary>
     StopWhenEndReached = FullItem
+    Main = FullItem
+    Unknown = 3
 End Enum

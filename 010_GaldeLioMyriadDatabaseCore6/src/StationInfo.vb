@@ -169,6 +169,12 @@ Public Class StationInfo
         RadioStation = Playout
         SpaceSimulator = 701
         System = Playout
+        SilverStone = Playout
+        BroadcastStation = Playout
+        ' Names the Schedule program uses for a playout station.
+        PlayoutStation = Playout
+        MainStation = Playout
+        MyriadPlayout = Playout
     End Enum
 
     Private _StationType As StationTypeEnum = StationTypeEnum.Playout

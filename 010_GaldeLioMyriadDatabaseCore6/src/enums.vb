@@ -30,6 +30,9 @@ Public Enum LogItemFlagsEnum
     PlayAudioEvenWhenNotAllowed = 524288
     DefaultCollisionFlags = HourScheduled Or HourAdvertsMerged
     DoesntWantAdvertLogMergeAtItsHourStart = 1048576
+    ' Set on items with errors, and on hours whose adverts stay where they are.
+    HasErrors = 2097152
+    DontMoveAdverts = 4194304
 End Enum
 
 ''' <summary>
@@ -59,6 +62,18 @@ Public Enum LogItemStatusEnum
     EverPlayed = Played
     Scheduled = 256
     Current = Good
+    ' An item that can be played.
+    Playable = Good
+    ' A split break or group item: red (fixed) when it has an effective length, blue (floating) when not.
+    Red = 512
+    Blue = 1024
+    Fixed = Red
+    Floating = Blue
+    Split = Red
+    Compilable = Blue
+    ' An advert break kept in the log as archived.
+    ArchivedBreak = 2048
+    ReadyToAir = Good
 End Enum
 
 ''' <summary>
@@ -114,4 +129,24 @@ Public Enum LogItemChainTypeEnum
     Recurring = Auto
     Synchronisation = Auto
     FixedDuration = Sweep
+    ' The log and segue editors' names: an item that runs on (chains, plays, continues) is
+    ' Auto; one that stops at its end is Stop; one played over, or that sweeps into the next
+    ' (a voice over, an overlap, a link swept between two items, the song a voice link talks
+    ' over), is Sweep.
+    Chain = Auto
+    Chained = Sweep
+    NotChained = Auto
+    NotSet = [Stop]
+    Continuous = Auto
+    Play = Auto
+    Program = Auto
+    Fixed = Auto
+    LinkStartUncontrolledWithHook = Auto
+    StopAtEnd = [Stop]
+    Link = [Stop]
+    _Stop = [Stop]
+    Overlap = Sweep
+    Voiceover = Sweep
+    VoiceLinkBoundAhead = Sweep
+    SongWithSpokenWord = Sweep
 End Enum

@@ -148,7 +148,7 @@ Public Class EditMyriadTaskWindow
 
 
     Private Sub EditMyriadTaskWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        Call GaldeLio.Common6.UI.HelperWpf.SetFrameworkElementCulture(Me)
+        Call HelperWpf.SetFrameworkElementCulture(Me)
 
         RadResultsGrid.SortDescriptors.Add(New Telerik.Windows.Data.SortDescriptor With {.Member = "EventItem.EventDateUtc", .SortDirection = System.ComponentModel.ListSortDirection.Descending})
         RadResultsGrid.SortDescriptors.Add(New Telerik.Windows.Data.SortDescriptor With {.Member = "RunId", .SortDirection = System.ComponentModel.ListSortDirection.Ascending})
@@ -185,7 +185,7 @@ Public Class EditMyriadTaskWindow
                 [sub].Recipients.RemoveAll(Function(r) String.IsNullOrWhiteSpace((If(r, "")).Trim()))
                 [sub].Recipients = [sub].Recipients.Select(Function(r) r.Trim()).ToList()
                 If [sub].Recipients.Count = 0 Then Continue For
-                For Each email In [sub].Recipients
+                For Each email As String In [sub].Recipients
                     ' An '@' at position 0 is refused outright. An '@' later makes the entry an
                     ' email address. No '@' means it must start with "pushover:". Each failed
                     ' check shows a message and leaves via Exit Sub, so DialogResult stays unset

@@ -31,6 +31,9 @@ Namespace Scheduling
     ScheduleAdverts
     RemoveAdverts
     SendToPlayout
+    MergeHour = ScheduleAdverts
+    RemoveHours = UnSchedule
+    Import
   End Enum
 
 End Namespace

@@ -52,6 +52,20 @@ Public Class AttributeTypeInfo
         <ComponentModel.Description("Texture")> Characteristic3 = Texture
         <ComponentModel.Description("Mood")> Characteristic4 = Mood
         <ComponentModel.Description("Burnout")> Characteristic5 = Burnout
+        ' The media library's names for the types it lists and searches.
+        <ComponentModel.Description("Category")> MediaTypes = Category
+        <ComponentModel.Description("Type")> SubTypeType = Type
+        <ComponentModel.Description("Type")> Types = Type
+        <ComponentModel.Description("Gender")> SubTypeGender = Gender
+        <ComponentModel.Description("Gender")> Genders = Gender
+        <ComponentModel.Description("Era")> SubTypeEra = Era
+        <ComponentModel.Description("Era")> Eras = Era
+        <ComponentModel.Description("Energy")> SubTypeEnergy = Energy
+        <ComponentModel.Description("Tempo")> SubTypeBpmSpeed = Tempo
+        <ComponentModel.Description("Texture")> SubTypeTexture = Texture
+        <ComponentModel.Description("Mood")> SubTypeMoodType = Mood
+        <ComponentModel.Description("Burnout")> BurnoutType = Burnout
+        <ComponentModel.Description("Tag")> TagType = Tag
 
         ' Further types, numbered on below 99: rule numbers carry the type in two digits.
         Genre = 30
@@ -178,6 +192,8 @@ Public Class AttributeTypeInfo
         Bookends = 121
         ''' <summary>The attribute types of the station's own lists: every type, as the readers' filters take it.</summary>
         Normal = All
+        <ComponentModel.Description("Category")> classAttribute = Category
+        <ComponentModel.Description("Era")> descriptionAttribute = Era
     End Enum
 
     Public Property AttributeType As AttributesTypeEnum

@@ -735,6 +735,7 @@ Public Class MediaPlayerState
 			FromEditor = User
 			FromUser = User
 			NotSet = None
+			Code = System
 		End Enum
 
 		''' <summary>
@@ -911,6 +912,11 @@ Public Class MediaPlayerState
 		Play = Playing
 		Pause = Paused
 		Finished = Closed
+		' The segue editor's names for a player with nothing playing.
+		[Stop] = Closed
+		Stopped = Closed
+		' The log view's name for a player that is being closed.
+		Closing = Unloading
 	End Enum
 
 	Public Enum VolumeChangeReasonEnum

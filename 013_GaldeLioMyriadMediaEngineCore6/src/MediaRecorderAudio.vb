@@ -1076,6 +1076,9 @@ Public Class MediaRecorderAudio
             SegueEditor = 2
             Recorder = System
             MediaRecorderViewModel = User
+            Gui = User
+            Internal = System
+            UserGestureStop = User
         End Enum
     End Class
 
@@ -1120,6 +1123,10 @@ Public Class MediaRecorderAudio
         ' Passing states the recorder views show while a pause or resume takes effect.
         Pausing = 4098
         Resuming = 4097
+        ' The segue editor's names for a recorder that is not recording or not set up.
+        Idle = Closed
+        Stopped = Closed
+        NotInstantiated = Closed
     End Enum
 
 #End Region

@@ -1431,6 +1431,8 @@ Public Class PlayoutSettingsCore
 		Never = 0
 		Prompt = 1
 		Always = 2
+		' The station the profile itself names (Startup.InitialStationId).
+		ProfilesCustom = 3
 	End Enum
 
 End Class

@@ -37,7 +37,7 @@ Partial Public Class QnxtAudioEngine
         End Set
     End Property
 
-    Private Sub SetStateMode(mode As DbCoreShared.QaeModeEnum)
+    Public Sub SetStateMode(mode As DbCoreShared.QaeModeEnum)
         If _QaeState Is Nothing Then Return
         _QaeState.Mode = mode
         _QaeState.IsRunning = Not (mode = QaeModeEnum.Standby OrElse mode = QaeModeEnum.Stopped OrElse mode = QaeModeEnum.NotRunning OrElse mode = QaeModeEnum.None)
@@ -103,8 +103,17 @@ Partial Public Class QnxtAudioEngine
     ''' The active item, or the secondary of one, that plays the log reference given.
     ''' </summary>
     Private Function GetQaeItem(logReference As Integer) As QaeBaseItem
+        Return GetQaeItem(logReference, True)
+    End Function
+
+    ''' <summary>
+    ''' The active item that plays the log reference given; with includeSecondaryItems, also the
+    ''' secondary of one (a split's voice track).
+    ''' </summary>
+    Public Function GetQaeItem(logReference As Integer, includeSecondaryItems As Boolean) As QaeBaseItem
         For Each item In _ActiveItems.GetAllItems()
             If item.LogItem IsNot Nothing AndAlso item.LogItem.Reference = logReference Then Return item
+            If Not includeSecondaryItems Then Continue For
             Dim secondary = item.SecondaryQaeItem
             If secondary?.LogItem IsNot Nothing AndAlso secondary.LogItem.Reference = logReference Then Return secondary
         Next

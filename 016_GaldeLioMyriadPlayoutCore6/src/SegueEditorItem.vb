@@ -401,6 +401,31 @@ Public Class SegueEditorItem
     End Function
 
     ''' <summary>
+    ''' Drops the points and the drawn instructions, leaving the log item's stored points alone.
+    ''' </summary>
+    Public Sub ClearVolumeInstructions()
+        VolumeInstructionPoints.Clear()
+        CreateVolumeInstructionsFromPoints()
+    End Sub
+
+    Private _WaveFormDisplayScaleFactor As Double = 1.0
+    ''' <summary>
+    ''' How much of the drawn length the audio fills: its length over the display length (1 while
+    ''' either is unknown).
+    ''' </summary>
+    Public ReadOnly Property WaveFormDisplayScaleFactor As Double
+        Get
+            Return _WaveFormDisplayScaleFactor
+        End Get
+    End Property
+
+    Public Sub UpdateWaveFormDisplayScaleFactor()
+        Dim audioLength = If(LogItem?.MediaItem?.TotalLength, TimeSpan.Zero)
+        Dim factor = If(audioLength > TimeSpan.Zero AndAlso DisplayLength > TimeSpan.Zero, audioLength.Ticks / CDbl(DisplayLength.Ticks), 1.0)
+        SetNotifying(_WaveFormDisplayScaleFactor, factor, NameOf(WaveFormDisplayScaleFactor))
+    End Sub
+
+    ''' <summary>
     ''' Drops every point, in the editor and in the log item.
     ''' </summary>
     Public Sub ResetVolumeInstructions()

@@ -47,7 +47,7 @@ Public Class APTimeView
 
         Dim presets As List(Of ZoomPreset)
         ' The seven slots must exist before OnResize assigns them by index.
-        For day = 0 To 6
+        For day As Integer = 0 To 6
             _dayColumnLefts.Add(0)
         Next
         ' The presets must stay ascending in steps of 25. ZoomIn and ZoomOut pick the first preset
@@ -793,7 +793,7 @@ Public Class APTimeView
         ' The first 60 px hold the time labels. A 760 px canvas gives 100 px days starting at 60,
         ' 160 … 660.
         _dayWidth = (MainCanvas.ActualWidth - 60) / 7
-        For day = 0 To 6
+        For day As Integer = 0 To 6
             _dayColumnLefts(day) = 60 + _dayWidth * day
         Next
         Day0LineX = _dayColumnLefts(0)

@@ -159,7 +159,7 @@ Public Class AudioMonitorView
                 AudioMonitor = New AudioMonitorRemoteTCP(__AudioMonitorSettings)
             Case AudioMonitorSource.SourceTypeEnum.LoopbackCapture
                 AudioMonitor = New AudioMonitorLoopbackCapture(__AudioMonitorSettings)
-            Case AudioMonitorSource.SourceTypeEnum.ExternalMixer
+            Case AudioMonitorSource.SourceTypeEnum.ExternalMixerSource
                 AudioMonitor = New AudioMonitorExternalMixer(__AudioMonitorSettings)
                 ' The reference is matched ignoring case. If it is neither "program" nor
                 ' "controlroom", the previous choice is kept, which is Program by default.

@@ -448,7 +448,7 @@ Public Class AutoPlayerView
     ''' <summary>
     ''' The exception is recorded with the tile's metrics watcher.
     ''' </summary>
-    Public Function TryCatchOccurredException(exception As Exception) As Boolean Implements IViewTileDatabase.TryCatchOccurredException
+    Public Function TryCatchOccurredException(exception As Exception) As Boolean Implements IDragSource.TryCatchOccurredException
         MetricsWatcher?.TrackException(exception, Nothing, Nothing, Nothing)
         Return False
     End Function

@@ -27,20 +27,25 @@ Imports System.Threading
 Public Class FavouritesSetView
     Implements IViewTileDatabase, INotifyPropertyChanged, IDropTarget, IViewTilePreferences, IViewTileStation, IViewRibbon
 
+    ''' <summary>
+    ''' The converter the view's keys use to be drag sources only when the set is not read only.
+    ''' </summary>
+    Public Shared ReadOnly Property InverseBooleanConverter As IValueConverter = GaldeLio.Common6.UI.LogicalInverseConverter.Default
+
     Public ReadOnly Property TileTitle As String Implements IViewTileDatabase.TileTitle
         Get
             Return MyriadDatabaseCore6.My.Resources.FavouritesResources.FavouritesText
         End Get
     End Property
 
-    Public ReadOnly Property HasRibbon As Boolean Implements IViewRibbon.HasRibbon
+    Public ReadOnly Property HasRibbon As Boolean Implements IViewTile.HasRibbon
         Get
             Return True
         End Get
     End Property
 
     Dim _IsRibbonMinimised As Boolean
-    Property IsRibbonMinimised As Boolean Implements IViewRibbon.IsRibbonMinimised
+    Property IsRibbonMinimised As Boolean Implements IViewTile.IsRibbonMinimised
         Get
             Return _IsRibbonMinimised
         End Get

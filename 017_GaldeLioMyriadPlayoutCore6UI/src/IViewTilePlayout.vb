@@ -19,6 +19,7 @@ Public Interface IViewTileQae
     Inherits IViewTileStation
 
     Property Qae As QnxtAudioEngine
+    Property StationRecentInfo As Stations.StationRecentInformation
 End Interface
 
 ''' <summary>

@@ -5,4 +5,6 @@ Public Interface IViewTilePreferences
 
   Sub ResetPreferences()
 
+  Property TilePreferences As GaldeLio.MyriadDatabaseCore6.PreferencesBase
+
 End Interface

@@ -1,6 +1,27 @@
 Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.StationExports
+Imports GaldeLio.MyriadPlayoutCore6
+Imports Prism.Commands
 Public Interface IViewTileScheduledLog
   Inherits IViewTile
+
+  Property FillHourRangeInLogCommand As DelegateCommand
+  Property ImportHourIntoLogCommand As DelegateCommand
+  Property ImportEntireLogFileIntoLogCommand As DelegateCommand
+  Property ScheduleAdvertsIntoLogCommand As DelegateCommand
+  Property RemoveAdvertsFromLogCommand As DelegateCommand
+  Property MixdownHourToFileCommand As DelegateCommand
+  Property MixdownHourToMediaItemCommand As DelegateCommand
+  Property ExportHourToFileCommand As DelegateCommand
+  Property CopyHourCommand As DelegateCommand
+  Property RemoveHoursFromLogCommand As DelegateCommand
+  Property PrintLogCommand As DelegateCommand
+  Property StationExports As List(Of IStationExportSettings)
+  ReadOnly Property SendToStationExportCommand As DelegateCommand(Of IStationExportSettings)
+  ReadOnly Property PrintSelectedHourCommand As DelegateCommand(Of QaeLogItemViewModel)
+  ReadOnly Property RefreshHourTimingCommand As DelegateCommand(Of QaeLogItemViewModel)
+  ReadOnly Property RemoveHourPlayedInformationCommand As DelegateCommand(Of QaeLogItemViewModel)
+  ReadOnly Property PreCalculateHourTimingCommand As DelegateCommand(Of QaeLogItemViewModel)
 
 
   ''' <summary>

@@ -254,7 +254,7 @@ Partial Public Class LogView
             If _Log.StationSettings.Scheduling.AutoWarningsReportAfterMainLogImport Then
                 ' The warnings report covers just the imported hour, since start and end are both
                 ' ImportDateUtc.
-                Dim rw = Reports.ScheduledLog.RunScheduleWarningsReport(Me, _Log,
+                Dim rw = MyriadDatabaseCore6.UI.Reports.ScheduledLog.RunScheduleWarningsReport(Me, _Log,
                                                                         importLogSectionParams.ImportDateUtc,
                                                                         importLogSectionParams.ImportDateUtc,
                                                                         False)

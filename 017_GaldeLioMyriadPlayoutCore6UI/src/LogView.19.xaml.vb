@@ -66,8 +66,7 @@ Partial Public Class LogView
         If logExport.RequiresAdditionalInfo().HasValue Then
 
           Dim readItemsResult As ObjectResult(Of ILog.ReadItemsResult) = Await sharedLog.ReadItemsAsync(sequenceWithHourStartIndex,
-                                             sequenceWithLastIndex, logExport.RequiresAdditionalInfo().Value, Nothing, readProgressItem,
-                                             cancelToken)
+                                             sequenceWithLastIndex, logExport.RequiresAdditionalInfo().Value, Nothing)
 
           ' A Nothing result ends the export silently, with no message and no progress update.
           If readItemsResult Is Nothing Then

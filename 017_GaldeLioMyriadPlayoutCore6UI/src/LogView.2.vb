@@ -533,7 +533,7 @@ Partial Public Class LogView
     ''' <summary>
     ''' Store all layout preferences.
     ''' </summary>
-    Public Sub ProcessUserLoggingOut()
+    Public Sub ProcessUserLoggingOut() Implements IViewTile.ProcessUserLoggingOut
         StorePreferences()
     End Sub
 
@@ -598,7 +598,20 @@ Partial Public Class LogView
     End Sub
 
 
-    Public Sub StopTile(unloading As Boolean)
+    ''' <summary>
+    ''' Marks the tile started and shows the current log; station changes reload it from then on.
+    ''' </summary>
+    Public Sub StartTile() Implements IViewTile.StartTile
+        _IsTileStarted = True
+        If _Log IsNot Nothing Then
+            GaldeLio.Common6.DispatchService.InvokeAsync(
+                Async Sub()
+                    Await AddItemsAsync()
+                End Sub)
+        End If
+    End Sub
+
+    Public Sub StopTile(unloading As Boolean) Implements IViewTile.StopTile
         LastTrashedLogItem = Nothing
 
         ' Clearing the started flag stops later station changes from reloading items until the
@@ -614,6 +627,17 @@ Partial Public Class LogView
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' The tile's layout settings, as SetXml reads them back.
+    ''' </summary>
+    Public Function GetXml() As XElement Implements IViewTile.GetXml
+        Dim x1 As New XElement("logViewSettings")
+        x1.Add(XmlFn.ToXElement(LockToStationId, "lockToStationId"))
+        x1.Add(XmlFn.ToXElement(SmartInfoEngineId, "smartInfoEngineId"))
+        x1.Add(XmlFn.ToXElement(SendHighlitItemNotifications, "sendSelectedItemNotifications"))
+        Return x1
+    End Function
 
     Public Function SetXml(x As XElement, layoutBasePath As String) As Boolean Implements IViewTilePlayout.SetXml
         ' Null XML leaves every setting unchanged and reports failure.

@@ -260,8 +260,8 @@ Partial Public Class LogView
     ''' </summary>
     Private Function CanExecuteMergeRemoveAdverts() As Boolean
         If RemoteMode = True Then Return False
-        If _MyriadDatabaseBasic?.CurrentUser Is Nothing Then Return False
-        If (_MyriadDatabaseBasic.CurrentUser IsNot Nothing) AndAlso (_MyriadDatabaseBasic.CurrentUser.MyriadPermissions.Log.CanMassEditLog = False) Then Return False
+        If MyriadDatabase?.CurrentUser Is Nothing Then Return False
+        If (MyriadDatabase.CurrentUser IsNot Nothing) AndAlso (MyriadDatabase.CurrentUser.MyriadPermissions.Log.CanMassEditLog = False) Then Return False
         Return True
     End Function
 
@@ -527,7 +527,7 @@ Partial Public Class LogView
         ' Prefers the matching item from the current-sequence display list, matched on both
         ' SequenceBase and SeqNum, over the highlighted row's own item.
         Dim CurRow As LogItem = _CurrentSequenceLogDisplayItems.Where(Function(displayItem As LogItem) _
-                    (displayItem.SequenceBase = SourceLogItem.SequenceBase) And (displayItem.SeqNum = SourceLogItem.SeqNum)).FirstOrDefault
+                    (displayItem.SequenceBase = SourceLogItem.SequenceBase) And (displayItem.SequenceIndex = SourceLogItem.SequenceIndex)).FirstOrDefault
 
         'if current item is not visible in local log, then ignore partial sequence checks and replicate exact sequence
         If CurRow Is Nothing Then CurRow = SourceLogItem

@@ -29,7 +29,7 @@ Imports GaldeLio.MyriadMediaEngineCore6.UI
 Imports GaldeLio.MyriadPlayoutCore6.Hardware
 Imports GaldeLio.MyriadPlayoutCore6.PlayInterface
 Partial Public Class LogView
-	Inherits Controls.UserControl
+	Inherits System.Windows.Controls.UserControl
 	Implements INotifyPropertyChanged, IDragSource, IDropTarget, MyriadDatabaseCore6.UI.IRowReorderBehaviorDropHandler, IViewTileSmartInfoSource, MyriadDatabaseCore6.IViewTileDatabase, MyriadDatabaseCore6.IViewTileDatabaseBasic, MyriadDatabaseCore6.IViewTileStation, MyriadDatabaseCore6.IViewRibbon, IViewTilePlayout, MyriadDatabaseCore6.IViewTileEngine, IViewTileQae, IViewTileHardware, MyriadDatabaseCore6.IViewTileDirectory, MyriadDatabaseCore6.IViewTileReplication, IViewTileScheduledLog, MyriadDatabaseCore6.IViewTileNotification, IViewTilePreferences, IJogable
 
 	#Region "Item properties"
@@ -127,7 +127,7 @@ Partial Public Class LogView
 
 					'Edit the item.
 					Dim params As New EditSoftTimeWindowParams With {
-						.SelectedTime = .ReferenceDateTimeUtc.ToLocalTime.TimeOfDay,
+						.SelectedTime = li.ReferenceDateTimeUtc.ToLocalTime.TimeOfDay,
 						.EarlyDuration = TimeSpan.FromSeconds(li.Information(1))
 						}
 					If Not EditSoftTimeWindow.Show(Me, params, "", Nothing) Then Exit Sub

@@ -56,15 +56,15 @@ Partial Public Class LogView
 	End Function
 
 
-	Public ReadOnly Property SendToHindenburgCommand As DelegateCommand Implements IViewRibbon.SendToHindenburgCommand
+	Public ReadOnly Property SendToHindenburgCommand As DelegateCommand
 
 
 
 	Public Property RemoveHoursFromLogCommand As DelegateCommand Implements IViewTileScheduledLog.RemoveHoursFromLogCommand
 	Private Function CanRemoveHoursFromLog() As Boolean
 		If RemoteMode Then Return False
-		If _MyriadDatabaseBasic?.CurrentUser Is Nothing Then Return False
-		If _MyriadDatabaseBasic.CurrentUser IsNot Nothing AndAlso _MyriadDatabaseBasic.CurrentUser.MyriadPermissions.Log.CanMassEditLog = False Then Return False
+		If MyriadDatabase?.CurrentUser Is Nothing Then Return False
+		If MyriadDatabase.CurrentUser IsNot Nothing AndAlso MyriadDatabase.CurrentUser.MyriadPermissions.Log.CanMassEditLog = False Then Return False
 		Return True
 	End Function
 	Private Sub RemoveHoursFromLog()
@@ -557,6 +557,17 @@ Partial Public Class LogView
 		End Try
 
 
+	End Sub
+
+	''' <summary>
+	''' A Telerik row drop goes through the same drop handling as the other drag paths.
+	''' </summary>
+	Public Async Sub RowReorderCompleteDrop(sender As Object, draggedItem As Object, details As DropIndicationDetails, targetCollection As System.Collections.IList, e As Telerik.Windows.DragDrop.DragEventArgs) Implements IRowReorderBehaviorDropHandler.RowReorderCompleteDrop
+		ClearLogScrolling()
+		If details Is Nothing Then Return
+		Dim Data As New AgnosticDragDropData(sender, details, e)
+		Await AgnosticDropHandler(Data)
+		Data.SetIntoDragEventArgs(e)
 	End Sub
 
 	Public Function TryCatchOccurredException(ex As Exception) As Boolean Implements IDragSource.TryCatchOccurredException

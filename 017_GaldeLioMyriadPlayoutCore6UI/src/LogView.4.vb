@@ -148,15 +148,15 @@ Partial Public Class LogView
             If playerIndex > 0 Then
                 Dim player As MediaPlayerBase = SMPE.MediaPlayers.Players(playerIndex)
 
-                If player.State.Status <> MediaPlayerState.States.Closing Then
+                If player.State.Status <> MediaPlayerState.StatusEnum.Closing Then
                     ' A player already previewing something is closed first so it can be
                     ' reused. A player doing live work keeps running and is rejected by the
                     ' check below.
-                    If player.State.Status > MediaPlayerState.States.Closed And player.PreviewMode Then
+                    If player.State.Status > MediaPlayerState.StatusEnum.Closed And player.PreviewMode Then
                         Await player.CloseAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.Unknown)
                     End If
 
-                    If player.State.Status >= MediaPlayerState.States.Playing Then Exit Sub 'cannot preview while in use
+                    If player.State.Status >= MediaPlayerState.StatusEnum.Playing Then Exit Sub 'cannot preview while in use
                     ' The preview flag is set before cueing and cleared if either cue fails,
                     ' so a failed cue leaves no player marked as previewing.
                     player.PreviewMode = True

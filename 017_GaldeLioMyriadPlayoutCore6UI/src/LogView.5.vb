@@ -83,7 +83,7 @@ Partial Public Class LogView
                             Dim newItem As New LogItem
                             ' A SequenceBase of 0 means no insert position was found. Every branch
                             ' exits on it before anything is written to the log.
-                            newItem.ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                            newItem.ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                             If newItem.ItemSequence.SequenceBase = 0 Then Exit Sub
                             ' The date comes from the new item's sequence base, not from the
                             ' highlighted item. The chosen time of day is added in local time,
@@ -109,7 +109,7 @@ Partial Public Class LogView
                             ' Within this branch only MixerCommand can match. While the QaeState
                             ' reports running there is a 500 ms pause before the refresh;
                             ' otherwise the refresh follows at once.
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 Select Case newItem.ItemType
                                     Case MyriadItemTypes.Split, MyriadItemTypes.MixerCommand
                                         If Qae?.QaeState IsNot Nothing AndAlso Qae.QaeState.IsRunning Then
@@ -128,11 +128,11 @@ Partial Public Class LogView
                             ' No log item can be built from the chosen media, so nothing is added.
                             If newItem Is Nothing Then Exit Sub
                             With newItem
-                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                 If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                 newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                             End With
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 If selectedMediaItem.HasBoundItem Then
                                     Dim addBoundItem As Boolean = True
                                     ' When the station forbids bound items next to links, the
@@ -141,12 +141,12 @@ Partial Public Class LogView
                                     If Not _Log.StationSettings.LogEditing.AllowBoundItemsNextToLinks Then
                                         Select Case selectedMediaItem.BoundItemPosition
                                             Case MediaItem.BoundItemPositionEnum.[After]
-                                                Dim nextItem As LogItem = _Log.ReadNextItem(newItem.Reference)
+                                                Dim nextItem As LogItem = _Log.ReadNextItem(newItem.Reference, LogItemAdditionalInfoEnum.None)
                                                 If nextItem IsNot Nothing AndAlso nextItem.ItemType = MyriadItemTypes.Link Then
                                                     addBoundItem = False
                                                 End If
                                             Case MediaItem.BoundItemPositionEnum.Before
-                                                Dim previousItem As LogItem = _Log.ReadPreviousItem(newItem.Reference)
+                                                Dim previousItem As LogItem = _Log.ReadPreviousItem(newItem.Reference, LogItemAdditionalInfoEnum.None)
                                                 If previousItem IsNot Nothing AndAlso previousItem.ItemType = MyriadItemTypes.Link Then
                                                     addBoundItem = False
                                                 End If
@@ -164,15 +164,15 @@ Partial Public Class LogView
                                                 ' and takes the same estimated start.
                                                 Select Case selectedMediaItem.BoundItemPosition
                                                     Case MediaItem.BoundItemPositionEnum.After
-                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceAfter(newItem.ItemSequence)
+                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceAfter(newItem.ItemSequence, False, False)
                                                     Case MediaItem.BoundItemPositionEnum.Before
-                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceBefore(newItem.ItemSequence)
+                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceBefore(newItem.ItemSequence, False, False)
                                                 End Select
                                                 ' The bound item is written only when a position was
                                                 ' found. Its write result is not checked, and the
                                                 ' display refreshes either way.
                                                 If newboundItem.ItemSequence.SequenceBase > 0 Then
-                                                    _Log.WriteNewItem(newboundItem)
+                                                    _Log.WriteNewItem(newboundItem, False)
                                                 End If
                                             End If
                                         End If
@@ -197,22 +197,22 @@ Partial Public Class LogView
                             Dim newItem As LogItem = _Log.GetNewLogItemFromMediaItem(selectedMediaItem)
                             If newItem Is Nothing Then Exit Sub
                             With newItem
-                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                 If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                 newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                             End With
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 If selectedMediaItem.HasBoundItem Then
                                     Dim addBoundItem As Boolean = True
                                     If Not _Log.StationSettings.LogEditing.AllowBoundItemsNextToLinks Then
                                         Select Case selectedMediaItem.BoundItemPosition
                                             Case MediaItem.BoundItemPositionEnum.After
-                                                Dim nextItem As LogItem = _Log.ReadNextItem(newItem.Reference)
+                                                Dim nextItem As LogItem = _Log.ReadNextItem(newItem.Reference, LogItemAdditionalInfoEnum.None)
                                                 If nextItem IsNot Nothing AndAlso nextItem.ItemType = MyriadItemTypes.Link Then
                                                     addBoundItem = False
                                                 End If
                                             Case MediaItem.BoundItemPositionEnum.Before
-                                                Dim previousItem As LogItem = _Log.ReadPreviousItem(newItem.Reference)
+                                                Dim previousItem As LogItem = _Log.ReadPreviousItem(newItem.Reference, LogItemAdditionalInfoEnum.None)
                                                 If previousItem IsNot Nothing AndAlso previousItem.ItemType = MyriadItemTypes.Link Then
                                                     addBoundItem = False
                                                 End If
@@ -227,12 +227,12 @@ Partial Public Class LogView
                                                 newboundItem.EstimatedStartDateTimeUtc = newItem.EstimatedStartDateTimeUtc
                                                 Select Case selectedMediaItem.BoundItemPosition
                                                     Case MediaItem.BoundItemPositionEnum.After
-                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceAfter(newItem.ItemSequence)
+                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceAfter(newItem.ItemSequence, False, False)
                                                     Case MediaItem.BoundItemPositionEnum.Before
-                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceBefore(newItem.ItemSequence)
+                                                        newboundItem.ItemSequence = _Log.GetInsertSequenceBefore(newItem.ItemSequence, False, False)
                                                 End Select
                                                 If newboundItem.ItemSequence.SequenceBase > 0 Then
-                                                    _Log.WriteNewItem(newboundItem)
+                                                    _Log.WriteNewItem(newboundItem, False)
                                                 End If
                                             End If
                                         End If
@@ -247,7 +247,7 @@ Partial Public Class LogView
                                 .ItemType = MyriadItemTypes.Autohook
                                 ' The insert position is reserved before the editor opens.
                                 ' Cancelling the editor then leaves without writing.
-                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                 If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                 ' The station defaults go in as a JSON string, so the editor works
                                 ' on text held by the new item rather than on the defaults object.
@@ -259,7 +259,7 @@ Partial Public Class LogView
                                 .ChainType = If(_Log.StationSettings.LogEditing.NewItemsStopAtEnd, LogItemChainTypeEnum.StopAtEnd, LogItemChainTypeEnum.Chain)
                                 .ItemStatus = LogItemStatusEnum.Red
                             End With
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 Await RefreshDisplayAsync()
                             End If
                         ' Voice-track placeholders are offered only with multi-station voice
@@ -274,15 +274,15 @@ Partial Public Class LogView
                                     .ItemType = MyriadItemTypes.AdLibPlaceholder
                                     .IsDroppable = False
                                     .IsTrimmable = False
-                                    .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                    .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                     If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                     newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                                     .Information(3) = 101
                                     .ChainType = LogItemChainTypeEnum.Overlap
                                     .ItemStatus = LogItemStatusEnum.Red
                                 End With
-                                If Await DbCoreUIShared.EditVTPlaceholderAsync(Me, CType(Log, MyriadLog), newItem,, AppCallback) Then
-                                    If _Log.WriteNewItem(newItem) Then
+                                If Await DbCoreUIShared.EditVTPlaceholderAsync(Me, CType(Log, MyriadLog), newItem, False, AppCallback) Then
+                                    If _Log.WriteNewItem(newItem, False) Then
                                         Await RefreshDisplayAsync()
                                     End If
                                 End If
@@ -293,7 +293,7 @@ Partial Public Class LogView
                             newItem.ItemType = MyriadItemTypes.AdLibPlaceholder
                             newItem.IsDroppable = False
                             newItem.IsTrimmable = False
-                            newItem.ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                            newItem.ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                             If newItem.ItemSequence.SequenceBase = 0 Then Exit Sub
                             newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                             newItem.Information(3) = 1
@@ -304,7 +304,7 @@ Partial Public Class LogView
                             ' 2 for the previous one.
                             data.Params.NextSongProbability = 3
                             data.Params.PreviousSongProbability = 2
-                            If Await DbCoreUIShared.EditAiVoiceLinkAsync(Me, CType(Log, MyriadLog), newItem, data, MediaEngine) Then
+                            If Await DbCoreUIShared.EditAiVoiceLinkAsync(Me, CType(Log, MyriadLog), newItem, data, MediaEngine, False) Then
                                 data.SetIntoLogItem(newItem)
                                 ' Auto-placement runs before the item is written, and only when
                                 ' the status converts to 65536 and the log is a MyriadLog.
@@ -326,7 +326,7 @@ Partial Public Class LogView
                                 ' droppable and trimmable flags, while the highlighted item below
                                 ' loses only its droppable flag. The new placeholder sits between
                                 ' them.
-                                If _Log.WriteNewItem(newItem) Then
+                                If _Log.WriteNewItem(newItem, False) Then
                                     If previousItem IsNot Nothing Then
                                         previousItem.IsDroppable = False
                                         previousItem.IsTrimmable = False
@@ -351,11 +351,11 @@ Partial Public Class LogView
                             Dim newItem As LogItem = _Log.GetNewLogItemFromMediaItem(selectedMediaItem)
                             If newItem Is Nothing Then Exit Sub
                             With newItem
-                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                 If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                 newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                             End With
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 Await RefreshDisplayAsync()
                             End If
                         Case MyriadItemTypes.SocialMediaPost
@@ -373,7 +373,7 @@ Partial Public Class LogView
                             Dim newItem = New LogItem
 
                             newItem.ItemType = MyriadItemTypes.SocialMediaPost
-                            newItem.ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                            newItem.ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                             If newItem.ItemSequence.SequenceBase = 0 Then Exit Sub
                             newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                             newItem.ItemReference = ""
@@ -392,7 +392,7 @@ Partial Public Class LogView
 
                             newItem.ChainType = If(_Log.StationSettings.LogEditing.NewItemsStopAtEnd, LogItemChainTypeEnum.StopAtEnd, LogItemChainTypeEnum.Chain)
                             newItem.ItemStatus = LogItemStatusEnum.Red
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 Await RefreshDisplayAsync()
                             End If
                         Case MyriadItemTypes.HardwareLine
@@ -407,7 +407,7 @@ Partial Public Class LogView
                                     Dim newItem As New LogItem
                                     With newItem
                                         .ItemType = MyriadItemTypes.HardwareLine
-                                        .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                        .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                         If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                         newItem.EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                                         Dim lineText As String = ""
@@ -439,7 +439,7 @@ Partial Public Class LogView
                                         newItem.ItemStatus = LogItemStatusEnum.Red
 
                                     End With
-                                    If _Log.WriteNewItem(newItem) Then
+                                    If _Log.WriteNewItem(newItem, False) Then
                                         Await RefreshDisplayAsync()
                                     End If
                                 Catch ex As Exception
@@ -453,7 +453,7 @@ Partial Public Class LogView
                                 ' The position is reserved before the notes editor opens, and
                                 ' ItemReference is set to empty first so the editor starts from a
                                 ' blank reference.
-                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                 If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                 .EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                                 .ItemReference = ""
@@ -461,18 +461,18 @@ Partial Public Class LogView
                                 .ChainType = If(_Log.StationSettings.LogEditing.NewItemsStopAtEnd, LogItemChainTypeEnum.StopAtEnd, LogItemChainTypeEnum.Chain)
                                 .ItemStatus = LogItemStatusEnum.Red
                             End With
-                            If _Log.WriteNewItem(newItem) Then
+                            If _Log.WriteNewItem(newItem, False) Then
                                 Await RefreshDisplayAsync()
                             End If
                         Case MyriadItemTypes.Split
                             ' Splits cannot be added in remote mode. A cancelled browse returns no
                             ' group and adds nothing.
                             If Not RemoteMode Then
-                                Dim group As Splits.SplitGroup = Await DbCoreUIShared.BrowseForSplitItemAsync(Me, CType(_MyriadDatabaseBasic, MyriadDatabase), StationId, CurrentUser)
+                                Dim group As MyriadCore6.Splits.SplitGroup = Await DbCoreUIShared.BrowseForSplitItemAsync(Me, CType(_MyriadDatabaseBasic, MyriadDatabase), StationId, CurrentUser)
                                 If group IsNot Nothing Then
                                     Dim li As New LogItem
                                     With li
-                                        .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit)
+                                        .ItemSequence = _Log.GetInsertSequenceBefore(currentItem.ItemSequence, massEdit, False)
                                         If .ItemSequence.SequenceBase = 0 Then Exit Sub
                                         .EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                                         .ItemType = itemType.Value
@@ -496,7 +496,7 @@ Partial Public Class LogView
                                         .ItemStatus = If(group.EffectiveLength.TotalSeconds > 0, LogItemStatusEnum.Red, LogItemStatusEnum.Blue)
                                         .EstimatedStartDateTimeUtc = currentItem.EstimatedStartDateTimeUtc
                                     End With
-                                    If _Log.WriteNewItem(li) Then
+                                    If _Log.WriteNewItem(li, False) Then
                                         ' Here the item is always a Split, so the 500 ms pause
                                         ' applies whenever the QaeState reports running.
                                         Select Case li.ItemType

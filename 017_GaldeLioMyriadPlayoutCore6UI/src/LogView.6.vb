@@ -49,7 +49,7 @@ Partial Public Class LogView
         Dim tUtc = GaldeLio.MyriadDatabaseCore6.LogItemSequence.GetUtcDateTimeFromSequenceBase(seq.SequenceBase)
         ' A drop before the first item of an hour (index 0) lands at the end of the previous hour,
         ' so that hour is the one checked.
-        If dropInfo.InsertPosition And vbCreateInsertPositionEnum.Before And seq.SequenceIndex = 0 Then tUtc = tUtc.AddHours(-1)
+        If dropInfo.InsertPosition And RelativeInsertPosition.BeforeTargetItem And seq.SequenceIndex = 0 Then tUtc = tUtc.AddHours(-1)
         If PlayoutCoreShared.CanEditHourResult(_Log, tUtc, False) Then Return
 
         ' Mass edit is false when there is no user or no log permission set.
@@ -73,7 +73,7 @@ Partial Public Class LogView
             Else
                 Using wc As New WaitCursor()
                     Dim insertSeq = targetVmBasic.LogItem.ItemSequence
-                    If dropInfo.InsertPosition And vbCreateInsertPositionEnum.After Then
+                    If dropInfo.InsertPosition And RelativeInsertPosition.AfterTargetItem Then
                         insertSeq = _Log.GetInsertSequenceAfter(targetVmBasic.LogItem.ItemSequence, massEdit, False)
                     End If
                     ' A sequence base of 0 means no insert slot could be found. The same test is
@@ -122,7 +122,7 @@ Partial Public Class LogView
                             ' Only the first item honours Before. Every later item goes after the
                             ' previous one, so the dropped order is kept. For example, dropping A,
                             ' B, C before T gives A, B, C, T.
-                            If dropInfo.InsertPosition And vbCreateInsertPositionEnum.After Or ldmilo.IndexOf(mi) > 0 Then
+                            If dropInfo.InsertPosition And RelativeInsertPosition.AfterTargetItem Or ldmilo.IndexOf(mi) > 0 Then
                                 tseq = _Log.GetInsertSequenceAfter(insertSeq, massEdit, False)
                                 nli.EstimatedStartDateTimeUtc = targetVmBasic.LogItem.EstimatedEndUtc
                             Else
@@ -160,16 +160,16 @@ Partial Public Class LogView
                     .ActualLength = fiv.MediaItem.Extro.Start,
                     .ItemTitle = fiv.ItemTitle
                 }
-                If fiv.IsSweeper Then
+                If fiv.MediaItem.IsSweeper Then
                     nli.ChainType = LogItemChainTypeEnum.Sweeper
                 Else
                     nli.ChainType = If(_Log.StationSettings.LogEditing.NewItemsStopAtEnd, LogItemChainTypeEnum.Link, LogItemChainTypeEnum.Play)
                 End If
                 nli.ItemStatus = LogItemStatusEnum.ReadyToAir
                 ' Information(1) carries the favourite's reference.
-                nli.Information(1) = fiv.ItemReference
+                nli.Information(1) = fiv.MediaId
                 Dim newSeq As LogItemSequence
-                If dropInfo.InsertPosition And vbCreateInsertPositionEnum.After Then
+                If dropInfo.InsertPosition And RelativeInsertPosition.AfterTargetItem Then
                     newSeq = _Log.GetInsertSequenceAfter(targetVmBasic.LogItem.ItemSequence, massEdit, False)
                     nli.EstimatedStartDateTimeUtc = targetVmBasic.LogItem.EstimatedEndUtc
                 Else
@@ -213,7 +213,7 @@ Partial Public Class LogView
             End If
             Dim nli = _Log.GetNewLogItemFromMediaItem(mli)
             Dim newSeq As LogItemSequence
-            If dropInfo.InsertPosition And vbCreateInsertPositionEnum.After Then
+            If dropInfo.InsertPosition And RelativeInsertPosition.AfterTargetItem Then
                 newSeq = _Log.GetInsertSequenceAfter(targetVmBasic.LogItem.ItemSequence, massEdit, False)
                 nli.EstimatedStartDateTimeUtc = targetVmBasic.LogItem.EstimatedEndUtc
             Else

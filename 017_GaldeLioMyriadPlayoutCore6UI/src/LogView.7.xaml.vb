@@ -93,7 +93,7 @@ Partial Public Class LogView
             WaitCursor = New WaitCursor()
         End If
 
-        If _Qae IsNot Nothing AndAlso _Qae.GetUpdatingLogItemTimingStatus <> UpdatingLogItemTimingStatusEnum.Inactive Then
+        If _Qae IsNot Nothing AndAlso _Qae.GetUpdatingLogItemTimingStatus <> QnxtAudioEngine.UpdatingLogItemTimingStatusEnum.Inactive Then
             Dim response As String
             ' if Qae is updating the log timing, then wait a little for that to complete so times are correct
             response = "Waiting for QAETiming Update to complete"

@@ -91,8 +91,8 @@ Partial Public Class LogView
 							For Each groupItem In _CurrentSequenceLogDisplayItems.Where(Function(x) x.ItemSequence >= group.StartPoint AndAlso x.ItemSequence <= group.EndPoint)
 								groupItem.ItemTitle = group.GroupTitle
 								groupItem.ActualLength = group.EffectiveLength
-								groupItem.Information(InformationIndexEnum.shortestSplitLength) = group.ShortestLength.TotalSeconds
-								groupItem.Information(InformationIndexEnum.longestSplitLength) = group.LongestLength.TotalSeconds
+								groupItem.Information(LogItemInformationEnum.SplitMinDuration) = group.ShortestLength.TotalSeconds
+								groupItem.Information(LogItemInformationEnum.SplitMaxDuration) = group.LongestLength.TotalSeconds
 								' A positive effective length sets Split and clears Compilable.
 								' Zero or less does the reverse. Other status bits are kept.
 								groupItem.ItemStatus = If(group.EffectiveLength.TotalSeconds > 0, ((groupItem.ItemStatus) And Not LogItemStatusEnum.Compilable) Or LogItemStatusEnum.Split, ((groupItem.ItemStatus) And Not LogItemStatusEnum.Split) Or LogItemStatusEnum.Compilable)
@@ -163,8 +163,8 @@ Partial Public Class LogView
 							If TypeOf e.Value Is SplitBreak Then
 								Dim breakValues = DirectCast(e.Value, SplitBreak)
 								changedItem.ActualLength = breakValues.EffectiveLength
-								changedItem.Information(InformationIndexEnum.shortestSplitLength) = breakValues.ShortestLength.TotalSeconds
-								changedItem.Information(InformationIndexEnum.longestSplitLength) = breakValues.LongestLength.TotalSeconds
+								changedItem.Information(LogItemInformationEnum.SplitMinDuration) = breakValues.ShortestLength.TotalSeconds
+								changedItem.Information(LogItemInformationEnum.SplitMaxDuration) = breakValues.LongestLength.TotalSeconds
 								' Unlike the group case, this replaces the whole status, so bits
 								' such as Played are dropped.
 								changedItem.ItemStatus = If(breakValues.EffectiveLength.TotalSeconds > 0, LogItemStatusEnum.Split, LogItemStatusEnum.Compilable)

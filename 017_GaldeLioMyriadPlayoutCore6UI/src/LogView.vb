@@ -124,11 +124,29 @@ Partial Public Class LogView
 #End Region
 
 #Region "Property _EventSubscriber"
-   Friend WithEvents _EventSubscriber As EventSubscriber
+   Friend WithEvents _EventSubscriber As EventSubscriber = New EventSubscriber
+
+   Public ReadOnly Property EventSubscriber As EventSubscriber Implements IViewTileNotification.EventSubscriber
+      Get
+         Return _EventSubscriber
+      End Get
+   End Property
 #End Region
 
 #Region "Property _StationRecentInfo"
    Private _StationRecentInfo As StationRecentInformation
+
+   Public Property StationRecentInfo As StationRecentInformation Implements IViewTileQae.StationRecentInfo
+      Get
+         Return _StationRecentInfo
+      End Get
+      Set(value As StationRecentInformation)
+         If _StationRecentInfo IsNot value Then
+            _StationRecentInfo = value
+            NotifyPropertyChanged(NameOf(StationRecentInfo))
+         End If
+      End Set
+   End Property
 #End Region
 
 #Region "Property _Qae"
@@ -145,6 +163,13 @@ Partial Public Class LogView
          End If
       End Set
    End Property
+#End Region
+
+#Region "Property _QaeAlt"
+   ''' <summary>
+   ''' A second engine whose highlight the view also follows; Nothing while the view has only one.
+   ''' </summary>
+   Friend WithEvents _QaeAlt As QnxtAudioEngine
 #End Region
 
 #Region "Property _QaeAutoTrimInProgress"
@@ -698,7 +723,7 @@ Partial Public Class LogView
    ''' </summary>
    Public Async Function JumpToAsync(seqJumpTo As LogItemSequence, hourPosition As Integer) As Task
       UpdateUserLastActive()
-      If seqJumpTo Is Nothing Then Return
+      If seqJumpTo.SequenceBase = 0 Then Return
       Dim indexSeq = If(_VisibleLogViewItems?.IndexOfItemSequence(seqJumpTo), -1)
       If indexSeq >= 0 Then
          _VisibleLogViewItems.HighlitIndex = indexSeq

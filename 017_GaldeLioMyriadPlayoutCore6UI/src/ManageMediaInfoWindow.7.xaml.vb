@@ -71,7 +71,7 @@ Partial Public Class ManageMediaInfoWindow
                             ' name only.
                             newArtist.ArtistId = 0
 
-                            If Not existingArtistGroup.Artists.Any(Function(a) a.Name = newArtist.Name) Then
+                            If Not existingArtistGroup.Artists.Any(Function(a) a.ArtistName = newArtist.ArtistName) Then
                                 ' The artist goes into the existing group's own list and is also
                                 ' recorded in ArtistsToAdd, so the write step sees both the full
                                 ' group and just what changed.

@@ -209,7 +209,7 @@ Partial Public Class MediaLibraryView
     ''' <summary>
     ''' Layout and search preferences are saved before the user session ends.
     ''' </summary>
-    Public Sub ProcessUserLoggingOut()
+    Public Sub ProcessUserLoggingOut() Implements IViewTile.ProcessUserLoggingOut
         StorePreferences()
     End Sub
 
@@ -340,7 +340,7 @@ Partial Public Class MediaLibraryView
         End Set
     End Property
 
-    Public Property StationRecentInfo As StationRecentInformation Implements IViewTileStation.StationRecentInfo
+    Public Property StationRecentInfo As StationRecentInformation Implements IViewTileQae.StationRecentInfo
 
     Public Property HardwareManager As HardwareManager Implements IViewTileHardware.HardwareManager
 
@@ -386,12 +386,12 @@ Partial Public Class MediaLibraryView
     ''' <summary>
     ''' Runs when the user clicks/taps Replicate to Remote
     ''' </summary>
-    Public Property ReplicateToRemoteCommand As Prism.Commands.DelegateCommand = New Prism.Commands.DelegateCommand(AddressOf ReplicateToRemote, AddressOf CanExecuteReplicateToRemote)
+    Public Property ReplicateToRemoteCommand As Prism.Commands.DelegateCommand = New Prism.Commands.DelegateCommand(AddressOf ReplicateToRemote, AddressOf CanExecuteReplicateToRemote) Implements IViewTileReplication.ReplicateToRemoteCommand
 
     ''' <summary>
     ''' Runs when the user clicks/taps Replicate from Remote
     ''' </summary>
-    Public Property ReplicateFromRemoteCommand As Prism.Commands.DelegateCommand = New Prism.Commands.DelegateCommand(AddressOf ReplicateFromRemote, AddressOf CanExecuteReplicateFromRemote)
+    Public Property ReplicateFromRemoteCommand As Prism.Commands.DelegateCommand = New Prism.Commands.DelegateCommand(AddressOf ReplicateFromRemote, AddressOf CanExecuteReplicateFromRemote) Implements IViewTileReplication.ReplicateFromRemoteCommand
 
     ''' <summary>
     ''' Run this command when the user taps Add To Pad
@@ -458,5 +458,114 @@ Partial Public Class MediaLibraryView
     ''' </summary>
     Public Property SaveSearchPresetCommand As Prism.Commands.DelegateCommand(Of String) = New Prism.Commands.DelegateCommand(Of String)(AddressOf SaveSearchPreset)
 
+#Region "Tile"
+
+    Private _IsTileStarted As Boolean
+
+    ''' <summary>
+    ''' The tile's first search runs when it starts; a restart searches again.
+    ''' </summary>
+    Public Sub StartTile() Implements IViewTile.StartTile
+        _IsTileStarted = True
+        If ViewModel?.RefreshDisplayCommand IsNot Nothing AndAlso ViewModel.RefreshDisplayCommand.CanExecute() Then ViewModel.RefreshDisplayCommand.Execute()
+    End Sub
+
+    Public Sub RestartTile() Implements IViewTile.RestartTile
+        StartTile()
+    End Sub
+
+    Public Sub StopTile(unloading As Boolean) Implements IViewTile.StopTile
+        _IsTileStarted = False
+        StorePreferences()
+    End Sub
+
+    ''' <summary>
+    ''' The tile's layout settings, as SetXml reads them back.
+    ''' </summary>
+    Public Function GetXml() As XElement Implements IViewTile.GetXml
+        Dim x1 As New XElement("mediaLibraryViewSettings")
+        x1.Add(XmlFn.ToXElement(LockToStationId, "lockToStationId"))
+        x1.Add(XmlFn.ToXElement(SmartInfoEngineId, "smartInfoEngineId"))
+        Return x1
+    End Function
+
+    Public Function SetXml(x As XElement, layoutBasePath As String) As Boolean Implements IViewTile.SetXml
+        If x Is Nothing Then Return False
+        LockToStationId = XmlFn.ReadSettingFromXml(Of Integer)(x, "lockToStationId", -1)
+        SmartInfoEngineId = XmlFn.ReadXmlValue(Of Integer)(x, "smartInfoEngineId", 0)
+        Return True
+    End Function
+
+    Public Function GetAllRibbonViews() As List(Of RadRibbonView) Implements IViewRibbon.GetAllRibbonViews
+        Return New List(Of RadRibbonView) From {trRibbonControl}
+    End Function
+
+    Public ReadOnly Property EventSubscriber As EventSubscriber Implements IViewTileNotification.EventSubscriber
+        Get
+            Return _EventSubscriber
+        End Get
+    End Property
+
+    Public Property IsBusy As Boolean Implements IViewTileEditable.IsBusy
+        Get
+            Return If(ViewModel?.IsBusy, False)
+        End Get
+        Set(value As Boolean)
+            If ViewModel IsNot Nothing Then ViewModel.IsBusy = value
+        End Set
+    End Property
+
+    Private _ShowDeletedItems As Boolean
+    Public Property ShowDeletedItems As Boolean Implements IViewTileEditable.ShowDeletedItems
+        Get
+            Return _ShowDeletedItems
+        End Get
+        Set(value As Boolean)
+            If _ShowDeletedItems <> value Then
+                _ShowDeletedItems = value
+                NotifyPropertyChanged("ShowDeletedItems")
+            End If
+        End Set
+    End Property
+
+#End Region
+
+#Region "Preferences"
+
+    ''' <summary>
+    ''' Applies the search settings and the results grid's column layout that StorePreferences
+    ''' keeps.
+    ''' </summary>
+    Public Property TilePreferences As PreferencesBase Implements IViewTilePreferences.TilePreferences
+        Get
+            Return _TilePreferences
+        End Get
+        Set(value As PreferencesBase)
+            Dim prefs = TryCast(value, MediaLibraryTilePreferences)
+            If prefs Is Nothing OrElse prefs Is _TilePreferences Then Return
+            _TilePreferences = prefs
+            If ViewModel?.SearchMediaParams IsNot Nothing Then
+                ViewModel.SearchMediaParams.AdvancedMode = prefs.AdvancedMode
+                ViewModel.SearchMediaParams.BypassDateHourRestrictions = prefs.BypassDateHourRestrictions
+            End If
+            If ViewModel IsNot Nothing Then
+                ViewModel.ShowMostRecentPlay = prefs.SearchResultsShowMostRecentPlay
+                ViewModel.ShowCopyright = prefs.SearchResultsShowCopyright
+            End If
+            If prefs.SearchResultsColumnLayout > "" Then
+                Try
+                    JsonConvert.DeserializeObject(Of GridLayoutPreferences)(prefs.SearchResultsColumnLayout)?.SetIntoGrid(SearchResultsRadGrid, True)
+                Catch ex As Exception
+                End Try
+            End If
+            NotifyPropertyChanged("TilePreferences")
+        End Set
+    End Property
+
+    Public Sub ResetPreferences() Implements IViewTilePreferences.ResetPreferences
+        TilePreferences = New MediaLibraryTilePreferences
+    End Sub
+
+#End Region
 
 End Class

@@ -125,7 +125,14 @@ Partial Public Class MediaLibraryView
 	''' </summary>
 	Public Event MediaItemLeftDoubleClicked As EventHandler(Of MediaItemLeftDoubleClickedArgs)
 
-	Public Event SelectionChanged As SelectionChangedEventHandler
+	Public Event SelectionChanged As EventHandler(Of SelectionChangeEventArgs)
+
+	''' <summary>
+	''' The results grid's selection changes are handed on to the view's own listeners.
+	''' </summary>
+	Private Sub SearchResultsRadGrid_SelectionChanged(sender As Object, e As SelectionChangeEventArgs) Handles SearchResultsRadGrid.SelectionChanged
+		RaiseEvent SelectionChanged(Me, e)
+	End Sub
 
 	' Warnings
 	Private _WarningsIgnoreLogReference As Integer
@@ -181,13 +188,13 @@ Partial Public Class MediaLibraryView
 	''' library that contain the text.
 	''' </summary>
 	Private Async Sub TitleBox_RequestPopulateItems(sender As Object, e As EventArgs) Handles TitleBox.RequestPopulateItems
-		If MyriadDatabaseBasic Is Nothing Then Return
-		TitleBox.ItemsSource = Await MyriadDatabaseBasic.Media.ReadAllItemTitleStringsAsync(TitleBox.SearchText)
+		If MyriadDatabase Is Nothing Then Return
+		TitleBox.ItemsSource = Await MyriadDatabase.Media.ReadAllItemTitleStringsAsync(TitleBox.SearchText)
 	End Sub
 
 	Private Async Sub ArtistBox_RequestPopulateItems(sender As Object, e As EventArgs) Handles ArtistBox.RequestPopulateItems
-		If MyriadDatabaseBasic Is Nothing Then Return
-		ArtistBox.ItemsSource = Await MyriadDatabaseBasic.Media.ReadAllArtistNamesAsync(ArtistBox.SearchText)
+		If MyriadDatabase Is Nothing Then Return
+		ArtistBox.ItemsSource = Await MyriadDatabase.Media.ReadAllArtistNamesAsync(ArtistBox.SearchText)
 	End Sub
 
 	''' <summary>

@@ -76,7 +76,7 @@ Partial Public Class MediaLibraryViewModel
                 ' This is a deferred query. Every HasItems call and every attribute query below
                 ' enumerates _AllSearchResults again. Items whose type is not one of the six in
                 ' the array never reach the tree.
-                Dim searchResultsOfThisType As IEnumerable(Of MediaItemViewModel) = _AllSearchResults.Where(Function(i) i.MediaItem.MediaItemType = itemType)
+                Dim searchResultsOfThisType As IEnumerable(Of MediaItemViewModel) = _AllSearchResults.Where(Function(i) i.MediaItem.ItemType = itemType)
 
                 ' Check that we actually have some items of this Type
                 If HasItems(searchResultsOfThisType) Then

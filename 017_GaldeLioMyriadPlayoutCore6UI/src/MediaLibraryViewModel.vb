@@ -532,19 +532,19 @@ Partial Public Class MediaLibraryViewModel
         Select Case True
             Case TypeOf filter Is FilterStationAttribute
                 Dim attribute = CType(filter, FilterStationAttribute).Attribute
-                If attribute Is Nothing OrElse item.MediaItem.MediaItemType <> attribute.ItemType Then Return False
+                If attribute Is Nothing OrElse item.MediaItem.ItemType <> attribute.ItemType Then Return False
                 Dim itemAttributes As New List(Of Object) From {item.CategoryAttribute, item.TypeAttribute, item.GenderAttribute, item.EraAttribute, item.EnergyAttribute,
                                                                 item.TempoAttribute, item.TextureAttribute, item.MoodAttribute, item.BurnoutAttribute}
                 If item.TagAttributes IsNot Nothing Then itemAttributes.AddRange(item.TagAttributes)
                 Return itemAttributes.Any(Function(a) a IsNot Nothing AndAlso a.AttributeType = attribute.AttributeType AndAlso a.AttributeNumber = attribute.AttributeNumber)
             Case TypeOf filter Is MediaFilterYear
                 Dim yearFilter = CType(filter, MediaFilterYear)
-                If item.MediaItem.MediaItemType <> yearFilter.ItemType Then Return False
+                If item.MediaItem.ItemType <> yearFilter.ItemType Then Return False
                 Return yearFilter.Year = 0 OrElse item.MediaItem.FirstReleaseYear = yearFilter.Year
             Case TypeOf filter Is FilterAttributeType
-                Return item.MediaItem.MediaItemType = CType(filter, FilterAttributeType).ItemType
+                Return item.MediaItem.ItemType = CType(filter, FilterAttributeType).ItemType
             Case TypeOf filter Is MediaFilterItemType
-                Return item.MediaItem.MediaItemType = CType(filter, MediaFilterItemType).ItemType
+                Return item.MediaItem.ItemType = CType(filter, MediaFilterItemType).ItemType
             Case Else
                 Return True
         End Select

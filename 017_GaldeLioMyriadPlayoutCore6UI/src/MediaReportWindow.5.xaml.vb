@@ -158,8 +158,8 @@ Partial Public Class MediaReportWindow
 
                 ' export transport item
                 Dim copyToFile As String = System.IO.Path.Combine(outputFolder, database.DatabaseSettings.Media.GetExportFiletitle(copyMediaItem, "") & ".zip")
-                ' ExportItem runs on the thread pool so the window stays responsive.
-                Dim itemOK As Boolean = Await Task.Run(Function() database.TransportStore.ExportItem(copyMediaItem, copyToFile))
+                ' The export runs on the thread pool so the window stays responsive.
+                Dim itemOK As Boolean = Await Task.Run(Function() database.Media.ExportTransportFile(copyMediaItem.MediaId, copyToFile, New MyriadMedia.ExportTransportFileParams With {.Item = copyMediaItem}))
                 progress.CurrentActionProgress = (itemIndex + 1) / copyMediaItems.Count * 100
 
                 If itemOK Then

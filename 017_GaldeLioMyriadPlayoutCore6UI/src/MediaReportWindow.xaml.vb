@@ -24,6 +24,12 @@ Partial Public Class MediaReportWindow
     Inherits Window
     Implements INotifyPropertyChanged
 
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+    Protected Friend Sub NotifyPropertyChanged(propName As String)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+    End Sub
+
     Private _MyriadDatabase As MyriadDatabase
     Private _StationId As Integer
     Private _MoveMediaCommand As DelegateCommand

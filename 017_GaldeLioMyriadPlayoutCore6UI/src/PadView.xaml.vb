@@ -62,7 +62,7 @@ Public Class PadView
     ''' Whether the view has a ribbon
     ''' </summary>
     ''' <returns></returns>
-    Public ReadOnly Property HasRibbon As Boolean Implements IViewRibbon.HasRibbon
+    Public ReadOnly Property HasRibbon As Boolean Implements IViewTile.HasRibbon
         Get
             Return True
         End Get
@@ -72,7 +72,7 @@ Public Class PadView
     ''' Whether the ribbon is minimised
     ''' </summary>
     ''' <remarks></remarks>
-    Public Property IsRibbonMinimised As Boolean Implements IViewRibbon.IsRibbonMinimised
+    Public Property IsRibbonMinimised As Boolean Implements IViewTile.IsRibbonMinimised
         Get
             Return _IsRibbonMinimised
         End Get
@@ -185,7 +185,7 @@ Public Class PadView
     ''' The IAppCallback object
     ''' </summary>
     ''' <returns></returns>
-    Public Property AppCallback As IAppCallback Implements IViewTileDatabaseBasic.AppCallback, IViewRibbon.AppCallback
+    Public Property AppCallback As IAppCallback Implements IViewTileDatabaseBasic.AppCallback
 
     ''' <summary>
     ''' The current user
@@ -305,7 +305,7 @@ Public Class PadView
     ''' Starts the Tile. 
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub StartTile() Implements IViewTileDatabaseBasic.Start
+    Public Sub StartTile() Implements IViewTileDatabaseBasic.StartTile
 
         If _MediaListViewModel Is Nothing Then Exit Sub
         If _MyriadDatabase Is Nothing Then Exit Sub
@@ -329,7 +329,7 @@ Public Class PadView
     ''' Stops
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub StopTile(unloading As Boolean) Implements IViewTileDatabaseBasic.Stop
+    Public Sub StopTile(unloading As Boolean) Implements IViewTileDatabaseBasic.StopTile
 
     End Sub
 
@@ -1802,7 +1802,7 @@ Public Class PadView
 
 #Region "Preferences"
     Private _TilePreferences As New PadTilePreferences
-    Public Property TilePreferences As PreferencesBase
+    Public Property TilePreferences As PreferencesBase Implements IViewTilePreferences.TilePreferences
         Get
             Return _TilePreferences
         End Get

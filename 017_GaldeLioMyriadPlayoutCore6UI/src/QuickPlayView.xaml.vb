@@ -156,7 +156,7 @@ Partial Public Class QuickPlayView
 #Region " Preferences "
 
     Private _TilePreferences As New QuickPlayTilePreferences
-    Public Property TilePreferences As PreferencesBase
+    Public Property TilePreferences As PreferencesBase Implements IViewTilePreferences.TilePreferences
         Set(Value As PreferencesBase)
             If _TilePreferences Is Nothing OrElse _TilePreferences.Equals(Value) = False Then
 

@@ -129,8 +129,8 @@ Friend Class SearchForWikiPageWindow
 
     ' The name is URL-encoded before it is appended. For example, "Simon & Garfunkel" is sent as
     ' "Simon+%26+Garfunkel".
-    Dim searchUrl As String = _MyriadDatabase.DatabaseSettings.InternetServices.Urls(DatabaseSettings.InternetServicesSettings.UrlsEnum.WikipediaSearch).Url & Net.WebUtility.UrlEncode(ArtistName)
-    Dim wikiUrlPrefix As String = _MyriadDatabase.DatabaseSettings.InternetServices.Urls(DatabaseSettings.InternetServicesSettings.UrlsEnum.WikipediaArticle).Url
+    Dim searchUrl As String = _MyriadDatabase.DatabaseSettings.InternetServices.Urls(DatabaseSettings.InternetServicesSettings.UrlsEnum.WikipediaArtistSearch).Url & Net.WebUtility.UrlEncode(ArtistName)
+    Dim wikiUrlPrefix As String = _MyriadDatabase.DatabaseSettings.InternetServices.Urls(DatabaseSettings.InternetServicesSettings.UrlsEnum.WikipediaArticleBaseUrl).Url
     Dim result As String = Await GetURLContentsAsStringAsync(searchUrl, ct)
 
     ' A cancelled search and an empty response are both reported as NotFound.

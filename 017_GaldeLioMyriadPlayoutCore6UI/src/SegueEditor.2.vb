@@ -34,7 +34,7 @@ Partial Public Class SegueEditor
 #Region "Private Class Variables"
 
 	Private _MyriadDatabase As MyriadDatabase
-	Private _Media As MyriadDatabaseCore6.Media.IMedia
+	Private _Media As MyriadMedia
 	Private WithEvents _Log As ILog
 	Private WithEvents _PreviewQae As QnxtAudioEngine
 	Private _PreviewMediaEngine As MediaEngine
@@ -341,7 +341,7 @@ Partial Public Class SegueEditor
 		Me.VisibleLength = visibleLength
 	End Sub
 
-	Public Property MultiStationVtStations As ObjectModel.ObservableCollection(Of MultiStationVtStationItem)
+	Public Property MultiStationVtStations As List(Of MultiStationVtStationItem)
 
 	Private _SelectedMultiStationVtStation As MultiStationVtStationItem
 	Public Property SelectedMultiStationVtStation As MultiStationVtStationItem
@@ -429,7 +429,7 @@ Partial Public Class SegueEditor
 	''' </summary>
 	Public Event UserActive(sender As SegueEditor)
 
-	Private Sub UpdateUserLastActive()
+	Friend Sub UpdateUserLastActive()
 		RaiseEvent UserActive(Me)
 	End Sub
 

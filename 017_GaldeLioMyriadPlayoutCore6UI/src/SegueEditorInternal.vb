@@ -26,5 +26,7 @@ Partial Public Class SegueEditor
         Stopped = 0
         Playing = 1
         Recording = 2
+        ' Nothing playing or recording.
+        Idle = Stopped
     End Enum
 End Class

@@ -6,6 +6,9 @@ Public Enum SmoothEditZoomModeEnum
   ZoomSelection
   ZoomSelectionEnd
   ZoomEntire
+  ' The selection itself, and the selection with room each side to resize it.
+  Zoom
+  Section
 
 End Enum
 
@@ -67,6 +70,49 @@ Public Enum SmoothEditAudioEditorActionEnum
   Normalise
   Duck
   RMSNormalise
+
+  ' The media editor's names for the actions above.
+  AudioUndo = Undo
+  UndoAudioEditorAction = Undo
+  AudioRedo = Redo
+  RedoAudioEditorAction = Redo
+  AudioCut = Cut
+  AudioCopy = Copy
+  AudioCopyToClip = CopyToClipboard
+  CopySelectionToClipboard = CopyToClipboard
+  AudioPaste = Paste
+  AudioMixPaste = MixPaste
+  AudioPasteFromClip = PasteFromClipboard
+  SetDataFromClipboard = PasteFromClipboard
+  InsertDataFromClipboard = PasteFromClipboard
+  AudioInsertFile = InsertFile
+  AudioInsertPad = InsertPad
+  AudioInsertLibraryItem = InsertMedia
+  AudioTrimToSelection = Trim
+  AudioDeleteSelection = Delete
+  AudioErase = Clear
+  AudioInsertSilence = InsertSilence
+  AudioInsertNoise = InsertWhiteNoise
+  AudioExportSectionToFile = ExportSelectionToWav
+  AudioExportSectionToNewLibraryItem = ExportSelectionToMediaItem
+  AudioExportSectionToPad = ExportSelectionToPad
+
+  ' The media editor's further actions, numbered on from the ones above.
+  AudioInsertFileBefore = RMSNormalise + 1
+  AudioInsertPadBefore
+  AudioInsertLibraryItemBefore
+  AudioCueToZero
+  AudioCueToEnd
+  UnselectAudio
+  CreateCuePoints
+  FindNextPeak
+  FindPrevPeak
+  SearchNextSilence
+  SearchPrevSilence
+  SearchNextCuePoint
+  SearchPrevCuePoint
+  SearchNextSmartCuePoint
+  SearchPrevSmartCuePoint
 
 End Enum
 

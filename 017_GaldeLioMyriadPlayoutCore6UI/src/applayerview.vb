@@ -116,7 +116,7 @@ Public Class APPlayerView
 #End Region
 
     Private _MetricsWatcher As ViewWatcher = New ViewWatcher(Me)
-    Public ReadOnly Property MetricsWatcher As ViewWatcher Implements IMetricsViewBase.MetricsWatcher
+    Public ReadOnly Property MetricsWatcher As ViewWatcher Implements IViewTile.MetricsWatcher
         Get
             Return _MetricsWatcher
         End Get
@@ -200,7 +200,7 @@ Public Class APPlayerView
 
 #Region "callbacks"
 
-    Public Sub EnginePositionChanged()
+    Public Sub EnginePositionChanged() Implements IAutoPlayerEngineCallback.EnginePositionChanged
 
         ' This reads the engine's reported state on each tick. Played time and remaining time
         ' go through separate rounding helpers.
@@ -289,15 +289,15 @@ Public Class APPlayerView
     Public Sub ProcessUserLoggingOut() Implements IViewTile.ProcessUserLoggingOut
     End Sub
 
-    Public Sub PlaylistCreated() Implements IViewTile.PlaylistCreated
+    Public Sub PlaylistCreated() Implements IAutoPlayerEngineCallback.PlaylistCreated
 
     End Sub
 
-    Public Sub PlaylistDeleted() Implements IViewTile.PlaylistDeleted
+    Public Sub PlaylistDeleted() Implements IAutoPlayerEngineCallback.PlaylistDeleted
 
     End Sub
 
-    Public Sub PlaylistRenamed() Implements IViewTile.PlaylistRenamed
+    Public Sub PlaylistRenamed() Implements IAutoPlayerEngineCallback.PlaylistRenamed
 
     End Sub
 

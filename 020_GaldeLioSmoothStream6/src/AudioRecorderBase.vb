@@ -1142,6 +1142,8 @@ Public MustInherit Class AudioRecorderBase
 
             ' Recording will initially be paused until instructed otherwise.
             WaitForResume = &H20
+            ' The segue editor's name: paused until the marker (the resume) is given.
+            WaitForMarker = WaitForResume
         End Enum
         Public StartMode As StartModeEnum = StartModeEnum.Immediately
         ''' <summary>

@@ -455,5 +455,9 @@ Public Enum MyriadItemTypes
     Winner = 502
     mtSoundTrack = 503
     numberDroppable = 504
+    ' Log lines the segue editor leaves out of a segue.
+    Signal_Tone = 505
+    HandOver = 506
+    Timing_Point = 507
 
 End Enum

@@ -106,7 +106,7 @@ Partial Public Class MainWindow
         '---Make sure there is a default SQL Server instance
         With Me.SharedSettings.FileLocations.SqlConnectionSettings
             If .ServerNameInstance = "" Then
-                .SettingsMode = SqlConnectionSettings.SettingsModeEnum.Simple
+                .SettingsMode = SqlConnectionSettings.SettingsModeEnum.Standard
                 .ServerNameInstance = "localhost\SQLExpress"
                 .UpdateConnectionString()
             End If

@@ -29,6 +29,10 @@ Public Class ActiveStationInfo
     Public Property MyriadLog As ILog
     Public Property DirectoryDatabase As DirectoryDatabase
     Public Property AppCallback As IAppCallback
+    ''' <summary>
+    ''' What the station's tiles last showed or selected, shared between them.
+    ''' </summary>
+    Public Property StationRecentInformation As New Stations.StationRecentInformation
 
     ''' <summary>
     ''' A station of this program holds no connection of its own: its log and database belong to the

@@ -82,15 +82,15 @@ Partial Public Class Application
 
 		Dim ThisIsBRStationID As String
 		Dim StartupProfileName As String
-		InitDebug(, Environment.GetCommandLineArgs.ToList)
+		InitDebug(Environment.GetCommandLineArgs.ToList)
 		EnterMethod()
 		' This is a substring match, so any argument containing "/silent" turns it on.
 		CmdLineSilent = Environment.CommandLine.IndexOf("/silent", StringComparison.InvariantCultureIgnoreCase) >= 0
 
-		Append("Setting library debug modes", DebugIndent:=DebugIndent.Indent)
+		Append("Setting library debug modes", indent:=DebugIndent.Indent)
 		CommonShared.SetDebugMode(SharedConfig)
 		CommonUIShared.SetDebugMode(SharedConfig)
-		DirectoryUIShared.SetDebugMode(SharedConfig)
+		DirectoryUIMethods.SetDebugMode(SharedConfig)
 		MediaEngCoreUIShared.SetDebugMode(SharedConfig)
 		DbCoreUIShared.SetDebugMode(SharedConfig)
 		PlayoutCoreUIShared.SetDebugMode(SharedConfig)

@@ -266,7 +266,7 @@ Partial Public Class Application
 202:                DirectoryDatabase.DirectorySettings.StoreReplicationInformation = True
 203:                DirectoryDatabase.WriteSettings(DirectoryDatabase.DirectorySettings)
 204:            End If
-205:            .StartHousekeepingTimer(False)
+205:            .StartHousekeepingTimer()
 206:            Metrics.AddRaygunTag("AudioFormat" & .DatabaseSettings.Media.PrimaryAudioFormat.FormatType.ToString)
 
 207:        End With

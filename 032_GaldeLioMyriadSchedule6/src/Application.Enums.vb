@@ -19,6 +19,8 @@ Partial Public Class Application
     ' wizard names the same product and number).
     Friend Const MYRIAD_DIRECTORY_APPNAME As String = "Myriad Schedule v6"
     Friend Const LICENSE_PRODUCTID As Integer = 10105
+    ' The licensing service's encoded parameters, the same for the suite's products.
+    Private Const LIDETAILS As String = Stations.StationEnablerCodeManager.LIDETAILS
 
     Friend CmdLineSilent As Boolean = False
     Friend MainSplash As Common6.UI.SplashScreen
@@ -37,6 +39,8 @@ Partial Public Class Application
     Friend Property MediaEngine As MediaEngine
     Friend Property MyriadDatabase As MyriadDatabase
     Friend Property DirectoryDatabase As DirectoryDatabase
+    ''' <summary>This computer's location as the database registered it at startup.</summary>
+    Friend Property LocationInfo As LocationInfo
     Friend Property SmartInfoEngines As SmartInfoEngines
     Friend Property PadMediaListPlayer As MediaListPlayer
     Friend ReadOnly Property AllowedFeatures As New AllowedFeaturesClass

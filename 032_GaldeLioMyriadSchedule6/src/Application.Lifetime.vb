@@ -10,6 +10,23 @@ Partial Public Class Application
 
     Private Const SCHEDULE6_UPDATE_APPID As String = "MyriadSchedule6"
 
+    ''' <summary>
+    ''' The /culture= switch: the culture the program formats and reads its strings in, for every
+    ''' thread and for the WPF views.
+    ''' </summary>
+    Private Shared Sub SetApplicationDefaultCulture(cultureName As String)
+        Try
+            Dim culture = Globalization.CultureInfo.GetCultureInfo(cultureName)
+            Global.System.Threading.Thread.CurrentThread.CurrentCulture = culture
+            Global.System.Threading.Thread.CurrentThread.CurrentUICulture = culture
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = culture
+            Globalization.CultureInfo.DefaultThreadCurrentUICulture = culture
+            FrameworkElement.LanguageProperty.OverrideMetadata(GetType(FrameworkElement), New FrameworkPropertyMetadata(Markup.XmlLanguage.GetLanguage(culture.IetfLanguageTag)))
+        Catch ex As Globalization.CultureNotFoundException
+            ___BRDebug.AppendException(ex)
+        End Try
+    End Sub
+
     ''' <summary>Runs the setup wizard; returns False when the user cancelled it.</summary>
     Private Function DoSetupWizard() As Boolean
         If MainSplash IsNot Nothing Then MainSplash.TopMost = False

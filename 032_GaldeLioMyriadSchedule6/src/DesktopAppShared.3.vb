@@ -103,11 +103,11 @@ Partial Friend Class DesktopAppShared
         mediaId As Integer,
         params As RecordMediaItemParams) As Task(Of Boolean)
         '<summary>Records an inputted or overwritten audio item</summary>
-        DebugMode.EnterMethod2($"media id {ToInvariantString(mediaId)}")
+        Debug.EnterMethod($"media id {ToInvariantString(mediaId)}")
 
         ' exit if no myriad database open
         If My.Application.MyriadDatabase Is Nothing Then
-            DebugMode.ExitMethod2("No Myriad database open")
+            Debug.ExitMethod("No Myriad database open")
             Return False
         End If
 
@@ -132,7 +132,7 @@ Partial Friend Class DesktopAppShared
 
                 ' if we cannot find a device then exit.
                 If .RecorderDevice Is Nothing Then
-                    DebugMode.ExitMethod2("no device available")
+                    Debug.ExitMethod("no device available")
                     Return False
                 End If
             End If
@@ -145,7 +145,7 @@ Partial Friend Class DesktopAppShared
             audioRecorder = TryCast(.RecorderDevice, MediaRecorderAudio)
             ' Only MediaRecorderAudio devices are accepted; any other recorder ends the call here.
             If audioRecorder Is Nothing Then
-                DebugMode.ExitMethod2("device is not a valid MediaRecorderAudio")
+                Debug.ExitMethod("device is not a valid MediaRecorderAudio")
                 Return False
             End If
 
@@ -153,14 +153,14 @@ Partial Friend Class DesktopAppShared
 
         ' 2 - check MediaId
         If Not database.Media.IsMediaIdValid(mediaId) Then
-            DebugMode.ExitMethod2("invalid MediaId")
+            Debug.ExitMethod("invalid MediaId")
             Return False
         End If
 
         ' 2.5 - check credentials
         If params.CheckPermissions AndAlso Not DbCoreShared.CanEditMediaItem(mediaId, My.Application.CurrentUser) Then
             ' This check runs only when params.CheckPermissions is set.
-            DebugMode.ExitMethod2("cannot edit item")
+            Debug.ExitMethod("cannot edit item")
             Return False
         End If
 
@@ -248,12 +248,12 @@ Partial Friend Class DesktopAppShared
             database.Media.WriteItem(item)
 
             ' 4 - if we have a successful record return true
-            DebugMode.ExitMethod2("Success")
+            Debug.ExitMethod("Success")
             Return True
 
         Else
             ' 5 - failed then return false
-            DebugMode.ExitMethod2("failed to record")
+            Debug.ExitMethod("failed to record")
             Return False
 
         End If

@@ -19,11 +19,8 @@ Imports GaldeLio.Localisation
 Imports GaldeLio.MyriadSchedule6.My.Resources
 Imports GaldeLio.MyriadMediaEngineCore6.UI
 Imports GaldeLio.MyriadPlayoutCore6
-Imports GaldeLio.MyriadSchedule6.My.Resources
-Imports GaldeLio.MyriadSchedule6.My.Resources
 Imports Newtonsoft.Json
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadSchedule6.My.Resources
 Imports GaldeLio.Publishing6
 Imports GaldeLio.Publishing6.Mixcloud
 Imports GaldeLio.Publishing6.UI.Mixcloud

@@ -15,6 +15,9 @@ Public Interface IMainWindowBasic
     ''' </summary>
     Sub ProcessUserLoggingOut(loggingOutUser As MyriadUser)
     Sub ProcessUserLoggedOut()
+    Sub HideMainMenuHousing(hide As Boolean)
+    Sub RestoreMainMenuHousing(restore As Boolean)
+    Sub StationListView_RefreshStations()
 
 End Interface
 

@@ -66,7 +66,7 @@ Partial Class MainWindow
     Private Async Sub LoadDatabaseInfoAsync()
         _IsLoadingDatabaseInfo = True
         Try
-            Dim stations As List(Of StationInfo) = Await _MyriadDatabase.ReadStationInfosAsync()
+            Dim stations As List(Of StationInfo) = Await _MyriadDatabase.ReadStationInfosAsync(Nothing, Nothing, False)
             If stations IsNot Nothing Then 'Store all the stations
                 Me.AvailableStations = (From s In stations
                                         Where s.StationId >= 0
@@ -115,7 +115,7 @@ Partial Class MainWindow
             ___BRDebug.Append("Updating library debug modes")
             CommonShared.SetDebugMode(___BRDebug.SharedConfig)
             CommonUIShared.SetDebugMode(___BRDebug.SharedConfig)
-            DirectoryUIShared.SetDebugMode(___BRDebug.SharedConfig)
+            DirectoryUIMethods.SetDebugMode(___BRDebug.SharedConfig)
             MediaEngCoreUIShared.SetDebugMode(___BRDebug.SharedConfig)
             DbCoreUIShared.SetDebugMode(___BRDebug.SharedConfig)
             PlayoutCoreUIShared.SetDebugMode(___BRDebug.SharedConfig)

@@ -7,7 +7,6 @@ Imports GaldeLio.MyriadSchedule6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.Research
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadMediaEngineCore6
-Imports GaldeLio.MyriadSchedule6.My.Resources
 Imports GaldeLio.SmoothStream6
 Imports GaldeLio.SmoothStream6.Noggin
 

@@ -17,4 +17,26 @@ Partial Class MainWindow
         End Set
     End Property
 
+    ''' <summary>
+    ''' Reads the stations again into the fast station switcher.
+    ''' </summary>
+    Public Sub StationListView_RefreshStations() Implements IMainWindowBasic.StationListView_RefreshStations
+        LoadDatabaseInfoAsync()
+    End Sub
+
+    Private Function ConvertStationInfoToViewModel(station As MyriadDatabaseCore6.StationInfo) As MyriadDatabaseCore6.StationInfoViewModel
+        Return New StationInfoViewModel(station)
+    End Function
+
+    ''' <summary>
+    ''' The main menu is hidden while no one is logged in, and shown again at login.
+    ''' </summary>
+    Public Sub HideMainMenuHousing(hide As Boolean) Implements IMainWindowBasic.HideMainMenuHousing
+        MainMenu.Visibility = If(hide, Visibility.Collapsed, Visibility.Visible)
+    End Sub
+
+    Public Sub RestoreMainMenuHousing(restore As Boolean) Implements IMainWindowBasic.RestoreMainMenuHousing
+        If restore Then MainMenu.Visibility = Visibility.Visible
+    End Sub
+
 End Class

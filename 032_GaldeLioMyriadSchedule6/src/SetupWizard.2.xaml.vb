@@ -1,7 +1,6 @@
 Imports System.Windows
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.MyriadSchedule6.My.Resources
-Imports GaldeLio.MyriadSchedule6.My.Resources
 
 Partial Friend Class SetupWizard
     Inherits Window

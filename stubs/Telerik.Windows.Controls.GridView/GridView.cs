@@ -77,6 +77,8 @@ namespace Telerik.Windows.Controls
         public TextWrapping TextWrapping { get; set; }
         public GridViewEditTriggers EditTriggers { get; set; }
         public Style EditorStyle { get; set; }
+        // False hides the column while the grid is grouped by it (the group headers show its value).
+        public bool ShowColumnWhenGrouped { get; set; } = true;
     }
 
     public class GridViewDataColumn : GridViewColumn
@@ -278,10 +280,16 @@ namespace Telerik.Windows.Controls
                 foreach (var group in GroupDescriptors)
                 {
                     var member = (group as GroupDescriptor)?.Member;
-                    if (member == null && ((group as ColumnGroupDescriptor)?.Column as GridViewDataColumn)?.DataMemberBinding is Binding binding)
+                    IValueConverter converter = null;
+                    var column = (group as ColumnGroupDescriptor)?.Column as GridViewDataColumn;
+                    if (member == null && column?.DataMemberBinding is Binding binding)
+                    {
                         member = binding.Path.Path;
+                        converter = binding.Converter;
+                        if (!column.ShowColumnWhenGrouped) column.IsVisible = false;
+                    }
                     if (member != null)
-                        view.GroupDescriptions.Add(new PropertyGroupDescription(member));
+                        view.GroupDescriptions.Add(new PropertyGroupDescription(member, converter));
                 }
                 foreach (var sort in SortDescriptors)
                     view.SortDescriptions.Add(new SortDescription(sort.Member, sort.SortDirection));

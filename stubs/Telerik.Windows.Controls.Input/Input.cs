@@ -235,7 +235,11 @@ namespace Telerik.Windows.Controls.TimeSpanPicker
     {
         None = 0,
         Increase = 1,
-        Decrease = 2
+        Decrease = 2,
+        SpinUp = Increase,
+        SpinDown = Decrease,
+        PageUp = 3,
+        PageDown = 4
     }
 
     public enum EditSectionType
@@ -243,7 +247,9 @@ namespace Telerik.Windows.Controls.TimeSpanPicker
         None = 0,
         Hours = 1,
         Seconds = 2,
-        Minutes = 3
+        Minutes = 3,
+        Second = Seconds,
+        Minute = Minutes
     }
 
     public class ValueEditingEventArgs : EventArgs

@@ -78,6 +78,9 @@ namespace Telerik.Windows.Controls
 
         public ObservableCollection<RangeSliderThumb> Thumbs { get; } = new ObservableCollection<RangeSliderThumb>();
 
+        // The width of the selected range, from SelectionStart to SelectionEnd.
+        public double SelectionRange => SelectionEnd - SelectionStart;
+
         public new event EventHandler<RadDragCompletedEventArgs> DragCompleted
         {
             add { AddHandler(DragCompletedEvent, value); }

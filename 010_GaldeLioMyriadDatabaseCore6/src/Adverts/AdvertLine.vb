@@ -451,6 +451,7 @@ Public Class AdvertLine
         LastInBreak = 99
         Top = FirstInBreak
         Tail = LastInBreak
+        First = FirstInBreak
     End Enum
 #End Region
 

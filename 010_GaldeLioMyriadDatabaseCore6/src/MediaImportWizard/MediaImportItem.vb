@@ -76,6 +76,12 @@ Namespace MediaImportWizard
             End Get
         End Property
 
+        Public ReadOnly Property HasParseErrors As Boolean
+            Get
+                Return ParseErrors IsNot Nothing AndAlso ParseErrors.Count > 0
+            End Get
+        End Property
+
         Private _OriginalsKept As Boolean
         Private _OriginalItemType As MediaItemTypes?
         Private _OriginalCategoryName As String

@@ -70,8 +70,35 @@ Namespace MediaImportWizard
 
         Public ReadOnly Property HasParseErrors As Boolean
             Get
-                Return Model.ParseErrors IsNot Nothing AndAlso Model.ParseErrors.Count > 0
+                Return Model.HasParseErrors
             End Get
+        End Property
+
+        ''' <summary>
+        ''' The full path of the list file (CSV, TSV, Excel or text) the item was read from;
+        ''' Nothing for a media file added on its own.
+        ''' </summary>
+        Public ReadOnly Property ListFile As String
+            Get
+                Return Model.ListFileRow?.ListFile?.FileInfo?.FullName
+            End Get
+        End Property
+
+        Private _Confirmed As Boolean
+        ''' <summary>
+        ''' Whether the user has confirmed the item's destination; cleared when media ids are
+        ''' allocated again.
+        ''' </summary>
+        Public Property Confirmed As Boolean
+            Get
+                Return _Confirmed
+            End Get
+            Set(value As Boolean)
+                If Not _Confirmed.Equals(value) Then
+                    _Confirmed = value
+                    NotifyPropertyChanged(NameOf(Confirmed))
+                End If
+            End Set
         End Property
 
         Public ReadOnly Property Title As String

@@ -105,6 +105,7 @@ Namespace Schedule
                 MediaList
                 InstantTrack
                 HourConstruction
+                _Pad
             End Enum
 
             Public ExpectedUse As ExpectedUseEnum = ExpectedUseEnum.Log

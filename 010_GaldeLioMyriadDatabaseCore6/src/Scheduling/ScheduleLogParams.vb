@@ -509,7 +509,7 @@ Namespace Scheduling
       End Property
 
       Friend Exporter As StationExportBase
-      Friend ExportResult As BooleanResult
+      Public ExportResult As BooleanResult
 
       Public Sub New()
       End Sub

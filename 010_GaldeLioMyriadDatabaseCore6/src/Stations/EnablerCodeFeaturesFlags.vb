@@ -33,5 +33,9 @@ Public Enum EnablerCodeFeaturesFlags
     DaypartSplitting = SplitGroups
     FutureMoves = 1 << 18
     VoiceTrackPlaceHolderCartPlus = 1 << 19
+    SchedulerEnabled = SchedulePlus
+    AutoHook = 1 << 20
+    ' Replicating with a remote database is its sync feature.
+    Replication = AnywhereSync
 End Enum
 End Namespace

@@ -322,6 +322,174 @@ Partial Public Class MediaImportWizardWindow
 
 #Region "Event Handlers"
 
+    Private Sub OnClose(sender As Object, e As EventArgs)
+        ' A list still loading is stopped; focus goes back to the owner, and a failure there is
+        ' ignored.
+        _LoadingListCts?.Cancel()
+        Try
+            Owner?.Activate()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A step of the header is dimmed while it is disabled.
+    ''' </summary>
+    Private Sub Step_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs)
+        CType(sender, UIElement).Opacity = If(CBool(e.NewValue), 1.0, 0.4)
+    End Sub
+
+    ''' <summary>
+    ''' A step of the header takes the wizard back to its page: the media files (steps 1 and 2),
+    ''' the duplicates (3) or the summary (7). Pages ahead are only reached with Next.
+    ''' </summary>
+    Private Async Sub CircleOpacityMask_MouseUp(sender As Object, e As Input.MouseButtonEventArgs)
+        Dim stepPage As MediaImportWizardPageEnum
+        Select Case CType(sender, FrameworkElement).Name
+            Case "Step1", "Step2"
+                stepPage = MediaImportWizardPageEnum.ImportMediaFilesPage
+            Case "Step3"
+                stepPage = MediaImportWizardPageEnum.FindDuplicatesPage
+            Case "Step7"
+                stepPage = MediaImportWizardPageEnum.SummaryPage
+            Case Else
+                Return
+        End Select
+        If IsBusy OrElse Not BackIsEnabled OrElse CurrentPage Is Nothing OrElse stepPage >= CurrentPage.PageType Then Return
+
+        Dim oldPage = CurrentPage
+        CurrentPage = Pages.FirstOrDefault(Function(p) p.PageType = stepPage)
+        UpdatePageStatuses(oldPage, CurrentPage, False)
+        Await OnEnteredPageAsync(New WizardNavigationArgs With {.DestinationPage = stepPage})
+    End Sub
+
+    ''' <summary>
+    ''' Each list source loads its list: a file from this computer, or from the Dropbox folder on
+    ''' it, through the list file dialog; a database through the other-database menu.
+    ''' </summary>
+    Private Sub LoadListFromFile_Checked(sender As Object, e As RoutedEventArgs)
+        If LoadListCommand.CanExecute() Then LoadListCommand.Execute()
+    End Sub
+
+    Private Sub LoadListFromDropbox_Checked(sender As Object, e As RoutedEventArgs)
+        If LoadListCommand.CanExecute() Then LoadListCommand.Execute()
+    End Sub
+
+    Private Sub LoadListFromDatabase_Checked(sender As Object, e As RoutedEventArgs)
+        LoadOtherDatabaseMenu.PlacementTarget = CType(sender, UIElement)
+        LoadOtherDatabaseMenu.IsOpen = True
+    End Sub
+
+    ''' <summary>
+    ''' Text details first: items are titled from the file's own text rather than its name.
+    ''' </summary>
+    Private Sub ImportIntoDB_Checked(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.ItemTitling = MyriadDatabaseCore6.MediaImportWizard.MediaImportItem.ItemTitlingEnum.FromFile
+    End Sub
+
+    Private Sub ImportIntoDB_Unchecked(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.ItemTitling = MyriadDatabaseCore6.MediaImportWizard.MediaImportItem.ItemTitlingEnum.FromFilename
+    End Sub
+
+    ''' <summary>
+    ''' Media details first: the list's columns named like a custom field are written to the items.
+    ''' </summary>
+    Private Sub ImportMediaInfo_Checked(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.DynamicListFieldsEnabled = True
+    End Sub
+
+    Private Sub ImportMediaInfo_Unchecked(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.DynamicListFieldsEnabled = False
+    End Sub
+
+    ''' <summary>
+    ''' Segue details: the extro and top points are found in the audio as it is imported.
+    ''' </summary>
+    Private Sub ImportLibraryInfo_Checked(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.AutoExtro = True
+        ViewModel.Importer.AutoTop = True
+    End Sub
+
+    Private Sub ImportLibraryInfo_Unchecked(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.AutoExtro = False
+        ViewModel.Importer.AutoTop = False
+    End Sub
+
+    Private Sub File_DragOver(sender As Object, e As DragEventArgs)
+        FilesListView_DragOver(sender, e)
+        e.Handled = True
+    End Sub
+
+    ''' <summary>
+    ''' A list file dropped on the path box is added like files dropped on the list.
+    ''' </summary>
+    Private Sub CsvPath_Drop(sender As Object, e As DragEventArgs)
+        FilesListView_Drop(sender, e)
+        e.Handled = True
+    End Sub
+
+    Private Sub BrowseCsv_Click(sender As Object, e As RoutedEventArgs)
+        If LoadListCommand.CanExecute() Then LoadListCommand.Execute()
+    End Sub
+
+    ''' <summary>
+    ''' Moving the source files after the import puts each in the Imported folder beside it; the
+    ''' box shows that folder for the first item.
+    ''' </summary>
+    Private Sub BrowseFolder_Click(sender As Object, e As RoutedEventArgs)
+        ViewModel.Importer.PostImportAction = MyriadDatabaseCore6.MediaImportWizard.PostImportActionEnum.MoveToImported
+        Dim firstFile = ViewModel.ImportItems.Select(Function(i) i.MediaFilePath).FirstOrDefault(Function(f) f > "")
+        PostImportFolderPath.Text = If(firstFile Is Nothing, "Imported", IO.Path.Combine(IO.Path.GetDirectoryName(firstFile), "Imported"))
+    End Sub
+
+    ''' <summary>
+    ''' The import page shows what is about to be imported, and how.
+    ''' </summary>
+    Private Sub Page3_IsVisibleChanged(sender As Object, e As DependencyPropertyChangedEventArgs)
+        If Not CBool(e.NewValue) OrElse _ViewModel Is Nothing Then Return
+        Dim importer = ViewModel.Importer
+        ImportTime.Text = Now.ToString("g")
+        MediaMode.Text = EnumDescription(importer.MediaAllocationType)
+        SourceFiles.Text = String.Join(vbCrLf, ViewModel.ImportItems.Select(Function(i) i.MediaFilePath))
+        MyriadDatabaseTitle.Text = MyriadDatabase?.DatabaseName
+        DatabaseSettings.Text = EnumDescription(MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode)
+        Dim listFiles = importer.ImportItems.Select(Function(i) i.ListFileRow?.ListFile).Where(Function(f) f IsNot Nothing).Distinct.ToList
+        TextLists.Text = String.Join(vbCrLf, listFiles.Select(Function(f) f.FileInfo.FullName))
+        FieldMapping.Text = String.Join(vbCrLf, listFiles.SelectMany(Function(f) f.Headers).Where(Function(h) h.FieldId.HasValue).Select(Function(h) $"{h.Caption} = {h.FieldId.Value}").Distinct)
+    End Sub
+
+    ''' <summary>
+    ''' The import sets and playlists page: a choice made there changes what the summary and the
+    ''' commands show.
+    ''' </summary>
+    Private Sub Page4_IsVisibleChanged(sender As Object, e As DependencyPropertyChangedEventArgs)
+        If CBool(e.NewValue) Then ImportSetChoiceChanged()
+    End Sub
+
+    Private Sub SelectImportSet_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        ImportSetChoiceChanged()
+    End Sub
+
+    Private Sub ImportSetNoPlaylistSelected_Checked(sender As Object, e As RoutedEventArgs)
+        ImportSetChoiceChanged()
+    End Sub
+
+    Private Sub ImportSetToExistingPlaylist_Checked(sender As Object, e As RoutedEventArgs)
+        ImportSetChoiceChanged()
+    End Sub
+
+    Private Sub ImportSetPlaylist_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        ImportSetChoiceChanged()
+    End Sub
+
+    Private Sub ImportSetToNewPlaylist_Checked(sender As Object, e As RoutedEventArgs)
+        ImportSetChoiceChanged()
+    End Sub
+
+    Private Sub ImportSetChoiceChanged()
+        NotifyPropertyChanged("SummaryText")
+        HelperWpf.RaiseAllDelegateCommandCanExecutes(Me)
+    End Sub
 
 #End Region
 

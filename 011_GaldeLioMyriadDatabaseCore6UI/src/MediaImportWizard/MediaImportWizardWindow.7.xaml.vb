@@ -27,7 +27,32 @@ Namespace MediaImportWizard
       ''' Zero is the enum's default, so an unset ImportSourceTypeEnum reads as MediaFilesFromFS.
       ''' </summary>
       MediaFilesFromFS = 0
+      Csv
+      Tsv
+      Xls
+      Xlsx
+      Txt
     End Enum
   End Class
+
+  Public Module MediaImportItemViewModelExtensions
+
+    ''' <summary>
+    ''' Where the item came from: the kind of list file it was read from (by the file's
+    ''' extension), else a media file on its own.
+    ''' </summary>
+    <Extension>
+    Public Function SourceType(item As MediaImportItemViewModel) As MediaImportWizardWindow.ImportSourceTypeEnum
+      Select Case IO.Path.GetExtension(If(item.ListFile, "")).ToLowerInvariant
+        Case ".csv" : Return MediaImportWizardWindow.ImportSourceTypeEnum.Csv
+        Case ".tsv" : Return MediaImportWizardWindow.ImportSourceTypeEnum.Tsv
+        Case ".xls" : Return MediaImportWizardWindow.ImportSourceTypeEnum.Xls
+        Case ".xlsx" : Return MediaImportWizardWindow.ImportSourceTypeEnum.Xlsx
+        Case ".txt" : Return MediaImportWizardWindow.ImportSourceTypeEnum.Txt
+        Case Else : Return MediaImportWizardWindow.ImportSourceTypeEnum.MediaFilesFromFS
+      End Select
+    End Function
+
+  End Module
 
 End Namespace

@@ -640,7 +640,7 @@ Partial Public Class UpdateMediaInfoWizardWindow
 			Else
 				' Grid rows are view models, so each one is mapped back to its MediaImportItem for
 				' the importer.
-				Dim RemovedItems As List(Of MediaImportItem) = FilesListView.SelectedItems.Select(Function(f) DirectCast(f, MediaImportItemViewModel).Model).ToList
+				Dim RemovedItems As List(Of MediaImportItem) = FilesListView.SelectedItems.Cast(Of Object).Select(Function(f) DirectCast(f, MediaImportItemViewModel).Model).ToList
 				_ViewModel.Importer.RemoveItems(RemovedItems)
 			End If
 			IsBusy = False
@@ -692,7 +692,7 @@ Partial Public Class UpdateMediaInfoWizardWindow
 
 	Public ReadOnly Property IsExternalPlayoutMode As Boolean
 		Get
-			Return Me.MyriadDatabase IsNot Nothing AndAlso Me.MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = PlayoutModeEnum.ExternalServer
+			Return Me.MyriadDatabase IsNot Nothing AndAlso Me.MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = MyriadCore6.DatabasePlayoutModeEnum.External
 		End Get
 	End Property
 

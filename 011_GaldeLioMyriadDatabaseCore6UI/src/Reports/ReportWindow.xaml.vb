@@ -130,6 +130,18 @@ Public Class ReportWindow
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The host's way of opening a result row (a media item, a log hour...); a double-click on a
+    ''' row hands the row and this report to it. Without one, rows open nothing.
+    ''' </summary>
+    Public Property OpenReportItemDelegate As IAppCallback.OpenReportItemMethod
+
+    Private Sub ResultsGrid_MouseDoubleClick(sender As Object, e As Input.MouseButtonEventArgs) Handles ResultsRadGrid.MouseDoubleClick, ResultsGrid.MouseDoubleClick
+        Dim item = TryCast(If(sender Is ResultsRadGrid, ResultsRadGrid.SelectedItem, ResultsGrid.SelectedItem), ReportItem)
+        If item Is Nothing OrElse OpenReportItemDelegate Is Nothing Then Return
+        OpenReportItemDelegate.Invoke(Me, New IAppCallback.OpenReportItemEventArgs With {.ReportOrigin = _Report, .Item = item})
+    End Sub
+
     Private Sub ReportWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         _Cts?.Cancel()
     End Sub

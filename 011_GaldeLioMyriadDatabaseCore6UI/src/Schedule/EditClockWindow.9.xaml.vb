@@ -161,6 +161,8 @@ Partial Public Class EditClockWindow
         SongCats = 256
         LinkCats = 512
         IsNowClock = 1024
+        _All = All
+        _Date = 2048
     End Enum
 
 

@@ -102,7 +102,7 @@ Partial Public Class ScheduleElementBrowserWindow
 				' format is applied.
 				If clock.ClockName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
 
-					clock.ClockName = ParseLine(clock.ClockName, 0, "(Deleted")
+					clock.ClockName = ParseLine(clock.ClockName, 0, "(Deleted", 0)
 
 				End If
 
@@ -123,7 +123,7 @@ Partial Public Class ScheduleElementBrowserWindow
 				'Clean the ClockAssignmentSet up
 				If clockAssignmentSet.SetName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
 
-					clockAssignmentSet.SetName = ParseLine(clockAssignmentSet.SetName, 0, "(Deleted")
+					clockAssignmentSet.SetName = ParseLine(clockAssignmentSet.SetName, 0, "(Deleted", 0)
 
 				End If
 

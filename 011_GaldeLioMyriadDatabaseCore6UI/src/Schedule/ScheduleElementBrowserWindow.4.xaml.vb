@@ -19,10 +19,10 @@ Namespace Schedule
     ''' </summary>
     Private Async Sub ExecuteMergeClockRulesFromAutoTrackAsync()
       Const DebugThis As Boolean = True
-      BRDebug.EnterMethod(DebugThis)
+      BRDebug.EnterMethod2(DebugThis)
 
       'Get the station Rules object...
-      Dim TheStationRules As StationRules = Await _MyriadDatabase.ScheduleStorage.ReadStationRulesAsync(SelectedItem.ElementReference)
+      Dim TheStationRules As StationRules = Await _MyriadDatabase.ScheduleStorage.ReadStationRulesAsync(SelectedItem.ElementReference, False)
       ' The station rules are read first so a missing station stops before any database dialog
       ' opens.
       If TheStationRules Is Nothing Then
@@ -51,7 +51,7 @@ Namespace Schedule
         Dim ChosenClockRulesReference As String
 
         'Now read the clock rules set from autotrack
-        Using SelectedAutoTrackConnection As SqlClient.SqlConnection = Await _MyriadDatabase.FileLocations.SqlConnectionSettings.GetDatabaseConnectionAsync(SelectedAutoTrackDBFile)
+        Using SelectedAutoTrackConnection As SqlClient.SqlConnection = Await _MyriadDatabase.FileLocations.SqlConnectionSettings.GetDatabaseConnectionAsync(SelectedAutoTrackDBFile, False)
           Dim SelectedAutoTrackDBInfo As List(Of DatabaseDescription) = Await Databases.ReadDatabaseDescriptionsAsync(SelectedAutoTrackConnection)
           If SelectedAutoTrackDBInfo Is Nothing OrElse SelectedAutoTrackDBInfo.Count = 0 Then
             MessageBox.Show(
@@ -151,7 +151,7 @@ Namespace Schedule
         End If
 
         BRDebug.ReportError(DatabaseResources.ReadingBasicInformationFromSelectedDatabaseText, ex)
-        BRDebug.ExitMethod(DebugThis)
+        BRDebug.ExitMethod2(DebugThis)
 
       Finally
         If LocalWaitCursor IsNot Nothing Then

@@ -118,13 +118,13 @@ Partial Public Class ScheduleElementBrowserWindow
 
 				Select Case Me.ScheduleElementType
 					Case ScheduleElementTypeEnum.StationRules
-						Dim item As StationRules = Await _MyriadDatabase.ScheduleStorage.ReadStationRulesAsync(Me.SelectedItem.ElementReference)
+						Dim item As StationRules = Await _MyriadDatabase.ScheduleStorage.ReadStationRulesAsync(Me.SelectedItem.ElementReference, False)
 						' A missing item ends the restore without saving or refreshing.
 						If item Is Nothing Then Return
 
 						' The marker search ignores case, so "(deleted" also matches; names
 						' without it are saved unchanged.
-						If item.RulesName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.RulesName = ParseLine(item.RulesName, 0, "(Deleted")
+						If item.RulesName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.RulesName = ParseLine(item.RulesName, 0, "(Deleted", 0)
 						' And Not clears only the Inactive bit and leaves every other status flag
 						' as it was.
 						item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Inactive
@@ -135,10 +135,10 @@ Partial Public Class ScheduleElementBrowserWindow
 
 					' Clock templates are read and written through the same clock calls as clocks.
 					Case ScheduleElementTypeEnum.Clock, ScheduleElementTypeEnum.ClockTemplate
-						Dim item As Clock = Await _MyriadDatabase.ScheduleStorage.ReadClockAsync(Me.SelectedItem.ElementReference, Nothing, _MyriadDatabase.GetStationAttributesId(Me.StationInfo.StationId))
+						Dim item As Clock = Await _MyriadDatabase.ScheduleStorage.ReadClockAsync(Me.SelectedItem.ElementReference, Nothing, _MyriadDatabase.GetStationAttributesId(Me.StationInfo.StationId), False, False)
 						If item Is Nothing Then Return
 
-						If item.ClockName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.ClockName = ParseLine(item.ClockName, 0, "(Deleted")
+						If item.ClockName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.ClockName = ParseLine(item.ClockName, 0, "(Deleted", 0)
 						item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Inactive
 						Dim result As BooleanResult = _MyriadDatabase.ScheduleStorage.WriteClock(item)
 						' A failure message is shown whenever one is present, but the list
@@ -146,10 +146,10 @@ Partial Public Class ScheduleElementBrowserWindow
 						If result?.FailOrExceptionMessage > "" Then MessageBox.Show($"{result?.FailOrExceptionMessage}", GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
 						If result?.Result = True Then RefreshItemsAsync()
 					Case ScheduleElementTypeEnum.DaySchedule
-						Dim item As ClockAssignmentSet = Await _MyriadDatabase.ScheduleStorage.ReadClockAssignmentSetAsync(Me.SelectedItem.ElementReference, Me.StationInfo.StationId)
+						Dim item As ClockAssignmentSet = Await _MyriadDatabase.ScheduleStorage.ReadClockAssignmentSetAsync(Me.SelectedItem.ElementReference, Me.StationInfo.StationId, False)
 						If item Is Nothing Then Return
 
-						If item.SetName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.SetName = ParseLine(item.SetName, 0, "(Deleted")
+						If item.SetName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then item.SetName = ParseLine(item.SetName, 0, "(Deleted", 0)
 						item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Inactive
 						Dim result As BooleanResult = Await _MyriadDatabase.ScheduleStorage.WriteClockAssignmentSetAsync(item)
 						If result?.FailOrExceptionMessage > "" Then MessageBox.Show($"{result?.FailOrExceptionMessage}", GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)

@@ -200,7 +200,7 @@ Namespace Scheduling
                     ' display positions 0 to 23 in hour order, or reordering columns will change
                     ' which hour is edited.
                     Dim cell_index As Integer? = .Column?.DisplayIndex
-                    If cell_index IsNot Nothing AndAlso IsInRange(cell_index, 0, 23) Then
+                    If cell_index IsNot Nothing AndAlso IsInRange(cell_index.Value, 0, 23) Then
                         Dim days_hours As DayHourRestriction = TryCast(.DataContext, DayHourRestriction)
                         If days_hours IsNot Nothing Then
                             _HourRestrictionsCellDownValue = days_hours.HourRestrictions(cell_index)

@@ -140,13 +140,13 @@ Namespace Scheduling
 
               Dim CancelToken = InitialiseCancellation()
               'Task runs scheduling
-              Dim ScheduleResult = Await System.Threading.Tasks.Task.Run(Function() AutoScheduler.AutoScheduleLogAsync(ScheduleParams, CancelToken))
+              Dim ScheduleResult = Await System.Threading.Tasks.Task.Run(Function() AutoScheduler.AutoScheduleAsync(ScheduleParams, CancelToken))
 
               ' The warnings report and log view open only after a successful run. The Finally
               ' still refreshes dates and raises ProcessFinished on failure.
               If ScheduleResult.SchedulingResult Then
                 If p.ShowWarningsTask.IsVisible AndAlso p.ShowWarningsTask.IsActive Then
-                  Dim report = ScheduledLog.RunScheduleWarningsReport(Application.Current.MainWindow, Log, ScheduleParams.FirstHourUtc, ScheduleParams.LastHourUtc, False)
+                  Dim report = Reports.ScheduledLog.RunScheduleWarningsReport(Application.Current.MainWindow, Log, ScheduleParams.FirstHourUtc, ScheduleParams.LastHourUtc, False)
                   If report IsNot Nothing Then report.OpenReportItemDelegate = AppCallback?.OpenReportItemDelegate
                 End If
                 If p.ShowScheduledLogTask.IsVisible AndAlso p.ShowScheduledLogTask.IsActive Then
@@ -333,7 +333,7 @@ Namespace Scheduling
 
               If AdvertsMerged Then
                 If p.ShowWarningsTask.IsVisible AndAlso p.ShowWarningsTask.IsActive Then
-                  Dim report = ScheduledLog.RunScheduleWarningsReport(Application.Current.MainWindow, Log, p.StartDateTimeUtc, p.EndDateTimeUtc, False)
+                  Dim report = Reports.ScheduledLog.RunScheduleWarningsReport(Application.Current.MainWindow, Log, p.StartDateTimeUtc, p.EndDateTimeUtc, False)
                   If report IsNot Nothing Then report.OpenReportItemDelegate = AppCallback?.OpenReportItemDelegate
                 End If
                 If p.ShowScheduledLogTask.IsVisible AndAlso p.ShowScheduledLogTask.IsActive Then
@@ -410,7 +410,7 @@ Namespace Scheduling
 
             ' The warnings report opens after the wait cursor has been disposed.
             If p.ShowWarningsTask.IsVisible AndAlso p.ShowWarningsTask.IsActive Then
-              Dim report = ScheduledLog.RunScheduleWarningsReport(Application.Current.MainWindow, Log, Me.Params.StartDateTimeUtc, Me.Params.EndDateTimeUtc, False)
+              Dim report = Reports.ScheduledLog.RunScheduleWarningsReport(Application.Current.MainWindow, Log, Me.Params.StartDateTimeUtc, Me.Params.EndDateTimeUtc, False)
               If report IsNot Nothing Then report.OpenReportItemDelegate = AppCallback?.OpenReportItemDelegate
             End If
             RaiseEvent ProcessFinished(Me, EventArgs.Empty)

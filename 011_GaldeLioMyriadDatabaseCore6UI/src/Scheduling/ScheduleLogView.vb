@@ -66,7 +66,7 @@ Namespace Scheduling
                     Dim attributesToShowList As List(Of ScheduleLogParams.CategoryDisplayTask)
                     Dim attributesNotToShowList As List(Of ScheduleLogParams.CategoryDisplayTask)
 
-                    attributesToShowList = (From B In bookendsList Where B.MediaItemType = 0 Order By B.SequenceNumber Select New ScheduleLogParams.CategoryDisplayTask(B, False)).ToList
+                    attributesToShowList = (From B In bookendsList Where B.ItemType = 0 Order By B.AttributeNumber Select New ScheduleLogParams.CategoryDisplayTask(B, False)).ToList
                     If _Log.StationSettings.LogImport.EnableSimulcastLogImport = True Then
                         ' The Simulcast entry always goes first, ahead of the saved ordering,
                         ' unless the saved order names it.
@@ -85,7 +85,7 @@ Namespace Scheduling
                         ' categories follow in SequenceNumber order. For example, categories A, B,
                         ' C with a saved order of C, X, A give C, A, B.
                         For Each O In schSettings.SongCategoryOrder
-                            Dim Task As ScheduleLogParams.CategoryDisplayTask = attributesToShowList.FirstOrDefault(Function(F) F.ItemId = O.Id)
+                            Dim Task As ScheduleLogParams.CategoryDisplayTask = attributesToShowList.FirstOrDefault(Function(F) F.StationAttribute.AttributeNumber = O.CategoryNumber)
                             If Task IsNot Nothing Then
                                 Task.IsActive = O.IsActive
                                 attributesToShowList.Remove(Task)
@@ -103,7 +103,7 @@ Namespace Scheduling
                     .SongCategories = New ObservableCollection(Of ScheduleLogParams.CategoryDisplayTask)(attributesNotToShowList)
 
 
-                    attributesToShowList = (From B In bookendsList Where B.MediaItemType = 2 Order By B.SequenceNumber Select New ScheduleLogParams.CategoryDisplayTask(B, False)).ToList
+                    attributesToShowList = (From B In bookendsList Where B.ItemType = 2 Order By B.AttributeNumber Select New ScheduleLogParams.CategoryDisplayTask(B, False)).ToList
                     If _Log.StationSettings.LogImport.EnableSimulcastLogImport = True Then
                         attributesToShowList.Insert(index:=0, item:=New ScheduleLogParams.CategoryDisplayTask(New StationAttribute(AttributesStationId, CType(3, MediaItemTypes), AttributeTypeInfo.AttributesTypeEnum.Bookends, -2, "(Simulcast)", Nothing), True))
                     End If
@@ -112,7 +112,7 @@ Namespace Scheduling
                     attributesNotToShowList = New List(Of ScheduleLogParams.CategoryDisplayTask)
                     If schSettings.LinkCategoryOrder IsNot Nothing Then
                         For Each O In schSettings.LinkCategoryOrder
-                            Dim Task As ScheduleLogParams.CategoryDisplayTask = attributesToShowList.FirstOrDefault(Function(F) F.ItemId = O.Id)
+                            Dim Task As ScheduleLogParams.CategoryDisplayTask = attributesToShowList.FirstOrDefault(Function(F) F.StationAttribute.AttributeNumber = O.CategoryNumber)
                             If Task IsNot Nothing Then
                                 Task.IsActive = O.IsActive
                                 attributesToShowList.Remove(Task)
@@ -138,14 +138,14 @@ Namespace Scheduling
                         Dim sxDisplayNotToShowList As List(Of ScheduleLogParams.StationExportsDisplayTask)
 
 
-                        sxDisplayList = (From B In sxList Select New ScheduleLogParams.StationExportsDisplayTask(B.SourceStationId, B.IsEnabled)).ToList
+                        sxDisplayList = (From B In sxList Select New ScheduleLogParams.StationExportsDisplayTask(B, B.IsEnabled)).ToList
                         ' IsActive is only updated when exports exist. Otherwise the task is
                         ' hidden and keeps its earlier value.
                         .StationExportsTask.IsActive = schSettings.SendToStationExports
                         sxDisplayNotToShowList = New List(Of ScheduleLogParams.StationExportsDisplayTask)
                         If schSettings.StationExportsOrder IsNot Nothing Then
                             For Each O In schSettings.StationExportsOrder
-                                Dim Task As ScheduleLogParams.StationExportsDisplayTask = sxDisplayList.FirstOrDefault(Function(F) F.ItemId = O.Id)
+                                Dim Task As ScheduleLogParams.StationExportsDisplayTask = sxDisplayList.FirstOrDefault(Function(F) F.Settings.Reference = O.Reference)
                                 If Task IsNot Nothing Then
                                     Task.IsActive = O.IsActive
                                     sxDisplayList.Remove(Task)

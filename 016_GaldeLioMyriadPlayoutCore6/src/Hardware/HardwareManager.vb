@@ -293,6 +293,14 @@ End Class
 #Region "Segue Editor status"
 
 ''' <summary>
+''' The display values of the media editor's status lines, as SetHardwareStatusLines takes them.
+''' </summary>
+Public Enum MediaEditorStatusLine
+    PrimaryStatusLine = MediaEditorStatus.DisplayEnum.EditorHasFocus
+    SecondaryStatusLine = MediaEditorStatus.DisplayEnum.EditorDoesNotHaveFocus
+End Enum
+
+''' <summary>
 ''' Status display for whether the segue editor has focus.
 ''' </summary>
 Public Class MediaEditorStatus
@@ -308,6 +316,10 @@ Public Class MediaEditorStatus
         <System.ComponentModel.Description("Editor has focus")> EditorHasFocus = 1
         <System.ComponentModel.Description("Editor does not have focus")> EditorDoesNotHaveFocus
     End Enum
+
+    ' The line states the editor leaves on losing focus: its focus line off, the other on.
+    Public Const StandbySmoothDeactivated As HardCoreClient6.HardwareLineStateEnum = HardCoreClient6.HardwareLineStateEnum.Off
+    Public Const StandbyReady As HardCoreClient6.HardwareLineStateEnum = HardCoreClient6.HardwareLineStateEnum.On
 
     Private _Display As DisplayEnum = DisplayEnum.EditorHasFocus
     Public Property Display() As DisplayEnum

@@ -43,6 +43,11 @@ Namespace Replication
         ''' </summary>
         Public Property Progress As ProgressClass
 
+        ''' <summary>
+        ''' The name media replication is grouped under: empty for all media.
+        ''' </summary>
+        Public Property ReplicationGroupName As String
+
         Public Property MediaRangeStartId As Integer
         Public Property MediaRangeEndId As Integer
         Public Property LogStartDateUtc As Date

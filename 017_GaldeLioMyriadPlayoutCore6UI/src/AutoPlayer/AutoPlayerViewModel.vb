@@ -527,7 +527,7 @@ Public Class AutoPlayerViewModel
     End Sub
 
     Public Sub EngineLevelsChanged(levels As AutoPlayerEngine.LevelChangedEventArgs) Implements IAutoPlayerEngineCallback.EngineLevelsChanged
-        Me.Levels = New Multimedia6.LevelsStructure(levels.Left, levels.Right)
+        Me.Levels = levels.Levels
     End Sub
 
     Public Sub ItemGroupChanged(group As AutoPlayerItemGroup) Implements IAutoPlayerEngineCallback.ItemGroupChanged

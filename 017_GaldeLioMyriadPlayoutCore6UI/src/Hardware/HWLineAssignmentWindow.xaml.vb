@@ -188,7 +188,7 @@ Namespace Hardware
 
       If DeviceLinesCombobox.SelectedItem Is Nothing Then
         LineAssignment.Address.LineIndex = 0
-        ValidLineAssignments = New List(Of GaldeLio.MyriadPlayoutCore6.EnumComboItem)
+        ValidLineAssignments = New List(Of EnumComboItem)
         Exit Sub
       End If
 
@@ -199,7 +199,7 @@ Namespace Hardware
       ' line type 3 keeps a function needing 2 and drops one needing 4.
       LineAssignment.Address.LineIndex = selectedLine.Index
 
-      Dim lineAssignments As New List(Of GaldeLio.MyriadPlayoutCore6.EnumComboItem)((From lineItem In _AllLineAssignments Where (selectedLine.Type And HardwareManager.GetAssignmentTypeRequiresLineType(lineItem.EnumValue)) <> 0).ToList)
+      Dim lineAssignments As New List(Of EnumComboItem)((From lineItem In _AllLineAssignments Where (selectedLine.Type And HardwareManager.GetAssignmentTypeRequiresLineType(lineItem.EnumValue)) <> 0).ToList)
 
       ValidLineAssignments = (From i In lineAssignments Order By i).ToList
 

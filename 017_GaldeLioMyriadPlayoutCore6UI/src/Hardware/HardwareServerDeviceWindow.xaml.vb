@@ -202,7 +202,7 @@ Public Class HardwareServerDeviceWindow : Implements INotifyPropertyChanged
 
     '###############################################################################################################
 
-    Private Sub DevicesCombobox_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs) Handles DevicesCombobox.SelectionChanged
+    Private Sub DevicesCombobox_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles DevicesCombobox.SelectionChanged
         ' The description is regenerated only while it is still automatic or is empty, so text the
         ' user has typed is kept.
         If _AutoDescription = True OrElse Description = "" Then

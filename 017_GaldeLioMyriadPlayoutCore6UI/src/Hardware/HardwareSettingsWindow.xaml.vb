@@ -346,6 +346,8 @@ Public Class HardwareSettingsWindow
         Next
     End Function
 
+    Public Property MyriadDatabase As MyriadDatabaseCore6.MyriadDatabase Implements MyriadDatabaseCore6.UI.ILoadingWindow.MyriadDatabase
+
     Public Sub InitialiseWindowContent() Implements MyriadDatabaseCore6.UI.ILoadingWindow.InitialiseWindowContent
 
     End Sub

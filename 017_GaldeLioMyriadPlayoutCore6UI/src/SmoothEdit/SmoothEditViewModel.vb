@@ -113,6 +113,13 @@ Namespace SmoothEdit
 
         Event ExternalAudioFileChanged(ByVal sender As SmoothEditViewModel, ByVal newInfo As MyriadMediaEngineCore6.MediaItem)
 
+        Event ItemTypeChanged(ByVal sender As SmoothEditViewModel, ByVal e As EventArgs)
+
+        Event NoteAdded(ByVal sender As SmoothEditViewModel, ByVal note As MyriadMediaEngineCore6.MediaNote)
+
+        ''' <summary>Raised when the item has no level information: a scan of its audio finds it.</summary>
+        Event ScanWaveFormNeeded(ByVal sender As SmoothEditViewModel, ByVal e As EventArgs)
+
         ''' <summary>
         ''' Points the item at another audio file outside the library, or at none with an empty
         ''' name, and tells the views; a change the user makes also marks the item edited.
@@ -166,6 +173,7 @@ Namespace SmoothEdit
                     Me.NotifyPropertyChanged("TimeStretchAllowed")
                     Me.NotifyPropertyChanged("ContentTypeHasMediaTimings")
                     Me.NotifyPropertyChanged("ContentTypeIsFileBased")
+                    Me.NotifyPropertyChanged("ContentTypeIsFullyEditableAudio")
 
                     '
                     ' Keep BoundItemMediaId in sync with value in MediaItem
@@ -282,11 +290,15 @@ Namespace SmoothEdit
         Private Sub _MediaItem_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles _MediaItem.PropertyChanged
             ' Listen for property changed events to force an update to the ContentType-related variables
             Select Case e.PropertyName
-                Case "ItemTitle", "Artists", "Intro", "Hook", "Loops", "Extro", "ItemType"
+                Case "ItemTitle", "Artists", "Intro", "Hook", "Loops", "Extro"
+
+                Case "ItemType"
+                    RaiseEvent ItemTypeChanged(Me, EventArgs.Empty)
 
                 Case "ContentType"
                     Me.NotifyPropertyChanged("ContentTypeHasMediaTimings")
                     Me.NotifyPropertyChanged("ContentTypeIsFileBased")
+                    Me.NotifyPropertyChanged("ContentTypeIsFullyEditableAudio")
 
                 Case "ImageLocations"
                     Exit Sub
@@ -295,6 +307,13 @@ Namespace SmoothEdit
             ' Changes made while loading are not counted as edits.
             If (Not Me.IsLoading) Then
                 Me.IsEdited = True
+            End If
+        End Sub
+        Private Sub _MediaItem_NotesPropertyChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _MediaItem.NotesPropertyChanged
+            If e.Action = System.Collections.Specialized.NotifyCollectionChangedAction.Add AndAlso e.NewItems IsNot Nothing Then
+                For Each Note In e.NewItems.OfType(Of MyriadMediaEngineCore6.MediaNote)
+                    RaiseEvent NoteAdded(Me, Note)
+                Next
             End If
         End Sub
         Private Sub _MediaItem_CopyrightPropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles _MediaItem.CopyrightPropertyChanged
@@ -701,6 +720,7 @@ Namespace SmoothEdit
                 Me.MaxCustomPlayGain = Math.Min(+99, -Me._MediaItem.Levels.LevelsSummary.GetMaxLeveldB)
             Else
                 Me.VolumeLevelsSummary = "No level information available"
+                If (Me._MediaItem IsNot Nothing) Then RaiseEvent ScanWaveFormNeeded(Me, EventArgs.Empty)
                 Me.MaxCustomPlayGain = +99
             End If
 
@@ -877,6 +897,181 @@ Namespace SmoothEdit
             End If
         End Function
 
+
+        Private _CurrentUser As MyriadUser
+        ''' <summary>
+        ''' The user editing the item: browsers and import prompts open with their preferences
+        ''' </summary>
+        Public Property CurrentUser() As MyriadUser
+            Get
+                Return Me._CurrentUser
+            End Get
+            Set(value As MyriadUser)
+                If (Me._CurrentUser Is Nothing OrElse Not Me._CurrentUser.Equals(value)) Then
+                    Me._CurrentUser = value
+                    Me.NotifyPropertyChanged("CurrentUser")
+                End If
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Takes the databases and the user that the editor works with
+        ''' </summary>
+        Public Async Function LoadInformationAsync(ByVal database As MyriadDatabase, ByVal directoryDatabase As Directory6.DirectoryDatabase, ByVal user As MyriadUser) As Task
+            Me.MyriadDatabase = database
+            Me.CurrentUser = user
+            Await Me.SetDirectoryDatabaseAsync(directoryDatabase)
+        End Function
+
+        Private _HourRestrictionsPresets As New Collections.ObjectModel.ObservableCollection(Of PresetItem)
+        ''' <summary>
+        ''' The saved hour restriction presets
+        ''' </summary>
+        Public Property HourRestrictionsPresets() As Collections.ObjectModel.ObservableCollection(Of PresetItem)
+            Get
+                Return Me._HourRestrictionsPresets
+            End Get
+            Set(value As Collections.ObjectModel.ObservableCollection(Of PresetItem))
+                Me._HourRestrictionsPresets = value
+                Me.NotifyPropertyChanged("HourRestrictionsPresets")
+                Me.SelectedHourRestrictionPreset = value?.FirstOrDefault
+            End Set
+        End Property
+
+        Private _SelectedHourRestrictionPreset As PresetItem
+        Public Property SelectedHourRestrictionPreset() As PresetItem
+            Get
+                Return Me._SelectedHourRestrictionPreset
+            End Get
+            Set(value As PresetItem)
+                Me._SelectedHourRestrictionPreset = value
+                Me.NotifyPropertyChanged("SelectedHourRestrictionPreset")
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Reads the hour restriction presets; a failed read leaves the list empty.
+        ''' </summary>
+        Public Function LoadHourRestrictionsPresets() As Task
+            Dim PresetItems As New Collections.ObjectModel.ObservableCollection(Of PresetItem)
+            Try
+                Dim Result = Presets.ReadPresets(Me._MyriadDatabase, Presets.PresetTypeEnum.HourRestrictions)?.Result
+                If (Result IsNot Nothing) Then
+                    For Each Preset In Result
+                        PresetItems.Add(Preset)
+                    Next
+                End If
+            Catch ex As Exception
+                ' Unable to read presets.
+            End Try
+            Me.HourRestrictionsPresets = PresetItems
+            Return Task.CompletedTask
+        End Function
+
+        ''' <summary>
+        ''' The stations whose details are edited, with their enabler codes
+        ''' </summary>
+        Public ReadOnly Property StationsWithAttributes() As List(Of StationInfoViewModel)
+            Get
+                Return If(Me._StationsWithAttributes, New List(Of StationInfoViewModel))
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The selected station's id, else the station the editor was opened for
+        ''' </summary>
+        Public Function GetSelectedStationId() As Integer
+            Return If(Me.SelectedStation?.StationInfoViewModel?.Model?.StationId, Me.StationId)
+        End Function
+
+        ''' <summary>
+        ''' True = the editor's station has Schedule Plus (future moves) enabled
+        ''' </summary>
+        Public ReadOnly Property IsSchedulePlusEnabled() As Boolean
+            Get
+                Return Me.StationsWithAttributes.Any(Function(s) s.Model.StationId = Me.StationId AndAlso s.EnablerCodeInfo IsNot Nothing AndAlso s.EnablerCodeInfo.SchedulePlus)
+            End Get
+        End Property
+
+        Private _HasFutureMoves As Boolean
+        ''' <summary>
+        ''' True = the item has moves of its scheduling details planned
+        ''' </summary>
+        Public Property HasFutureMoves() As Boolean
+            Get
+                Return Me._HasFutureMoves
+            End Get
+            Set(value As Boolean)
+                If (Not Me._HasFutureMoves.Equals(value)) Then
+                    Me._HasFutureMoves = value
+                    Me.NotifyPropertyChanged("HasFutureMoves")
+                End If
+            End Set
+        End Property
+
+        Private _ShowBigContentTypeSelector As Boolean
+        ''' <summary>
+        ''' True = a new item shows the large content type selector until a type is chosen
+        ''' </summary>
+        Public Property ShowBigContentTypeSelector() As Boolean
+            Get
+                Return Me._ShowBigContentTypeSelector
+            End Get
+            Set(value As Boolean)
+                If (Not Me._ShowBigContentTypeSelector.Equals(value)) Then
+                    Me._ShowBigContentTypeSelector = value
+                    Me.NotifyPropertyChanged("ShowBigContentTypeSelector")
+                End If
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' True = the content is an audio file of the library, which the full editor can change
+        ''' </summary>
+        Public ReadOnly Property ContentTypeIsFullyEditableAudio() As Boolean
+            Get
+                Return Me.ContentTypeIsFileBased
+            End Get
+        End Property
+
+        Private _CanChangeItemType As Boolean = True
+        ''' <summary>
+        ''' False = the item type is locked (an advert with advert lines on a station)
+        ''' </summary>
+        Public Property CanChangeItemType() As Boolean
+            Get
+                Return Me._CanChangeItemType
+            End Get
+            Set(value As Boolean)
+                If (Not Me._CanChangeItemType.Equals(value)) Then
+                    Me._CanChangeItemType = value
+                    Me.NotifyPropertyChanged("CanChangeItemType")
+                End If
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' An advert item keeps its type while any station has advert lines for it; other items
+        ''' can always change.
+        ''' </summary>
+        Public Sub SetCanChangeItemType()
+            Dim CanChange As Boolean = True
+            If (Me._MediaItem IsNot Nothing AndAlso Me._MediaItem.ItemType = MyriadCore6.MediaItemTypes.Advert AndAlso Me._MediaItemPerStationDetails IsNot Nothing) Then
+                CanChange = Not Me._MediaItemPerStationDetails.Any(Function(mis) mis.AdvertLines IsNot Nothing AndAlso mis.AdvertLines.Count > 0)
+            End If
+            Me.CanChangeItemType = CanChange
+        End Sub
+
+        Private _MediaItemPreviewViewModel As MediaItemPreviewViewModel
+        ''' <summary>
+        ''' The preview of the item's title and subtitle
+        ''' </summary>
+        Public ReadOnly Property MediaItemPreviewViewModel() As MediaItemPreviewViewModel
+            Get
+                If (Me._MediaItemPreviewViewModel Is Nothing) Then Me._MediaItemPreviewViewModel = New MediaItemPreviewViewModel(Me)
+                Return Me._MediaItemPreviewViewModel
+            End Get
+        End Property
 
         Public Sub New()
 

@@ -132,7 +132,7 @@ Namespace Splits
 
         Public Sub StartTile() Implements IViewTile.StartTile
 			'The StationSettings and the MyriadUser may have changed while the HomeView was open
-			StationSettings = MyriadDatabase.GetStationSettings(StationId)
+			StationSettings = MyriadDatabase.GetStationSettings(StationId, False)
 			
 
 			'Do we have a SplitPlayer?

@@ -41,6 +41,10 @@ Namespace Global.GaldeLio.Licensing6
         End Sub
 
         Public Property LicenseName As String
+        ''' <summary>
+        ''' Set by the host: fills in the licence type and features that a features code stands for.
+        ''' </summary>
+        Public Property RequestFeaturesDelegate As Action(Of RequestFeaturesEventArgs)
         Public ReadOnly Property FeaturesCode As String
             Get
                 Return _License?.LicenseKey

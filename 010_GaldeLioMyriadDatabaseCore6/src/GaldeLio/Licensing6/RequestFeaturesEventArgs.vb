@@ -4,7 +4,7 @@ Namespace Global.GaldeLio.Licensing6
     ''' Carries a feature request for licensing. Features and LicenseTypeInfo are never set by
     ''' either constructor and stay Nothing until assigned.
     ''' </summary>
-    Friend Class RequestFeaturesEventArgs
+    Public Class RequestFeaturesEventArgs
         Private _FeaturesCode As String
 
         Public Property FeaturesCode() As String

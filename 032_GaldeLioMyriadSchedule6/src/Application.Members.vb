@@ -1,0 +1,76 @@
+Imports System.Windows
+Imports GaldeLio.Common6.UI
+Imports GaldeLio.Directory6
+Imports GaldeLio.Licensing6
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadPlayoutCore6
+
+''' <summary>
+''' More members the Application's pieces and windows use: the directory's event log, the theme of
+''' the open windows, the preferences of the extra windows, the licence details, logging in again
+''' and finding the open view tiles.
+''' </summary>
+Partial Public Class Application
+
+    ''' <summary>The logins of this run, for the status bar.</summary>
+    Friend LoginCount As Integer
+
+    Friend Property MediaReportWindowPreferences As MediaLibraryTilePreferences
+    Friend Property ReplicateMediaWindowLibraryPreferences As MediaLibraryTilePreferences
+
+    ''' <summary>Where the live read script window was last; a Width of 0 when it has not been open.</summary>
+    Friend LiveScriptWindowLastPosition As Rect
+
+    ''' <summary>The program as the licence details show it, kept current as stations open and close.</summary>
+    Friend ReadOnly Property LicensedAppDetails As New LicensedAppDetails
+
+    ''' <summary>
+    ''' Writes the event to the Directory's history; nothing is written while no Directory is open.
+    ''' </summary>
+    Friend Function AddEventToDirectoryAsync(item As EventItem) As Task
+        If DirectoryDatabase Is Nothing OrElse item Is Nothing Then Return Task.CompletedTask
+        Return DirectoryDatabase.AddEventAsync(item)
+    End Function
+
+    ''' <summary>
+    ''' After the theme changed: the open windows take the new theme's background and foreground.
+    ''' </summary>
+    Private Sub UpdateTheme()
+        For Each w As Window In Windows
+            BackgroundColourManager.HookWindowForBackground(w)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Prompts for a login again after a logout.
+    ''' </summary>
+    Private Async Sub LoginAsync()
+        Await PromptForLoginAsync(LoginReasonEnum.PostLogout, "", CmdLineSilent)
+    End Sub
+
+    Private Sub UpdateLicenseManagerAppData()
+        With LicensedAppDetails
+            .ApplicationTitle = GetApplicationTitle()
+            .AppProductId = LICENSE_PRODUCTID
+            .AppAssemblyName = Info.AssemblyName
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The attributes station of the first open station; -1 when none is open.
+    ''' </summary>
+    Friend Function GetFirstActiveAttributesStationId() As Integer
+        Dim stationId = GetFirstActiveStationId()
+        If stationId < 0 OrElse MyriadDatabase Is Nothing Then Return stationId
+        Return MyriadDatabase.GetStationAttributesId(stationId)
+    End Function
+
+    Friend Function GetAllViewTilesOfType(Of T)() As List(Of T)
+        Return ActiveTiles.OfType(Of T).ToList
+    End Function
+
+    Friend Function GetFirstViewTileOfType(Of T)() As T
+        Return ActiveTiles.OfType(Of T).FirstOrDefault
+    End Function
+
+End Class
