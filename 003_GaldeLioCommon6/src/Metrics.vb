@@ -449,7 +449,7 @@ Public Class Metrics
         If Not _IsInitialized Then Exit Sub
         Me.SharedTrackEventWithPairsArray(_AppTc, eventName, properties)
     End Sub
-    Public Sub TrackEvent(eventName As String, properties As IDictionary(Of String, String), metrics As IDictionary(Of String, Double))
+    Public Sub TrackEvent(eventName As String, properties As IDictionary(Of String, String), Optional metrics As IDictionary(Of String, Double) = Nothing)
         If Settings Is Nothing Then InitSettings()
         If Not Settings.IsEnabled Then Exit Sub
         If Not _IsInitialized Then Exit Sub

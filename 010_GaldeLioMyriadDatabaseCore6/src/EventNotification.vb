@@ -31,6 +31,8 @@ Public Structure EventNotificationStructure
         GAC
         LogViewControl = LogView
         PlayoutMain
+        ' A media pack's program imported (the Schedule program's main window).
+        MediaPackImportedProgram
     End Enum
 
     Public Source As SourceEnum

@@ -9,6 +9,18 @@ Public Interface IQae
     Function CheckOverridePlayerCommand(playerNo As Integer, ByRef playerMode As GaldeLio.MyriadMediaEngineCore6.MediaPlayerState.StatusEnum) As Boolean
     Property SharedSettings As SharedSettings
     Property AppCallback As IAppCallback
+    ''' <summary>
+    ''' The keyboard's commands: toggle between automated and manual, switch the current item's
+    ''' chain type, pre-cue, and go (its parameter says why).
+    ''' </summary>
+    ReadOnly Property ToggleModeCommand As Prism.Commands.DelegateCommand
+    ReadOnly Property ToggleCurrentItemChainTypeCommand As Prism.Commands.DelegateCommand
+    ReadOnly Property PreCueCommand As Prism.Commands.DelegateCommand
+    ReadOnly Property GoCommand As System.Windows.Input.ICommand
+    ''' <summary>
+    ''' Ends the engine's work when its station closes.
+    ''' </summary>
+    Sub TerminateQae()
 
     ''' <summary>
     ''' Reasons are given explicit numbers. A new reason should take a new number rather than reuse
@@ -45,6 +57,8 @@ Public Interface IQae
         SegueEditor_SegueReset = 25
         JumpToLiveNotRunning = 26
         OldChangeModeMessage = 27
+        ' The Schedule program's name for a station being closed.
+        CloseStation = StationClosed
     End Enum
 
     Class ChangeModeParams

@@ -51,6 +51,13 @@ Public Class MediaItemViewModel
         End Set
     End Property
 
+    ''' <summary>
+    ''' A view model of a deep copy of the media item, attached to it as this one is.
+    ''' </summary>
+    Public Function DeepCopy() As MediaItemViewModel
+        Return New MediaItemViewModel(_MediaItem?.DeepCopy, _AttachEventHandlers)
+    End Function
+
     Private Sub MediaItem_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
         NotifyPropertyChanged(e.PropertyName)
     End Sub
@@ -248,6 +255,43 @@ Public Class MediaItemViewModel
             Return _MediaItem?.AlbumTitle
         End Get
     End Property
+
+    Public ReadOnly Property ExternalReference As String
+        Get
+            Return _MediaItem?.ExternalReference
+        End Get
+    End Property
+
+    Public ReadOnly Property ItemType As MediaItemTypes
+        Get
+            Return If(_MediaItem Is Nothing, CType(0, MediaItemTypes), _MediaItem.ItemType)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The item's media file, for exporting it.
+    ''' </summary>
+    Public ReadOnly Property MediaFile As MediaItemFile
+        Get
+            Return If(_MediaItem Is Nothing, Nothing, New MediaItemFile(_MediaItem))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A media item's audio file as the database's media store holds it.
+    ''' </summary>
+    Public Class MediaItemFile
+        Private ReadOnly _Item As MediaItem
+        Public Sub New(item As MediaItem)
+            _Item = item
+        End Sub
+        ''' <summary>
+        ''' Copies the file to exportFilename, or converts it when audioFormat is given.
+        ''' </summary>
+        Public Function ExportToFile(exportFilename As String, audioFormat As Multimedia6.AudioFormat, myriadDatabase As MyriadDatabase, progress As Common6.ProgressClass) As Boolean
+            Return myriadDatabase.Media.ExportMediaFile(_Item.MediaId, exportFilename, New MyriadMedia.ExportFileParams With {.Item = _Item, .AudioFormat = audioFormat, .Progress = progress})
+        End Function
+    End Class
 
     Public ReadOnly Property ContentType As MediaContentTypesEnum
         Get

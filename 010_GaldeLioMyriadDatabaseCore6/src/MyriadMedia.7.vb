@@ -49,6 +49,9 @@ Partial Public Class MyriadMedia
             DeleteFileAfterImport = DeleteOriginal
             ImportCheckWavePrecision = &H800
             ImportSetNeedsRefresh = &H1000
+            ' The Schedule program's names: the default import, and the end set at the audio's top.
+            [Default] = ReadInformation
+            SetItemStopTimeAutomatically = AutoTop
         End Enum
 
         ''' <summary>
@@ -272,6 +275,7 @@ Partial Public Class MyriadMedia
         <Flags>
         Public Enum ImportFlags
             StraightImport = 0
+            None = StraightImport
             PreventCallbacks = &H4000
             DeleteOriginal = &H2
             SetFileAttrTemporary = &H40

@@ -98,6 +98,11 @@ Partial Public Class MyriadMedia
       ' The names the pad uses: an item written, and a rotating item's next to play chosen.
       _FlagBase = WriteMediaItem
       MediaSelectRelatedMediaItemIndex = RotatingItemNextToPlayChanged
+      ' The Schedule program's main window: the library read again, a remote library connected,
+      ' the download groups cleared.
+      Reloaded = 17
+      RemoteLibraryConnected = 18
+      ClearDownloadGroups = 19
     End Enum
 
     Public Sub New()

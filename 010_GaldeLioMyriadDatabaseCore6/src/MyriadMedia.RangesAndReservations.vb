@@ -168,6 +168,22 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' The first id of the user's personal range that no item holds; 0 when there is no user, no
+    ''' range, no free id or the read fails. systemRequested (a recording the user did not start)
+    ''' reports nothing.
+    ''' </summary>
+    Public Function FindFirstAvailablePersonalMediaId(user As MyriadUser, systemRequested As Boolean) As Integer
+        Dim range = user?.MyriadPermissions?.MediaItems
+        If range Is Nothing OrElse range.PersonalMediaRangeStartId <= 0 OrElse range.PersonalMediaRangeEndId < range.PersonalMediaRangeStartId Then Return 0
+        Dim inUse = ReadIdsInUse(range.PersonalMediaRangeStartId, range.PersonalMediaRangeEndId, False, systemRequested)
+        If inUse Is Nothing Then Return 0
+        For id = range.PersonalMediaRangeStartId To range.PersonalMediaRangeEndId
+            If Not inUse.Contains(id) Then Return id
+        Next
+        Return 0
+    End Function
+
+    ''' <summary>
     ''' The ids from startId to endId that have a Media row, lowest first; a deleted item's
     ''' tombstone counts only when includeDeletedItems is set. Nothing when the read fails.
     ''' </summary>

@@ -136,6 +136,32 @@ Partial Public Class ScheduledLogFile
 
     End Function
 
+    ''' <summary>
+    ''' Writes the file's log items to a file in the given format. An existing file is replaced only
+    ''' with overwrite. The formats carry each item's own times, so baseDateTimeUtc (the hour the
+    ''' items start in) is not written.
+    ''' </summary>
+    Public Function SaveLogItemsToFile(fileName As String, baseDateTimeUtc As Date, overwrite As Boolean, fileType As SaveLogFileTypeEnum, silentMode As Boolean) As Boolean
+        If fileName = "" Then
+            If Not silentMode Then MessageBox.Show(My.Resources.DatabaseResources.YouMustSpecifyLogFileToExportToText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            Return False
+        End If
+        If File.Exists(fileName) AndAlso Not overwrite Then Return False
+        If fileType = SaveLogFileTypeEnum.MyriadMainLogJson Then Return SaveLogItemsToMMLJson(fileName, False, silentMode)
+        Dim result As StringResult = WriteLogItemsToString(False, fileType)
+        If result Is Nothing OrElse result.FailOrExceptionMessage > "" Then
+            If Not silentMode Then MessageBox.Show(result?.FailOrExceptionMessage, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            Return False
+        End If
+        Try
+            File.WriteAllText(fileName, result.Result)
+        Catch ex As Exception
+            ReportError(String.Format(My.Resources.DatabaseResources.SavingLogItemsToFileValueText, fileName), ex, silentMode, False)
+            Return False
+        End Try
+        Return True
+    End Function
+
     Public Sub New()
     End Sub
 
@@ -145,6 +171,27 @@ Partial Public Class ScheduledLogFile
     Public Sub New(myriadDatabase As MyriadDatabase, stationId As Integer, lookupMediaIdViaExternalReference As Boolean)
         Me.New(myriadDatabase, stationId, lookupMediaIdViaExternalReference, Nothing)
     End Sub
+
+    ''' <summary>
+    ''' A media list file of the station given; a database that is no MyriadDatabase reads no items.
+    ''' </summary>
+    Public Sub New(myriadDatabase As MyriadDatabaseBase, stationId As Integer)
+        Me.New(TryCast(myriadDatabase, MyriadDatabase), stationId, False, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the media items as a media list: one media id a line, a pause as -2, the form
+    ''' LoadFileAsync reads back.
+    ''' </summary>
+    Public Function SaveMediaItemsToFile(fileName As String, silentMode As Boolean) As Boolean
+        Try
+            File.WriteAllLines(fileName, _MediaItems.Select(Function(m) m.MediaId.ToString(Globalization.CultureInfo.InvariantCulture)), Text.Encoding.Default)
+        Catch ex As Exception
+            ReportError(String.Format(My.Resources.DatabaseResources.SavingLogItemsToFileValueText, fileName), ex, silentMode, False)
+            Return False
+        End Try
+        Return True
+    End Function
 
     Public Sub New(myriadDatabase As MyriadDatabase, stationId As Integer, lookupMediaIdViaExternalReference As Boolean, progress As ProgressClass)
         Me.New()

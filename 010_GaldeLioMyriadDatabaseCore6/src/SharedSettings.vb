@@ -527,6 +527,8 @@ Public Class SharedSettings
         All = AllErrors
         ' Basic errors only, without the missing locations (the Configuration program's first load).
         Warnings = BasicErrors
+        ' The Schedule program's settings window: the errors, without the missing locations.
+        Errors = BasicErrors
     End Enum
 
     Public Function ValidateSettings(reportingLevel As LoadProfileReportingLevelFlags, waitForSqlServer As Boolean) As LoadSettingsResultEnum

@@ -25,4 +25,6 @@ Public Enum QuickPlayMediaModeEnum
     StopWhenEndReached = FullItem
     Main = FullItem
     Unknown = 3
+    ''' <summary>The whole item, played over what is already playing.</summary>
+    Overlay = 4
 End Enum

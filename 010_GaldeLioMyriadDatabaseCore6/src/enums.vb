@@ -74,6 +74,8 @@ Public Enum LogItemStatusEnum
     ' An advert break kept in the log as archived.
     ArchivedBreak = 2048
     ReadyToAir = Good
+    ' An item the engine's auto trim shortened.
+    Trimmed = 4096
 End Enum
 
 ''' <summary>

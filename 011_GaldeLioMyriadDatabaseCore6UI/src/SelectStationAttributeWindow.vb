@@ -45,6 +45,13 @@ Public Class SelectStationAttributeWindow
         Content = layout
     End Sub
 
+    ''' <summary>
+    ''' Every attribute type of the selected attribute's station.
+    ''' </summary>
+    Public Sub New(database As MyriadDatabaseBase, itemType As MyriadCore6.MediaItemTypes, selectedAttribute As StationAttribute, includeSharedAttributes As Boolean)
+        Me.New(database, itemType, selectedAttribute, If(selectedAttribute?.StationId, 0), Nothing, Nothing, includeSharedAttributes)
+    End Sub
+
     Public ReadOnly Property SelectedAttribute As StationAttribute
         Get
             If _List.SelectedItem Is Nothing Then Return Nothing

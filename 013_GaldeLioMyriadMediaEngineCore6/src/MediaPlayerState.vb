@@ -762,6 +762,8 @@ Public Class MediaPlayerState
 			LoopRestarted = 12293
 			LoopCompleted = 12297
 			LoopDiscarded = 12304
+			' The Schedule program's name for an item (a carousel) starting over.
+			LoopMediaItem = LoopRestarted
 
 			CurrentSectionChanged = 16385
 			MediaEndReached = 16393
@@ -917,6 +919,14 @@ Public Class MediaPlayerState
 		Stopped = Closed
 		' The log view's name for a player that is being closed.
 		Closing = Unloading
+		' The Schedule program's names: a player with no media, or whose file failed or was
+		' closed, is closed; one playing its file is playing.
+		NoMedia = Closed
+		Null = Closed
+		ErrorMediaFile = Closed
+		ClosedMediaFile = Closed
+		NotSpecified = Closed
+		PlayingMediaFile = Playing
 	End Enum
 
 	Public Enum VolumeChangeReasonEnum

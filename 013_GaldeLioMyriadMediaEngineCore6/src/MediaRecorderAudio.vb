@@ -1068,6 +1068,14 @@ Public Class MediaRecorderAudio
             Created = 20481
             SourceUpdated = 20482
             RecordingStatusChange = 20483
+            ' The Schedule program's names: the recorder opened, recording started, a new
+            ' recording asked for, abandoned, closed, and the recording saved.
+            Init = Open
+            Start = Recording
+            StartNew = RequestRecord
+            CancelNew = Abandoned
+            ReadyForPlay = Closed
+            Done = Saved
         End Enum
 
         Public Enum ActionSourceEnum As Integer

@@ -48,6 +48,21 @@ Public Class LogWindowPreferences
         End Set
     End Property
 
+    ''' <summary>
+    ''' Whether the window's log view opens in the advanced (grid) display.
+    ''' </summary>
+    Private _AdvancedLogDisplayMode As Boolean
+    Property AdvancedLogDisplayMode As Boolean
+        Get
+            Return _AdvancedLogDisplayMode
+        End Get
+        Set(value As Boolean)
+            If Not _AdvancedLogDisplayMode.Equals(value) Then
+                _AdvancedLogDisplayMode = value
+                NotifyPropertyChanged("AdvancedLogDisplayMode")
+            End If
+        End Set
+    End Property
     Public Overrides Sub GetPreferenceMetrics(props As Dictionary(Of String, String), metrics As Dictionary(Of String, Double))
         metrics.Add("scheduleShowPlayer", CInt(ScheduleShowPlayer))
     End Sub

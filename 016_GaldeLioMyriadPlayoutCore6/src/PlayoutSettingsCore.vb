@@ -253,6 +253,13 @@ Public Class PlayoutSettingsCore
 				.LogGoPressesInDirectory = XmlFn.ReadSettingFromXml(xDoc, "./logging/logGoPressesInDirectory", False)
 			End With
 
+			'Directory login settings
+			With Directory
+				.AttemptAutoLoginOnStartup = XmlFn.ReadSettingFromXml(xDoc, "./directory/attemptAutoLoginOnStartup", False)
+				.RememberLastLoginName = XmlFn.ReadSettingFromXml(xDoc, "./directory/rememberLastLoginName", True)
+				.AllowCustomisation = XmlFn.ReadSettingFromXml(xDoc, "./directory/allowCustomisation", True)
+			End With
+
 
 			'*** Connection / Service settings ***
 			With Connections
@@ -447,6 +454,15 @@ Public Class PlayoutSettingsCore
 							XmlFn.GetOrCreateElement(xRoot, "logging")
 			xSect.RemoveAll()
 			xSect.Add(XmlFn.ToXElement(.LogGoPressesInDirectory, "logGoPressesInDirectory"))
+		End With
+
+		'Directory login settings
+		With Directory
+			Dim xSect As XElement = XmlFn.GetOrCreateElement(xRoot, "directory")
+			xSect.RemoveAll()
+			xSect.Add(XmlFn.ToXElement(.AttemptAutoLoginOnStartup, "attemptAutoLoginOnStartup"))
+			xSect.Add(XmlFn.ToXElement(.RememberLastLoginName, "rememberLastLoginName"))
+			xSect.Add(XmlFn.ToXElement(.AllowCustomisation, "allowCustomisation"))
 		End With
 
 
@@ -1405,6 +1421,17 @@ Public Class PlayoutSettingsCore
 
 	End Class
 	Public ReadOnly Property Logging As LoggingSettings = New LoggingSettings
+
+	''' <summary>
+	''' How the program logs in to the Directory: automatically at startup (as the Windows user),
+	''' offering the last login name, and whether users may customise their layouts.
+	''' </summary>
+	Public Class DirectorySettings
+		Public Property AttemptAutoLoginOnStartup As Boolean
+		Public Property RememberLastLoginName As Boolean = True
+		Public Property AllowCustomisation As Boolean = True
+	End Class
+	Public ReadOnly Property Directory As DirectorySettings = New DirectorySettings
 
 
 	Protected ReadOnly _MetricsWatcher As New ObjectWatcher(Me)

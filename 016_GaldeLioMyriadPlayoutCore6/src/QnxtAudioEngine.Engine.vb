@@ -37,6 +37,19 @@ Partial Public Class QnxtAudioEngine
         End Set
     End Property
 
+    ''' <summary>
+    ''' Asks before the log starts from an hour other than the current one or the next; False when
+    ''' the user answers No. An empty sequence asks nothing.
+    ''' </summary>
+    Public Function PromptIfUserHasSelectedDistantHour(targetSequence As LogItemSequence) As Boolean
+        If targetSequence.SequenceBase = 0 Then Return True
+        Dim currentHourUtc As Date = Date.UtcNow.Date.AddHours(Date.UtcNow.Hour)
+        Dim hoursAway As Double = (targetSequence.SequenceBaseDateTimeUtc - currentHourUtc).TotalHours
+        If hoursAway >= 0 AndAlso hoursAway <= 1 Then Return True
+        Return HelperWpf.TopMostMessageBox.Show(My.Resources.PlayoutStringResources.SelectedToStartLogHourQuiteFarAwayFromCurrentTimeAreYouSureText,
+                                                ___BRGeneral.GetApplicationTitle(), Windows.MessageBoxButton.YesNo, Windows.MessageBoxImage.Question) = Windows.MessageBoxResult.Yes
+    End Function
+
     Public Sub SetStateMode(mode As DbCoreShared.QaeModeEnum)
         If _QaeState Is Nothing Then Return
         _QaeState.Mode = mode
@@ -325,7 +338,7 @@ Partial Public Class QnxtAudioEngine
         End Get
     End Property
 
-    Public ReadOnly Property PreCueCommand As DelegateCommand
+    Public ReadOnly Property PreCueCommand As DelegateCommand Implements IQae.PreCueCommand
         Get
             If _PreCueCommand Is Nothing Then _PreCueCommand = New DelegateCommand(Sub() RequestCheckEnoughMediaItemsFullyCued(True))
             Return _PreCueCommand
@@ -335,7 +348,7 @@ Partial Public Class QnxtAudioEngine
     ''' <summary>
     ''' Switches the current item's chain type between stop and auto.
     ''' </summary>
-    Public ReadOnly Property ToggleCurrentItemChainTypeCommand As DelegateCommand
+    Public ReadOnly Property ToggleCurrentItemChainTypeCommand As DelegateCommand Implements IQae.ToggleCurrentItemChainTypeCommand
         Get
             If _ToggleCurrentItemChainTypeCommand Is Nothing Then
                 _ToggleCurrentItemChainTypeCommand = New DelegateCommand(
@@ -349,6 +362,31 @@ Partial Public Class QnxtAudioEngine
             Return _ToggleCurrentItemChainTypeCommand
         End Get
     End Property
+
+    ''' <summary>
+    ''' Switches between automated and manual (live) from the main item, as the log's live button does.
+    ''' </summary>
+    Public ReadOnly Property ToggleModeCommand As New DelegateCommand(
+        Sub()
+            If _QaeState Is Nothing Then Return
+            Dim newMode = If(_QaeState.Mode = QaeModeEnum.Manual, QaeModeEnum.Automated, QaeModeEnum.Manual)
+            Dim unused = ChangeModeAsync(_QaeState.MainItemSequence, newMode, IQae.ChangeModeReasonEnum.Toggle, True, False, SilentMode)
+        End Sub) Implements IQae.ToggleModeCommand
+
+    ''' <summary>
+    ''' Go, for the reason given (QaeGoReasonEnum).
+    ''' </summary>
+    Public ReadOnly Property GoCommand As System.Windows.Input.ICommand = New DelegateCommand(Of QaeGoReasonEnum?)(
+        Sub(reason) GoPressedAsync(If(reason, QaeGoReasonEnum.ManualGo))) Implements IQae.GoCommand
+
+    ''' <summary>
+    ''' The engine stops: its loop ends and it takes no more work.
+    ''' </summary>
+    Public Sub TerminateQae() Implements IQae.TerminateQae
+        SetStateMode(QaeModeEnum.Stopped)
+        _EngineWorkRequested.Set()
+        _EngineLoopTask = Nothing
+    End Sub
 
 #End Region
 

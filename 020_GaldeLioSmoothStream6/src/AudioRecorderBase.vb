@@ -1144,6 +1144,9 @@ Public MustInherit Class AudioRecorderBase
             WaitForResume = &H20
             ' The segue editor's name: paused until the marker (the resume) is given.
             WaitForMarker = WaitForResume
+            ' The Schedule program's names: start now, or at the level trigger.
+            Immediate = Immediately
+            AudioLevel = LevelTrigger
         End Enum
         Public StartMode As StartModeEnum = StartModeEnum.Immediately
         ''' <summary>

@@ -14,8 +14,9 @@ Public Module SmoothStreamMethods
 
     ''' <summary>
     ''' wrapper to InitialiseLibrary in Smx. This just need to go at the very start of the application so that SMX is correctly setup
+    ''' Without a sample rate the library runs at the suite's default, 44.1 kHz.
     ''' </summary>
-    Public Sub InitialiseSmxLibrary(debugMode As SmoothStreamSettings.SmoothStreamDebugMode, sampleRate As UInteger)
+    Public Sub InitialiseSmxLibrary(debugMode As SmoothStreamSettings.SmoothStreamDebugMode, Optional sampleRate As UInteger = DEFAULT_SAMPLERATE)
         Smx.InitialiseLibrary(CType(debugMode, DebugMode), sampleRate)
     End Sub
 

@@ -572,6 +572,8 @@ Public Class MediaEngineSettingsWindow
     ''' The constructor tests this bit to set ShowAutoPlayerOptions.
     ''' </summary>
     ShowAutoPlayerOptions = 1 << 4 ' 16
+    ' The Schedule program's name: the auto player is allowed, so its options show.
+    _IsAllowedAutoPlayer = ShowAutoPlayerOptions
   End Enum
 
   Public Class SettingsWindowParams

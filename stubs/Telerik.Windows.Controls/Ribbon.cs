@@ -86,3 +86,16 @@ namespace Telerik.Windows.Controls
     {
     }
 }
+
+namespace Telerik.Windows.Controls
+{
+    // Whether an element shows its key tips (the ribbon's Alt-key shortcuts), as an attached property.
+    public static class KeyTipService
+    {
+        public static readonly DependencyProperty IsKeyTipsEnabledProperty = DependencyProperty.RegisterAttached(
+            "IsKeyTipsEnabled", typeof(bool), typeof(KeyTipService), new FrameworkPropertyMetadata(true, FrameworkPropertyMetadataOptions.Inherits));
+
+        public static bool GetIsKeyTipsEnabled(DependencyObject element) => (bool)element.GetValue(IsKeyTipsEnabledProperty);
+        public static void SetIsKeyTipsEnabled(DependencyObject element, bool value) => element.SetValue(IsKeyTipsEnabledProperty, value);
+    }
+}

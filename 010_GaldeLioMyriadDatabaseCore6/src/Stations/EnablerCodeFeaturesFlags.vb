@@ -37,5 +37,9 @@ Public Enum EnablerCodeFeaturesFlags
     AutoHook = 1 << 20
     ' Replicating with a remote database is its sync feature.
     Replication = AnywhereSync
+    ' The media players shown beside a station's log window.
+    MediaPlayers = 1 << 21
+    ' The electronic programme guide a clock can feed.
+    Epg = 1 << 22
 End Enum
 End Namespace

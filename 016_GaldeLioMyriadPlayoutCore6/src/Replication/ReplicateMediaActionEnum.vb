@@ -25,6 +25,15 @@ Namespace Replication
         <Description("Skip (local is newer)")>
         LocalIsNewer
 
+        <Description("Do nothing")>
+        DoNothing
+
+        <Description("Delete")>
+        Delete
+
+        <Description("Add as new link")>
+        AddAsNewLink
+
     End Enum
 
 End Namespace

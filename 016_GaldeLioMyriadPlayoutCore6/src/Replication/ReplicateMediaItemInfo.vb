@@ -71,6 +71,20 @@ Public Class ReplicateMediaItemInfo
     End Property
 
     ''' <summary>
+    ''' The item being replicated: the remote one.
+    ''' </summary>
+    Public ReadOnly Property MediaItem As MyriadMediaEngineCore6.MediaItem
+        Get
+            Return _RemoteItem?.MediaItem
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Where an AddAsNewLink action takes its link from; nothing in this version sets one.
+    ''' </summary>
+    Public Property NewLinkSourceInfo As Object
+
+    ''' <summary>
     ''' This is a plain field, so assigning it raises no change notice to bound screens.
     ''' </summary>
     Public LocalItemStatus As ReadItemStatusResult

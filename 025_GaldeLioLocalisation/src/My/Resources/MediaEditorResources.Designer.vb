@@ -1,3 +1,5 @@
+Namespace My.Resources
+
 '''<summary>
 '''  A strongly-typed resource class, for looking up localized strings, etc.
 '''</summary>
@@ -97,3 +99,5 @@ Public Class MediaEditorResources
         End Get
     End Property
 End Class
+
+End Namespace
