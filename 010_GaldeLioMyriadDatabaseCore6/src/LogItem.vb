@@ -2758,10 +2758,10 @@ Imports Newtonsoft.Json.Converters
 End Class
 
 ''' <summary>
-''' Named slots of LogItem.Information past the attribute numbers it holds in 1 to 5.
+''' Named slots of LogItem.Information. A split item's lengths are the Information5 and Information6 the log writes.
 ''' </summary>
 Public Enum LogItemInformationEnum
     MaximumPlayCount = LogItem.INFORMATION_ARRAYSIZE
-    SplitMinDuration = 1
-    SplitMaxDuration = 2
+    SplitMinDuration = 5
+    SplitMaxDuration = 6
 End Enum

@@ -24,6 +24,8 @@ Public Enum QuickPlayMediaModeEnum
     ''' <summary>The whole item, stopping when its end is reached.</summary>
     StopWhenEndReached = FullItem
     Main = FullItem
+    ''' <summary>The media grid's default quick play: the whole item.</summary>
+    QuickPlay = FullItem
     Unknown = 3
     ''' <summary>The whole item, played over what is already playing.</summary>
     Overlay = 4

@@ -184,7 +184,7 @@ Partial Public Class SmoothEditWindow
         Dim stationId = MyriadDatabase.GetStationAttributesId(perStationItem.StationInfo.Model.StationId)
 
         Dim newItem = Await PlayoutCoreUIShared.BrowseForLibraryItemAsync(Me, MyriadDatabase, CurrentUser, Nothing, Nothing, Nothing,
-                                                                          Nothing, New SearchMediaParams(stationId, ""), False)
+                                                                          Nothing, New SearchMediaParams With {.StationId = stationId}, False)
 
         ' A cancelled browse returns Nothing and leaves the entry unchanged.
         If newItem IsNot Nothing Then

@@ -103,12 +103,12 @@ Partial Public Class SmoothEditWindow
 
         ' Task.Run keeps the import off the UI thread. Task.Run unwraps the async lambda's
         ' task, so this awaits the import itself.
-        Dim importResult As BooleanResult = Await Task.Run(Of BooleanResult)(Async Function()
+        Dim importResult As MyriadMedia.ImportMediaFileResult = Await Task.Run(Of MyriadMedia.ImportMediaFileResult)(Async Function()
                                                                                  Return Await _MyriadDatabase.Media.ImportMediaFileAsync(_MediaItem.MediaId, importPath, importParams, False)
                                                                              End Function)
         ' A Nothing result counts as failure, and the item is only reopened after a successful
         ' import.
-        If importResult?.Result Then
+        If importResult.Success Then
             Await Me.OpenMediaAsync(_MediaItem.MediaId, MediaItemIdsList, editMode, False)
         End If
 

@@ -164,7 +164,7 @@ Partial Public Class SmoothEditWindow
     Private Sub AddMediaListItem()
         If _MediaItem IsNot Nothing Then
             ' The browser only offers items of the Normal content type.
-            Dim SelectedItem As MediaItem = DbCoreUIShared.BrowseForMediaItem(MyriadDatabase, StationId, CurrentUser, Me, DirectoryViewModel.DirectoryTypesEnum.Unknown, MediaContentTypesEnum.Normal)
+            Dim SelectedItem As MediaItem = DbCoreUIShared.BrowseForMediaItem(MyriadDatabase, StationId, CurrentUser, Me, 0, MediaContentTypesEnum.Normal)
             If SelectedItem IsNot Nothing Then
                 If SelectedItem.MediaId.Equals(_MediaItem.MediaId) Then
                     MessageBox.Show(PlayoutStringResources.CannotAddThisMediaItemToItselfText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)

@@ -34,6 +34,8 @@ Partial Public Class SmoothEditWindow
         _PlayoutSettings = playoutSettings
         _SharedSettings = sharedSettings
         _MediaEngine = mediaEngine
+        _Player = CreateEditPlayer()
+        InitialiseCommands()
         _PadMediaListPlayer = padListPlayer
         _AppCallback = appCallback
     End Sub

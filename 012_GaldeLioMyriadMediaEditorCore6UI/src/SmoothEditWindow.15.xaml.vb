@@ -63,7 +63,7 @@ Partial Public Class SmoothEditWindow
 
     Private Async Sub _ViewModel_ExternalAudioFileChanged(sender As SmoothEdit.SmoothEditViewModel, newInfo As MediaItem) Handles _
         _ViewModel.ExternalAudioFileChanged
-        If MediaItem.ContentType = PlayoutContentTypeEnum.Audio Then
+        If MediaItem.ContentType = MediaContentTypesEnum.Audio Then
             ' The old peak file describes the previous audio.
             PeakFile = Nothing
             If String.IsNullOrWhiteSpace(MediaItem?.MediaLocation) Then

@@ -553,7 +553,7 @@ Partial Public Class SmoothEditWindow
                 Me._MediaItem.Intro.End = ToRange(Me._MediaItem.Intro.End, Me._MediaItem.Intro.Start, Me._MediaItem.MediaLength.End)
                 Me._MediaItem.Intro.Middle = ToRange(Me._MediaItem.Intro.Middle, TimeSpan.Zero, Me._MediaItem.Intro.End)
                 Me._MediaItem.Extro.SetStartAndEnd(
-                    MyriadMediaEngineCore6.ModGeneral.ToRange(Me._MediaItem.Extro.Start, Me._MediaItem.Intro.End, Me._MediaItem.MediaLength.End),
+                    ToRange(Me._MediaItem.Extro.Start, Me._MediaItem.Intro.End, Me._MediaItem.MediaLength.End),
                     Me._MediaItem.MediaLength.End)
 
                 Dim playerPaused As TimeSpan = TimeSpan.FromSeconds(-1)

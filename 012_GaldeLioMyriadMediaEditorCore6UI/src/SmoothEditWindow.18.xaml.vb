@@ -83,7 +83,7 @@ Partial Public Class SmoothEditWindow
 
 			Dim musicEditors =
 					From x In _MediaEngine.MediaPlayers.Players.Values
-					Where x.Player Is _EditMediaPlayer
+					Where x Is _Player
 
 			For Each editor As MediaPlayerBase In musicEditors
 				Await editor.CloseAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.NotSet)
@@ -132,7 +132,7 @@ Partial Public Class SmoothEditWindow
 	End Sub
 
 	Private Async Sub SmoothEditWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
-		Const debugLevel As Global.DebugMode = Global.DebugMode.Trivia
+		Const debugLevel As DebugMode = DebugMode.Trivia
 
 		EnterMethod2(debugLevel, "", NameOf(SmoothEditWindow_Closing))
 

@@ -164,7 +164,7 @@ Partial Public Class SmoothEditWindow
 			Dim mi As MyriadMediaEngineCore6.MediaItem
 			Dim newItem As Boolean
 
-			mi = _MyriadDatabase.Media.ReadEntireItem(editMediaId)
+			mi = _MyriadDatabase.Media.ReadEntireItem(editMediaId, False)
 
 			If mi Is Nothing Then
 				IsLoading = False
@@ -177,14 +177,14 @@ Partial Public Class SmoothEditWindow
 			Dim advertLines As List(Of MyriadDatabaseCore6.Adverts.AdvertLine)
 
 			If mi.ItemType = MyriadCore6.MediaItemTypes.Advert Then
-				advertLines = Await _MyriadDatabase.AdvertsStorage.ReadAllAdvertLinesAsync(mi.MediaId)
+				advertLines = Await _MyriadDatabase.AdvertsStorage.ReadAllAdvertLinesAsync(mi.MediaId, Nothing, False)
 
 				If ViewModel?.MediaItemPerStationDetails IsNot Nothing Then
 					' Allocate all the advets to the stations
 					For Each mipsd In ViewModel.MediaItemPerStationDetails
 						' Each station gets its own collection of the lines whose station id
 						' matches its own. A line matching no station lands in none of them.
-						Dim advertLinesLocal = New ObservableCollection(Of MyriadDatabaseCore6.Adverts.AdvertLine)(advertLines.Where(Function(al) al.GetStationIdOrDefault = mipsd.StationId))
+						Dim advertLinesLocal = New ObservableCollection(Of MyriadDatabaseCore6.Adverts.AdvertLine)(advertLines.Where(Function(al) al.StationId = mipsd.StationInfoViewModel.Model.StationId))
 
 						mipsd.AdvertLines = advertLinesLocal
 					Next
@@ -282,7 +282,7 @@ Partial Public Class SmoothEditWindow
 				End If
 
 				If oldLength >= TimeSpan.Zero And .TotalLength >= TimeSpan.Zero Then
-					If Not IsTimeNear(oldLength, .TotalLength) Then
+					If Not IsTimeNear(oldLength, .TotalLength, 0.5) Then
 						' Need to update header row because TOTAL_LENGTH didn't match file length
 						___BRDebug.Append("Updating Cart header due to length mismatch")
 
@@ -331,7 +331,7 @@ Partial Public Class SmoothEditWindow
 			If _MyriadDatabase.DatabaseSettings.Media.RecycleDeletedMedia Then
 				' Only one previous version is asked for, because only whether any exist is
 				' needed.
-				Dim deletedItemInfoResult = _MyriadDatabase.Media.ReadMediaItemPreviousVersions(editMediaId, 1)
+				Dim deletedItemInfoResult = _MyriadDatabase.Media.ReadMediaItemPreviousVersions(editMediaId, 1, Nothing)
 
 				If deletedItemInfoResult?.Result IsNot Nothing Then
 					HasPreviousVersions = deletedItemInfoResult.Result.Any
@@ -350,7 +350,7 @@ Partial Public Class SmoothEditWindow
 
 			HideProgressBar()
 
-			Await Dispatcher.InvokeAsync(Sub() TheWave.UpdateLayout())
+			Await Dispatcher.InvokeAsync(Sub() WaveformDisplayView.UpdateLayout())
 
 			ViewModel.IsNewItem = newItem
 

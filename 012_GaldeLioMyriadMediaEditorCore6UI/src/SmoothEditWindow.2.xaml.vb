@@ -37,7 +37,7 @@ Partial Public Class SmoothEditWindow
     ''' NotifyPropertyChanged
     ''' </summary>
     ''' <param name="propName">Property that has changed</param>
-    Protected Friend Sub NotifyPropertyChanged(propName As String)
+    Protected Friend Sub NotifyPropertyChanged(<Runtime.CompilerServices.CallerMemberName> Optional propName As String = Nothing)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
     End Sub
 
@@ -82,7 +82,7 @@ Partial Public Class SmoothEditWindow
                                                                UpdateCaption()
                                                                SearchForISRCCommand.RaiseCanExecuteChanged()
                                                            End Sub)
-            Case NameOf(MediaItemViewModel.Artists)
+            Case NameOf(MediaItem.Artists)
                 Application.Current.Dispatcher.BeginInvoke(Sub()
                                                                UpdateCaption()
                                                                SearchForISRCCommand.RaiseCanExecuteChanged()
@@ -91,25 +91,25 @@ Partial Public Class SmoothEditWindow
                 ' update.
                 NotifyPropertyChanged(NameOf(FirstArtist))
                 NotifyPropertyChanged(NameOf(AdditionalArtists))
-            Case NameOf(MediaItemViewModel.Intro)
-            Case NameOf(MediaItemViewModel.Hook)
-            Case NameOf(MediaItemViewModel.Loops)
-            Case NameOf(MediaItemViewModel.NowPlayingItems)
+            Case NameOf(MediaItem.Intro)
+            Case NameOf(MediaItem.Hook)
+            Case NameOf(MediaItem.Loops)
+            Case NameOf(MediaItem.NowPlayingItems)
             Case NameOf(MediaItemViewModel.Extro)
-            Case NameOf(MediaItemViewModel.ItemType)
+            Case NameOf(MediaItem.ItemType)
             Case NameOf(MediaItemViewModel.ContentType)
-                NotifyPropertyChanged(NameOf(MediaItemViewModel.IsPlayableContentType))
-                If _MediaItem.ContentType = MediaItemContentType.Command Then
+                NotifyPropertyChanged(NameOf(IsPlayableContentType))
+                If _MediaItem.ContentType = MediaContentTypesEnum.Command Then
                     _MediaCommandEditor.EnsureMonacoEditorAsync()
                 End If
                 ScanWaveformCommand.RaiseCanExecuteChanged()
-            Case NameOf(MediaItemViewModel.MediaLocation)
+            Case NameOf(MediaItem.MediaLocation)
                 ScanWaveformCommand.RaiseCanExecuteChanged()
-            Case NameOf(MediaItemViewModel.ImageLocations)
+            Case NameOf(MediaItem.ImageLocations)
                 Return
-            Case NameOf(MediaItemViewModel.CommandText)
+            Case NameOf(MediaItem.CommandText)
                 CommandTextBox.Text = MediaItem.CommandText
-            Case NameOf(MediaItemViewModel.CustomFields)
+            Case NameOf(MediaItem.CustomFields)
                 PopulateCustomFields()
         End Select
 
@@ -157,10 +157,10 @@ Partial Public Class SmoothEditWindow
                     Dim attributesStationId As Integer = MyriadDatabase.GetStationAttributesId(StationId)
                     ' Radio test items list one entry per voice-tracking station instead of the
                     ' item's own related items.
-                    If _MediaItem.ContentType = MediaItemContentType.RadioTestItem Then
+                    If _MediaItem.ContentType = MediaContentTypesEnum.RadioTestItem Then
                         PopulateRelatedFromPerStationList()
                     Else
-                        RelatedMediaItemsViewModel = New MediaItemsViewModel(_MediaItem.RelatedMediaItems.Select(Function(i) New MyriadDatabaseCore6.MediaItemViewModel(i)).ToList) With {
+                        RelatedMediaItemsViewModel = New MediaItemsViewModel(_MediaItem.RelatedMediaItems.Select(Function(i) New MyriadDatabaseCore6.MediaItemViewModel(i, False)).ToList) With {
 .SelectedIndex = _MediaItem.SelectedRelatedMediaItemIndex
 }
                     End If
@@ -236,7 +236,7 @@ Partial Public Class SmoothEditWindow
                 relatedItem.IsEnabled = True ' If IsEnabled is false, details are not populated.
                 Dim stationId = stationInfo.Model.StationId
                 ' If several related items share a station id, only the first is used.
-                Dim relatedMediaItem = _MediaItem.RelatedMediaItems.FirstOrDefault(Function(item) item.StationId = stationId)
+                Dim relatedMediaItem = _MediaItem.RelatedMediaItems.FirstOrDefault(Function(item) item.RelatedMediaItemStationId = stationId)
                 If relatedMediaItem IsNot Nothing Then
                     relatedItem.MediaItem = relatedMediaItem
                 End If
@@ -276,7 +276,7 @@ Partial Public Class SmoothEditWindow
         If NotesTabControl.Items.Count > 0 Then
             ' This cast assumes every tab item is a NoteType. If no tab's name matches the note's
             ' type, the selection is left unchanged.
-            Dim firstItem As NoteType = NotesTabControl.Items.Cast(Of Object).Select(Function(item) CType(item, NoteType)).Where(Function(nt) nt.Name = note.NoteType).FirstOrDefault
+            Dim firstItem As NoteType = NotesTabControl.Items.Cast(Of Object).Select(Function(item) CType(item, NoteType)).Where(Function(nt) nt.NoteType = note.NoteType).FirstOrDefault
             If firstItem IsNot Nothing Then
                 NotesTabControl.SelectedItem = firstItem
             End If

@@ -671,7 +671,7 @@ SkipRMSSaveExplain:
                 ' Every player holding this item is closed before the file is replaced. Only the
                 ' main and preview players are matched, not other players in the engine.
                 If _MediaEngine IsNot Nothing Then
-                    For Each Player In _MediaEngine.MediaPlayers.Players.Values.Where(Function(pl) pl Is _Player OrElse pl Is _PreviewPlayer)
+                    For Each Player As MediaPlayerBase In _MediaEngine.MediaPlayers.Players.Values.Where(Function(pl) pl Is _Player)
                         Await Player.CloseAsync()
                     Next
                 End If

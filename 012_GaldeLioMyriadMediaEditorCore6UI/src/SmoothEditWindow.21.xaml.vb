@@ -77,7 +77,7 @@ Partial Public Class SmoothEditWindow
                     Case MyriadMediaEngineCore6.MediaPlayerState.StatusEnum.None
                         ' Only audio streams are cued from state None. Playback follows only if
                         ' CueItemAsync returns True.
-                        If ViewModel IsNot Nothing AndAlso _MediaItem.ContentType = MediaTypeEnum.AudioStream Then
+                        If ViewModel IsNot Nothing AndAlso _MediaItem.ContentType = MediaContentTypesEnum.AudioStream Then
                             Dim v = _MediaItem.DeepCopy
                             Dim sp = ViewModel.StreamURL
                             If Await .CueItemAsync(v, Nothing) Then Await .PlayAsync(MyriadMediaEngineCore6.MediaPlayerState.PlayerEventArgs.ActionSourceEnum.None)

@@ -43,7 +43,7 @@ Partial Public Class SmoothEditWindow
             If ResultControl IsNot Nothing Then
                 With ResultControl
                     Try
-                        Dim appSelect = .Applications.Where(Function(a) a.Key = BrFilingApplication.MyriadEdit).FirstOrDefault
+                        Dim appSelect = .Applications.Where(Function(a) a.Key = DirectoryMasterApplicationEnum.MyriadEdit).FirstOrDefault
                         If appSelect IsNot Nothing Then .ApplicationArea = appSelect
 
                         .SearchParams.ItemReference = Me.MediaItem.MediaId.ToInvariantString
@@ -72,7 +72,7 @@ Partial Public Class SmoothEditWindow
             If ResultControl IsNot Nothing Then
                 With ResultControl
                     Try
-                        Dim appSelect = .Applications.Where(Function(a) a.Key = BrFilingApplication.MyriadEdit).FirstOrDefault
+                        Dim appSelect = .Applications.Where(Function(a) a.Key = DirectoryMasterApplicationEnum.MyriadEdit).FirstOrDefault
                         If appSelect IsNot Nothing Then .ApplicationArea = appSelect
 
                         .SearchParams.Notes = Me.MediaItem.MediaId.ToInvariantString
@@ -225,7 +225,7 @@ Partial Public Class SmoothEditWindow
                     PrimaryFormat.CopyFrom(_MyriadDatabase.DatabaseSettings.Media.PrimaryAudioFormat)
                     MediaItem.MediaLocation = MyriadDatabase.Media.GetItemFilename(MediaItem.MediaId, PrimaryFormat.FormatType)
                     OpenEditorMode = EditMediaTypeEnum.WaveformEditing
-                    .[New](PrimaryFormat.SampleRate, PrimaryFormat.Channels)
+                    .[New](CType(PrimaryFormat.SampleRate, LanviVia.FrequencyConstants), CType(PrimaryFormat.Channels, LanviVia.ChannelsConstants))
                     ' No audio file exists yet, so a temporary WAV path is reserved for the
                     ' new recording.
                     _TemporaryWavFile = GetTempFilename(_TemporaryPathOverride, "wav")

@@ -516,7 +516,7 @@ Partial Public Class SmoothEditWindow
         Else
             If newContentType IsNot Nothing Then
                 If CurrentUser?.MyriadPermissions?.MediaItems IsNot Nothing Then
-                    If Not CurrentUser.MyriadPermissions.MediaItems.CanEditMediaItemDetails(newContentType.Value) Then
+                    If Not CurrentUser.MyriadPermissions.MediaItems.CanEditMediaItemDetails Then
                         Return False
                     End If
                 End If

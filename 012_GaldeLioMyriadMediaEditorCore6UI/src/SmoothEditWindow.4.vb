@@ -99,7 +99,7 @@ Partial Public Class SmoothEditWindow : Inherits Window : Implements INotifyProp
         If (flags And DetailsFlagsEnum.New) <> 0 Then
             Await OpenFullEditorAsync(flags)
         End If
-        Await Application.Current.Dispatcher.InvokeAsync(Sub() _Browser.BrowseToMediaItem())
+        Await Application.Current.Dispatcher.InvokeAsync(Sub() _MediaCommandEditor?.BrowseToMediaItem())
     End Function
 
     Private Async Function DisplayDetailsAsync(ByVal displayMode As EditMediaTypeEnum) As Task
@@ -119,7 +119,7 @@ Partial Public Class SmoothEditWindow : Inherits Window : Implements INotifyProp
                 End If
             End If
             Await DisplayWaveformAsync(displayMode)
-            Await Application.Current.Dispatcher.InvokeAsync(Sub() _Browser.BrowseToMediaItem())
+            Await Application.Current.Dispatcher.InvokeAsync(Sub() _MediaCommandEditor?.BrowseToMediaItem())
             DebugEditing("Calling CheckAndUpdateTimes")
             CheckAndUpdateTimes(False)
             UpdateCaption()

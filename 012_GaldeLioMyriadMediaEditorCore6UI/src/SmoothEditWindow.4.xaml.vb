@@ -328,7 +328,7 @@ Partial Public Class SmoothEditWindow
                         For slot As Integer = Asc("A") To Asc("F")
                             ' A slot counts as selected when any hour of that day carries the slot
                             ' letter.
-                            If dayAssignment.Hours.Where(Function(h) h.Slot = Chr(slot)).FirstOrDefault IsNot Nothing Then
+                            If dayAssignment.Hours.Where(Function(h) h.RequiredPlays = Chr(slot)).FirstOrDefault IsNot Nothing Then
                                 'Are selected
 
                                 Dim count As Integer? = Choose(slot - Asc("A") + 1, dayAssignment.ARangeRequiredPlays, dayAssignment.BRangeRequiredPlays, dayAssignment.CRangeRequiredPlays,

@@ -116,7 +116,7 @@ Partial Public Class SmoothEditWindow
         If index >= 0 Then
             ' The database call takes a position one higher than the list index, so the first
             ' image (index 0) is sent as 1.
-            Dim opRes As BooleanResult = Await MyriadDatabase.Media.RemoveItemImageAsync(MediaItem.MediaId, index + 1, True)
+            Dim opRes As New BooleanResult(Await MyriadDatabase.Media.RemoveItemImageAsync(MediaItem.MediaId, index + 1, True))
             If Not CommonMethods.IsSuccess(opRes) Then
                 ReportError("removing the image", opRes.FailOrExceptionMessage, False)
             Else

@@ -78,7 +78,7 @@ Partial Public Class SmoothEditWindow
             ' than reset.
             If SmxDeviceEnumerator.RenderDevices IsNot Nothing AndAlso SmxDeviceEnumerator.RenderDevices.Count > 0 Then
                 Dim smxRenderDevice = SmxDeviceEnumerator.RenderDevices.
-                                        Where(Function(d) d.SmxDeviceId = smxRenderDeviceId).
+                                        Where(Function(d) d.Index = smxRenderDeviceId).
                                         FirstOrDefault
                 If smxRenderDevice IsNot Nothing Then
                     .DeviceOutput.Num = smxRenderDevice.WaveDeviceId + 1S ' IAudioEditor2Device.Num is one based

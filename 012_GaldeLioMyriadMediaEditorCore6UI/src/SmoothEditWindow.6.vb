@@ -52,7 +52,7 @@ Partial Public Class SmoothEditWindow
                 UpdateButtons()
 
                 DispatchService.InvokeAsync(Sub()
-                                                Refresh()
+                                                Refresh(Me)
                                             End Sub)
             Else
                 ' With no media loaded there is nothing to seek, and the selection is left as
@@ -92,7 +92,7 @@ Partial Public Class SmoothEditWindow
             UpdateButtons()
 
             DispatchService.InvokeAsync(Sub()
-                                            Refresh()
+                                            Refresh(Me)
                                         End Sub)
 
             Exit Sub
@@ -131,7 +131,7 @@ Partial Public Class SmoothEditWindow
             UpdateButtons()
 
             DispatchService.Invoke(Sub()
-                                       Refresh()
+                                       Refresh(Me)
                                    End Sub)
 
             Exit Sub
@@ -169,7 +169,7 @@ Partial Public Class SmoothEditWindow
             UpdateButtons()
 
             DispatchService.Invoke(Sub()
-                                       Refresh()
+                                       Refresh(Me)
                                    End Sub)
         Else
             If _Player.State.Status = MediaPlayerState.StatusEnum.Empty Then

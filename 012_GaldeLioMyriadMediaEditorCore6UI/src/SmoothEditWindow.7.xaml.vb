@@ -221,7 +221,7 @@ Partial Public Class SmoothEditWindow
     Private Function CanPlayPause() As Boolean
         If _MediaItem Is Nothing Then Return False
         If _MediaItem.HasLength = False Then Return False
-        If _MediaItem.ContentExists = MediaContentExistsEnum.DoesNotExist Then Return False
+        If _MediaItem.ContentExists = ContentExistsEnum.DoesNotExist Then Return False
 
         If _OpenEditorMode = EditMediaTypeEnum.PlayoutMediaItem AndAlso
                 _AxEditor.Status = PSQAudioEditorAx.PSQAudioEditorStatus.Record Then
@@ -313,7 +313,7 @@ Partial Public Class SmoothEditWindow
                     ' Stop in cue or full-edit status needs a loaded length. In record status
                     ' it is always allowed, so stop stays available throughout recording. Any
                     ' other status, play included, returns False.
-                    Case QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_CUE, QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_FULLEDIT
+                    Case PSQAudioEditorAx.PSQAudioEditorStatus.PSQAE_MODE_CUE, PSQAudioEditorAx.PSQAudioEditorStatus.PSQAE_MODE_FULLEDIT
                         If _MediaItem.HasLength = False Then Return False
 
                         Return True
@@ -386,7 +386,7 @@ Partial Public Class SmoothEditWindow
     Private Function IsSeekableAudio() As Boolean
         If _MediaItem Is Nothing Then Return False
         If _MediaItem.HasLength = False Then Return False
-        If _MediaItem.ContentExists = MediaContentExistsEnum.DoesNotExist Then Return False
+        If _MediaItem.ContentExists = ContentExistsEnum.DoesNotExist Then Return False
 
         Select Case _MediaItem.ContentType
             ' Playlists count as playable in IsPlayableContentType but are never seekable
@@ -434,7 +434,7 @@ Partial Public Class SmoothEditWindow
         Select Case OpenEditorMode
             Case EditMediaTypeEnum.PlayoutMediaItem
                 Select Case _AxEditor.Status
-                    Case QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_CUE, QUARERAAudioEditorAx.QUARERAAudioEditorStatus.PSQAE_MODE_FULLEDIT
+                    Case PSQAudioEditorAx.PSQAudioEditorStatus.PSQAE_MODE_CUE, PSQAudioEditorAx.PSQAudioEditorStatus.PSQAE_MODE_FULLEDIT
                         Return False
                     Case PSQAudioEditorAx.PSQAudioEditorStatus.Record
                         Return True

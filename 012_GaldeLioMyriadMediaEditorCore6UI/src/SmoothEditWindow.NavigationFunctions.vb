@@ -162,7 +162,7 @@ Partial Public Class SmoothEditWindow
             ' function returns False.
             If CloseDelegate IsNot Nothing Then
                 Dim e As New SmoothEditWindow.CloseDelegateArgs
-                CloseDelegate(Me, e)
+                CloseDelegate.Invoke(Me, e)
                 If e.HideWindow Then
                     Hide()
                     Dim s As String = "window close cancelled by Delegate"

@@ -39,16 +39,16 @@ Partial Public Class SmoothEditWindow
             ' applies.
             If isOn OrElse triggerOnClear Then
                 Select Case assignment.AssignmentType
-                    Case HardwareManagerBase.LineAssignmentTypeEnum.MediaEditor
+                    Case HardwareManagerBase.LineAssignmentTypeEnum.MediaEditorControl
                         Dim mediaEditorLineAssignment As MediaEditorControl = assignment
                         Select Case mediaEditorLineAssignment.Action
                             ' The Cue button toggles play and pause; the Play button plays the
                             ' hook.
-                            Case MediaEditorControl.ActionEnum.Cue   'Play
+                            Case MediaEditorControl.ActionEnum.PlayPause   'Play
                                 If PlayPauseCommand.CanExecute() Then PlayPauseCommand.Execute()
-                            Case MediaEditorControl.ActionEnum.Play
+                            Case MediaEditorControl.ActionEnum.PlayHook
                                 If PlayHookCommand.CanExecute() Then PlayHookCommand.Execute()
-                            Case MediaEditorControl.ActionEnum.IntroStart
+                            Case MediaEditorControl.ActionEnum.SetIntroStart
                                 If MediaItem Is Nothing Then Exit Select
                                 MediaItem.Intro.Start = CurrentPosition
                                 ' Keeps the extro after the intro by pushing the extro start
@@ -58,13 +58,13 @@ Partial Public Class SmoothEditWindow
                                 If MediaItem.Intro.End > MediaItem.Extro.Start Then MediaItem.Extro.Start = MediaItem.Intro.End.Add(TimeSpan.FromSeconds(0.01))
                                 MediaItem.CheckTimings()
                                 UpdateMarkers()
-                            Case MediaEditorControl.ActionEnum.IntroEnd
+                            Case MediaEditorControl.ActionEnum.SetIntroEnd
                                 If MediaItem Is Nothing Then Exit Select
                                 MediaItem.Intro.End = CurrentPosition
                                 If MediaItem.Intro.End > MediaItem.Extro.Start Then MediaItem.Extro.Start = MediaItem.Intro.End.Add(TimeSpan.FromSeconds(0.01))
                                 MediaItem.CheckTimings()
                                 UpdateMarkers()
-                            Case MediaEditorControl.ActionEnum.ExtroStart
+                            Case MediaEditorControl.ActionEnum.SetExtro
                                 If MediaItem Is Nothing Then Exit Select
                                 ' The extro always runs from the current position to the end
                                 ' of the media length.
@@ -75,13 +75,13 @@ Partial Public Class SmoothEditWindow
                                 If MediaItem.Extro.Start < MediaItem.Intro.End Then MediaItem.Intro.End = MediaItem.Extro.Start.Subtract(TimeSpan.FromSeconds(0.01))
                                 MediaItem.CheckTimings()
                                 UpdateMarkers()
-                            Case MediaEditorControl.ActionEnum.HookStart
+                            Case MediaEditorControl.ActionEnum.SetHookStart
                                 If MediaItem Is Nothing Then Exit Select
 
                                 MediaItem.Hook.Start = CurrentPosition
                                 MediaItem.CheckTimings()
                                 UpdateMarkers()
-                            Case MediaEditorControl.ActionEnum.HookEnd
+                            Case MediaEditorControl.ActionEnum.SetHookEnd
                                 If MediaItem Is Nothing Then Exit Select
 
                                 MediaItem.Hook.End = CurrentPosition

@@ -102,7 +102,7 @@ Partial Public Class SmoothEditWindow
 	''' ReadOnly keeps this lock object the same instance for the window's lifetime. SyncLock only
 	''' excludes callers that lock on the same object.
 	''' </summary>
-	Private ReadOnly _AxEditorTransportLock As Object
+	Private ReadOnly _AxEditorTransportLock As New Object
 	
 	Private _ProcessingEndOperation As Boolean
 	

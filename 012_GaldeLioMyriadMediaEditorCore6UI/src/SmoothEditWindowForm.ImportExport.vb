@@ -93,8 +93,8 @@ Partial Public Class SmoothEditWindow
                         ' This cast assumes the configured bit rate matches a BitrateConstants
                         ' value.
                         .Bitrate = CType(formatType.BitRate, LanviVia.BitrateConstants)
-                        .Channels = formatType.Channels
-                        .Frequency = formatType.SampleRate
+                        .Channels = CType(formatType.Channels, LanviVia.ChannelsConstants)
+                        .Frequency = CType(formatType.SampleRate, LanviVia.FrequencyConstants)
                     End With
                     _AxEditor.Editor.FileFormat.SetFormatMP3Ex(encodingInfo)
                     _AxEditor.Editor.Save(filename, True, LanviVia.FormatTypeConstants.eMP3)
@@ -115,7 +115,7 @@ Partial Public Class SmoothEditWindow
             ' empty item.
             Dim newMIStatus As MyriadDatabaseCore6.MyriadMedia.ReadItemStatusResult = Await _MyriadDatabase.Media.ReadItemStatusAsync(newMediaItemId, False)
             If newMIStatus IsNot Nothing Then
-                _MyriadDatabase.Media.DeleteItem(newMediaItemId, Nothing, False)
+                Await _MyriadDatabase.Media.DeleteItemAsync(newMediaItemId, Nothing, False)
             End If
 
             'now import the new item into its new database position (name it to make it idetifiable)

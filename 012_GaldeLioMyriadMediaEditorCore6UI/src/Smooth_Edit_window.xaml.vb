@@ -313,7 +313,7 @@ Partial Public Class SmoothEditWindow
    Private Function CanScanWaveform() As Boolean
       If _ScanningWaveform Then Return False
       If _EditorDoingAction Then Return False
-      If _MediaItem Is Nothing OrElse _MediaItem.ContentExists = MyriadMediaEngineCore6.MediaItem.ContentStateEnum.NoFilename Then Return False
+      If _MediaItem Is Nothing OrElse _MediaItem.ContentExists = ContentExistsEnum.DoesNotExist Then Return False
       ' With no peak file yet, a scan is allowed.
       If _PeakFile Is Nothing Then Return True
       If _PeakFile.Scanning Then Return False

@@ -63,9 +63,9 @@ Partial Public Class LogView
 
             ' Task.Run returns the inner task unwrapped, so the await waits for the mode
             ' change to finish rather than just start.
-            Await Task.Run(Function() qae.ChangeQaeModeAsync(DbCoreShared.QaeModeEnum.Manual))
+            Await Task.Run(Function() qae.ChangeModeAsync(targetSequence, DbCoreShared.QaeModeEnum.Manual, IQae.ChangeModeReasonEnum.Toggle, True, False, False))
         Else
-            Await Task.Run(Function() qae.ChangeQaeModeAsync(DbCoreShared.QaeModeEnum.Automated))
+            Await Task.Run(Function() qae.ChangeModeAsync(qae.QaeState.MainItemSequence, DbCoreShared.QaeModeEnum.Automated, IQae.ChangeModeReasonEnum.Toggle, True, False, False))
         End If
     End Sub
     Private Async Sub ChangeQaeModeAsync(newMode As DbCoreShared.QaeModeEnum?)
@@ -125,7 +125,7 @@ Partial Public Class LogView
             End If
         End If
 
-        Await Task.Run(Function() _Qae.ChangeQaeModeAsync(newMode.Value))
+        Await Task.Run(Function() _Qae.ChangeModeAsync(targetSequence, newMode.Value, IQae.ChangeModeReasonEnum.Buttons, True, False, False))
 
     End Sub
 

@@ -104,7 +104,7 @@ Partial Public Class LogView
             .FilterIndex = IIf(lastFilterIndex = -1, 1, lastFilterIndex)
             ' The saved folder is used only if it still passes the directory check. Otherwise the
             ' dialog chooses its own starting folder.
-            If lastPath > "" AndAlso ___BRGeneral.CheckDirectoryIsValid(lastPath, True) = CheckDirectoryIsValidResultEnum.DirectoryIsValid Then .InitialDirectory = lastPath
+            If lastPath > "" AndAlso ___BRGeneral.CheckDirectoryIsValid(lastPath, True) = ___BRGeneral.CheckDirectoryResultsEnum.IsValid Then .InitialDirectory = lastPath
             .Title = "Select the file to Load into the Log"
             .CheckFileExists = True
             .Multiselect = False

@@ -56,7 +56,7 @@ Partial Public Class LogView
           ' Only the highlit hour's items are kept, ordered by sequence index and then item
           ' index so the export receives them in log order.
           sss =
-          logView.GetCurrentSequenceItemsViaLock()?.Where(Function(i As LogItem) i.SequenceBase = sequenceWithHourStartIndex.SequenceBase).OrderBy(Function(i As LogItem) i.SequenceIndex).ThenBy(Function(i As LogItem) i.ItemIndex).ToList()  ' OK, happens quick in this particular case
+          logView.GetCurrentSequenceItemsViaLock()?.Where(Function(i As LogItem) i.SequenceBase = sequenceWithHourStartIndex.SequenceBase).OrderBy(Function(i As LogItem) i.SequenceIndex).ThenBy(Function(i As LogItem) i.ItemNumber).ToList()  ' OK, happens quick in this particular case
         End If
       End If
 

@@ -232,7 +232,7 @@ Partial Public Class LogView
 			' Sorted by hour and then index so the list comes back in log order, whatever
 			' order the lock returns.
 			SelectedItems = GetCurrentSequenceItemsViaLock.OrderBy(Function(i) i.ItemSequence.SequenceBase).ThenBy(Function(i) i.ItemSequence.SequenceIndex).
-				Where(Function(i) i.ItemSequence.IsBetween(StartSequence, EndSequence)).ToList
+				Where(Function(i) i.ItemSequence.IsInRange(StartSequence, EndSequence)).ToList
 		End If
 		If SelectedItems Is Nothing OrElse SelectedItems.Count = 0 Then
 			If Not silentMode Then

@@ -167,7 +167,7 @@ Partial Public Class LogView
     ''' Reloads just the trimmed hour and splices it into the current items. Falls back to a full
     ''' reload when the hour's position is not found.
     ''' </summary>
-    Private Async Sub _Qae_AutoTrimFinished(sender As QnxtAudioEngine, e As QnxtAudioEngine.AutoTrimProcessEventArgs)
+    Private Async Sub _Qae_AutoTrimFinished(sender As QnxtAudioEngine, e As QnxtAudioEngine.AutoTrimProcessEventArgs) Handles _Qae.AutoTrimFinished
         DebugReportEnterLogged()
 
         If sender Is Nothing Then
@@ -235,7 +235,7 @@ Partial Public Class LogView
                 Exit Sub
             End If
 
-            Dim AutoTrimItems = List.Where(Function(i) (i.ItemStatus And LogItem.ItemStatusEnum.Trimmed) <> 0).ToList
+            Dim AutoTrimItems = List.Where(Function(i) (i.ItemStatus And LogItemStatusEnum.Trimmed) <> 0).ToList
 
             Dim ReplaceAudioItems = List.Where(Function(i) i.AutoTrimMode <> LogItem.AutoTrimModeEnum.NotTrimmed).ToList
 

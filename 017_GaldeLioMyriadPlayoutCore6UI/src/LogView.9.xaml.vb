@@ -83,12 +83,12 @@ Partial Public Class LogView
 						End If
 					Catch ex As Exception
 					End Try
-				Case ILog.ItemChangeTypeEnum.SplitGroupAdded
+				Case ILog.ItemChangeTypeEnum.SplitGroupAdded, ILog.ItemChangeTypeEnum.SplitGroupLengthUpdated
 					If TypeOf e.Value Is SplitGroup Then
 						Dim group As SplitGroup = DirectCast(e.Value, SplitGroup)
 						SyncLock _CurrentSequenceLogDisplayItemsLock
-							' Both ends of the group range are included.
-							For Each groupItem In _CurrentSequenceLogDisplayItems.Where(Function(x) x.ItemSequence >= group.StartPoint AndAlso x.ItemSequence <= group.EndPoint)
+							' The group's items: split group items holding its id (the rows the log updates).
+							For Each groupItem In _CurrentSequenceLogDisplayItems.Where(Function(x) x.ItemType = MyriadItemTypes.SplitGroup AndAlso x.LogItemMatchesSplitGroupPredicate(group))
 								groupItem.ItemTitle = group.GroupTitle
 								groupItem.ActualLength = group.EffectiveLength
 								groupItem.Information(LogItemInformationEnum.SplitMinDuration) = group.ShortestLength.TotalSeconds
@@ -175,7 +175,7 @@ Partial Public Class LogView
 								Dim logItemQaeEstimationChild = _VisibleLogViewItems.ItemByReference(logItemEstimationParent.Reference)
 								If logItemQaeEstimationChild IsNot Nothing Then
 									logItemQaeEstimationChild.LogItem = logItemEstimationParent
-									SetLogItemViewModelFromDatabase(logItemQaeEstimationChild, _MyriadDatabaseBasic, _AttributesStationId)
+									DbCoreShared.SetLogItemViewModelFromDatabase(logItemQaeEstimationChild, _MyriadDatabaseBasic, _AttributesStationId)
 									SyncLock _CurrentSequenceLogDisplayItemsLock
 										Dim index = _CurrentSequenceLogDisplayItems.IndexOfReference(logItemEstimationParent.Reference)
 										' Keeps the display list pointing at the same object the

@@ -261,7 +261,7 @@ Partial Public Class LogView
             ' An item that cannot be edited opens SegEdit only if it is a media item and
             ' OpenSegEditOnDoubleClick is set; otherwise nothing happens.
             If LogTilePreferences IsNot Nothing AndAlso LogTilePreferences.OpenSegEditOnDoubleClick AndAlso
-                IsMyriadTypeMediaItem(item.ItemType, False) Then
+                MediaEngCoreShared.IsMyriadTypeMediaItem(item.ItemType, False) Then
                 SegEditCommand.Execute(item)
             End If
             Return
@@ -284,7 +284,7 @@ Partial Public Class LogView
         If item Is Nothing Then Return
         If Not CanViewEditItem(item) Then
             If LogTilePreferences IsNot Nothing AndAlso LogTilePreferences.OpenSegEditOnDoubleClick AndAlso
-                IsMyriadTypeMediaItem(item.ItemType, False) Then
+                MediaEngCoreShared.IsMyriadTypeMediaItem(item.ItemType, False) Then
                 SegEditCommand.Execute(item)
             End If
             Return

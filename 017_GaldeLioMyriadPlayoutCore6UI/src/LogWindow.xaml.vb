@@ -140,13 +140,13 @@ Partial Public Class LogWindow
     End Sub
 
     Private Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        __EnterMethod()
+        EnterMethod()
         SetFrameworkElementCulture(Me)
 
         ' The null-conditional chain lets the title build before a log or station is loaded.
         ' The station name is then Nothing.
-        Title = GetWindowTitle(My.Resources.DatabaseResources.ScheduledLogText, Me.LogView?.Log?.StationInfo?.StationName)
-        __ExitMethod()
+        Title = DbCoreUIShared.GetWindowTitle(My.Resources.DatabaseResources.ScheduledLogText, Me.LogView?.Log?.StationInfo?.StationName)
+        ExitMethod()
     End Sub
 
     Private Sub Me_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
@@ -164,6 +164,7 @@ Partial Public Class LogWindow
             If _LogWindowPreferences IsNot Nothing Then
                 _LogWindowPreferences.ScheduleShowPlayer = Me.ShowPlayer
                 _LogWindowPreferences.ScheduleBottomBarHeight = Me.BottomRow.Height.Value
+                _LogWindowPreferences.AdvancedLogDisplayMode = LogView.AdvancedLogDisplayMode
             End If
         End If
     End Sub

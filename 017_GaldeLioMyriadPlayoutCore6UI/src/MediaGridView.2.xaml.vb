@@ -106,7 +106,7 @@ Partial Public Class MediaGridView
             End If
             ' The delete runs off the UI thread, and the await finishes only when the delete
             ' itself has completed.
-            Await Task.Run(Function() deleteViewModel.DeleteAsync)
+            Await Task.Run(Function() _MyriadDatabase.Media.DeleteItemAsync(deleteViewModel.MediaId, progress, False))
             AppCallback.ReleaseDockedProgressBar(Me, progress)
         End Using
     End Sub

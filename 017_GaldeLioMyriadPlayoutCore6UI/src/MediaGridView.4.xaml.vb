@@ -12,8 +12,8 @@ Imports GaldeLio.Multimedia6
 Imports GaldeLio.Multimedia6.UI
 Imports GongSolutions.Wpf.DragDrop
 Imports Telerik.Windows.Controls
-Imports ___BRDebug = GaldeLio.Common6.Debug
-Imports ___BRGeneral = GaldeLio.Common6.General
+Imports ___BRDebug = GaldeLio.Common6.___BRDebug
+Imports ___BRGeneral = GaldeLio.Common6.___BRGeneral
 
 Partial Public Class MediaGridView
     Inherits System.Windows.Controls.UserControl
@@ -108,7 +108,7 @@ Partial Public Class MediaGridView
 
             Dim prog As ProgressClass = Nothing
             Try
-                Dim selectedMediaItem As MyriadMedia.TransportItemBase = _MyriadDatabase.Media.ReadItem(selectedMediaItemView.MediaId, False)
+                Dim selectedMediaItem As MediaItem = _MyriadDatabase.Media.ReadItem(selectedMediaItemView.MediaId, False)
                 If selectedMediaItem Is Nothing Then
                     ' Exit Do inside the Try still runs the Finally block.
                     Exit Do
@@ -128,14 +128,14 @@ Partial Public Class MediaGridView
                     AppCallback.DisplayDockedProgressBar(Me, prog)
                 End If
                 Dim importFileParams As New MyriadMedia.ImportMediaFileParams()
-                importFileParams.Flags = MyriadMedia.ImportMediaFileParams.ImportFlags.FileIsDirect Or MyriadMedia.ImportMediaFileParams.ImportFlags.ReplaceContent
+                importFileParams.Flags = MyriadMedia.ImportMediaFileParams.ImportFlags.ReadInformation
                 If _MyriadDatabase.DatabaseSettings.Media.ImportAudioAutoTop Then
                     importFileParams.Flags = importFileParams.Flags Or GaldeLio.MyriadDatabaseCore6.MyriadMedia.ImportMediaFileParams.ImportFlags.AutoTop
                 End If
                 importFileParams.Progress = prog
                 ' The replace runs on a worker thread so the UI stays responsive. The progress
                 ' object is passed along so the bar can still report.
-                Dim replaceResult As BooleanResult = Await Task.Run(Function() _MyriadDatabase.Media.ReplaceMedia(selectedMediaItem.MediaId, newFilename, importFileParams))
+                Dim replaceResult As BooleanResult = Await Task.Run(Function() _MyriadDatabase.Media.ReplaceMediaItemAudioAsync(selectedMediaItem, newFilename, importFileParams, True, False, False))
                 Await Task.Delay(50)
                 If prog IsNot Nothing AndAlso AppCallback IsNot Nothing Then
                     AppCallback.ReleaseDockedProgressBar(Me, prog)

@@ -136,7 +136,7 @@ Partial Public Class MediaGridView
 			Dim searchMediaText = _SearchMediaParams.BasicSearchText
 			' Only non-empty text is recorded, and only when a user is loaded.
 			If _CurrentUser IsNot Nothing AndAlso searchMediaText > "" Then
-				_CurrentUser.Preferences.MediaItems.AddRecentSearchText(searchMediaText)
+				_CurrentUser.Preferences.MediaLibrary.AddRecentSearchText(searchMediaText)
 				_SearchMediaParams.BasicSearchText = searchMediaText
 			End If
 			_SearchMediaParams.StationId = _StationId

@@ -36,6 +36,18 @@ Partial Public Class MediaLibraryView
     ''' before MyriadDatabaseBasic to take effect.
     ''' </summary>
     Public Shared ReadOnly AttachToMediaEventsProperty As DependencyProperty = DependencyProperty.Register("AttachToMediaEvents", GetType(Boolean), GetType(MediaLibraryView), New PropertyMetadata(True))
+    ''' <summary>
+    ''' The view's opacity while something is dragged over it.
+    ''' </summary>
+    Public Shared ReadOnly DragOverOpacityProperty As DependencyProperty = DependencyProperty.Register("DragOverOpacity", GetType(Double), GetType(MediaLibraryView), New PropertyMetadata(1.0))
+    Public Property DragOverOpacity As Double
+        Get
+            Return CDbl(GetValue(DragOverOpacityProperty))
+        End Get
+        Set(value As Double)
+            SetValue(DragOverOpacityProperty, value)
+        End Set
+    End Property
 
     Public Sub New()
         InitializeComponent()
@@ -363,7 +375,7 @@ Partial Public Class MediaLibraryView
     ''' <summary>
     ''' Run this command when the user clicks/taps Delete Media
     ''' </summary>
-    Public Property DeleteMediaCommand As Prism.Commands.DelegateCommand = New Prism.Commands.DelegateCommand(AddressOf ExecuteDeleteMedia, AddressOf CanExecuteEditSingleExistingMedia)
+    Public Property DeleteMediaCommand As Prism.Commands.DelegateCommand = New Prism.Commands.DelegateCommand(AddressOf ExecuteDeleteMediaAsync, AddressOf CanExecuteEditSingleExistingMedia)
     ''' <summary>
     ''' Play, cue, preview and cue-preview share one can-execute test, so they are enabled and
     ''' disabled together. The nullable mode lets a binding pass no mode.

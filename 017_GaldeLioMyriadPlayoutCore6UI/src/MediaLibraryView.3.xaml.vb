@@ -101,7 +101,7 @@ Partial Public Class MediaLibraryView
             Dim serializedText As String = JsonConvert.SerializeObject(params)
             ' WriteAllText does not create missing folders, so the presets folder is created
             ' first.
-            CreateDirectory(Path.GetDirectoryName(fileName), False)
+            SharedMethods.CreateDirectory(Path.GetDirectoryName(fileName), False)
             ' Overwrites any existing file; the user has already confirmed this.
             File.WriteAllText(fileName, serializedText)
         Catch ex As Exception

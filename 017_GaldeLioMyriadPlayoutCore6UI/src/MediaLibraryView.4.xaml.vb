@@ -14,7 +14,6 @@ Imports GaldeLio.MyriadPublicData.Core
 Imports Telerik.Windows.Controls
 Imports System.Windows.Shell
 Imports System.Windows.Threading
-Imports ___BRGeneral = GaldeLio.Common6.UI.BRGeneral
 
 Partial Public Class MediaLibraryView
     Inherits System.Windows.Controls.UserControl
@@ -49,7 +48,7 @@ Partial Public Class MediaLibraryView
 
         ' The metric is sent before the selection check, so an attempt with nothing selected is
         ' still counted.
-        Dim callerType As MyriadMediaEngineCore6.UI.DelegateCommandCallerTypeEnum = DbCoreUIShared.GetDelegateCommandCallerType(New StackTrace())
+        Dim callerType As DelegateCommandCallerTypeEnum = DbCoreUIShared.GetDelegateCommandCallerType(New StackTrace())
         Dim properties As Dictionary(Of String, String) = New Dictionary(Of String, String) From {
             {"callerType", callerType.ToString()}}
         MetricsWatcher.TrackEvent("DeleteItem", properties, Nothing)
@@ -73,7 +72,7 @@ Partial Public Class MediaLibraryView
             AppCallback.DisplayDockedProgressBar(Me, progress)
         End If
 
-        Dim r As BooleanResult = Await _ViewModel.MyriadMedia.DeleteItemAsync(item.MediaId, progress, New DeleteItemParams(MyriadMedia.WriteMediaItemFlags.OnlineStatus))
+        Dim r As BooleanResult = Await MyriadDatabase.Media.DeleteItemAsync(item.MediaId, progress, New DeleteItemParams(MyriadMedia.WriteMediaItemFlags.OnlineStatus))
 
         ' If the delete returns Nothing, r?.Result is Nothing and the comparison yields Nothing,
         ' which If treats as false, so no failure message is shown.

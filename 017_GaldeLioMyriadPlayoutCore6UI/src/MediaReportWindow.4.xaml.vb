@@ -282,7 +282,7 @@ Partial Public Class MediaReportWindow
                                         MessageBoxImage.Question,
                                         MessageBoxResult.No)
                         Case MessageBoxResult.Yes
-                            cannotEditItems.ForEach(AddressOf DeselectItem)
+                            cannotEditItems.ForEach(AddressOf UnselectGridItem)
                         Case MessageBoxResult.No
                     End Select
 

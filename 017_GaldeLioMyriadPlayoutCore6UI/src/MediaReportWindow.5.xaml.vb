@@ -19,7 +19,7 @@ Partial Public Class MediaReportWindow
     ''' </summary>
     Private Async Function CopyMedia() As Task
 
-        Dim progressUI As ProgressBarWindow = Nothing
+        Dim progressUI As Common6.UI.ProgressBarWindow = Nothing
         Dim progress As ProgressClass = Nothing
         Try
             Dim sourceFromMediaId As Integer = DbCoreUIShared.BrowseForMediaId(MediaLibraryControl.MyriadDatabase, MediaLibraryControl.StationId, MediaLibraryControl.CurrentUser, Me, 0, MyriadCore6.MediaContentTypesEnum.Audio)
@@ -52,7 +52,7 @@ Partial Public Class MediaReportWindow
             IsBusy = True
 
             progress = New ProgressClass()
-            progressUI = New ProgressBarWindow With {
+            progressUI = New Common6.UI.ProgressBarWindow With {
                 .Owner = Me,
                 .Progress = progress
             }
@@ -115,7 +115,7 @@ Partial Public Class MediaReportWindow
     ''' </summary>
     Private Async Function ExportTransportFiles() As Task
 
-        Dim progressUI As ProgressBarWindow = Nothing
+        Dim progressUI As Common6.UI.ProgressBarWindow = Nothing
         Try
             If MediaLibraryControl?.ViewModel?.MyriadMedia Is Nothing Then
                 Exit Function
@@ -135,7 +135,7 @@ Partial Public Class MediaReportWindow
             IsBusy = True
 
             Dim progress As New ProgressClass()
-            progressUI = New ProgressBarWindow With {
+            progressUI = New Common6.UI.ProgressBarWindow With {
                 .Owner = Me,
                 .Progress = progress
             }

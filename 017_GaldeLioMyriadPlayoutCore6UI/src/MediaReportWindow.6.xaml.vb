@@ -134,7 +134,7 @@ Partial Public Class MediaReportWindow
                     ' already finished.
                     Try
                         File.WriteAllText(txtFile, String.Join(vbCrLf, copyResult.Warnings))
-                        Diagnostics.Process.Start(txtFile)
+                        System.Diagnostics.Process.Start(txtFile)
                     Catch ex As Exception
                     End Try
                 End If
@@ -295,7 +295,7 @@ Partial Public Class MediaReportWindow
                 ' the loop continue off the UI thread.
                 result = Await MediaLibraryControl.MyriadDatabase.Media.DeleteItemAsync(mediaItem.MediaId,
                                                                                         Nothing,
-                                                                                        New Media.DeleteItemParams(DeleteFlags:=MyriadMedia.WriteMediaItemFlags.IgnorePermissions)).ConfigureAwait(False)
+                                                                                        New Media.DeleteItemParams(flags:=MyriadMedia.WriteMediaItemFlags.IgnorePermissions)).ConfigureAwait(False)
 
                 ' A failed delete is reported and the loop moves on to the next item. The
                 ' failed item is not added to deletedItems.

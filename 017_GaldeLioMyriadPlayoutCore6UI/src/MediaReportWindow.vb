@@ -21,10 +21,10 @@ Partial Public Class MediaReportWindow
         Dim InitialDirectory As String = ""
         sfg.Filter = "CSV File (*.csv)|*.csv"
         sfg.FilterIndex = IIf(filterindex = -1, 1, filterindex)
-        If InitialDirectory > "" AndAlso CheckDirectoryIsValid(InitialDirectory, True) = RC.Success Then
+        If InitialDirectory > "" AndAlso CheckDirectoryIsValid(InitialDirectory, True) = CheckDirectoryResultsEnum.Success Then
             sfg.InitialDirectory = InitialDirectory
         End If
-        sfg.Title = Localisation.GeneralResources.ExportToWhichFileQuestionText
+        sfg.Title = Localisation.My.Resources.GeneralResources.ExportToWhichFileQuestionText
         sfg.OverwritePrompt = True
         sfg.FileName = "*.csv"
         sfg.DefaultExt = "csv"
@@ -129,7 +129,7 @@ Partial Public Class MediaReportWindow
             If MessageBox.Show(String.Format(My.Resources.PlayoutStringResources.ThereAre0ItemsThatYouDoNotHavePermissionToEditDeleteTheseWillNotBeChangedDoYouWantToContinueQuestionText, cannotChange.Count), GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
                 If MessageBox.Show(My.Resources.PlayoutStringResources.DoYouWantItemsThatYouDontHavePermissionToEditToBeDeSelectedQuestionText, GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.Yes Then
 
-                    cannotChange.ForEach(AddressOf RemoveItemFromSelection)
+                    cannotChange.ForEach(AddressOf UnselectGridItem)
 
                 Else
                     Exit Sub

@@ -578,7 +578,7 @@ Public Class PadView
 
         Try
             Dim listScheduledLogFile As New ScheduledLogFile(_MyriadDatabase, 0)
-            If Await listScheduledLogFile.LoadFileAsync(loadFilename) Then
+            If Await listScheduledLogFile.LoadFileAsync(loadFilename, Now, False) Then
                 For Each m In listScheduledLogFile.MediaItems
                     ' A MediaId of -2 in a list file marks a pause. This must stay in step with
                     ' SaveListToFile, which writes pauses as -2.
@@ -618,7 +618,7 @@ Public Class PadView
         od.FilterIndex = IIf(lfilterindex = -1, 1, lfilterindex)
 
         ' The stored folder is used only if it still checks as valid.
-        If linitialDirectory > "" AndAlso CheckDirectoryIsValid(linitialDirectory, True) = VolumeFreeResultEnum._Success Then
+        If linitialDirectory > "" AndAlso CheckDirectoryIsValid(linitialDirectory, True) = CheckDirectoryResultsEnum.Success Then
             od.InitialDirectory = linitialDirectory
         End If
 
@@ -697,7 +697,7 @@ Public Class PadView
 "CSV File (*.CSV)|*.CSV"
         ssf.FilterIndex = IIf(iFilterIndex = -1, 1, iFilterIndex)
 
-        If iInitialDirectory > "" AndAlso CheckDirectoryIsValid(iInitialDirectory, True) = VolumeFreeResultEnum._Success Then
+        If iInitialDirectory > "" AndAlso CheckDirectoryIsValid(iInitialDirectory, True) = CheckDirectoryResultsEnum.Success Then
             ssf.InitialDirectory = iInitialDirectory
         End If
         ssf.Title = "Select the file to Save to"
@@ -1326,7 +1326,7 @@ Public Class PadView
 
         Dim chooseParams As New Scheduler.ChooseItemsParams With {.Clock = selectedClock, .StationId = _StationId, .AttributesStationId = _AttributesStationId, .ExpectedUse = Scheduler.ChooseItemsParams.ExpectedUseEnum._Pad}
         Using New WaitCursor
-            Dim chooseTask = sched.ChooseItemsBasicAsync(chooseParams)
+            Dim chooseTask = sched.ChooseItemsBasicAsync(chooseParams, System.Threading.CancellationToken.None)
             Await chooseTask
             Dim logItems = chooseTask.Result
             ' At least one chosen log item must carry a media item; log items without media become
@@ -1673,7 +1673,7 @@ Public Class PadView
     Private Async Sub SendToLogAsync()
         If _MediaListViewModel Is Nothing OrElse _MediaListViewModel.MediaList.Items.Count <= 0 Then Exit Sub
         ' Sending adds a whole hour to the log, so it needs mass-edit rights on the log.
-        If _MyriadDatabase.CurrentUser.MyriadPermissions.Log.CanMassEditLog = False Then
+        If CurrentUser.MyriadPermissions.Log.CanMassEditLog = False Then
             MessageBox.Show(My.Resources.PlayoutStringResources.YouDoNotHaveCorrectPermissionsToMassEditLogByAddingNewHourText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Exit Sub
         End If

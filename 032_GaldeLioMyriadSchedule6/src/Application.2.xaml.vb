@@ -216,7 +216,7 @@ Partial Public Class Application
 
         engine.StationId = -1
         Try
-            SmoothStreamMethods.InitialiseSmxLibrary(engine.Settings.SmoothStream.SSDebugMode, CUInt(engine.Settings.SmoothStream.SampleRate))
+            SmoothStreamMethods.InitialiseSmxLibrary(engine.Settings.SmoothStream.SSDebugMode)
         Catch ex As Exception
             ___BRDebug.ReportError(MediaEngineResources.InitialiseSmxLibraryFailedErrorText, ex, CmdLineSilent)
             ___BRDebug.ExitMethod2(DebugMode.D5, "Failed", "CreateSharedMediaEngineAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadSchedule6\Application.xaml.vb", 310)

@@ -70,7 +70,7 @@ Partial Public Class Application
                             End If
                         End If
                     Case MediaPlayerState.PlayerEventArgs.ActionEnum.LoopMediaItem
-                        If .MediaItem IsNot Nothing AndAlso .MediaItem.ContentType = MediaItem.ContentTypeEnum.Carousel Then
+                        If .MediaItem IsNot Nothing AndAlso .MediaItem.ContentType = MyriadCore6.MediaContentTypesEnum.MediaListRotate Then
                             Dim carousel = .MediaItem
                             ' IndexOf gives -1 when the playing id is not in the set, so this
                             ' falls back to the first item. With 3 related items and the current

@@ -3,7 +3,10 @@ Imports GaldeLio.Common6.UI
 Imports GaldeLio.Directory6
 Imports GaldeLio.Licensing6
 Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadPlayoutCore6
+Imports GaldeLio.MyriadPlayoutCore6.UI
+Imports Prism.Commands
 
 ''' <summary>
 ''' More members the Application's pieces and windows use: the directory's event log, the theme of
@@ -64,6 +67,19 @@ Partial Public Class Application
         If stationId < 0 OrElse MyriadDatabase Is Nothing Then Return stationId
         Return MyriadDatabase.GetStationAttributesId(stationId)
     End Function
+
+    ' The keyboard's player, log and recorder commands (DesktopAppShared's key bindings).
+    Friend ReadOnly Property MediaPlayerPlayPauseToggleCommand As New DelegateCommand(Of MediaPlayerBase)(AddressOf MediaPlayerPlayPauseToggle)
+    Friend ReadOnly Property MediaPlayerPlayCommand As New DelegateCommand(Of MediaPlayerBase)(AddressOf MediaPlayerPlay)
+    Friend ReadOnly Property MediaPlayerPauseCommand As New DelegateCommand(Of MediaPlayerBase)(AddressOf MediaPlayerPause)
+    Friend ReadOnly Property MediaPlayerReCueCommand As New DelegateCommand(Of MediaPlayerBase)(AddressOf MediaPlayerReCue)
+    Friend ReadOnly Property MediaPlayerCloseCommand As New DelegateCommand(Of MediaPlayerBase)(AddressOf MediaPlayerClose)
+    Friend ReadOnly Property RecordIntoPersonalRangeCommand As New DelegateCommand(AddressOf RecordIntoPersonalRangeAsync)
+    ''' <summary>The first open log view goes to now.</summary>
+    Friend ReadOnly Property LogViewJumpHomeCommand As New DelegateCommand(Async Sub()
+                                                                              Dim view = GetFirstViewTileOfType(Of LogView)()
+                                                                              If view IsNot Nothing Then Await view.JumpToNowAsync()
+                                                                          End Sub)
 
     Friend Function GetAllViewTilesOfType(Of T)() As List(Of T)
         Return ActiveTiles.OfType(Of T).ToList

@@ -281,7 +281,7 @@ Partial Public Class Application
 
             Dim o = My.Application.MainWindow
 
-            Dim IncludePlayersView = Await e.Database.IsStationFeatureEnabledAsync(e.StationId, EnablerCodeFeaturesFlags.MediaPlayers)
+            Dim IncludePlayersView = Await DirectCast(e.Database, MyriadDatabase).IsStationFeatureEnabledAsync(e.StationId, EnablerCodeFeaturesFlags.MediaPlayers)
             ' This is always True here, so a new window is always locked to the requested station.
             Dim SingleStationView = True
             Dim w = New LogWindow(e.Database, e.StationId, SingleStationView, IncludePlayersView, Me.LogWindowPreferences) With {.Owner = o}

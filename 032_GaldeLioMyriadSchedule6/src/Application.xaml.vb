@@ -264,7 +264,7 @@ Partial Public Class Application
         If TypeOf viewTile Is IViewRibbon Then
             Dim allRibbons As List(Of Telerik.Windows.Controls.RadRibbonView) = DirectCast(viewTile, IViewRibbon).GetAllRibbonViews
             If allRibbons IsNot Nothing Then
-                For Each ribbon In allRibbons
+                For Each ribbon As RadRibbonView In allRibbons
                     UnloadRibbon(ribbon)
                 Next
             End If

@@ -255,7 +255,7 @@ Partial Friend Class DesktopAppShared
                                     ' Ctrl+Shift+F7 gives 7.
                                     If keyPressed >= Key.F1 AndAlso keyPressed <= Key.F12 AndAlso
                                             My.MyWpfExtension.Application.MediaEngine IsNot Nothing AndAlso
-                                            My.MyWpfExtension.Application.PlayoutSettings.Keyboard.UseLegacyPlayerShortcuts = False Then
+                                            My.MyWpfExtension.Application.ScheduleSettings.Keyboard.UseLegacyPlayerShortcuts = False Then
                                         Select Case keyPressed
                                             Case Key.F1, Key.F4, Key.F7, Key.F10
                                                 ' The players are numbered from 1 and checked
@@ -306,7 +306,7 @@ Partial Friend Class DesktopAppShared
 
                                 ElseIf CBool(
                                             My.MyWpfExtension.Application.MediaEngine IsNot Nothing And
-                                            My.MyWpfExtension.Application.PlayoutSettings.Keyboard.
+                                            My.MyWpfExtension.Application.ScheduleSettings.Keyboard.
                                             UseLegacyPlayerShortcuts) Then
                                     ' This legacy layout runs whenever Control is not held,
                                     ' including with no modifier at all, so a plain F1 starts

@@ -105,7 +105,7 @@ Partial Friend Class DesktopAppShared
 
         'With action possible to create a distinct smartInfoEngine and display it's values easily
         'Not able to keep a central SmartInfo instance due to multithreading usage, hence creating a new one every time (for appropiate window)
-        Dim smartInfoEngine = My.Application.SmartInfoEngines.GetEngine(e.EngineIndex, e.StationId)
+        Dim smartInfoEngine = My.Application.SmartInfoEngines.GetEngine(e.EngineIndex, e.StationId, False)
         My.Application.AppMetrics.TrackEvent("OpenSmartInformationWindow")
         If infoWindow Is Nothing Then
             ' Open the player window if not already open
@@ -245,7 +245,7 @@ Partial Friend Class DesktopAppShared
         Const methodDebugMode As DebugMode = DebugMode.D0Order5Warning
         EnterMethod2(methodDebugMode, $"Window: {TypeName(window)}")
         _GeneralKeyBindingsActive = True
-        Select Case My.Application.PlayoutSettings.Keyboard.UseLegacyPlayerShortcuts
+        Select Case My.Application.ScheduleSettings.Keyboard.UseLegacyPlayerShortcuts
         End Select
 
         ' Without a media engine there is no recorder to close, so Alt+F12 is not bound.

@@ -189,7 +189,7 @@ Partial Friend Class MainWindow
 
     Private Sub SystemDatabaseStatsMenuItem_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles SystemDatabaseStatsMenuItem.Click
         Try
-            GaldeLio.MyriadDatabaseCore6.UI.Reports.Database.RunDatabaseFileStatsReport(Me, MyriadDatabase)
+            GaldeLio.MyriadDatabaseCore6.UI.Reports.Database.RunDatabaseFileStatsReport(Me, MyriadDatabase, False)
         Catch ex As Exception
             ReportError(MyriadPlayoutCore6.My.Resources.PlayoutStringResources.DisplayingDatabaseStatisticsReportErrorText, ex)
         End Try
@@ -206,7 +206,7 @@ Partial Friend Class MainWindow
 
     Private Sub SoftwareLocationInfoMenuItem_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles SoftwareLocationInfoMenuItem.Click
         Try
-            GaldeLio.MyriadDatabaseCore6.UI.Reports.Database.RunSoftwareVersionSummaryReport(Me, MyriadDatabase)
+            GaldeLio.MyriadDatabaseCore6.UI.Reports.Database.RunSoftwareVersionSummaryReport(Me, MyriadDatabase, False)
         Catch ex As Exception
             ReportError(MyriadPlayoutCore6.My.Resources.PlayoutStringResources.DisplayingSoftwareLocationReportErrorText, ex)
         End Try
@@ -218,7 +218,7 @@ Partial Friend Class MainWindow
 #Region "Menu: Reports: Misc"
     Private Sub StationInformationReportMenuItem_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles StationInformationReportMenuItem.Click
         Try
-            GaldeLio.MyriadDatabaseCore6.UI.Reports.Station.RunStationInformationReport(Me, MyriadDatabase)
+            GaldeLio.MyriadDatabaseCore6.UI.Reports.Station.RunStationInformationReport(Me, MyriadDatabase, False)
         Catch ex As Exception
             ReportError(MyriadPlayoutCore6.My.Resources.PlayoutStringResources.DisplayingDatabaseStationInformationReportErrorText, ex)
         End Try

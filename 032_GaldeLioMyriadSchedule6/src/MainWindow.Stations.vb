@@ -25,7 +25,7 @@ Partial Class MainWindow
     End Sub
 
     Private Function ConvertStationInfoToViewModel(station As MyriadDatabaseCore6.StationInfo) As MyriadDatabaseCore6.StationInfoViewModel
-        Return New StationInfoViewModel(station)
+        Return New MyriadDatabaseCore6.StationInfoViewModel(station)
     End Function
 
     ''' <summary>

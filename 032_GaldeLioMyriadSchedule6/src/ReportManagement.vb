@@ -464,10 +464,10 @@ Public Class ReportManagement
             Dim mostPlayed As MostPlayedReport.MostPlayedReportItem = CType(e.ReportItem, MostPlayedReport.MostPlayedReportItem)
             ' Two spaces follow the reference. For example, PlayRef 1234, artist "A" and title "B"
             ' give "1234  A - B".
-            Dim titleText As String = mostPlayed.PlayRef.ToString & "  " & mostPlayed.Artist & " - " & mostPlayed.Title
+            Dim titleText As String = mostPlayed.MediaId.ToString & "  " & mostPlayed.ArtistName & " - " & mostPlayed.ItemTitle
             ' When the operation window reports False, Handled stays unset. The later type checks
             ' cannot match a MostPlayedReportItem, so the handler ends there.
-            If Await My.Application.DisplayScheduledMediaOperationWindowAsync(Window.GetWindow(CType(sender, DependencyObject)), mostPlayed.PlayRef, titleText) Then
+            If Await My.Application.DisplayScheduledMediaOperationWindowAsync(Window.GetWindow(CType(sender, DependencyObject)), mostPlayed.MediaId, titleText) Then
                 e.Handled = True
                 Exit Sub
             End If
@@ -479,7 +479,7 @@ Public Class ReportManagement
             futureMovesWindow.Owner = Window.GetWindow(CType(sender, DependencyObject))
             Dim title As String = futureMovesWindow.Title
             ' The window's own title is kept as a prefix, giving "<title>: <media name>".
-            futureMovesWindow.Title = title & ": " & playItem.MediaName
+            futureMovesWindow.Title = title & ": " & playItem.ItemTitle
 
             futureMovesWindow.Show()
             e.Handled = True

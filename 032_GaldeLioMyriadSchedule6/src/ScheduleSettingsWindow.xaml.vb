@@ -158,7 +158,7 @@ Partial Class ScheduleSettingsWindow
                 ' the local SQLExpress default. UpdateConnectionString must follow, because
                 ' ReadStationsAsync below reads ConnectionString rather than the server name.
                 If .ServerNameInstance = "" Then
-                    .SettingsMode = SqlConnectionSettings.SettingsModeEnum.Local
+                    .SettingsMode = SqlConnectionSettings.SettingsModeEnum.Standard
                     .ServerNameInstance = "localhost" & "\" & "SQLExpress"
                     .UpdateConnectionString()
                 End If
@@ -396,7 +396,7 @@ Partial Class ScheduleSettingsWindow
     ''' </summary>
     Private Sub OpenUrl(url As Object)
         Try
-            Diagnostics.Process.Start(url)
+            Global.System.Diagnostics.Process.Start(url)
         Catch ex As System.Exception
             ' do nothing, just catch for your JIC
         End Try

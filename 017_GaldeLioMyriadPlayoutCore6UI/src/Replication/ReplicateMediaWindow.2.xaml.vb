@@ -166,7 +166,7 @@ Partial Public Class ReplicateMediaWindow
 
             ' Only new attributes that belong to the local library are applied.
             Dim oNewLocalAttributes As List(Of StationAttribute) = (From n As StationAttribute In NewAttributes
-                Where n.LibraryId = LocalStationId
+                Where n.StationId = LocalStationId
                 Select n).ToList
             For Each localAttribute In oNewLocalAttributes
                 'Existing mapped or created new local attribute...

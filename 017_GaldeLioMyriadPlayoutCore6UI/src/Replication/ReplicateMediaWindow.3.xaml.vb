@@ -125,7 +125,7 @@ Partial Public Class ReplicateMediaWindow
                     For Each itemToReplicate In itemsToReplicate
                         Dim displayName = If(itemToReplicate.Action = ReplicateMediaActionEnum.AddAsNewLink,
                                             $"Link {itemToReplicate.NewLinkSourceInfo.Link.ClusterName}",
-                                            $"Media {itemToReplicate.MediaItem.SubTitle}")
+                                            $"Media {itemToReplicate.MediaItem.ItemSubTitle}")
 
                         Select Case itemToReplicate.Action
                             ' These actions were already filtered out above.
@@ -133,7 +133,32 @@ Partial Public Class ReplicateMediaWindow
                                  ReplicateMediaActionEnum.Delete
                                 Continue For
                         End Select
+                        If token.IsCancellationRequested Then Exit For
 
+                        ' The remote item's files come down to a folder of their own, its audio is
+                        ' imported into the local id, and the local copy of its details (attributes
+                        ' mapped) is written over what the import read.
+                        Progress?.AddAction(displayName)
+                        Dim tempFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+                        Try
+                            Dim exported = Await _ReplicationClient.RemoteReplication.ExportMediaItemFilesAsync(itemToReplicate.RemoteItem.MediaId, Progress, tempFolder)
+                            If exported?.Result Is Nothing Then
+                                _AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Information, "Replication", $"{displayName}: {exported?.FailOrExceptionMessage()}")
+                                Continue For
+                            End If
+                            Dim imported = Await _ReplicationClient.LocalReplication.ImportMediaItemFilesAsync(itemToReplicate.LocalMediaId, tempFolder, New MyriadMedia.ImportMediaFileParams With {.Progress = Progress}, True)
+                            If imported?.Result Is Nothing Then
+                                _AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Information, "Replication", $"{displayName}: {imported?.FailOrExceptionMessage()}")
+                                Continue For
+                            End If
+                            If itemToReplicate.LocalItem?.MediaItem IsNot Nothing Then
+                                Await _ReplicationClient.LocalReplication.WriteMediaItemAsync(itemToReplicate.LocalItem.MediaItem, MediaItemAdditionalInfoEnum.All, MyriadMedia.WriteMediaItemFlags.None)
+                            End If
+                            downloadCount += 1
+                            _AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Information, "Replication", $"{displayName} -> {itemToReplicate.LocalMediaId}")
+                        Finally
+                            If IO.Directory.Exists(tempFolder) Then IO.Directory.Delete(tempFolder, True)
+                        End Try
                     Next
                 End Function)
 
@@ -215,6 +240,21 @@ Partial Public Class ReplicateMediaWindow
             Return
         End If
         Await DisconnectFromRemoteAsync()
+    End Sub
+
+    ''' <summary>
+    ''' Applies the application's culture, so dates and numbers in bindings format as elsewhere.
+    ''' </summary>
+    Private Sub ReplicateMediaWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        HelperWpf.SetFrameworkElementCulture(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Drops the log and the token once the window is gone; Closing has let the remote database go.
+    ''' </summary>
+    Private Sub ReplicateMediaWindow_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        _AppLog = Nothing
+        _Cts = Nothing
     End Sub
 
 End Class

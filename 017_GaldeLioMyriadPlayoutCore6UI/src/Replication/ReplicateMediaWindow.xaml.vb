@@ -329,6 +329,18 @@ Partial Public Class ReplicateMediaWindow
     Private _ProgressBarWindow As ProgressBarWindow
 
     Private _Progress As ProgressClass
+    ''' <summary>
+    ''' The progress of the replication running, shown in its progress window.
+    ''' </summary>
+    Public Property Progress As ProgressClass
+        Get
+            Return _Progress
+        End Get
+        Set(value As ProgressClass)
+            _Progress = value
+            NotifyPropertyChanged(NameOf(Progress))
+        End Set
+    End Property
 
     Private _AttributeStationId As Integer
 

@@ -1030,7 +1030,14 @@ Namespace SmoothEdit
         ''' </summary>
         Public ReadOnly Property ContentTypeIsFullyEditableAudio() As Boolean
             Get
-                Return Me.ContentTypeIsFileBased
+                If (Me._MediaItem Is Nothing) Then Return False
+                Select Case Me._MediaItem.ContentType
+                    ' External files, streams and playlists are not the library's to change.
+                    Case MyriadCore6.MediaContentTypesEnum.Audio, MyriadCore6.MediaContentTypesEnum.Audio_Intermediate, MyriadCore6.MediaContentTypesEnum.AudioFile
+                        Return True
+                    Case Else
+                        Return Me.ContentTypeIsFileBased
+                End Select
             End Get
         End Property
 
