@@ -65,6 +65,15 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' The item type of the range holding the id; Found is False when no range holding it gives a type.
+    ''' </summary>
+    Public Function ReadItemTypeFromMediaRangeForId(mediaId As Integer) As ReadItemTypeFromRangeResult
+        Dim range = ReadMediaRangeForId(mediaId)
+        If range Is Nothing OrElse range.ItemType = MediaItemTypes.Unknown Then Return New ReadItemTypeFromRangeResult
+        Return New ReadItemTypeFromRangeResult With {.Found = True, .ItemType = range.ItemType, .IsSweeper = range.IsSweeper}
+    End Function
+
+    ''' <summary>
     ''' The item type to use for the item: with Ranges among the sources, that of the range holding
     ''' its id when the range gives a type (the stored ranges when none are passed); else the item's
     ''' own type.

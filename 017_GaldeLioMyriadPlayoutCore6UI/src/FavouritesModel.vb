@@ -108,4 +108,10 @@ Public Class FavouritesModel
         Await AppCallback.QuickPlayMediaItemAsync(Me, New QuickPlayParams(item.MediaItem, QuickPlayMediaModeEnum.FullItem, MediaEngCoreShared.PlayMediaSourceEnum.Favourites, PlayerOrderSettings.ItemTypesEnum.FavouriteItem), silentMode)
     End Function
 
+    ''' <summary>
+    ''' Fires the current set's key numbered from 1 (the keyboard's Ctrl+digit shortcuts).
+    ''' </summary>
+    Public ReadOnly Property FireFavouriteByIndexCommand As New Prism.Commands.DelegateCommand(Of Integer)(
+        Async Sub(index) Await FireFavouriteAsync(_CurrentSet?.FavouritesList.FirstOrDefault(Function(f) f.FavouriteIndex = index), False))
+
 End Class

@@ -162,6 +162,44 @@ Partial Public Class LogView
         End Set
     End Property
 
+    ''' <summary>
+    ''' Imports every hour a log file holds into the open log, from the hour the user picks; the
+    ''' view then jumps to that hour.
+    ''' </summary>
+    Private Async Sub ImportEntireLogFileIntoLogAsync()
+        If RemoteMode OrElse TypeOf _Log IsNot MyriadLog Then Return
+        Dim openFileDialog As New Microsoft.Win32.OpenFileDialog With {
+            .Filter = "Supported File Types|*.cls;*.csv;*.xml;*.log;*.asc;*.mml|All Files (*.*)|*.*",
+            .Title = PlayoutStringResources.ImportAnEntireLogFileMenuText,
+            .CheckFileExists = True,
+            .Multiselect = False}
+        If CurrentUser?.Preferences IsNot Nothing AndAlso CurrentUser.Preferences.LogItems.LastImportPath > "" Then openFileDialog.InitialDirectory = CurrentUser.Preferences.LogItems.LastImportPath
+        If openFileDialog.ShowDialog(Window.GetWindow(Me)) <> True Then Return
+        If CurrentUser?.Preferences IsNot Nothing Then CurrentUser.Preferences.LogItems.LastImportPath = IO.Path.GetDirectoryName(openFileDialog.FileName)
+
+        Dim importDate As Date = GetFirstHourThatNeedsImporting()
+        If importDate = Date.MinValue Then importDate = Date.Today.AddHours(Now.Hour)
+        If Not SelectDateTimeWindow.Show(Me, importDate, PlayoutStringResources.ImportAnEntireLogFileMenuText, "Select date/time",
+                                         New SelectDateTimeWindow.SelectDateTimeWindowParams With {.TimeCanOnlySelectHours = True, .ShowSeconds = False}) Then Return
+
+        Dim dockedProgressClass As ProgressClass = AppCallback?.RequestDockedProgressBar(Me, IAppCallback.RequestProgressBarStyleEnum.ShowNumbers)
+        If dockedProgressClass IsNot Nothing Then
+            dockedProgressClass.MultiLineCaption = PlayoutStringResources.ImportingEntireFileIntoLogEllipsisText
+            AppCallback.DisplayDockedProgressBar(Me, dockedProgressClass)
+        End If
+        ' SpecificItems stays at -1, so every hour of the file is imported.
+        Dim importLogSectionParams As New MyriadLog.ImportLogSectionParams With {
+            .FileName = openFileDialog.FileName,
+            .ImportDateUtc = importDate.ToUniversalTime,
+            .SilentMode = False,
+            .OverwriteExisting = False,
+            .ClearPlays = True,
+            .Progress = dockedProgressClass}
+        Dim isImported As Boolean = Await CType(_Log, MyriadLog).ImportLogSectionAsync(importLogSectionParams)
+        If dockedProgressClass IsNot Nothing Then AppCallback.ReleaseDockedProgressBar(Me, dockedProgressClass)
+        If isImported Then Await JumpToAsync(importLogSectionParams.ImportDateUtc)
+    End Sub
+
     Public Property ScheduleAdvertsIntoLogCommand As DelegateCommand Implements IViewTileScheduledLog.ScheduleAdvertsIntoLogCommand
         Get
             Return _ScheduleAdvertsIntoLogCommand
@@ -265,6 +303,23 @@ Partial Public Class LogView
         Return True
     End Function
 
+    ''' <summary>
+    ''' Removes the adverts from the unplayed breaks, from the highlit hour (or the current one) to
+    ''' the end of that day, by raising ScheduleHours in RemoveAdverts mode, as the merge does.
+    ''' </summary>
+    Private Sub ExecuteRemoveAdverts()
+        If (RemoteMode = True) OrElse (TypeOf _Log IsNot MyriadLog) OrElse (TypeOf _MyriadDatabaseBasic IsNot MyriadDatabase) Then Return
+        Dim startDate As Date = Date.Today.AddHours(Now.Hour)
+        If (_VisibleLogViewItems?.HighlitItem IsNot Nothing) AndAlso (_VisibleLogViewItems.HighlitIndex >= 0) Then
+            Dim highlitHour As Date = CType(_VisibleLogViewItems.HighlitItem, LogItemViewModel).LogItem.SequenceBaseDateTimeUtc.ToLocalTime
+            startDate = highlitHour.Date.AddHours(highlitHour.Hour)
+        End If
+        Dim endDate As Date = startDate.Date.Add(New TimeSpan(23, 59, 59))
+        RaiseEvent ScheduleHours(Me, New IViewTileScheduledLog.ScheduleHoursEventArgs(
+            ScheduleLogViewModeEnum.RemoveAdverts, MyriadDatabase, StationId,
+            New Date?(startDate.ToUniversalTime), New Date?(endDate.ToUniversalTime)))
+    End Sub
+
     Public Property MixdownHourToFileCommand As DelegateCommand Implements IViewTileScheduledLog.MixdownHourToFileCommand
         Get
             Return _MixdownHourToFileCommand
@@ -300,6 +355,55 @@ Partial Public Class LogView
         If _VisibleLogViewItems.HighlitReference = 0 Then Return False
         Return True
     End Function
+
+    Private Function CanMixdownHour() As Boolean
+        Return TypeOf _Log Is MyriadLog AndAlso CanExportHourToFile()
+    End Function
+
+    ''' <summary>
+    ''' The whole hour of the highlit item, read from the log.
+    ''' </summary>
+    Private Function ReadHighlitHourItems() As LogItems
+        Dim highlitItem As LogItem = _VisibleLogViewItems?.HighlitItem?.LogItem
+        If highlitItem Is Nothing OrElse _Log Is Nothing Then Return Nothing
+        Return _Log.ReadItems(MyriadLog.GetSequencesHourStartIndex(highlitItem.SequenceBase),
+            MyriadLog.GetSequencesLastIndex(highlitItem.SequenceBase), LogItemAdditionalInfoEnum.All, "", False)
+    End Function
+
+    Private Async Sub ExecuteMixdownHourToFile()
+        Dim audioFormat As New AudioFormat
+        If Not MultimediaUIMethods.ShowFormatChooser(audioFormat, AudioFormat.FormatTypeEnum.Wav, AudioFormat.FormatChooserSectionEnum.LoseLessSection Or AudioFormat.FormatChooserSectionEnum.PcmSection Or AudioFormat.FormatChooserSectionEnum.LossySection) Then Return
+        Await MixdownLogItemsToFileAsync(ReadHighlitHourItems(), "", audioFormat)
+    End Sub
+
+    Private Async Sub ExecuteMixdownHourToMediaItem()
+        Await MixdownToMediaItemAsync(ReadHighlitHourItems())
+    End Sub
+
+    Private Async Sub ExecuteExportHourToFile()
+        Await ExportLogItemsToFileAsync(ReadHighlitHourItems(), "", ScheduledLogFile.SaveLogFileTypeEnum.Default)
+    End Sub
+
+    ''' <summary>
+    ''' With the Hindenburg features on: the highlit hour is mixed into the media library's Sessions
+    ''' folder, where Hindenburg keeps its edits, and opened in the audio editor found here.
+    ''' </summary>
+    Private Function CanSendToHindenburg() As Boolean
+        Return SharedSettings?.MediaEditing?.EnableHindenburgFeatures = True AndAlso SharedSettings.FileLocations?.Media > "" AndAlso CanMixdownHour()
+    End Function
+
+    Private Async Sub SendToHindenburgAsync()
+        If Not CanSendToHindenburg() OrElse MyriadDatabase?.DatabaseSettings Is Nothing Then Return
+        Dim items As LogItems = ReadHighlitHourItems()
+        If items Is Nothing OrElse items.Count = 0 Then Return
+        Dim mixdownFormat As AudioFormat = MyriadDatabase.DatabaseSettings.Media.PrimaryAudioFormat.GetCopy
+        mixdownFormat.FormatType = AudioFormat.FormatTypeEnum.Wav
+        mixdownFormat.WavFormatTag = AudioFormat.WavFormatTagsEnum.LinearPCM
+        Dim sessionFileName As String = IO.Path.Combine(SharedSettings.FileLocations.Media, "Sessions", $"{StationInfo?.StationName} {items.First.SequenceBaseDateTimeUtc.ToLocalTime():yyyy-MM-dd HH-mm}.wav".Trim())
+        Dim fileName As String = Await MixdownLogItemsToFileAsync(items, sessionFileName, mixdownFormat)
+        Dim editorFileName As String = MediaEditorSettings.FindAudioEditor()
+        If fileName > "" AndAlso editorFileName > "" Then Process.Start(editorFileName, $"""{fileName}""")
+    End Sub
 
     ''' <summary> list of stations that Log Hour can be sent to via Export Works </summary>
     Public Property StationExports As List(Of IStationExportSettings) Implements IViewTileScheduledLog.StationExports

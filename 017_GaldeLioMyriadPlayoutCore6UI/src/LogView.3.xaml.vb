@@ -109,6 +109,40 @@ Partial Public Class LogView
 		Return True
 	End Function
 
+	Private Sub PrintSelectedHour(item As QaeLogItemViewModel)
+		If Not CanExecutePrintSelectedHour(item) OrElse _Log Is Nothing Then Return
+		Dim hourItems As LogItems = _Log.ReadItems(MyriadLog.GetSequencesHourStartIndex(item.LogItem.SequenceBase),
+			MyriadLog.GetSequencesLastIndex(item.LogItem.SequenceBase), LogItemAdditionalInfoEnum.All, "", False)
+		PrintLogItems(hourItems, PlayoutStringResources.PrintHourText)
+	End Sub
+
+	''' <summary>
+	''' Prints the hours the view has read.
+	''' </summary>
+	Private Sub PrintLog()
+		PrintLogItems(GetCurrentSequenceItemsViaLock(), PlayoutStringResources.PrintLogText)
+	End Sub
+
+	''' <summary>
+	''' Prints the items as a grid, one row an item: its estimated start, type, title and length.
+	''' </summary>
+	Private Sub PrintLogItems(items As IEnumerable(Of LogItem), title As String)
+		If items Is Nothing OrElse Not items.Any Then Return
+		Dim printDialog As New PrintDialog
+		If printDialog.ShowDialog <> True Then Return
+		Dim columns As New List(Of DynamicGridPaginator.ColumnDef) From {
+			New DynamicGridPaginator.ColumnDef(Global.GaldeLio.MyriadPlayoutCore6.UI.My.Resources.GeneralResources.StartText, New GridLength(80), TextAlignment.Left),
+			New DynamicGridPaginator.ColumnDef(Global.GaldeLio.MyriadPlayoutCore6.UI.My.Resources.GeneralResources.TypeText, New GridLength(100), TextAlignment.Left),
+			New DynamicGridPaginator.ColumnDef(Global.GaldeLio.MyriadPlayoutCore6.UI.My.Resources.GeneralResources.TitleText, New GridLength(1, GridUnitType.Star), TextAlignment.Left),
+			New DynamicGridPaginator.ColumnDef(Global.GaldeLio.MyriadPlayoutCore6.UI.My.Resources.GeneralResources.LengthText, New GridLength(80), TextAlignment.Right)}
+		Dim values As List(Of List(Of String)) = items.Select(Function(i) New List(Of String) From {
+			i.EstimatedStartDateTimeUtc.ToLocalTime.ToString("HH:mm:ss"), i.ItemTypeDescription, i.ItemTitle, i.ActualLength.ToString("hh\:mm\:ss")}).ToList
+		Dim documentTitle As String = $"{StationInfo?.StationName} {title}".Trim()
+		Dim paginator As New DynamicGridPaginator(columns, values, documentTitle, New Size(printDialog.PrintableAreaWidth, printDialog.PrintableAreaHeight), Nothing)
+		paginator.CreatePages()
+		printDialog.PrintDocument(paginator, documentTitle)
+	End Sub
+
 
 	Public Property ChangeHourModeCommand As DelegateCommand(Of QaeModeEnum?)
 
@@ -117,6 +151,14 @@ Partial Public Class LogView
 		If _VisibleLogViewItems?.HighlitReference = 0 Then Return False
 		Return True
 	End Function
+
+	''' <summary>
+	''' Stores the mode the highlit item's hour plays in.
+	''' </summary>
+	Private Sub ChangeHourMode(newMode As QaeModeEnum?)
+		If Not newMode.HasValue OrElse Not CanChangeHourMode(newMode) Then Return
+		_Log.ChangeHourMode(CType(_VisibleLogViewItems.HighlitItem, LogItemViewModel).LogItem.SequenceBase, newMode.Value, False)
+	End Sub
 
 
 	Public ReadOnly Property RefreshHourTimingCommand As DelegateCommand(Of QaeLogItemViewModel) Implements IViewTileScheduledLog.RefreshHourTimingCommand
@@ -173,6 +215,20 @@ Partial Public Class LogView
 		If item.LogReference = 0 Then Return False 'Can never edit a virtual item
 		Return IsHighlitHourEditable
 	End Function
+
+	''' <summary>
+	''' Clears the played, playing and failure markers of every item in the item's hour, once the
+	''' user confirms.
+	''' </summary>
+	Private Async Sub RemoveHourPlayedInformationAsync(item As QaeLogItemViewModel)
+		If Not CanRemoveHourPlayedInformation(item) Then Return
+		If MessageBox.Show(PlayoutStringResources.AreYouAbsolutelyCertainYouWantToRemoveAllPlayedMarkersFromItemsInThisHourQuestionText, GetApplicationTitle(),
+						   MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) <> MessageBoxResult.Yes Then Return
+		Dim result As BooleanResult = Await CType(_Log, MyriadLog).RemoveItemsPlayMarkersAsync(MyriadLog.GetSequencesHourStartIndex(item.LogItem.SequenceBase))
+		If result Is Nothing OrElse result.FailOrExceptionMessage() > "" Then
+			MessageBox.Show(result?.FailOrExceptionMessage(), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+		End If
+	End Sub
 
 
 	Public ReadOnly Property PreCalculateHourTimingCommand As DelegateCommand(Of QaeLogItemViewModel) Implements IViewTileScheduledLog.PreCalculateHourTimingCommand
@@ -232,6 +288,15 @@ Partial Public Class LogView
 
 		Return True
 	End Function
+
+	''' <summary>
+	''' Gives the highlit item and every later item of its hour the chain type.
+	''' </summary>
+	Private Async Sub ChangeRestOfHourChainTypeAsync(newChainType As LogItemChainTypeEnum?)
+		UpdateUserLastActive()
+		If Not newChainType.HasValue OrElse Not CanChangeRestOfHourChainType(newChainType) Then Return
+		Await _Log.SetAllItemsInHourChainTypeAsync(CType(_VisibleLogViewItems.HighlitItem, LogItemViewModel).LogItem.ItemSequence, newChainType.Value, False)
+	End Sub
 
 	Public Function CanStartDrag(dragInfo As IDragInfo) As Boolean Implements IDragSource.CanStartDrag
 

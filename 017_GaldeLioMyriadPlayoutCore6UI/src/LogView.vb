@@ -911,6 +911,19 @@ Partial Public Class LogView
       _ToggleHighlitItemFlagsCommand = New DelegateCommand(Of LogItemFlagsEnum?)(Sub(flags) ToggleItemFlags(Nothing, flags), Function(flags) flags.HasValue AndAlso CanFullyEditItem(Nothing))
       _ToggleRequestPositionCommand = New DelegateCommand(Of QaeLogItemViewModel)(Sub(item) ToggleItemFlags(item, LogItemFlagsEnum.RequestPosition), AddressOf CanFullyEditItem)
       _ToggleItemLockedCommand = New DelegateCommand(Of QaeLogItemViewModel)(Sub(item) ToggleItemFlags(item, LogItemFlagsEnum.Locked), AddressOf CanToggleItemLocked)
+      _RequestJumpToMediaItemCommand = New DelegateCommand(AddressOf RequestJumpToMediaItem, AddressOf CanRequestJumpToMediaItem)
+      _AddToPadCommand = New DelegateCommand(AddressOf AddToPad, AddressOf CanAddToPad)
+      _ImportEntireLogFileIntoLogCommand = New DelegateCommand(AddressOf ImportEntireLogFileIntoLogAsync, AddressOf CanExecuteImportIntoLog)
+      _RemoveAdvertsFromLogCommand = New DelegateCommand(AddressOf ExecuteRemoveAdverts, AddressOf CanExecuteMergeRemoveAdverts)
+      _MixdownHourToFileCommand = New DelegateCommand(AddressOf ExecuteMixdownHourToFile, AddressOf CanMixdownHour)
+      _MixdownHourToMediaItemCommand = New DelegateCommand(AddressOf ExecuteMixdownHourToMediaItem, AddressOf CanMixdownHour)
+      _ExportHourToFileCommand = New DelegateCommand(AddressOf ExecuteExportHourToFile, AddressOf CanExportHourToFile)
+      SendToHindenburgCommand = New DelegateCommand(AddressOf SendToHindenburgAsync, AddressOf CanSendToHindenburg)
+      PrintLogCommand = New DelegateCommand(AddressOf PrintLog)
+      PrintSelectedHourCommand = New DelegateCommand(Of QaeLogItemViewModel)(AddressOf PrintSelectedHour, AddressOf CanExecutePrintSelectedHour)
+      ChangeHourModeCommand = New DelegateCommand(Of DbCoreShared.QaeModeEnum?)(AddressOf ChangeHourMode, AddressOf CanChangeHourMode)
+      RemoveHourPlayedInformationCommand = New DelegateCommand(Of QaeLogItemViewModel)(AddressOf RemoveHourPlayedInformationAsync, AddressOf CanRemoveHourPlayedInformation)
+      ChangeRestOfHourChainTypeCommand = New DelegateCommand(Of LogItemChainTypeEnum?)(AddressOf ChangeRestOfHourChainTypeAsync, AddressOf CanChangeRestOfHourChainType)
 
       InitializeComponent()
       ' The named elements stand in the view's template: each element field declared below takes the
@@ -952,6 +965,32 @@ Partial Public Class LogView
       Dim itemVm = _VisibleLogViewItems?.HighlitItem
       If Not newChainType.HasValue OrElse Not CanFullyEditItem(itemVm) Then Return
       Await _Log.SetItemChainTypeAsync(itemVm.LogItem.ItemSequence, newChainType.Value, False)
+   End Sub
+
+   Private Function CanRequestJumpToMediaItem() As Boolean
+      Return If(_VisibleLogViewItems?.HighlitItem?.LogItem?.MediaId, 0) > 0
+   End Function
+
+   ''' <summary>
+   ''' Asks the other tiles (the media library) to show the highlit item's media item, as the
+   ''' players do.
+   ''' </summary>
+   Private Sub RequestJumpToMediaItem()
+      If Not CanRequestJumpToMediaItem() Then Return
+      RaiseEvent SendEventNotification(Me, New EventNotificationStructure(EventNotificationStructure.SourceEnum.RequestJumpToMediaItem,
+         New GaldeLio.MyriadDatabaseCore6.JumpToMediaIdRequestNotificationMessage(_VisibleLogViewItems.HighlitItem.LogItem.MediaId, StationId)))
+   End Sub
+
+   Private Function CanAddToPad() As Boolean
+      Return PadMediaList IsNot Nothing AndAlso _VisibleLogViewItems?.HighlitItem?.LogItem?.MediaItem IsNot Nothing
+   End Function
+
+   ''' <summary>
+   ''' Adds a copy of the highlit item's media item to the pad.
+   ''' </summary>
+   Private Sub AddToPad()
+      If Not CanAddToPad() Then Return
+      PadMediaList.AddItem(_VisibleLogViewItems.HighlitItem.LogItem.MediaItem.DeepCopy)
    End Sub
 
    Private Function CanToggleItemLocked(itemVm As QaeLogItemViewModel) As Boolean

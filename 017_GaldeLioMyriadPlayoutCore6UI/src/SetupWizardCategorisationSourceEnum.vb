@@ -23,4 +23,12 @@ Public Enum SetupWizardCategorisationSourceEnum
   ''' </summary>
   ImportFromIxdeLin = 20
 
+  ' Names the Schedule program's setup wizard uses (the built-in sets it offers by rotation and
+  ' by genre, then the imports).
+  [ReadOnly] = ByRotation
+  ReadWrite = ByGenre
+  Music1Database = ImportFromMusic1
+  IxdeLinDatabase = ImportFromIxdeLin
+  IxdeLin = ImportFromIxdeLin
+
 End Enum

@@ -5,4 +5,8 @@ Public Enum SetupWizardSetupTypeEnum
   ImportMyriadv4
   QuickSetup
   NormalSetup
+  ' Names the Schedule program's setup wizard uses.
+  ImportFromMyriad4 = ImportMyriadv4
+  Quick = QuickSetup
+  Custom = NormalSetup
 End Enum

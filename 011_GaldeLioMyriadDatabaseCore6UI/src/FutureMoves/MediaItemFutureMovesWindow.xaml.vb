@@ -49,6 +49,14 @@ Public Sub New(ByVal database As MyriadDatabase)
 End Sub
 
 ''' <summary>
+''' Reads the item's moves when the window opens, and closes it when the read fails.
+''' </summary>
+Public Sub New(ByVal database As MyriadDatabase, ByVal mediaId As Integer)
+  Me.New(database)
+  AddHandler Loaded, Async Sub(s, e) If Not Await LoadMediaItemFutureMovesAsync(mediaId) Then Close()
+End Sub
+
+''' <summary>
 ''' Reads the item and its moves; False when either read fails (the failure is shown).
 ''' </summary>
 Public Async Function LoadMediaItemFutureMovesAsync(ByVal mediaId As Integer) As Task(Of Boolean)
