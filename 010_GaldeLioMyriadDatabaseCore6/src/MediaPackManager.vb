@@ -132,7 +132,17 @@ Public Class MediaPackManager
     ''' file the contents file lists. The result is the number of items imported.
     ''' </summary>
     Public Async Function ImportMediaPackAsync(location As String, unpackFolder As String, checkProgress As ProgressItem, importProgress As ProgressItem) As Task(Of IntegerResult)
-        If String.IsNullOrWhiteSpace(location) Then Return New IntegerResult(0, My.Resources.TaskResources.NoMediaPackLocationText)
+        Dim files = Await ImportMediaPackFilesAsync(location, unpackFolder, checkProgress, importProgress)
+        If files.Result Is Nothing Then Return New IntegerResult(0, files.FailMessage)
+        Return New IntegerResult(files.Result.Where(Function(f) f.Success).Count)
+    End Function
+
+    ''' <summary>
+    ''' As ImportMediaPackAsync; the result is each file the contents list names, with the media id
+    ''' it went into and whether it was imported (Nothing, with the reason, when the pack can't be read).
+    ''' </summary>
+    Public Async Function ImportMediaPackFilesAsync(location As String, unpackFolder As String, checkProgress As ProgressItem, importProgress As ProgressItem) As Task(Of ObjectResult(Of List(Of MyriadMedia.ImportFileDetailsClass)))
+        If String.IsNullOrWhiteSpace(location) Then Return New ObjectResult(Of List(Of MyriadMedia.ImportFileDetailsClass))(Nothing, My.Resources.TaskResources.NoMediaPackLocationText)
         Dim packFolder As String
         If Directory.Exists(location) Then
             packFolder = location
@@ -141,10 +151,10 @@ Public Class MediaPackManager
             Await Task.Run(Sub() ZipFile.ExtractToDirectory(location, unpackFolder))
             packFolder = unpackFolder
         Else
-            Return New IntegerResult(0, String.Format(Localisation.My.Resources.GeneralResources.FileNotFound0Text, location))
+            Return New ObjectResult(Of List(Of MyriadMedia.ImportFileDetailsClass))(Nothing, String.Format(Localisation.My.Resources.GeneralResources.FileNotFound0Text, location))
         End If
         Dim contentsFile = Directory.GetFiles(packFolder, ContentsFilename, SearchOption.AllDirectories).FirstOrDefault
-        If contentsFile Is Nothing Then Return New IntegerResult(0, String.Format(Localisation.My.Resources.GeneralResources.FileNotFound0Text, ContentsFilename))
+        If contentsFile Is Nothing Then Return New ObjectResult(Of List(Of MyriadMedia.ImportFileDetailsClass))(Nothing, String.Format(Localisation.My.Resources.GeneralResources.FileNotFound0Text, ContentsFilename))
         Dim items = ReadMediaPackContents(contentsFile)
         If checkProgress IsNot Nothing Then checkProgress.Progress = 100
 
@@ -156,20 +166,23 @@ Public Class MediaPackManager
             freeIds(grp.Key) = New Queue(Of Integer)(If(ids?.Result, New List(Of Integer)))
         Next
 
-        Dim importCount = 0, index = 0
+        Dim files As New List(Of MyriadMedia.ImportFileDetailsClass), index = 0
         Dim folder = Path.GetDirectoryName(contentsFile)
         For Each item In items
             index += 1
             Dim queue = freeIds($"{CInt(item.ItemType)}|{item.IsSweeper}")
-            Dim filename = Path.Combine(folder, item.Filename)
-            If queue.Count > 0 AndAlso File.Exists(filename) Then
-                Dim params As New MyriadMedia.ImportTransportFileParams
-                Dim result = Await _MyriadDatabase.Media.ImportTransportFileAsync(queue.Dequeue, filename, params, True)
-                If result.Success Then importCount += 1
+            Dim file = New MyriadMedia.ImportFileDetailsClass With {.Filename = Path.Combine(folder, item.Filename), .Params = New MyriadMedia.ImportTransportFileParams}
+            files.Add(file)
+            If queue.Count > 0 AndAlso IO.File.Exists(file.Filename) Then
+                file.MediaId = queue.Dequeue
+                Dim result = Await _MyriadDatabase.Media.ImportTransportFileAsync(file.MediaId, file.Filename, file.Params, True)
+                file.Success = result.Success
+            Else
+                file.Skipped = True
             End If
             If importProgress IsNot Nothing Then importProgress.Progress = index / items.Count * 100
         Next
-        Return New IntegerResult(importCount)
+        Return New ObjectResult(Of List(Of MyriadMedia.ImportFileDetailsClass))(files)
     End Function
 
 #End Region

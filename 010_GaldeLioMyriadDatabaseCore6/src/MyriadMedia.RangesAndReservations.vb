@@ -65,6 +65,22 @@ Partial Public Class MyriadMedia
     End Function
 
     ''' <summary>
+    ''' Installs the media packs (each a .zip or a folder, unpacked under unpackFolder) into free ids of
+    ''' their items' types: the files they list, with the id each went into and its outcome; Nothing,
+    ''' with the reason, when a pack can't be read.
+    ''' </summary>
+    Public Async Function ImportMediaPackAsync(locations As IEnumerable(Of String), unpackFolder As String, checkProgress As ProgressItem, importProgress As ProgressItem) As Task(Of ObjectResult(Of List(Of ImportFileDetailsClass)))
+        Dim files As New List(Of ImportFileDetailsClass)
+        Dim manager As New MediaPackManager(_MyriadDatabase)
+        For Each location In locations
+            Dim result = Await manager.ImportMediaPackFilesAsync(location, IO.Path.Combine(unpackFolder, files.Count.ToString), checkProgress, importProgress)
+            If result.Result Is Nothing Then Return result
+            files.AddRange(result.Result)
+        Next
+        Return New ObjectResult(Of List(Of ImportFileDetailsClass))(files)
+    End Function
+
+    ''' <summary>
     ''' The item type of the range holding the id; Found is False when no range holding it gives a type.
     ''' </summary>
     Public Function ReadItemTypeFromMediaRangeForId(mediaId As Integer) As ReadItemTypeFromRangeResult

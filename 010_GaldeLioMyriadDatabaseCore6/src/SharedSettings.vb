@@ -500,6 +500,7 @@ Public Class SharedSettings
         ' who cancelled the settings.
         Loaded = Success
         LoadedDefaults = NoSettingsFound
+        NotFound = NoSettingsFound
         Cancel = 2
         ' Names the Configuration program uses: settings that didn't validate, and none to load.
         ProblemsWithSettingsFile = LocationError

@@ -19,6 +19,13 @@ Public Class WebBrowserWindow
 
 	Private WithEvents _WebView2Control As Microsoft.Web.WebView2.Wpf.WebView2
 
+	''' <summary>The browser control, for callers that work on its page or its cookies.</summary>
+	Public ReadOnly Property core_webView As Microsoft.Web.WebView2.Wpf.WebView2
+		Get
+			Return _WebView2Control
+		End Get
+	End Property
+
 	''' <summary>
 	''' Starts with defaults, so BrowserParams is never Nothing when the constructor receives
 	''' Nothing.

@@ -29,6 +29,7 @@ Public Class AttributeTypeInfo
         <ComponentModel.Description("Category")> Base = Category
         <ComponentModel.Description("Category")> Main = Category
         <ComponentModel.Description("Category")> MainCategory = Category
+        <ComponentModel.Description("Category")> System = Category
         <ComponentModel.Description("Type")> MediaItemGenericTypeItem = Type
         <ComponentModel.Description("Category")> GeneralCategory = Category
         <ComponentModel.Description("Category")> General = Category

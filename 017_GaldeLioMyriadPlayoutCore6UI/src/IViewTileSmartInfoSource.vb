@@ -36,6 +36,12 @@ Public Interface IViewTileSmartInfoSource
 
   Class DisplaySmartInfoItemEventArgs
     Inherits EventArgs
+    ''' <summary>
+    ''' What the information is asked for; the value is passed as the engine index.
+    ''' </summary>
+    Enum DisplaySmartInfoItemOptionsEnum
+      Station
+    End Enum
     Public Sub New(engineIndex As Integer, stationId As Integer, item As Object)
       Me.EngineIndex = engineIndex
       Me.StationId = stationId

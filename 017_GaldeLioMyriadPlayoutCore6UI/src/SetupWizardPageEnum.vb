@@ -41,6 +41,7 @@ Public Enum SetupWizardPageEnum
   Add_First_Station = StationEnablerPage
   ScheduleWithThirdParty = ScheduleProPage
   StationExportSettings = ScheduleProStationExportsPage
+  CategorisationSource = CategorisationPage
   NotificationsHelp = MediaOptionsPage
   DatabaseFinishedExitSetup = FinalOptionsPage
   Restart_Scheduler = FinalOptionsPage

@@ -89,8 +89,7 @@ Partial Public Class Application
                     msg &= My.Resources.DatabaseResources.YouCanAddStationEnablerCodeInDatabaseSettingsDoYouWantToDoThisNowQuestionText
                     If MessageBox.Show(msg, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                         ' show the Database Settings for user to add the station Enabler ID to this station
-                        Dim w As Window = New EditStationWindow(db, newStation, False)
-                        Dim result As Boolean? = w.ShowDialog()
+                        Dim result As Boolean? = Await DbCoreUIShared.DisplayStationSettingsAsync(Nothing, db, newStation.StationId)
                         If result Then
                             ' A dialog that returns False or Nothing leaves the cached entry
                             ' in place. The code is read again below either way.

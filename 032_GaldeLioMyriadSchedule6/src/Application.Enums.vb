@@ -96,3 +96,25 @@ Partial Public Class Application
     End Enum
 
 End Class
+
+''' <summary>
+''' The program's events in the Directory's history: the product is the application area they are
+''' written under (2001, as the other events of the program), then the event's number.
+''' </summary>
+Friend Enum ProductEnum
+    MyriadPlayout = 2001
+End Enum
+
+Friend Enum EventsEnum
+    PublishMixcloud = 53
+    ReplicateItem = 54
+End Enum
+
+''' <summary>
+''' The media device states the main window's closing checks name, by the numbers of
+''' MediaDeviceBase.StatusBaseEnum (a recorder's own status uses the same numbers).
+''' </summary>
+Friend Enum MediaDeviceStatusEnum
+    CPStopped = MyriadMediaEngineCore6.MediaDeviceBase.StatusBaseEnum.Stopped
+    RecorderPaused = MyriadMediaEngineCore6.MediaDeviceBase.StatusBaseEnum.Paused
+End Enum

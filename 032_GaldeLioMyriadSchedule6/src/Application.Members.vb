@@ -18,8 +18,39 @@ Partial Public Class Application
     ''' <summary>The logins of this run, for the status bar.</summary>
     Friend LoginCount As Integer
 
+    ''' <summary>The favourites sets the tiles share; their keys fire through the program's quick play.</summary>
+    Friend ReadOnly Property Favourites As New FavouritesModel With {.AppCallback = Me}
+
     Friend Property MediaReportWindowPreferences As MediaLibraryTilePreferences
     Friend Property ReplicateMediaWindowLibraryPreferences As MediaLibraryTilePreferences
+
+    ''' <summary>
+    ''' Keeps the media report window's preferences in the user's OtherPreferences6x.xml (read at login),
+    ''' beside the other windows' preferences already there.
+    ''' </summary>
+    Friend Async Function SaveMediaReportWindowPreferencesToFileAsync() As Task(Of Boolean)
+        Dim folder = CurrentUser?.Preferences?.BaseDirectory
+        If folder Is Nothing OrElse MediaReportWindowPreferences Is Nothing Then Return False
+        Dim filename = IO.Path.Combine(folder, "OtherPreferences6x.xml")
+        Dim preferences = MediaReportWindowPreferences
+        Return Await Task.Run(Function()
+                                  Dim saved = DesktopAppShared.ReadUserTilePreferences(filename)
+                                  saved("MediaReportWindow.MediaLibraryView") = preferences
+                                  Return DesktopAppShared.WriteUserTilePreferences(filename, saved, True)
+                              End Function)
+    End Function
+
+    ''' <summary>
+    ''' Opens the item's scheduled operations (its future moves) beside the owner, titled with the
+    ''' item; False when no database is open or there is no item.
+    ''' </summary>
+    Friend Function DisplayScheduledMediaOperationWindowAsync(owner As Window, mediaId As Integer, titleText As String) As Task(Of Boolean)
+        If MyriadDatabase Is Nothing OrElse mediaId <= 0 Then Return Task.FromResult(False)
+        Dim win As New MyriadDatabaseCore6.UI.FutureMoves.MediaItemFutureMovesWindow(MyriadDatabase, mediaId) With {.Owner = owner}
+        win.Title = win.Title & ": " & titleText
+        win.Show()
+        Return Task.FromResult(True)
+    End Function
 
     ''' <summary>Where the live read script window was last; a Width of 0 when it has not been open.</summary>
     Friend LiveScriptWindowLastPosition As Rect

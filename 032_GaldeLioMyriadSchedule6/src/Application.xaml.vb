@@ -221,6 +221,8 @@ Partial Public Class Application
                     If TypeOf newTile Is IViewTileDirectory Then
                         DirectCast(newTile, IViewTileDirectory).DirectoryDatabase = DirectoryDatabase
                     End If
+                    If TypeOf newTile Is IViewTilePlayout Then DirectCast(newTile, IViewTilePlayout).FavouritesModel = Favourites
+                    If TypeOf newTile Is FavouritesSetView Then DirectCast(newTile, FavouritesSetView).ViewModel = Favourites
                     ' The user is assigned before StartTile so that the tile starts with the
                     ' correct user already in place.
                     .CurrentUser = _CurrentUser

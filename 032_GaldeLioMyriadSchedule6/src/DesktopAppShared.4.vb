@@ -232,7 +232,7 @@ Partial Friend Class DesktopAppShared
             Dim result = Await publisher.PublishItemAsync(mixcloudUpload)
 
             ' The directory event is not awaited. Its status follows result.Result.
-            My.Application.AddEventToDirectoryAsync(New EventItem(EventsEnum.PublishMixcloud, ProductEnum.MyriadPlayout,
+            My.Application.AddEventToDirectoryAsync(New EventItem(ProductEnum.MyriadPlayout, EventsEnum.PublishMixcloud,
                                                          DatabaseResources.PublishToMixcloudText,
                                                          If(result.Result, DirectoryEventStatusEnum.Completed, DirectoryEventStatusEnum.Error)))
 
@@ -245,7 +245,7 @@ Partial Friend Class DesktopAppShared
             End If
 
         Catch ex As Exception
-            My.Application.AddEventToDirectoryAsync(New EventItem(EventsEnum.PublishMixcloud, ProductEnum.MyriadPlayout,
+            My.Application.AddEventToDirectoryAsync(New EventItem(ProductEnum.MyriadPlayout, EventsEnum.PublishMixcloud,
                                                          DatabaseResources.PublishToMixcloudText,
                                                          DirectoryEventStatusEnum.Error))
             ReportError(String.Format(PlayoutStringResources.PublishingTheMediaItemValueErrorText,

@@ -23,6 +23,22 @@ Partial Class DesktopAppShared
         Dim currentMediaId = e.StartMediaId
         Dim i As Integer
 
+        ' Gives the file at the index its reserved slot: its own id, else the next slot from
+        ' currentMediaId (one that holds an item only when overwriting); False when it can't be reserved.
+        Dim ItemImportIsSuccessAsync =
+            Async Function(index As Integer, overwrite As Boolean) As Task(Of Boolean)
+                Dim file = e.FilesToImport(index)
+                If file.MediaId = 0 Then
+                    Do While Not overwrite AndAlso db.Media.IsMediaIdValid(currentMediaId) AndAlso db.Media.ReadItem(currentMediaId, True) IsNot Nothing
+                        currentMediaId += 1
+                    Loop
+                    file.MediaId = currentMediaId
+                    currentMediaId += 1
+                End If
+                Dim title = Path.GetFileNameWithoutExtension(file.Filename)
+                Return Await db.Media.ReserveItemAsync(file.MediaId, MyriadMediaEngineCore6.MediaItem.ItemStatusFlags.ReservedForImport, title, title, "", Environment.MachineName)
+            End Function
+
         For i = 0 To e.FilesToImport.Count - 1
 
             Dim item = e.FilesToImport(i)
@@ -215,7 +231,7 @@ Partial Class DesktopAppShared
                 If sender IsNot Nothing Then parentWindow = Window.GetWindow(sender)
                 ' The packet editor always needs a station. Without one from the tile, the first
                 ' active station is used, with values below zero raised to 0.
-                Await EditMediaPacketAsync(parentWindow, If(stationId, Math.Max(0, My.Application.GetFirstActiveStationId)), args.PacketReference, Nothing)
+                Await MyriadPlayoutCore6.UI.PlayoutCoreUIShared.EditMediaPacketAsync(parentWindow, My.Application.MyriadDatabase, If(stationId, Math.Max(0, My.Application.GetFirstActiveStationId)), My.Application.CurrentUser, args.PacketReference, Nothing, My.Application)
             End If
         End If
 

@@ -130,7 +130,7 @@ Partial Class DesktopAppShared
 
             Try
                 'Current crashes when running in blue screen
-                Dim editWindow = (From x In Application.Current.Windows.OfType(Of GaldeLio.MyriadMediaEditorCore6.UI.SmoothEditWindow) Where (x.State = SmoothEditorState.StateEnum.Available)).SingleOrDefault
+                Dim editWindow = (From x In _SmoothEditorsCache Where (x.State = SmoothEditorState.StateEnum.Available) Select x.Window).SingleOrDefault
 
                 If Not editWindow Is Nothing Then Return editWindow
             Catch ex As Exception

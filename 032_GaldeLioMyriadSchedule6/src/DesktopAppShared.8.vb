@@ -22,7 +22,7 @@ Partial Friend Class DesktopAppShared
 	''' <summary>
 	''' Replicate a media item or a log hour to or from the playout database
 	''' </summary>
-	Public Async Function ReplicateWithRemoteAsync(connectionViewTile As Stations.Settings.Connections.RemoteDatabaseSettings, database As MyriadDatabaseBase, viewTileDirectory As IViewTileDirectory, localStationId As Integer, progressBar As ProgressClass, mediaItem As MediaItem, replicationDirection As ReplicationDirectionEnum, itemSummary As String, logHourItem As Object, logHour As ILog.HourStartItem, logHourListGroupId As Long, logHourListItemId As Integer) As Task
+	Public Shared Async Function ReplicateWithRemoteAsync(connectionViewTile As Stations.Settings.Connections.RemoteDatabaseSettings, database As MyriadDatabaseBase, viewTileDirectory As IViewTileDirectory, localStationId As Integer, progressBar As ProgressClass, mediaItem As MediaItem, replicationDirection As ReplicationDirectionEnum, itemSummary As String, logHourItem As Object, logHour As ILog.HourStartItem, logHourListGroupId As Long, logHourListItemId As Integer) As Task
 
 		' Declared outside the Try so the Finally block can disconnect it. It stays Nothing on
 		' the profile path.

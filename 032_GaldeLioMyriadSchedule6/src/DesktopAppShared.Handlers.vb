@@ -1,4 +1,6 @@
 Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadCore6.Connections
+Imports GaldeLio.MyriadMediaEngineCore6
 
 Partial Class DesktopAppShared
 
@@ -13,6 +15,26 @@ Partial Class DesktopAppShared
         Else
             Await ImportFilesAsync(e, False)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A tile's media item or log hour copied to (Upload, Export) or from (Download, Import) the
+    ''' remote database the user picks, behind a docked progress bar.
+    ''' </summary>
+    Friend Shared Async Sub ReplicateItemEventHandlerAsync(sender As IViewTileReplication, e As IViewTileReplication.ReplicateItemEventArgs)
+        If sender?.MyriadDatabase Is Nothing OrElse e?.Item Is Nothing Then Return
+        Dim connection = Await DbCoreUIShared.SelectRemoteDatabaseReplicationConnection(TryCast(sender, FrameworkElement), sender.MyriadDatabase, UI.Replication.SelectRemoteDatabaseWindow.SelectRemoteDatabaseParams.RemoteDatabaseDisplayModeEnum.Replication)
+        If connection Is Nothing Then Return
+        Dim direction = If(e.Direction = ReplicationDirectionEnum.Download OrElse e.Direction = ReplicationDirectionEnum.Import, ReplicationDirectionEnum.ReplicateRemoteToPlayout, ReplicationDirectionEnum.ReplicatePlayoutToRemote)
+        Dim mediaItem = TryCast(e.Item, MediaItemViewModel)?.MediaItem
+        Dim logItem = TryCast(e.Item, IEnumerable(Of LogItem))?.FirstOrDefault
+        Dim logHour = If(logItem Is Nothing, Nothing, sender.MyriadDatabase.GetSharedPlayoutLog(sender.StationId, False)?.ReadHourStartItem(logItem.SequenceBase, False))
+        If mediaItem Is Nothing AndAlso logHour Is Nothing Then Return
+        Dim summary = If(mediaItem IsNot Nothing, mediaItem.Summary, $"{logHour.HourStartDateTimeUtc.ToLocalTime} '{logHour.ShowName}'")
+        Dim progressBar = My.Application.RequestDockedProgressBar(sender, IAppCallback.RequestProgressBarStyleEnum.ShowCancelButton)
+        progressBar.MultiLineCaption = EnumDescription(direction) & " " & summary
+        My.Application.DisplayDockedProgressBar(sender, progressBar)
+        Await ReplicateWithRemoteAsync(connection, sender.MyriadDatabase, sender, sender.StationId, progressBar, mediaItem, direction, summary, logItem, logHour, ProductEnum.MyriadPlayout, EventsEnum.ReplicateItem)
     End Sub
 
     ''' <summary>

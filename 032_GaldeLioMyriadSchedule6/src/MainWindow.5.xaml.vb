@@ -124,6 +124,35 @@ Partial Friend Class MainWindow
         End Get
     End Property
 
+    ''' <summary>
+    ''' After the user agrees, installs the demo media pack the user picks, as Import Media Pack does.
+    ''' </summary>
+    Private Sub DownloadDemoPackAsync()
+        If MessageBox.Show(My.Resources.PlayoutStringResources.DownloadAndInstallDemoMediaPackPromptText, ___BRGeneral.GetApplicationTitle(),
+                           MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) <> MessageBoxResult.Yes Then Exit Sub
+        IsDemoPackBarVisible = False
+        ImportMediaPackMenuItem_Click(Me, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Asks the updater for a newer version, making it first when updates are on and none was made.
+    ''' </summary>
+    Private Async Sub CheckForUpdatesAsync()
+        If My.Application.SparkleHandler Is Nothing Then Await My.Application.SetupUpdateHandlerAsync()
+        If My.Application.SparkleHandler IsNot Nothing Then Await My.Application.SparkleHandler.CheckForUpdatesAtUserRequest()
+    End Sub
+
+    ''' <summary>
+    ''' The play histories of media items, for the current station (the first open one else).
+    ''' </summary>
+    Private Async Sub ShowItemHistories()
+        Dim stationId As Integer = Math.Max(If(Me.ActiveStation?.StationInfo?.StationId, My.Application.GetFirstActiveStationId), 0)
+        Dim win As New MediaItemHistoryWindow(My.Application.MyriadDatabase, stationId, My.Application) With {
+            .Owner = Me, .DisplayMode = MediaItemHistoryWindow.DisplayModeEnum.Items}
+        Await win.LoadInformationAsync(False)
+        win.Show()
+    End Sub
+
     Public Property LiveReadScripts As List(Of MyriadDatabaseBase.LiveReadScriptInfo)
         Get
             ' The getter never returns Nothing. A Nothing assigned from the menu handler shows as

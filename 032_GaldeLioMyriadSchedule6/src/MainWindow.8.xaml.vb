@@ -67,7 +67,7 @@ Partial Friend Class MainWindow
 
             ' Runs the unpack and import on a worker thread so the window and docked progress bar
             ' stay responsive. The check and import progress items are updated from that thread.
-            importDt = Await Task.Run(Function() _MyriadDatabase.MyriadMedia.ImportMediaPackAsync(fileNames, tempFolder, checkAction, importAction))
+            importDt = Await Task.Run(Function() _MyriadDatabase.Media.ImportMediaPackAsync(fileNames, tempFolder, checkAction, importAction))
 
             sw.Stop()
 

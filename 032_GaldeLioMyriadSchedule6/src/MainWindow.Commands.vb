@@ -36,8 +36,9 @@ Partial Class MainWindow
     End Sub
 
     Private Sub DisplayManageMediaInfoAsync()
-        Dim w As New ManageMediaInfoWindow(NewMediaImporter(True)) With {.Owner = Me}
+        Dim w As New ManageMediaInfoWindow With {.Owner = Me, .MyriadDatabase = MyriadDatabase, .CurrentUser = CurrentUser, .SharedSettings = My.Application.SharedSettings, .AppCallback = My.Application}
         w.Show()
+        w.StartTile()
     End Sub
 
 End Class

@@ -65,6 +65,30 @@ Partial Class MainWindow
         contactWindow.Show()
     End Sub
 
+    Private Sub ManageMediaPacketsMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles ManageMediaPacketsMenuItem.Click
+        OpenMediaPacketsWindowAsync(Nothing)
+    End Sub
+
+    Private Sub OpenSongPacketsButton_Click(sender As Object, e As RoutedEventArgs) Handles OpenSongPacketsButton.Click
+        OpenMediaPacketsWindowAsync(MyriadCore6.MediaItemTypes.Song)
+    End Sub
+
+    Private Sub OpenLinkPacketsButton_Click(sender As Object, e As RoutedEventArgs) Handles OpenLinkPacketsButton.Click
+        OpenMediaPacketsWindowAsync(MyriadCore6.MediaItemTypes.Link)
+    End Sub
+
+    ''' <summary>The media packets of the open station (the first open one else), of the type or of all.</summary>
+    Private Async Sub OpenMediaPacketsWindowAsync(itemType As MyriadCore6.MediaItemTypes?)
+        Dim stationId As Integer = Math.Max(If(ActiveStation?.StationInfo?.StationId, My.Application.GetFirstActiveStationId), 0)
+        Dim win As New MediaPacketsWindow(My.Application.MyriadDatabase, stationId, itemType, My.Application.CurrentUser, My.Application.MediaEngine, My.Application) With {.Owner = Me}
+        Dim failMessage = Await win.LoadPacketsAsync()
+        If failMessage > "" Then
+            MessageBox.Show(failMessage, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            Return
+        End If
+        win.Show()
+    End Sub
+
     Private Sub DirectorySettingsMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles DirectorySettingsMenuItem.Click
         Dim settingsWindow As New DirectorySettingsWindow(DirectoryDatabase) With {.Owner = Me}
         settingsWindow.ShowDialog()

@@ -85,7 +85,7 @@ Partial Class MainWindow
                         End If
                         ' Yes is the default here, so pressing Enter saves the recording. Choosing
                         ' No abandons it.
-                        If (HelperWpf.TopMostMessageBox.Show(String.Format(My.Resources.PlayoutStringResources.SaveNewRecordingValuePromptText, TrimmedTime(mrdr.RecordedTimeActual, TrimTimeParts.LMinsSecs)),
+                        If (HelperWpf.TopMostMessageBox.Show(String.Format(My.Resources.PlayoutStringResources.SaveNewRecordingValuePromptText, TrimmedTime(mrdr.RecordedTimeActual, GaldeLio.Common6.TrimTimeParts.LMinsSecs)),
                         ___BRGeneral.GetApplicationTitle,
                         MessageBoxButton.YesNo, MessageBoxImage.Question,
                         MessageBoxResult.Yes)) = MessageBoxResult.No Then

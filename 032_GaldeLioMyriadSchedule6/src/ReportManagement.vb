@@ -321,9 +321,9 @@ Public Class ReportManagement
 
                 ' This System attribute with number 1 is only the starting selection handed to the
                 ' window. It is replaced by whatever the user picks.
-                Dim attribute As New StationAttribute(attributesStationId, itemType, AttributeTypeInfo.AttributesTypeEnum.System, 1, "")
+                Dim attribute As New StationAttribute(attributesStationId, CType(itemType, MediaItemTypes), AttributeTypeInfo.AttributesTypeEnum.System, 1, "")
 
-                Dim attributeWindow As New SelectStationAttributeWindow(My.Application.MyriadDatabase, itemType, attribute, attributesStationId, Nothing, Nothing)
+                Dim attributeWindow As New SelectStationAttributeWindow(My.Application.MyriadDatabase, CType(itemType, MediaItemTypes), attribute, attributesStationId, Nothing, Nothing)
                 If parentElement IsNot Nothing Then attributeWindow.Owner = Window.GetWindow(parentElement)
                 ' If the attribute dialog is not confirmed, the command ends and no further
                 ' prompts appear.
@@ -488,7 +488,8 @@ Public Class ReportManagement
 
         If TypeOf e.ReportItem Is Directory6.Contact Then
             Dim contact As Directory6.Contact = CType(e.ReportItem, Directory6.Contact)
-            Dim contactWindow As New ContactWindow(ContactWindow.WindowModes.DisplayContact, contact.ContactId)
+            Dim contactWindow As New ContactWindow(My.Application.DirectoryDatabase)
+            Await contactWindow.InitialiseAsync(contact, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             contactWindow.Owner = Window.GetWindow(CType(sender, DependencyObject))
 
             contactWindow.Show()

@@ -51,30 +51,30 @@ Partial Friend Class SetupWizard
         }
         Dim _ReadLicensing As Boolean = False
         Dim _Window As New MyriadDatabaseCore6.UI.WebBrowserWindow(_WebParams) With {.Owner = Me}
-        AddHandler _Window.OnCoreWebView2InitializationCompleted, Sub(sender As MyriadDatabaseCore6.UI.WebBrowserWindow, isSuccess As Boolean)
-                                                                      If isSuccess = True Then
+        AddHandler _Window.OnCoreWebView2InitializationCompleted, Sub(args As Microsoft.Web.WebView2.Core.CoreWebView2InitializationCompletedEventArgs, settings As Microsoft.Web.WebView2.Core.CoreWebView2Settings)
+                                                                      If args.IsSuccess = True Then
                                                                           ' The stay-logged-on cookie can only be set once
                                                                           ' WebView2 has initialised.
-                                                                          sender.CORE_WebView_CookieManager.SetStayLoggedOnCookie(TimeSpan.FromDays(NumberOfDaysToStayLoggedOn))
+                                                                          _Window.core_webView.CoreWebView2.CookieManager.SetStayLoggedOnCookie(TimeSpan.FromDays(NumberOfDaysToStayLoggedOn))
                                                                       End If
                                                                   End Sub
-        AddHandler _Window.OnCoreWebView2InitializationFailed, Sub(sender As MyriadDatabaseCore6.UI.WebBrowserWindow)
+        AddHandler _Window.OnCoreWebView2InitializationFailed, Sub(exception As Exception)
                                                                    ' If the browser cannot start, station info is still
                                                                    ' attempted with whatever API key is already held.
                                                                    _ReadLicensing = True
                                                                End Sub
-        AddHandler _Window.OnNavigating, Sub(sender As MyriadDatabaseCore6.UI.WebBrowserWindow)
+        AddHandler _Window.OnNavigating, Sub(args As Microsoft.Web.WebView2.Core.CoreWebView2NavigationStartingEventArgs)
                                              'If the URL contains the logo URL string, then approve the license and import the data
-                                             If sender.core_webView.CoreWebView2.Source.Contains(GaldeLioCoreSettings.SimpleLogoUrl) Then
-                                                 GoodMessageBox.Show(Me, My.Resources.SuccessAccountLinkedText, GetApplicationTitle(), GoodMessageBoxParams.OKOnly_IconInformation)
+                                             If args.Uri.Contains(GaldeLioCoreSettings.SimpleLogoUrl) Then
+                                                 MessageBox.Show(Me, My.Resources.SuccessAccountLinkedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
                                                  'Approve the License and Import Data
                                                  _ReadLicensing = True
-                                                 sender.DialogResult = True
-                                                 sender.Close()
+                                                 _Window.DialogResult = True
+                                                 _Window.Close()
                                              End If
                                          End Sub
         AddHandler _Window.OnNavigated,
-                    Sub(sender As MyriadDatabaseCore6.UI.WebBrowserWindow, e As Microsoft.Web.WebView2.Core.CoreWebView2NavigationCompletedEventArgs)
+                    Sub(uri As Uri, e As Microsoft.Web.WebView2.Core.CoreWebView2NavigationCompletedEventArgs)
                     End Sub
         _Window.ShowDialog()
         ' This is true after a successful sign-in or a browser failure, and false if the user just
@@ -106,7 +106,7 @@ Partial Friend Class SetupWizard
                 Return
             End If
         End If
-        StationEnablerCodeInfo = Await _MyriadDatabase.ReadStationEnablerCodeAsync()
+        StationEnablerCodeInfo = Await _MyriadDatabase.ReadStationEnablerCodeAsync(0, True, False, False)
         If HasLicense = True Then
             IsScheduleProMode = StationEnablerCodeInfo IsNot Nothing AndAlso StationEnablerCodeInfo.SchedulePlus
         Else
@@ -125,7 +125,7 @@ Partial Friend Class SetupWizard
                 End If
             End If
             If StationEnablerCodeInfo?.StationName > "" AndAlso _MyriadDatabase IsNot Nothing Then
-                Dim _StationInfo = Await _MyriadDatabase.ReadStationInfoAsync()
+                Dim _StationInfo = Await _MyriadDatabase.ReadStationInfoAsync(0, False)
                 If _StationInfo IsNot Nothing Then
                     ' The database name is written only when it differs from the enabler's station
                     ' name.

@@ -185,7 +185,7 @@ Partial Friend Class SetupWizard
 				Case SetupWizardPageEnum.StationExportSettings
 					' Defaults to the MyriadDatabase export type when nothing is selected. It
 					' stays Nothing if no such entry is available.
-					If SelectedStationExportSettings Is Nothing Then SelectedStationExportSettings = AvailableStationExportSettings.FirstOrDefault(Function(settings) settings.ExportType = ExportTypeEnum.MyriadDatabase)
+					If SelectedStationExportSettings Is Nothing Then SelectedStationExportSettings = AvailableStationExportSettings.FirstOrDefault(Function(settings) settings.ExportType = StationExportTypeEnum.MyriadDatabaseStation)
 					If String.IsNullOrEmpty(StationExportFolder) Then
 						MessageBox.Show(MyriadDatabaseCore6.My.Resources.SetupWizardResources.YouMustEnterFolderToExportYourScheduledLogfilesToText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
 						args.Cancel = True

@@ -46,7 +46,7 @@ Partial Friend Class SetupWizard
 
             Try
 
-                dbs = IxdeLinDatabase.EnumerateDatabases(scSettings, item)
+                dbs = IxdeLinDatabase.EnumerateDatabases(scSettings, _Progress)
 
             Catch ex As Exception
 
@@ -176,12 +176,12 @@ Partial Friend Class SetupWizard
 
                         ' MSSQLLocalDB is preferred over v11.0. If instances exist but neither
                         ' name matches, the type stays unset.
-                        If instances.Contains("MSSQLLocalDB", StringComparison.InvariantCultureIgnoreCase) Then
+                        If instances.Contains("MSSQLLocalDB", StringComparer.InvariantCultureIgnoreCase) Then
                             'First prize: LocalDb
                             QuickSetupDatabaseType = QuickSetupDatabaseTypeEnum.ExistingLocalDBInstance
                             SQLConnectionSettings = New SqlConnectionSettings With {
                                 .ServerNameInstance = "(LocalDb)\MSSQLLocalDB"}
-                        ElseIf instances.Contains("v11.0", StringComparison.InvariantCultureIgnoreCase) Then
+                        ElseIf instances.Contains("v11.0", StringComparer.InvariantCultureIgnoreCase) Then
                             QuickSetupDatabaseType = QuickSetupDatabaseTypeEnum.ExistingLocalDBInstance
                             SQLConnectionSettings = New SqlConnectionSettings With {
                                 .ServerNameInstance = "(LocalDb)\v11.0"}

@@ -90,7 +90,7 @@ Partial Class SetupWizard
 
                 ' A returned connection means the database can be reached, so it is not created.
                 ' Nothing leads to creating it.
-                Using sqlconnection As SqlConnection = Await Me.SQLConnectionSettings.GetDatabaseConnectionAsync(dbName)
+                Using sqlconnection As SqlConnection = Await Me.SQLConnectionSettings.GetDatabaseConnectionAsync(dbName, True)
 
                     If sqlconnection IsNot Nothing Then
                         databaseProgress.Progress = 100
@@ -169,7 +169,7 @@ Partial Class SetupWizard
                     Try
                         ' A False result and an exception are both treated as failure. The
                         ' exception is not reported to the user.
-                        If Not Await Task.Run(Async Function() .OpenDatabase(SharedMethods.SharedDatabaseName)) Then
+                        If Not Await Task.Run(Function() .OpenDatabaseAsync(.DatabaseName, DirectoryDatabase.AutoCreateEnum.Always, True)) Then
                             securityProgress.Success = ProgressItem.SuccessEnum.No
                             ExitMethod2(DebugMode.Error, "directory failure")
                             Return False
@@ -195,7 +195,7 @@ Partial Class SetupWizard
 
                 ' Load the existing profile first, so only the data location and connection string
                 ' are replaced and other settings are kept.
-                .LoadProfile(profileName)
+                .LoadProfile(profileName, False, SharedSettings.LoadProfileReportingLevelFlags.None)
 
                 With .FileLocations
                     .Data = Me.DataLocation
@@ -216,7 +216,7 @@ Partial Class SetupWizard
 
                 ' Validation runs after the save. Failed or NotFound ends setup without a message,
                 ' and the progress item is not marked failed.
-                Select Case .ValidateSettings(, True)
+                Select Case .ValidateSettings(SharedSettings.LoadProfileReportingLevelFlags.None, True)
                     Case SharedSettings.LoadSettingsResultEnum.Failed, SharedSettings.LoadSettingsResultEnum.NotFound
                         ExitMethod2(DebugMode.Error, "failed to save Validate Settings")
                         Return False
@@ -244,7 +244,7 @@ Partial Class SetupWizard
                     ' If opening fails or no station info is read, this step is skipped without a
                     ' message and is still marked successful below.
                     If openResult Then
-                        Dim si As StationInfo = Await .ReadStationInfoAsync
+                        Dim si As StationInfo = Await .ReadStationInfoAsync(0, False)
 
                         If si IsNot Nothing Then
                             With si
@@ -260,7 +260,7 @@ Partial Class SetupWizard
                             If Not String.IsNullOrWhiteSpace(StationLogoUri) Then
                                 ' The download writes straight to this path, so its folder must
                                 ' exist first.
-                                Dim logoFilename = _MyriadDatabase.GetStationLogoFilename
+                                Dim logoFilename = _MyriadDatabase.GetStationLogoFilename(0)
 
                                 SharedMethods.CreateDirectory(System.IO.Path.GetDirectoryName(logoFilename))
 

@@ -57,7 +57,7 @@ Partial Class SetupWizard
                 ' A failed connection returns before any database is read. The Finally below still
                 ' clears the progress and closes the window.
                 If TestSQLServerOK = False Then Return False
-                Dim AvailableDatabases = Await Databases.ReadAllDatabaseDescriptionsAsync(SQLConnectionSettings.ConnectionString, DatabaseDescription.DatabaseTypeEnum.Myriad)
+                Dim AvailableDatabases = Await Databases.ReadAllDatabaseDescriptionsAsync(SQLConnectionSettings.ConnectionString, DatabaseDescription.DatabaseTypeEnum.Myriad, CancellationToken.None)
                 TestDatabasesProgress.Success = ProgressItem.SuccessEnum.Success
                 TestDatabasesProgress.Progress = 100
 
@@ -108,9 +108,9 @@ Partial Class SetupWizard
         ' unchanged.
         If NavigationArgs.Cancel = True Then Return
 
-        ' The target is the first page with IsAvailable set, not the next page in order. The
-        ' direction only reaches UpdatePageStatuses and OnEnteredPageAsync.
-        CurrentPage = Pages.Where(Function(p) p.IsAvailable).FirstOrDefault
+        ' The target is the page the leaving step routed to. The direction only reaches
+        ' UpdatePageStatuses and OnEnteredPageAsync.
+        CurrentPage = Pages.Where(Function(p) p.PageType = NavigationArgs.DestinationPage).FirstOrDefault
         UpdatePageStatuses(PreviousPage, CurrentPage, NavigationArgs.IsForward)
 
         Await OnEnteredPageAsync(NavigationArgs)
@@ -124,7 +124,7 @@ Partial Class SetupWizard
         Await OnLeavingPageAsync(NavigationArgs)
         If NavigationArgs.Cancel = True Then Return
 
-        CurrentPage = Pages.Where(Function(p) p.IsAvailable).FirstOrDefault
+        CurrentPage = Pages.Where(Function(p) p.PageType = NavigationArgs.DestinationPage).FirstOrDefault
         UpdatePageStatuses(PreviousPage, CurrentPage, NavigationArgs.IsForward)
         Await OnEnteredPageAsync(NavigationArgs)
     End Sub

@@ -161,6 +161,15 @@ namespace NetSparkleUpdater
         /// <summary>Raised when an update is to be installed and the program must close.</summary>
         public event CloseApplicationAsync CloseApplicationAsync;
 
+        /// <summary>
+        /// Looks for a newer version at the user's request. The update service can't be reached here,
+        /// so no update is found and nothing is installed.
+        /// </summary>
+        public Task CheckForUpdatesAtUserRequest()
+        {
+            return Task.CompletedTask;
+        }
+
         public void Dispose()
         {
             PreparingToExit = null;

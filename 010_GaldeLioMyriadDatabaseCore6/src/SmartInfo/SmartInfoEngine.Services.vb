@@ -38,7 +38,7 @@ Namespace SmartInfo
         ''' each only when the database has internet services and the station names a provider.
         ''' Each read runs once now, and again whenever its timer elapses.
         ''' </summary>
-        Private Sub SetupInternetServices(silentMode As Boolean)
+        Public Sub SetupInternetServices(silentMode As Boolean)
             StopInternetServiceTimers()
             _IsInternetServicesSetup = True
             If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices Is Nothing OrElse _StationSettings Is Nothing Then Return

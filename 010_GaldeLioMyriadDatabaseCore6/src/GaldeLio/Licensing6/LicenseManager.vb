@@ -70,6 +70,19 @@ Namespace Global.GaldeLio.Licensing6
             End Get
         End Property
 
+        ''' <summary>The evaluation in use, as the setup wizard tells it after a check.</summary>
+        Public ReadOnly Property EvaluationDaysDescription As String
+            Get
+                Return If(IsEvaluationLicense, $"This is an evaluation licence of {TrialDays} days.", "No evaluation licence is in use.")
+            End Get
+        End Property
+
+        Public ReadOnly Property EvaluationNotes As String
+            Get
+                Return If(IsEvaluationLicense, "Install a licence before the evaluation ends to keep using the program.", "Install a licence to use the program.")
+            End Get
+        End Property
+
         Public ReadOnly Property IsSiteLicense As Boolean
             Get
                 Return LicenseType = LicenseTypeEnum.SiteLicense
