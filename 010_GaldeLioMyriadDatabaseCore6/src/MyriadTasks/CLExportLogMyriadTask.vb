@@ -71,20 +71,6 @@ Namespace MyriadTasks
       CanBeCancelled = False
     End Sub
 
-    Private WithEvents _Process As Process
-
-    ''' <summary>
-    ''' Completion is reported from the process exit event, not from DoTaskWorkAsync.
-    ''' </summary>
-    Private Sub _Process_Exited(sender As Object, e As EventArgs) Handles _Process.Exited
-      SetStatus(TaskStatusEnum.Finished)
-    End Sub
-
-    Protected Overrides Sub Dispose(disposing As Boolean)
-      _Process = Nothing
-      MyBase.Dispose(disposing)
-    End Sub
-
     Protected Overrides Async Function DoTaskWorkAsync() As Task(Of BooleanResult)
       Try
         Dim commandLine As String = "/Action=ExportLog"
@@ -96,22 +82,7 @@ Namespace MyriadTasks
         commandLine = AddStringSection2(commandLine, "/EndDate", _Params.LastHourUtc.ToString("yyyy-MM-dd") & "T" & _Params.LastHourUtc.ToString("HH") & ":59:59Z", "=", False, " ")
         Console.WriteLine($"{ModGeneral.ToFixedFormat(Date.Now, DateFormatEnum.dfYYYYMMDDHHMMSS)} Running CommandLine with Params: {commandLine}")
 
-        ' The utility reads the rest of the task's settings from the task record named by
-        ' /TaskReference.
-        Dim processResult As ObjectResult(Of Process) = DbCoreShared.CreateProcessForCommandLineTool(commandLine, TaskReference, Title)
-        If processResult?.FailOrExceptionMessage() > "" Then
-          Console.WriteLine(processResult?.FailOrExceptionMessage())
-          SetStatusWithException(TaskStatusEnum.Faulted, processResult.Exception)
-          TaskResult = New BooleanResult(processResult)
-          Return New BooleanResult(processResult)
-        End If
-        SetStatus(TaskStatusEnum.Running)
-        SetProgress(0)
-        _Process = processResult.Result
-        _Process.Start()
-        Await ModGeneral.WaitForExitAsync(_Process, CancellationToken)
-
-        Return BooleanResult.TrueResult
+        Return Await RunCommandLineToolAsync(commandLine)
       Catch ex As Exception
         TaskResult = New BooleanResult(ex)
         SetStatusWithException(TaskStatusEnum.Faulted, ex)

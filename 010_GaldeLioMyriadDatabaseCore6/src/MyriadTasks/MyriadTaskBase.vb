@@ -543,6 +543,34 @@ Namespace MyriadTasks
 
         End Sub
 
+        Private WithEvents _CommandLineProcess As Process
+
+        ''' <summary>
+        ''' Runs the command line tool for this task and waits for it to end; the tool reads the rest
+        ''' of the task's settings from the task record named by /TaskReference, and its exit reports
+        ''' the task Finished. When the tool can't be started, the task is Faulted with the failure as
+        ''' its TaskResult.
+        ''' </summary>
+        Protected Async Function RunCommandLineToolAsync(commandLine As String) As Task(Of BooleanResult)
+            Dim processResult As ObjectResult(Of Process) = DbCoreShared.CreateProcessForCommandLineTool(commandLine, TaskReference, Title)
+            If processResult?.FailOrExceptionMessage() > "" Then
+                Console.WriteLine(processResult?.FailOrExceptionMessage())
+                SetStatusWithException(TaskStatusEnum.Faulted, processResult.Exception)
+                TaskResult = New BooleanResult(processResult)
+                Return New BooleanResult(processResult)
+            End If
+            SetStatus(TaskStatusEnum.Running)
+            SetProgress(0)
+            _CommandLineProcess = processResult.Result
+            _CommandLineProcess.Start()
+            Await ModGeneral.WaitForExitAsync(_CommandLineProcess, CancellationToken)
+            Return BooleanResult.TrueResult
+        End Function
+
+        Private Sub _CommandLineProcess_Exited(sender As Object, e As EventArgs) Handles _CommandLineProcess.Exited
+            SetStatus(TaskStatusEnum.Finished)
+        End Sub
+
         ''' <summary>
         ''' Does nothing when the status is unchanged, so the timestamps and the TaskEnded metric
         ''' are recorded once per change. Timestamps, the 100% progress and metrics are done before
@@ -1001,6 +1029,7 @@ Namespace MyriadTasks
         ''' PropertyChanged for Progress.
         ''' </summary>
         Protected Overridable Sub Dispose(disposing As Boolean)
+            _CommandLineProcess = Nothing
             If Not disposedValue Then
                 If disposing Then
 
