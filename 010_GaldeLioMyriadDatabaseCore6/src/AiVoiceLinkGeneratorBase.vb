@@ -140,6 +140,14 @@ Public MustInherit Class AiVoiceLinkGeneratorBase
     End Function
 
     ''' <summary>
+    ''' The language of a voice whose name starts with its locale, e.g. "en-GB" for
+    ''' "en-GB-RyanNeural"; "en-US" when the name holds none.
+    ''' </summary>
+    Protected Shared Function GetVoiceLanguage(voiceReference As String) As String
+        Return If(voiceReference?.Split("-"c).Length >= 3, String.Join("-", voiceReference.Split("-"c).Take(2)), "en-US")
+    End Function
+
+    ''' <summary>
     ''' A new temporary file name with the extension given, for rendered speech.
     ''' </summary>
     Protected Shared Function GetTemporaryAudioFileName(extension As String) As String

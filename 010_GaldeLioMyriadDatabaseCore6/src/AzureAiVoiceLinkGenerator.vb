@@ -60,7 +60,7 @@ Public Class AzureAiVoiceLinkGenerator
         Try
             Dim defaultVoice As String = GetDefaultVoiceReference()
             ' Azure voice names start with their locale, e.g. "en-GB-RyanNeural".
-            Dim language As String = If(defaultVoice?.Split("-"c).Length >= 3, String.Join("-", defaultVoice.Split("-"c).Take(2)), "en-US")
+            Dim language As String = GetVoiceLanguage(defaultVoice)
             Dim ssml As XElement = CreateSsml(item, defaultVoice, _AiVoiceSettings.VoiceRate, language, _AiVoiceSettings.AzureVoiceStyle, True, result)
             Dim config As SpeechConfig = SpeechConfig.FromSubscription(_AiVoiceSettings.AzureSubscriptionKey, _AiVoiceSettings.AzureRegion)
             config.SetSpeechSynthesisOutputFormat(SpeechSynthesisOutputFormat.Riff24Khz16BitMonoPcm)

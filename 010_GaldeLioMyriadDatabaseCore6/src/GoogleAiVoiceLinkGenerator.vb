@@ -58,7 +58,7 @@ Public Class GoogleAiVoiceLinkGenerator
         Try
             Dim defaultVoice As String = GetDefaultVoiceReference()
             ' Google voice names start with their language code, e.g. "en-GB-Wavenet-A".
-            Dim language As String = If(defaultVoice?.Split("-"c).Length >= 3, String.Join("-", defaultVoice.Split("-"c).Take(2)), "en-US")
+            Dim language As String = GetVoiceLanguage(defaultVoice)
             Dim ssml As XElement = CreateSsml(item, defaultVoice, _AiVoiceSettings.VoiceRate, language, "", False, result)
             Dim client As TextToSpeechClient = Await TextToSpeechClient.CreateAsync()
             Dim response As SynthesizeSpeechResponse = Await client.SynthesizeSpeechAsync(New SynthesisInput With {.Ssml = ssml.ToString},
