@@ -140,16 +140,18 @@ Partial Public Class MyriadDatabase
 
     ''' <summary>
     ''' Adds rejected items to ScheduledRejectedItems inside the caller's connection and transaction.
+    ''' With logItem, the rows belong to that log item (its reference, and its sequence base where an
+    ''' item has none); an item without a station takes defaultStationId.
     ''' </summary>
-    Friend Function WriteRejectedItems(items As List(Of Schedule.RejectedItem), connection As SqlConnection, transaction As SqlTransaction) As BooleanResult
+    Friend Function WriteRejectedItems(items As List(Of Schedule.RejectedItem), connection As SqlConnection, transaction As SqlTransaction, Optional logItem As LogItem = Nothing, Optional defaultStationId As Integer = 0) As BooleanResult
         Try
             Using cmd As New SqlCommand("INSERT INTO [ScheduledRejectedItems] (StationId,LogReference,LogSequenceBase,ReferenceDateUtc,RuleNumber,RuleReason,PassNumber,MediaId,ItemType,RelatedItemId1,RelatedItemId2,RelatedDateUtc) " &
                                         "VALUES(@StationId,@LogReference,@LogSequenceBase,@ReferenceDateUtc,@RuleNumber,@RuleReason,@PassNumber,@MediaId,@ItemType,@RelatedItemId1,@RelatedItemId2,@RelatedDateUtc)", connection, transaction)
                 For Each item In items
                     cmd.Parameters.Clear()
-                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = item.StationId
-                    cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = item.LogReference
-                    cmd.Parameters.Add("@LogSequenceBase", SqlDbType.Int).Value = item.LogSequenceBase
+                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = If(item.StationId <> 0, item.StationId, defaultStationId)
+                    cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = If(logItem IsNot Nothing, logItem.Reference, item.LogReference)
+                    cmd.Parameters.Add("@LogSequenceBase", SqlDbType.Int).Value = If(item.LogSequenceBase <> 0 OrElse logItem Is Nothing, item.LogSequenceBase, logItem.SequenceBase)
                     cmd.Parameters.Add("@ReferenceDateUtc", SqlDbType.DateTime).Value = If(item.ReferenceDateUtc.HasValue, CObj(item.ReferenceDateUtc.Value), DBNull.Value)
                     cmd.Parameters.Add("@RuleNumber", SqlDbType.Int).Value = CInt(item.RuleNumber)
                     cmd.Parameters.Add("@RuleReason", SqlDbType.Int).Value = If(item.RuleReason.HasValue, CObj(item.RuleReason.Value), DBNull.Value)

@@ -46,26 +46,10 @@ Partial Public Class MyriadLog
                 DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 10)
             End Using
             If logItem.RejectedItems Is Nothing OrElse logItem.RejectedItems.Count = 0 Then Return True
-            Using cmd As New SqlCommand("INSERT INTO [ScheduledRejectedItems] (StationId,LogReference,LogSequenceBase,ReferenceDateUtc,RuleNumber,RuleReason,PassNumber,MediaId,ItemType,RelatedItemId1,RelatedItemId2,RelatedDateUtc) " &
-                                        "VALUES(@StationId,@LogReference,@LogSequenceBase,@ReferenceDateUtc,@RuleNumber,@RuleReason,@PassNumber,@MediaId,@ItemType,@RelatedItemId1,@RelatedItemId2,@RelatedDateUtc)", connection, transaction)
-                For Each item As RejectedItem In logItem.RejectedItems
-                    cmd.Parameters.Clear()
-                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = If(item.StationId <> 0, item.StationId, StationId)
-                    cmd.Parameters.Add("@LogReference", SqlDbType.Int).Value = logItem.Reference
-                    cmd.Parameters.Add("@LogSequenceBase", SqlDbType.Int).Value = If(item.LogSequenceBase <> 0, item.LogSequenceBase, logItem.SequenceBase)
-                    cmd.Parameters.Add("@ReferenceDateUtc", SqlDbType.DateTime).Value = If(item.ReferenceDateUtc.HasValue, CObj(item.ReferenceDateUtc.Value), DBNull.Value)
-                    cmd.Parameters.Add("@RuleNumber", SqlDbType.Int).Value = CInt(item.RuleNumber)
-                    cmd.Parameters.Add("@RuleReason", SqlDbType.Int).Value = If(item.RuleReason.HasValue, CObj(item.RuleReason.Value), DBNull.Value)
-                    cmd.Parameters.Add("@PassNumber", SqlDbType.Int).Value = item.PassNumber
-                    cmd.Parameters.Add("@MediaId", SqlDbType.Int).Value = item.MediaId
-                    cmd.Parameters.Add("@ItemType", SqlDbType.Int).Value = CInt(item.ItemType)
-                    cmd.Parameters.Add("@RelatedItemId1", SqlDbType.Int).Value = If(item.RelatedItemId1.HasValue, CObj(item.RelatedItemId1.Value), DBNull.Value)
-                    cmd.Parameters.Add("@RelatedItemId2", SqlDbType.Int).Value = If(item.RelatedItemId2.HasValue, CObj(item.RelatedItemId2.Value), DBNull.Value)
-                    cmd.Parameters.Add("@RelatedDateUtc", SqlDbType.DateTime).Value = If(item.RelatedDateUtc.HasValue, CObj(item.RelatedDateUtc.Value), DBNull.Value)
-                    DatabaseMethods.ExecuteNonQueryRetry(cmd, 5, 250)
-                Next
-            End Using
-            Return True
+            Dim result As BooleanResult = _MyriadDatabase.WriteRejectedItems(logItem.RejectedItems, connection, transaction, logItem, StationId)
+            If result.Result Then Return True
+            ReportError(String.Format(DatabaseResources.WritingLogItem0ToLogText, logItem.ToString), result.Exception, silentMode)
+            Return False
         Catch ex As Exception
             ReportError(String.Format(DatabaseResources.WritingLogItem0ToLogText, logItem.ToString), ex, silentMode)
             Return False
