@@ -107,6 +107,28 @@ Public Class LocalVisibilityConverter
 End Class
 
 ''' <summary>
+''' Nothing collapses the element; any other value shows it.
+''' </summary>
+Public Class NullToVisibilityCollapsedConverter
+    Inherits MarkupValueConverter
+
+    Public Overrides Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object
+        Return If(value Is Nothing, Visibility.Collapsed, Visibility.Visible)
+    End Function
+End Class
+
+''' <summary>
+''' A blank or missing string collapses the element; text shows it.
+''' </summary>
+Public Class HasStringToVisibilityCollapsedConverter
+    Inherits MarkupValueConverter
+
+    Public Overrides Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object
+        Return If(String.IsNullOrWhiteSpace(TryCast(value, String)), Visibility.Collapsed, Visibility.Visible)
+    End Function
+End Class
+
+''' <summary>
 ''' The items of a model for an ItemsControl: a list gives its items, any other model is the one
 ''' item.
 ''' </summary>
