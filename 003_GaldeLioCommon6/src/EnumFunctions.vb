@@ -10,7 +10,7 @@ Public Module EnumFunctions
     ' ToString names a member only for a defined value. An undefined number or a combination of
     ' flags gives text that matches no field, so GetField returns Nothing. A Nothing argument
     ' throws on GetType.
-    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(enumConstant.ToString())
+    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(EnumName(enumConstant))
 
     If fi Is Nothing Then
       Return Nothing
@@ -36,7 +36,7 @@ Public Module EnumFunctions
   Public Function GetEnumDescription(enumConstant As [Enum]) As String
     ' Only a value that matches no member returns an empty string. A member without a
     ' Description returns its own name.
-    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(enumConstant.ToString())
+    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(EnumName(enumConstant))
 
     If fi Is Nothing Then
       Return ""
@@ -46,7 +46,7 @@ Public Module EnumFunctions
       If attr.Length > 0 Then
         Return attr(0).Description
       Else
-        Return enumConstant.ToString()
+        Return EnumName(enumConstant)
       End If
     End If
   End Function
@@ -69,7 +69,7 @@ Public Module EnumFunctions
   Public Function GetEnumOrder(enumConstant As [Enum]) As Integer
     ' A member ordered or valued -1, such as DatabaseTypeEnum.Any, returns the same -1 as
     ' failure.
-    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(enumConstant.ToString())
+    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(EnumName(enumConstant))
 
     If fi Is Nothing Then
       Return -1
@@ -84,6 +84,18 @@ Public Module EnumFunctions
         Return Convert.ToInt32(enumConstant)
       End If
     End If
+  End Function
+
+  ''' <summary>
+  ''' The name of the first member declared with the value, or ToString's text for a value no member has.
+  ''' Where members share a value, ToString and [Enum].GetName may give any of their names.
+  ''' </summary>
+  <System.Runtime.CompilerServices.Extension()> _
+  Public Function EnumName(ByVal value As [Enum]) As String
+    For Each fi As Reflection.FieldInfo In value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+      If value.Equals(fi.GetValue(Nothing)) Then Return fi.Name
+    Next
+    Return value.ToString()
   End Function
 
   ''' <summary>
@@ -107,7 +119,7 @@ Public Module EnumFunctions
     Return GetFirstAttribute(Of T)(value)
   End Function
   Public Function GetEnumValueType(enumConstant As [Enum]) As Type
-    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(enumConstant.ToString())
+    Dim fi As Reflection.FieldInfo = enumConstant.GetType().GetField(EnumName(enumConstant))
 
     If fi Is Nothing Then
       Return Nothing

@@ -1724,7 +1724,7 @@ Public Class DatabaseSettings
             values("AutoExtroThresholdPercentdB") = .AutoExtroThresholddB
             values("AlwaysAutoExtroOnImport") = CDbl(.AlwaysAutoExtroOnImport)
             props("ExportCueSheetInformation") = .ExportCueSheetInformation.ToString
-            props("ExportCueSheetFileFormat") = .ExportCueSheetFileFormat.ToString
+            props("ExportCueSheetFileFormat") = .ExportCueSheetFileFormat.EnumName
             props("UseExportTransportFileFormat") = CStr(.UseExportTransportFileFormat)
             props("ExportTransportFileAudioFormat") = .ExportTransportFileAudioFormat.ToString
             props("ExportFilenameDefaultFormat") = .ExportFilenameDefaultFormat

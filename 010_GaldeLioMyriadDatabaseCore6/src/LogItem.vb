@@ -2158,7 +2158,7 @@ Imports Newtonsoft.Json.Converters
             logItemX.Add((From i As Integer In Enumerable.Range(1, INFORMATION_ARRAYSIZE) Where Not Me.Information(i).Equals(0)
                           Select <information index=<%= i %>><%= Me.Information(i).ToString %></information>).ToArray)
             logItemX.Add(<itemFlags><%= Me.ItemFlags.ToString %></itemFlags>)
-            logItemX.Add(<itemStatus><%= Me.ItemStatus.ToString %></itemStatus>)
+            logItemX.Add(<itemStatus><%= Me.ItemStatus.EnumName %></itemStatus>)
             logItemX.Add(<failureCode><%= Me.FailureCode.ToString %></failureCode>)
             logItemX.Add(If(Me._MediaId <> 0, <mediaId><%= ToInvariantString(Me._MediaId) %></mediaId>, Nothing))
             logItemX.Add(If(Me._MediaExternalReference > "", XmlFn.ToXElement(Me._MediaExternalReference, "mediaExternalReference"), Nothing))
@@ -2186,7 +2186,7 @@ Imports Newtonsoft.Json.Converters
             logItemX.Add(If(Me.EndTriggers IsNot Nothing AndAlso Me.EndTriggers.Count > 0, <endTriggers>
                                                                                                    <%= Me.EndTriggers.Select(Function(e) e.Xml) %>
                                                                                                </endTriggers>, Nothing))
-            logItemX.Add(<chainType><%= Me.ChainType.ToString %></chainType>)
+            logItemX.Add(<chainType><%= Me.ChainType.EnumName %></chainType>)
             logItemX.Add(If(Me._CreatedDateTime > DateTime.MinValue, XmlFn.ToXElement(Me._CreatedDateTime, "created"), Nothing))
             logItemX.Add(If(Me._LastModifiedDateTime > DateTime.MinValue, XmlFn.ToXElement(Me._LastModifiedDateTime, "lastModified"), Nothing))
             logItemX.Add(If(Me._PlayingLocation <> 0, <playingLocation><%= ToInvariantString(Me._PlayingLocation) %></playingLocation>, Nothing))

@@ -23,7 +23,7 @@ Partial Public Class StationSettings
             ' The key prefix is the enum member name, for example "MyriadItemType.Weather" for
             ' Weather. Renaming a member of MyriadItemTypes therefore leaves its stored settings
             ' unread.
-            Dim ItemNameString As String = "MyriadItemType." & [Enum].GetName(GetType(MyriadItemTypes), .ItemType)
+            Dim ItemNameString As String = "MyriadItemType." & .ItemType.EnumName
             Dim ExError As Exception
 
             Try
@@ -104,7 +104,7 @@ Partial Public Class StationSettings
         If connection Is Nothing OrElse item Is Nothing Then Exit Sub
 
         With item
-            Dim ItemNameString As String = "MyriadItemType." & [Enum].GetName(GetType(MyriadItemTypes), .ItemType)
+            Dim ItemNameString As String = "MyriadItemType." & .ItemType.EnumName
 
             WriteBooleanSettingToStation(connection, ItemNameString & ".CustomLightColors", .CustomLightColors, True, silentMode)
 
@@ -341,7 +341,7 @@ Partial Public Class StationSettings
         If settingsDatatable Is Nothing OrElse myriadItemDetails Is Nothing Then Exit Sub
 
         With myriadItemDetails
-            Dim ItemNameString As String = "MyriadItemType." & [Enum].GetName(GetType(MyriadItemTypes), .ItemType)
+            Dim ItemNameString As String = "MyriadItemType." & .ItemType.EnumName
 
             .CustomLightColors = False
 

@@ -41,7 +41,7 @@ Namespace StationExports
         Public MustOverride Function GetSettingsErrors() As String Implements IStationExportSettings.GetSettingsErrors
 
         Public Overrides Function ToString() As String
-            Return If(Description, ExportType.ToString)
+            Return If(Description, ExportType.EnumName)
         End Function
 
     End Class

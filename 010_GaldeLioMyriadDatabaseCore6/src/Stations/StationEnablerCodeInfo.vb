@@ -98,7 +98,7 @@ Namespace Stations
                 Dim names As New List(Of String)
                 For Each flag As EnablerCodeFeaturesFlags In [Enum].GetValues(GetType(EnablerCodeFeaturesFlags))
                     If flag <> EnablerCodeFeaturesFlags.None AndAlso (Me.Features And flag) = flag Then
-                        Dim name = [Enum].GetName(GetType(EnablerCodeFeaturesFlags), flag)
+                        Dim name = flag.EnumName
                         If Not names.Contains(name) Then names.Add(name)
                     End If
                 Next

@@ -8,6 +8,13 @@ Public Class DatabaseDescriptionTextTests
         InitDebugForTests()
     End Sub
 
+    ' The other names callers use for a type must not replace the name and description it shows.
+    <Fact>
+    Public Sub TypeWithOtherNamesShowsItsOwnDescription()
+        Assert.Equal("Myriad v5/v6", DatabaseDescription.DatabaseTypeEnum.MyriadDB5.EnumDescription)
+        Assert.Equal("Any", New EnumComboItem(DatabaseDescription.DatabaseTypeEnum.All).Caption)
+    End Sub
+
     <Fact>
     Public Sub LegacyTextRoundTrips()
         Dim description As New DatabaseDescription With {
