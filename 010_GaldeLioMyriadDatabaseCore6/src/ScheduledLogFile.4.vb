@@ -72,7 +72,7 @@ Partial Public Class ScheduledLogFile
 
                 Case SaveLogFileTypeEnum.MyriadAdvertLog
                     Dim text As New Text.StringBuilder
-                    For Each li As LogItem In _LogItems.Where(Function(i) i.ItemType = MyriadItemTypes.Advert)
+                    For Each li As LogItem In _LogItems.Where(Function(i) i.ItemType = MyriadItemTypes.Advert OrElse i.ItemType = MyriadItemTypes.AdvertLogItem)
                         Dim breakTime As String = li.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
                         Dim mediaReference As String = If(_LookupMediaIdViaExternalReference, li.MediaExternalReference, li.MediaId.ToString(Globalization.CultureInfo.InvariantCulture))
                         Dim note As ItemNote = li.Notes?.FirstOrDefault

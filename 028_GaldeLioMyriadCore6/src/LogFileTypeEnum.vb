@@ -62,8 +62,8 @@ Public Enum LogFileTypeEnum
     MyriadAdvertsLog = 1204
     MyriadCsv = 1205
     MyriadLog = 1206
-    MyriadMainLogV1 = 1207
-    MyriadMainLogV2 = 1208
+    MyriadMainLogV1 = MyriadMainLog
+    MyriadMainLogV2 = MyriadMainLogJson
     MyriadMainLogXML = 1209
     MyriadMainLogXMLPreviewUnscheduled = 1210
     MyriadMusicMixDropList = 1211

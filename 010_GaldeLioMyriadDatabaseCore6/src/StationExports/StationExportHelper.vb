@@ -59,16 +59,23 @@ Namespace StationExports
 
         ''' <summary>
         ''' The plain form of a log file: one line per good media item, of its start time (UTC or
-        ''' local), media field, title, artist and length in whole seconds, between delimiters.
+        ''' local), media field, title, artist and length in whole seconds, between delimiters. A
+        ''' field holding the delimiter is quoted, as the CSV layout writes it.
         ''' </summary>
         Public Function GetPlainLogFileContents(logItems As List(Of LogItem), mediaAsExtRef As Boolean, exportAsUtc As Boolean, delimiter As String) As String
-            Dim builder As New System.Text.StringBuilder
-            For Each logItem In If(logItems, New List(Of LogItem))
-                If Not MyriadMediaEngineCore6.MediaEngCoreShared.IsMyriadTypeMediaItem(logItem.ItemType, False) OrElse logItem.ItemStatus <> LogItemStatusEnum.Good Then Continue For
-                Dim startTime As Date = If(exportAsUtc, logItem.EstimatedStartDateTimeUtc.ToUniversalTime, logItem.EstimatedStartDateTimeUtc.ToLocalTime)
-                builder.AppendLine(String.Join(delimiter, {startTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), GetMediaIdString(logItem, mediaAsExtRef), logItem.ItemTitle, logItem.ItemSubTitle, ToInvariantString(CInt(logItem.EffectiveMainLength.TotalSeconds))}))
-            Next
-            Return builder.ToString
+            Using writer As New IO.StringWriter(Globalization.CultureInfo.InvariantCulture)
+                Using csvWriter As New CsvHelper.CsvWriter(writer, New CsvHelper.Configuration.CsvConfiguration(Globalization.CultureInfo.InvariantCulture) With {.HasHeaderRecord = False, .Delimiter = delimiter})
+                    For Each logItem In If(logItems, New List(Of LogItem))
+                        If Not MyriadMediaEngineCore6.MediaEngCoreShared.IsMyriadTypeMediaItem(logItem.ItemType, False) OrElse logItem.ItemStatus <> LogItemStatusEnum.Good Then Continue For
+                        Dim startTime As Date = If(exportAsUtc, logItem.EstimatedStartDateTimeUtc.ToUniversalTime, logItem.EstimatedStartDateTimeUtc.ToLocalTime)
+                        For Each field In {startTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), GetMediaIdString(logItem, mediaAsExtRef), logItem.ItemTitle, logItem.ItemSubTitle, ToInvariantString(CInt(logItem.EffectiveMainLength.TotalSeconds))}
+                            csvWriter.WriteField(field)
+                        Next
+                        csvWriter.NextRecord()
+                    Next
+                End Using
+                Return writer.ToString
+            End Using
         End Function
 
     End Module

@@ -120,10 +120,10 @@ Namespace MyriadDatabaseCore6
         <Fact>
         Public Async Function EncoDadWritesGoodMediaItemsCommaSeparated() As Task
             Dim text = Await ExportAsync(New EncoDAD.EncoDADStationExport(Nothing, New EncoDAD.EncoDADStationExportSettings, Nothing),
-                                         Item(MyriadItemTypes.Song, 1234, "Song A"), Item(MyriadItemTypes.Command, 0, "Cmd"),
+                                         Item(MyriadItemTypes.Song, 1234, "Song, A"), Item(MyriadItemTypes.Command, 0, "Cmd"),
                                          Item(MyriadItemTypes.Link, 7, "Missing", 200, LogItemStatusEnum.Bad))
 
-            Assert.Equal({"10:00:00,1234,Song A,,200"}, Lines(text))
+            Assert.Equal({"10:00:00,1234,""Song, A"",,200"}, Lines(text))
         End Function
 
         <Theory>
