@@ -1,7 +1,6 @@
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6
 Imports Xunit
-Imports SmartInfoResources = GaldeLio.MyriadDatabaseCore6.My.Resources.SmartInfoResources
 
 Namespace MyriadDatabaseCore6
 
@@ -15,7 +14,7 @@ Namespace MyriadDatabaseCore6
             Dim creator As New WeatherTextCreator
 
             Assert.Equal("Lows of 4°C.  Highs of 12°C.  Feeling like 2°C.  ", creator.GetTemperature(4.2F, 11.6F, 2.0F))
-            Assert.Equal($"Gentle breeze of 8mph, from the {SmartInfoResources.DirectionNorthEast}.  ", creator.GetWind(45, 3.6F, Nothing))
+            Assert.Equal("Gentle breeze of 8mph, from the north east.  ", creator.GetWind(45, 3.6F, Nothing))
             Assert.Equal("Visibility of 3 miles.  ", creator.GetVisibility(5000))
             Assert.Equal("Visibility of 800 metres.  ", creator.GetVisibility(800))
             Assert.Equal("Humidity of around 72%.  ", creator.GetHumidity(71.6F))
@@ -30,7 +29,7 @@ Namespace MyriadDatabaseCore6
 
             Assert.Equal("Temperature feeling like 10°C.  ", creator.GetTemperature(Nothing, Nothing, 50))
             Assert.Equal("Lows of 0°C.  | Highs of 10°C.  ", creator.GetTemperature(32, 50, Nothing))
-            Assert.Equal($"Moderate breeze of 24kph, from the {SmartInfoResources.DirectionNorth}.  ", creator.GetWind(350, 15, 30))
+            Assert.Equal("Moderate breeze of 24kph, from the north.  ", creator.GetWind(350, 15, 30))
             Assert.Equal("Visibility of 2 km.  ", creator.GetVisibility(2400))
         End Sub
 
@@ -38,7 +37,7 @@ Namespace MyriadDatabaseCore6
         Public Sub WindWithoutSpeedStillGivesDirection()
             Dim creator As New WeatherTextCreator With {.WeatherUnits = StationSettings.WeatherUnitsEnum.Imperial}
 
-            Assert.Equal($"Winds from the {SmartInfoResources.DirectionSouthWest}.  ", creator.GetWind(225, Nothing, Nothing))
+            Assert.Equal("Winds from the south west.  ", creator.GetWind(225, Nothing, Nothing))
             Assert.Equal("Calm of 0mph.  ", creator.GetWind(Nothing, 0.2F, Nothing))
             Assert.Equal("Visibility of 98 feet.  ", creator.GetVisibility(30))
         End Sub
