@@ -104,7 +104,8 @@ Public Class NewsMLItemCollectionTests
         Assert.Equal(2, item.Priority)
         Assert.Equal("Politics", item.Category)
         Assert.Equal(New Date(2024, 6, 1, 8, 0, 0, DateTimeKind.Utc), item.CreateDateUtc)
-        Assert.Contains("audio/vote.mp3", item.AudioFiles.Select(Function(a) a.RemoteLocation))
+        Assert.Equal("The council voted.", item.Body)
+        Assert.Equal("audio/vote.mp3", Assert.Single(item.AudioFiles).RemoteLocation)
     End Sub
 
     <Fact>

@@ -475,7 +475,7 @@ Public Class NewsMLItemCollection
                     End If
 
                     If story.Body = "" Then
-                        tmplist = XQueryToList(navigator, "//nml:contentSet/inlineData")
+                        tmplist = XQueryToList(navigator, "//nml:contentSet/nml:inlineData")
                         If tmplist.Any Then
                             If tmplist.First.Attribute("contenttype")?.Value = "text/plain" Then
                                 story.Body = tmplist.First.Value
@@ -882,6 +882,7 @@ Public Class NewsMLItemCollection
                         story = New NewsMLItem
                     End If
                     story.AddAudioFile(hrefValue)
+                    Exit For
                 End If
 
             Next
