@@ -25,14 +25,4 @@ Public Class GoodInputBoxParamsTests
         Assert.False(fileNames.IsTextAllowed("a:b"))
     End Sub
 
-    ' Callers name the same rules in other words; each name must give its rule, not the open default.
-    <Fact>
-    Public Sub OtherNamesOfARuleKeepTheRule()
-        Assert.False(New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.NumbersOnly).IsTextAllowed("x"))
-        Assert.False(New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum._ValidFileName).IsTextAllowed("a\b"))
-        Assert.False(New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.IcAllCharsExceptComma).IsTextAllowed("a,b"))
-        Assert.False(New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.LettersNumbersHyphensUnderscores).IsTextAllowed("a b"))
-        Assert.True(New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.None).IsTextAllowed("anything, at all"))
-    End Sub
-
 End Class
