@@ -69,7 +69,41 @@ Public Class QaeMediaItem
             Return CueResultEnum.TemporaryFailure
         End If
         CueLevel = CueLevelEnum.FullyCued
+        UpdateTimingOverrides()
+        Await UpdateVolumeChangesAsync()
         Return CueResultEnum.Success
+    End Function
+
+    ''' <summary>
+    ''' The log item's extro, moved by its offset or its auto trim, becomes the extro offset of the
+    ''' item in the player.
+    ''' </summary>
+    Public Overrides Sub UpdateTimingOverrides()
+        If _MediaPlayer?.State Is Nothing OrElse LogItem?.MediaItem?.Extro Is Nothing Then Return
+        _MediaPlayer.State.SetExtroOffset(LogItem.EffectiveAbsoluteExtro - LogItem.MediaItem.Extro.Start)
+    End Sub
+
+    ''' <summary>
+    ''' Volume changes this item gives its player are numbered from here, clear of the player's own
+    ''' fade references.
+    ''' </summary>
+    Private Const VolumePointsChangeReference As Integer = 1000
+
+    ''' <summary>
+    ''' The log item's volume points replace those the player had: from each point to the next, the
+    ''' level moves from the one point's volume to the other's.
+    ''' </summary>
+    Public Overrides Async Function UpdateVolumeChangesAsync() As Task
+        Dim player = _MediaPlayer
+        If player Is Nothing Then Return
+        For Each reference In If(Await player.GetVolumeChangeReferencesAsync(), New List(Of Integer)).Where(Function(r) r > VolumePointsChangeReference)
+            Await player.RemoveVolumeChangeAsync(CType(reference, MediaPlayerState.VolumeChangeReasonEnum))
+        Next
+        Dim points = If(LogItem?.VolumePoints, New List(Of MediaVolumePoint)).OrderBy(Function(p) p.Position).ToList
+        For index = 1 To points.Count - 1
+            Await player.AddOrUpdateVolumeChangeAsync(New SmoothStream6.VolumeChange(VolumePointsChangeReference + index, points(index - 1).Position,
+                                                      points(index).Position - points(index - 1).Position, points(index - 1).Volume, points(index).Volume))
+        Next
     End Function
 
     Protected Overrides Async Function DoPlaySelfWorkAsync() As Task(Of CueResultEnum)
