@@ -65,14 +65,21 @@ Partial Public Class MyriadDatabase
     End Function
 
     ''' <summary>
-    ''' Checks the station's exports before a log is scheduled: every export must be readable and
-    ''' fully set up. The enabler codes carry no export formats, so no format is refused by licence.
+    ''' Checks the station's exports before a log is scheduled or exported: every export must be
+    ''' readable and fully set up, and the enabled exports may hold no more formats (distinct export
+    ''' types, as the station settings window counts them) than the station's enabler code licenses.
+    ''' A station whose code can't be read, or has expired, is licensed for none.
     ''' </summary>
     Public Async Function CheckStationExportFormatsEntitlementsAsync(stationId As Integer) As Task(Of BooleanResult)
         Dim exports = Await ReadStationExportsAsync(stationId, True)
         If exports?.FailOrExceptionMessage() > "" Then Return New BooleanResult(False, exports.FailOrExceptionMessage())
         Dim problems = exports.Result.Where(Function(e) e.IsEnabled AndAlso e.GetSettingsErrors() > "").Select(Function(e) $"{e.Description}: {e.GetSettingsErrors()}").ToList()
         If problems.Any Then Return New BooleanResult(False, String.Join(vbCrLf, problems))
+        Dim formatCount As Integer = exports.Result.Where(Function(e) e.IsEnabled).Select(Function(e) e.ExportType).Distinct().Count()
+        Dim enabler = Await ReadStationEnablerCodeAsync(stationId, False, False, True)
+        If formatCount > If(enabler Is Nothing OrElse enabler.HasExpired, 0, enabler.MyriadScheduleExportFormatCount) Then
+            Return New BooleanResult(False, String.Format(My.Resources.DatabaseResources.CurrentlyHave0StationExportFormatsConfiguredNeedToRemoveSomeExportsFromStationSettingsLogImportExportWindowBeforeYouCanExportAnyFurtherLogFilesText, formatCount))
+        End If
         Return New BooleanResult(True)
     End Function
 
