@@ -95,7 +95,7 @@ Public Class PublishLogHourToMixcloudMyriadTask
         End Property
         Private _MixcloudAuthToken As String
 
-        Public PublishItem As Publishing6.Mixcloud.MixcloudUpload
+        Public Property PublishItem As Publishing6.Mixcloud.MixcloudUpload
 
         Public PublishSettings As Publishing6.Mixcloud.MixcloudSettings
 
