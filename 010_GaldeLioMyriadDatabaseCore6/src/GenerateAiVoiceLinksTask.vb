@@ -114,7 +114,7 @@ Public Class GenerateAiVoiceLinksTask
                     Dim aiResult = Await GenerateAiVoiceLinkAsync(playoutLog, item, relatedItems)    ' items needs to be a reference type object to be updated
 
                     Me.TaskResult = aiResult
-                    If Common6.CommonMethods.IsSuccess(aiResult) = False Then
+                    If MyriadMediaEngineCore6.MediaEngineCoreMethods.IsSuccess(aiResult) = False Then
                         SetStatusWithException(TaskStatusEnum.Faulted, aiResult?.Exception)
                         Return aiResult
                     End If
@@ -153,7 +153,7 @@ Public Class GenerateAiVoiceLinksTask
                                     ' This passes the whole widened list as related items,
                                     ' including the margin hours, not just the filtered links.
                                     itemResult = Await GenerateAiVoiceLinkAsync(playoutLog, item, readResult.Result.LogItems)
-                                    If Common6.CommonMethods.IsSuccess(itemResult) Then
+                                    If MyriadMediaEngineCore6.MediaEngineCoreMethods.IsSuccess(itemResult) Then
                                         success = True
 
                                     Else

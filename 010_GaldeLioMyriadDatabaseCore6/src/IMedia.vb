@@ -11,8 +11,6 @@ Imports System.Runtime.Serialization
 ''' I needed an interface to MyriadMedia so I can strip MySQL from everything except MyriadMedia and I don't
 ''' have time to double check all the calls. The interface makes sure there are no compile errors and all functions are defined.
 ''' </summary>
-Namespace Media
-
 Public Interface IMedia
     Function ReadItem(mediaId As Integer, attributesStationId As Integer, additionalInfo As MediaItemAdditionalInfoEnum, useReadCache As Boolean, silentMode As Boolean) As MediaItem
     ''' <summary>
@@ -45,21 +43,11 @@ Public Interface IMedia
     ''' old contract unless the DataMember sets a Name.
     ''' </summary>
     <DataContract> Class SearchMediaResults
-        Inherits ResultBase
         <DataMember> Property Items As MediaItems
         ''' <summary>
         ''' A result carries zero here unless something assigns this value.
         ''' </summary>
         <DataMember> Property NumberOfResultsLimitedTo As Integer = 0
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(failMessage As String, ex As Exception)
-            MyBase.New(failMessage, ex)
-        End Sub
     End Class
 
 End Interface
-
-End Namespace

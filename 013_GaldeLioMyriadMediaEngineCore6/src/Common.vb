@@ -106,7 +106,7 @@ Namespace Global.GaldeLio
 	''' <summary>
 	'''     Common helper methods that are used by more than one component.
 	''' </summary>
-	Friend Class Helpers
+	Public Class Helpers
 
 		Public Sub New()
 

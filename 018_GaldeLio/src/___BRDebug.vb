@@ -30,13 +30,13 @@ Imports GaldeLio.Common6
 '''      ___BRDebug.ExitMethod()
 ''' </summary>
 ''' **************************************************************************************************************************
-Friend Class ___BRDebug
+Public Class ___BRDebug
 
     ''' <summary>
     ''' Enable audit to console if console available
     ''' </summary>
     ''' <remarks></remarks>
-    Friend Shared Sub EnableLoggingToConsole()
+    Public Shared Sub EnableLoggingToConsole()
         ' This sets the flag on the current shared config only. A later InitDebug with a different
         ' config replaces it, unless /LogToConsole is also on that command line.
         _SharedConfig.LogToConsole = True
@@ -151,8 +151,8 @@ Friend Class ___BRDebug
     Private Shared _IsFlushing As Integer = 0 ' semaphore for Timer.Elapsed
 
     ' Enter/Exit prefixes
-    Friend Const ENTER_PREFIX As String = "=> "
-    Friend Const EXIT_PREFIX As String = "<= "
+    Public Const ENTER_PREFIX As String = "=> "
+    Public Const EXIT_PREFIX As String = "<= "
 
     ''' <summary>
     ''' This is empty when logging was off at initialisation. It prefixes console output and names
@@ -1038,12 +1038,13 @@ Friend Class ___BRDebug
     ''' Report an error to the user (and return that same message)
     ''' </summary>
     ''' <param name="prompt">The prompt (sentence that follows "There was a problem ").</param>
-    ''' <param name="description">The reason you've given</param>
+    ''' <param name="description">The reason you've given (text). Typed Object so that a call
+    ''' passing Nothing for it takes the exception overload instead of being ambiguous.</param>
     ''' <param name="silentMode"> If FALSE then show a message box, else not</param>
     ''' <returns>The generated prompt</returns>
     ''' ----------------------------------------------------------------------------------------------------
-    Public Shared Function ReportError(ByVal prompt As String, ByVal description As String, ByVal silentMode As Boolean) As String
-        Return ___BRDebug.ReportErrorInternal(Nothing, prompt, description, silentMode)
+    Public Shared Function ReportError(ByVal prompt As String, ByVal description As Object, Optional ByVal silentMode As Boolean = False) As String
+        Return ___BRDebug.ReportErrorInternal(Nothing, prompt, CStr(description), silentMode)
     End Function
 
     ''' ----------------------------------------------------------------------------------------------------

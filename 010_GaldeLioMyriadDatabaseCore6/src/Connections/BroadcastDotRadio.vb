@@ -1,7 +1,7 @@
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.Stations
 Imports Newtonsoft.Json.Linq
-Imports WebUtilitiesShared
+Imports GaldeLio.WebUtilitiesShared
 
 Namespace Connections
 	Public Class BroadcastDotRadio

@@ -1,6 +1,6 @@
 Imports System.Threading
 Imports BroadcastDotRadio
-Imports GaldeLio.GarnoBexVoting
+Imports GaldeLio.BroadcastDotRadioVoting
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadDatabaseCore6.SmartInfo
 Imports GaldeLio.MyriadMediaEngineCore6
@@ -504,7 +504,7 @@ Namespace Research
             End Select
             ' Requests run one period after another, each with the grouping that matches its point
             ' interval.
-            Dim response As ObjectResult(Of BdotRMediaItemVoteResponse) = Await GarnoBexVoting.ReadVoteDataAsync(voteModId, voteApiKey, research.MediaItemInfoViewModel.MediaItemViewModel.MediaId, period.PeriodStartUtc, period.PeriodEndUtc, voteGrouping)
+            Dim response As ObjectResult(Of BdotRMediaItemVoteResponse) = Await BroadcastDotRadioVoting.ReadVoteDataAsync(voteModId, voteApiKey, research.MediaItemInfoViewModel.MediaItemViewModel.MediaId, period.PeriodStartUtc, period.PeriodEndUtc, voteGrouping)
             If response Is Nothing Then
                period.ErrorText = My.Resources.GeneralResources.UnknownErrorText
             Else

@@ -23,8 +23,8 @@ Namespace Reports
 			If scheduledLog Is Nothing Then Return Nothing
 
 			Dim report = New ItemTestedItemsReport(ItemTestedItemsReport.ReportTypeEnum.MediaItemsInLog) With {
-				.MyriadDatabase = database,
-				.Log = scheduledLog,
+				.MyriadDatabase = DirectCast(database, MyriadDatabase),
+				.Log = DirectCast(scheduledLog, MyriadLog),
 				.LogItem = item
 			}
 
@@ -107,8 +107,8 @@ Namespace Reports
 			If scheduledLog Is Nothing Then Return Nothing
 
 			Dim report = New ItemTestedItemsReport(ItemTestedItemsReport.ReportTypeEnum.MediaItemHours) With {
-				.MyriadDatabase = database,
-				.Log = scheduledLog,
+				.MyriadDatabase = DirectCast(database, MyriadDatabase),
+				.Log = DirectCast(scheduledLog, MyriadLog),
 				.MediaItem = item,
 				.StartDateUtc = startDateLocal.ToUniversalTime,
 				.EndDateUtc = endDateLocal.ToUniversalTime

@@ -3,8 +3,8 @@ Imports System.Windows.Interop
 Imports System.Windows.Markup
 Imports System.Windows.Media
 Imports System.Windows.Threading
-Namespace Publishing6
-Module HelperWpf
+Namespace Global.GaldeLio.Common6
+Public Module HelperWpf
 #Region "set window z order, without click focus"
     ''' <summary>
     ''' Issue: When putting a window on the desktop (as if it was the desktop icons), it still gets focus
@@ -26,20 +26,22 @@ Module HelperWpf
 #End Region
 
 #Region "ToArgb ..."
-    Friend Function ToArgb(ByRef color As System.Windows.Media.Color) As Integer
+    Public Function ToArgb(ByRef color As System.Windows.Media.Color) As Integer
         ' On a little-endian machine the bytes B,G,R,A give &HAARRGGBB. Example: A=255, R=&H10,
         ' G=&H20, B=&H30 gives &HFF102030. Any alpha of 128 or more makes the result negative.
         Dim bytes() As Byte = New Byte() {color.B, color.G, color.R, color.A}
         Return System.BitConverter.ToInt32(bytes, 0)
     End Function
 
-    Friend Function ToRgb(ByRef color As System.Windows.Media.Color) As Integer
+    <System.Runtime.CompilerServices.Extension>
+    Public Function ToRgb(ByRef color As System.Windows.Media.Color) As Integer
         ' The high byte is forced to 0, so the result is &H00RRGGBB and never negative.
         Dim bytes() As Byte = New Byte() {color.B, color.G, color.R, 0}
         Return System.BitConverter.ToInt32(bytes, 0)
     End Function
 
-    Friend Function ToRgbReversed(ByRef color As System.Windows.Media.Color) As Integer
+    <System.Runtime.CompilerServices.Extension>
+    Public Function ToRgbReversed(ByRef color As System.Windows.Media.Color) As Integer
         ' Red lands in the low byte, giving &H00BBGGRR, the layout of a Win32 COLORREF.
         Dim bytes() As Byte = New Byte() {color.R, color.G, color.B, 0}
         Return System.BitConverter.ToInt32(bytes, 0)
@@ -49,7 +51,7 @@ Module HelperWpf
     'Refresh any visual component.
     Private Sub EmptyMethod()
     End Sub
-    Friend Sub Refresh(ByVal uiElement As System.Windows.UIElement)
+    Public Sub Refresh(ByVal uiElement As System.Windows.UIElement)
         Try
             ' Invoke does not return until the dispatcher has run this empty delegate at Render
             ' priority. Queued work of higher priority, such as layout, runs first, so pending
@@ -64,7 +66,7 @@ Module HelperWpf
     ''' <summary>
     ''' Check the complete VisualTree of a UIElement to see if it has a parent of the type of the given template
     ''' </summary>
-    Friend Function FindParent(Of T As System.Windows.DependencyObject)(ByVal child As System.Windows.DependencyObject) As T
+    Public Function FindParent(Of T As System.Windows.DependencyObject)(ByVal child As System.Windows.DependencyObject) As T
         'get parent item
         Dim parentObject As System.Windows.DependencyObject = System.Windows.Media.VisualTreeHelper.GetParent(child)
 
@@ -87,7 +89,7 @@ Module HelperWpf
     ''' Check the complete VisualTree of a Control to see if it contains at least
     ''' one control of the given type TChildItem
     ''' </summary>
-    Friend Function FindVisualChild(Of TChildItem As DependencyObject)(ByVal obj As DependencyObject) As TChildItem
+    Public Function FindVisualChild(Of TChildItem As DependencyObject)(ByVal obj As DependencyObject) As TChildItem
         If obj Is Nothing Then
             Return Nothing
         End If
@@ -140,12 +142,12 @@ Module HelperWpf
     End Function
 #End Region
 #Region "IsWindowOpen GetExistingWindow(Of T)"
-    Friend Function IsWindowOpen(Of T As System.Windows.Window)(Optional ByVal name As String = "") As Boolean
+    Public Function IsWindowOpen(Of T As System.Windows.Window)(Optional ByVal name As String = "") As Boolean
         ' An empty name matches any window of type T. Otherwise Name must match exactly, case
         ' included. Application.Current must exist.
         Return If(String.IsNullOrEmpty(name), System.Windows.Application.Current.Windows.OfType(Of T).Any, System.Windows.Application.Current.Windows.OfType(Of T).Any(Function(w) w.Name.Equals(name)))
     End Function
-    Friend Function GetExistingWindow(Of T As System.Windows.Window)(Optional ByVal name As String = "") As T
+    Public Function GetExistingWindow(Of T As System.Windows.Window)(Optional ByVal name As String = "") As T
         Return If(String.IsNullOrEmpty(name), System.Windows.Application.Current.Windows.OfType(Of T).FirstOrDefault, System.Windows.Application.Current.Windows.OfType(Of T).FirstOrDefault(Function(w) w.Name.Equals(name)))
     End Function
 #End Region
@@ -163,7 +165,7 @@ Module HelperWpf
     ''' <param name="y">Double y coordinate</param>
     ''' <param name="w">Double with</param>
     ''' <param name="h">Double height</param>
-    Friend Sub CenterOverRect(ByVal window As System.Windows.Window, ByVal x As Double, ByVal y As Double, ByVal w As Double, ByVal h As Double)
+    Public Sub CenterOverRect(ByVal window As System.Windows.Window, ByVal x As Double, ByVal y As Double, ByVal w As Double, ByVal h As Double)
         If window Is Nothing Then Exit Sub
 #Disable Warning IDE0054 ' Wenn möglich Zusammengesetzte Zuweisung verwenden
         With window
@@ -190,7 +192,7 @@ Module HelperWpf
             .Top = System.Math.Max(0, rect.Y + (rect.Height - wh) / 2)
         End With 'window
     End Sub
-    Friend Sub CenterOverElement(ByVal window As System.Windows.Window, ByVal element As System.Windows.FrameworkElement)
+    Public Sub CenterOverElement(ByVal window As System.Windows.Window, ByVal element As System.Windows.FrameworkElement)
         If window Is Nothing Then Exit Sub
         If element Is Nothing Then Exit Sub
         With window
@@ -257,7 +259,7 @@ Module HelperWpf
         End Try
     End Sub
 
-    Friend Sub RaiseAllDelegateCommandCanExecutes(ByVal owner As Object)
+    Public Sub RaiseAllDelegateCommandCanExecutes(ByVal owner As Object)
         If owner Is Nothing Then Exit Sub
         Dim ownerType As System.Type = owner.GetType()
         Dim properties As System.Collections.Generic.IList(Of System.Reflection.PropertyInfo) = New System.Collections.Generic.List(Of System.Reflection.PropertyInfo)(ownerType.GetProperties())
@@ -336,7 +338,7 @@ Module HelperWpf
     ''' <summary>
     ''' Corrects the pInstance.Top And pInstance.Left Of the window to make it centered over a given FrameworkElement.
     ''' </summary>
-    Friend Class WindowCenterer
+    Public Class WindowCenterer
         Implements IDisposable
         ''' <summary>
         ''' WithEvents ties the SizeChanged handler to whatever this field holds. Setting the field
@@ -369,7 +371,7 @@ Module HelperWpf
         End Sub
         Private Sub New()
         End Sub
-        Friend Sub New(ByVal windowToCenter As System.Windows.Window, ByVal elementToCenterOver As System.Windows.FrameworkElement)
+        Public Sub New(ByVal windowToCenter As System.Windows.Window, ByVal elementToCenterOver As System.Windows.FrameworkElement)
             _WindowToCenter = windowToCenter
             _ElementToCenterOver = elementToCenterOver
 
@@ -422,7 +424,7 @@ Module HelperWpf
     ''' nested matches are yielded too. Every yielded item passes up through one iterator per tree
     ''' level.
     ''' </summary>
-    Friend Iterator Function FindVisualChildren(Of T As DependencyObject)(ByVal parent As DependencyObject) As System.Collections.Generic.IEnumerable(Of T)
+    Public Iterator Function FindVisualChildren(Of T As DependencyObject)(ByVal parent As DependencyObject) As System.Collections.Generic.IEnumerable(Of T)
         If Not (parent Is Nothing) Then
             Dim count As Integer = System.Windows.Media.VisualTreeHelper.GetChildrenCount(parent)
             For i As Integer = 0 To count - 1
@@ -441,7 +443,7 @@ Module HelperWpf
     ''' finds visual children of the parent related to the given type of T
     ''' with an matching name. Mainly in combination with templates
     ''' </summary>
-    Friend Iterator Function FindVisualChildren(Of T As DependencyObject)(ByVal parent As DependencyObject, ByVal childName As String) As IEnumerable(Of T)
+    Public Iterator Function FindVisualChildren(Of T As DependencyObject)(ByVal parent As DependencyObject, ByVal childName As String) As IEnumerable(Of T)
         If Not (parent Is Nothing) Then
             Dim count As Integer = VisualTreeHelper.GetChildrenCount(parent)
             For i As Integer = 0 To count - 1

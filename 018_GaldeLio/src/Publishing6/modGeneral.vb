@@ -5,14 +5,14 @@ Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Text.RegularExpressions
 
-Namespace Publishing6
+Namespace Global.GaldeLio.Common6
     ''' <summary>
     ''' Sections written by AddStringSection2 take the form name="value", joined by
     ''' sectionSeparator, for example title="Intro" len="30". GetStringSection2 can only read them
     ''' back if it is given the same valueSeparator, sectionSeparator and replaceTypographs
     ''' settings.
     ''' </summary>
-    Module ModGeneral
+    Public Module ModGeneral
 
         ''' <summary>
         ''' NB: Do not use! Only added to prevent compile failures in older project files
@@ -414,7 +414,7 @@ Namespace Publishing6
             End If
             Return (model)
         End Function
-        Friend Function GetMD5CheckSum(ByVal text As String) As String
+        Public Function GetMD5CheckSum(ByVal text As String) As String
             Using md5 As MD5 = MD5.Create()
                 Dim data As Byte() = md5.ComputeHash(Encoding.UTF8.GetBytes(text))
                 ' The result is 32 uppercase hex characters built from the UTF-8 bytes.
@@ -422,7 +422,7 @@ Namespace Publishing6
                 Return checkSum
             End Using
         End Function
-        Friend Function GetGuidForString(ByVal text As String) As Guid
+        Public Function GetGuidForString(ByVal text As String) As Guid
             If String.IsNullOrWhiteSpace(text) Then Return Guid.Empty
             Try
                 Using md5 As MD5 = MD5.Create()
@@ -437,7 +437,7 @@ Namespace Publishing6
                 Return Guid.Empty
             End Try
         End Function
-        Friend Function QuickOpen(ByVal conn As Data.SqlClient.SqlConnection, ByRef TimeOutMs As Integer, ByRef strOutMessage As String) As Boolean
+        Public Function QuickOpen(ByVal conn As Data.SqlClient.SqlConnection, ByRef TimeOutMs As Integer, ByRef strOutMessage As String) As Boolean
             Dim timer As New Stopwatch()
             Dim ret As Boolean = False
             Dim _strOutMessage As String = ""
@@ -465,7 +465,7 @@ Namespace Publishing6
             strOutMessage = _strOutMessage
             QuickOpen = ret
         End Function
-        Friend Function CreateSqlTableColumnCheckAddition(ByVal tableName As String, ByVal columnName As String, ByVal alterSql As String) As String
+        Public Function CreateSqlTableColumnCheckAddition(ByVal tableName As String, ByVal columnName As String, ByVal alterSql As String) As String
             If String.IsNullOrWhiteSpace(tableName) OrElse String.IsNullOrWhiteSpace(columnName) OrElse String.IsNullOrWhiteSpace(alterSql) Then
                 Return ("")
             End If
@@ -501,6 +501,7 @@ Namespace Publishing6
             Return Left(thisString.ToString, thisString.Length - 1)
         End Function
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Design", "CA1068:CancellationTokenParametersMustComeLast")>
+        <System.Runtime.CompilerServices.Extension>
         Public Function WaitForExitAsync(process As Diagnostics.Process, Optional cancellationToken As Threading.CancellationToken = Nothing) As Threading.Tasks.Task
             Dim tcs As Threading.Tasks.TaskCompletionSource(Of Object)
             If process.HasExited Then
@@ -539,6 +540,7 @@ Namespace Publishing6
         ''' the sign. Days are therefore dropped (25 hours shows as 1:00), and the minus sign is
         ''' added by hand afterwards.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function TrimmedTime(ByVal currentValue As TimeSpan, Optional ByVal requiredParts As TrimTimeParts = TrimTimeParts.LMinsSecs) As String
             Dim thisString As String = ""
             Dim secs As Double
@@ -606,9 +608,11 @@ Namespace Publishing6
         Public Function RoundDownToDay(value As DateTime) As DateTime
             Return DateTime.SpecifyKind(New DateTime(value.Year, value.Month, value.Day), value.Kind)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function RoundUpToSecond(value As DateTime) As DateTime
             Return value.Date.Add(RoundUpToSecond(value.TimeOfDay))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function RoundUpToSecond(value As TimeSpan) As TimeSpan
             Return TimeSpan.FromSeconds(Math.Ceiling(value.TotalSeconds))
         End Function
@@ -623,18 +627,22 @@ Namespace Publishing6
             Return TimeSpan.FromMinutes(Math.Ceiling(value.TotalMinutes))
         End Function
 
+        <System.Runtime.CompilerServices.Extension>
         Public Function RoundDownToSecond(value As TimeSpan) As TimeSpan
             Return TimeSpan.FromSeconds(Math.Floor(value.TotalSeconds))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(value As TimeSpan, minValue As TimeSpan, maxValue As TimeSpan) As TimeSpan
             ' The comparison goes through TotalSeconds as a Double. If minValue exceeds maxValue,
             ' maxValue wins.
             Return TimeSpan.FromSeconds(Math.Min(Math.Max(value.TotalSeconds, minValue.TotalSeconds), maxValue.TotalSeconds))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function Max(value1 As TimeSpan, value2 As TimeSpan) As TimeSpan
             If value1 > value2 Then Return value1
             Return value2
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function Min(value1 As TimeSpan, value2 As TimeSpan) As TimeSpan
             If value1 < value2 Then Return value1
             Return value2
@@ -653,6 +661,7 @@ Namespace Publishing6
             If firstNumber < (secondNumber - nearness) Then Return False
             Return True
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function Truncate(dateTime As DateTime, timeSpan As TimeSpan) As DateTime
             If timeSpan = TimeSpan.Zero Then Return dateTime
             If dateTime = DateTime.MinValue OrElse dateTime = DateTime.MaxValue Then Return dateTime
@@ -661,6 +670,7 @@ Namespace Publishing6
             ' MaxValue are returned unchanged.
             Return dateTime.AddTicks(-(dateTime.Ticks Mod timeSpan.Ticks))
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsSameHour(dt1 As DateTime, dt2 As DateTime) As Boolean
             If dt1.Date <> dt2.Date Then Return False
             Return dt1.Hour = dt2.Hour
@@ -713,9 +723,11 @@ Namespace Publishing6
             ' Return the week of our adjusted day
             Return CultureInfo.InvariantCulture.Calendar.GetWeekOfYear(time, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function StartOfWeek(dt As DateTime) As DateTime
             Return StartOfWeek(dt, Microsoft.VisualBasic.FirstDayOfWeek.System)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function StartOfWeek(dt As DateTime, startDayOfWeek As Microsoft.VisualBasic.FirstDayOfWeek) As DateTime
             ' Weekday returns 1 for startDayOfWeek itself, so that day maps to itself. The time of
             ' day is removed.
@@ -729,7 +741,7 @@ Namespace Publishing6
             If dt.Month <= 9 Then Return 3
             Return 4
         End Function
-        Friend Function GetFriendlyLocalTimeText(ByVal dateUtc As DateTime, ByVal includeToday As Boolean) As String
+        Public Function GetFriendlyLocalTimeText(ByVal dateUtc As DateTime, ByVal includeToday As Boolean) As String
             Dim dtfi As DateTimeFormatInfo, local As DateTime, dateDiff As Integer
 
             dtfi = CultureInfo.CurrentCulture.DateTimeFormat
@@ -783,6 +795,7 @@ Namespace Publishing6
         ''' <summary>
         ''' Both bounds are inclusive.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Integer, ByVal minValue As Integer, ByVal maxValue As Integer) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -790,6 +803,7 @@ Namespace Publishing6
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Int16, ByVal minValue As Int16, ByVal maxValue As Int16) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -797,6 +811,7 @@ Namespace Publishing6
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Int64, ByVal minValue As Int64, ByVal maxValue As Int64) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -804,6 +819,7 @@ Namespace Publishing6
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Single, ByVal minValue As Single, ByVal maxValue As Single) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -811,6 +827,7 @@ Namespace Publishing6
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As Double, ByVal minValue As Double, ByVal maxValue As Double) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -818,6 +835,7 @@ Namespace Publishing6
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As TimeSpan, ByVal minValue As TimeSpan, ByVal maxValue As TimeSpan) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -825,6 +843,7 @@ Namespace Publishing6
                 Return (True)
             End If
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function IsInRange(ByVal currentValue As DateTime, ByVal minValue As DateTime, ByVal maxValue As DateTime) As Boolean
             If currentValue < minValue Or currentValue > maxValue Then
                 Return (False)
@@ -850,6 +869,7 @@ Namespace Publishing6
         ''' <summary>
         ''' If minValue exceeds maxValue, maxValue wins: ToRange(5, 10, 3) gives 3.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(ByVal currentValue As Double, ByVal minValue As Double, ByVal maxValue As Double) As Double
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
@@ -869,9 +889,11 @@ Namespace Publishing6
         Public Function Max(ByVal currentValue As Int64, ByVal maxValue As Int64) As Int64
             Return Math.Max(currentValue, maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Integer, minValue As Integer, maxValue As Integer) As Integer
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As UInt16, minValue As UInt16, maxValue As UInt16) As UInt16
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
@@ -887,15 +909,19 @@ Namespace Publishing6
         Public Function Max(ByVal currentValue As Int16, ByVal maxValue As Int16) As Int16
             Return Math.Max(currentValue, maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Decimal, minValue As Decimal, maxValue As Decimal) As Decimal
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Int16, minValue As Int16, maxValue As Int16) As Int16
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Single, minValue As Single, maxValue As Single) As Single
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToRange(currentValue As Int64, minValue As Int64, maxValue As Int64) As Int64
             Return Math.Min(Math.Max(currentValue, minValue), maxValue)
         End Function
@@ -1009,6 +1035,7 @@ Namespace Publishing6
 
             Return (retList)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function HasItems(Of T)(enumerable As IEnumerable(Of T)) As Boolean
             Return enumerable IsNot Nothing AndAlso enumerable.Any()
         End Function
@@ -1066,31 +1093,40 @@ Namespace Publishing6
         ''' </summary>
         ''' <param name="value">The integer value to coerce to a string.</param>
         ''' <remarks>Comma/period (,/.) swapping is common in europe</remarks>
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal value As Integer) As String
             Return value.ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal value As Int64) As String
             Return value.ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal value As Single) As String
             Return value.ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal value As Int16) As String
             Return value.ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal value As Double) As String
             Return value.ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal value As Decimal) As String
             Return value.ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToInvariantString(ByVal enumValue As [Enum]) As String
             ' Convert.ToInt32 throws for enum values outside the Int32 range.
             Return Convert.ToInt32(enumValue).ToString(CultureInfo.InvariantCulture)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToLongDateTimeString(dt As DateTime) As String
             Return String.Format("{0} {1}", dt.ToLongDateString, dt.ToLongTimeString)
         End Function
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToShortDateTimeString(dt As DateTime) As String
             Return String.Format("{0} {1}", dt.ToShortDateString, dt.ToShortTimeString)
         End Function

@@ -5,8 +5,8 @@ Imports System.Xml
 Imports System.Xml.Linq
 Imports System.Xml.XPath
 
-Namespace Global.GaldeLio
-Module XmlFn
+Namespace Global.GaldeLio.Common6
+Public Module XmlFn
     <Extension()>
     Public Function ReadXmlValue(parent As XElement, valueName As XName, defaultValue As String) As String
         If parent Is Nothing Then

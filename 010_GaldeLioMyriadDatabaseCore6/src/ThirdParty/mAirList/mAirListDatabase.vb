@@ -3,7 +3,6 @@ Imports System.Data.SQLite
 
 Namespace ThirdParty.mAirList
     Partial Public Class mAirListDatabase
-        Implements IThirdPartyDatabase
 
 
 #Region "Constructors"
