@@ -24,7 +24,7 @@ Public Class InstallMediaPackTask
                 ' CType throws if value is not an InstallMediaPackTaskParams; an equal value is
                 ' ignored and raises no change notification.
                 _Params = CType(value, InstallMediaPackTaskParams)
-                NotifyPropertyChanged()
+                NotifyPropertyChanged("Params")
             End If
         End Set
     End Property
@@ -48,7 +48,7 @@ Public Class InstallMediaPackTask
             SetStatus(TaskStatusEnum.Running)
 
             If _Params.DownloadMediaPack Then
-                TaskResult = Await _MediaPackManager.DownloadMediaPackAsync(_Params.StartMediaId, _Params.MediaPackLocation, Progress)
+                TaskResult = Await _MediaPackManager.DownloadMediaPackAsync(_Params.MediaPackLocation, Progress)
             Else
                 ' Unzip the Media Pack locally and import it
                 Dim checkProgress As ProgressItem = Nothing
@@ -69,7 +69,7 @@ Public Class InstallMediaPackTask
 
                 ' tFolder is named by the UTC time to the second, with hyphens because colons are
                 ' not allowed in Windows paths.
-                TaskResult = Await _MediaPackManager.ImportMediaPackAsync(_Params.StartMediaId, _Params.MediaPackLocation, tFolder, checkProgress, importProgress)
+                TaskResult = Await _MediaPackManager.ImportMediaPackAsync(_Params.MediaPackLocation, tFolder, checkProgress, importProgress)
             End If
 
             SetStatus(TaskStatusEnum.Finished)
