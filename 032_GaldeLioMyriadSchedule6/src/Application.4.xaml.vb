@@ -108,7 +108,7 @@ Partial Public Class Application
 		End If
 
 		AppMetrics.InitializeApplication(New InitMetricsParams(
-																	  "YOUR-APPLICATIONINSIGHTS-CONNECTION-STRING",
+																	  "InstrumentationKey=00000000-0000-0000-0000-000000000000;IngestionEndpoint=https://northeurope-2.in.applicationinsights.azure.com/;LiveEndpoint=https://northeurope.livediagnostics.monitor.azure.com/",
 																	  SCHEDULE6_RAYGUN_APIKEY,
 																	  True),
 																	  "Schedule")

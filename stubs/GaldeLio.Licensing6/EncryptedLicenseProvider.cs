@@ -4,19 +4,19 @@
 using System;
 using System.ComponentModel;
 using System.IO;
-using System.Xml.Linq;
 
 namespace GaldeLio.Licensing6
 {
-    /// <summary>The product parameters read from the provider's XML parameter text.</summary>
+    /// <summary>The product parameters a provider is made with. The programs pass them encoded;
+    /// this stand-in takes them as given and neither decodes nor parses them, so it reads no product
+    /// name from them (callers then show the name they pass themselves).</summary>
     public class EncryptedLicenseParameters
     {
-        public string ProductName { get; }
+        public string ProductName => "";
 
         internal EncryptedLicenseParameters(string xmlParameters)
         {
             if (string.IsNullOrWhiteSpace(xmlParameters)) throw new ArgumentException("Licence parameters are required.", nameof(xmlParameters));
-            ProductName = (string)XElement.Parse(xmlParameters).Element("ProductName") ?? "";
         }
     }
 

@@ -48,11 +48,11 @@ Namespace AzureMethods
         Public Shared Property StationName As String
 
         ''' <summary>
-        ''' Sets the key of the station whose settings are read; a blank key is refused.
+        ''' Sets the key of the station whose settings are read. A blank key means no cloud
+        ''' station: it is accepted, and the start goes on from the local settings.
         ''' </summary>
         Public Shared Function SetStationKey(key As String) As Boolean
-            If String.IsNullOrWhiteSpace(key) Then Return False
-            _StationSetKey = key.Trim
+            _StationSetKey = If(key, "").Trim
             Return True
         End Function
 

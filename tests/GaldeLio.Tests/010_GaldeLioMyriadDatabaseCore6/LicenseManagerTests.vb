@@ -10,7 +10,8 @@ Namespace MyriadDatabaseCore6
     ''' </summary>
     Public Class LicenseManagerTests
 
-        Private Const Parameters As String = "<LicenseParameters><ProductName>Test Product</ProductName></LicenseParameters>"
+        ' The encoded parameters the programs pass, as they stand.
+        Private Const Parameters As String = Global.GaldeLio.MyriadDatabaseCore6.Stations.StationEnablerCodeManager.LIDETAILS
 
         Private Class FolderLicenseManager
             Inherits LicenseManager

@@ -162,12 +162,14 @@ Namespace Global.GaldeLio.Licensing6
         End Function
 
         ''' <summary>
-        ''' Asks for a licence key and installs it.
+        ''' Asks for a licence key and installs it; a key its provider refuses is reported.
         ''' </summary>
         Public Function ShowLicensingWindow(parentElement As System.Windows.FrameworkElement) As AuthenticatedLicense
             Dim key As String = InputBox(LicenseTypeString, LicenseName)
             If String.IsNullOrWhiteSpace(key) Then Return Nothing
-            Return InstallLicenseKey(key.Trim)
+            Dim license = InstallLicenseKey(key.Trim)
+            If license Is Nothing Then System.Windows.MessageBox.Show($"The {LicenseTypeString} key {key.Trim} is not valid.", LicenseName, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Warning)
+            Return license
         End Function
 
         Private Shared ReadOnly Property LicenseManagerContext As LicenseContext
