@@ -23,6 +23,10 @@ Public Class MainWindow
         DataContext = My.Application.CaptureEngine
         _Log = My.Application.CaptureEngine?.SharedLogging
         Title = $"{My.Application.Info.Title} - {My.Application.NewsDatabase?.DatabaseName}"
+        ' The tray shows the program's own icon, taken from its executable as the updater's window does.
+        Using icon = System.Drawing.Icon.ExtractAssociatedIcon(Reflection.Assembly.GetEntryAssembly.Location)
+            SystemTrayIcon.IconSource = Interop.Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+        End Using
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)

@@ -485,13 +485,13 @@ Partial Friend Class MainWindow
 
 #Region " EditPlayoutSettings "
 
-    Public PlayoutSettingsCommand As New DelegateCommand(Of MainWindow)(AddressOf Me.ExecuteEditPlayoutSettings, AddressOf Me.CanExecuteEditPlayoutSettings)
+    Public ReadOnly Property PlayoutSettingsCommand As New DelegateCommand(Of MainWindow)(AddressOf Me.ExecuteEditPlayoutSettings, AddressOf Me.CanExecuteEditPlayoutSettings)
 
 #End Region
 
 #Region " EditMediaEngineSettings "
 
-    Public MediaEngineSettingsCommand As New DelegateCommand(Of MainWindow)(AddressOf Me.ExecuteEditMediaEngineSettings, AddressOf Me.CanExecuteEditMediaEngineSettings)
+    Public ReadOnly Property MediaEngineSettingsCommand As New DelegateCommand(Of MainWindow)(AddressOf Me.ExecuteEditMediaEngineSettings, AddressOf Me.CanExecuteEditMediaEngineSettings)
 
 #End Region
 

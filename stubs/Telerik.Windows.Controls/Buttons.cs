@@ -30,6 +30,8 @@ namespace Telerik.Windows.Controls
             nameof(DropDownHeight), typeof(double), typeof(RadDropDownButton), new PropertyMetadata(double.NaN));
         public static readonly DependencyProperty IsOpenProperty = DependencyProperty.Register(
             nameof(IsOpen), typeof(bool), typeof(RadDropDownButton), new FrameworkPropertyMetadata(false, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, (d, e) => ((RadDropDownButton)d)._popup.IsOpen = (bool)e.NewValue));
+        public static readonly RoutedEvent DropDownOpeningEvent = EventManager.RegisterRoutedEvent(
+            nameof(DropDownOpening), RoutingStrategy.Bubble, typeof(RoutedEventHandler), typeof(RadDropDownButton));
 
         public RadDropDownButton()
         {
@@ -42,11 +44,15 @@ namespace Telerik.Windows.Controls
         public double DropDownHeight { get => (double)GetValue(DropDownHeightProperty); set => SetValue(DropDownHeightProperty, value); }
         public bool IsOpen { get => (bool)GetValue(IsOpenProperty); set => SetValue(IsOpenProperty, value); }
 
+        // Raised when a click is about to open the drop-down.
+        public event RoutedEventHandler DropDownOpening { add => AddHandler(DropDownOpeningEvent, value); remove => RemoveHandler(DropDownOpeningEvent, value); }
+
         protected override void OnClick()
         {
             base.OnClick();
             _popup.Width = DropDownWidth;
             _popup.Height = DropDownHeight;
+            if (!IsOpen) RaiseEvent(new RoutedEventArgs(DropDownOpeningEvent, this));
             IsOpen = !IsOpen;
         }
     }
