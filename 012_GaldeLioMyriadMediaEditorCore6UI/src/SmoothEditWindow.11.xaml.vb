@@ -36,6 +36,7 @@ Partial Public Class SmoothEditWindow
         _MediaEngine = mediaEngine
         _Player = CreateEditPlayer()
         InitialiseCommands()
+        DataContext = Me
         _PadMediaListPlayer = padListPlayer
         _AppCallback = appCallback
     End Sub
@@ -156,10 +157,11 @@ Partial Public Class SmoothEditWindow
     End Sub
 
     ''' <summary>
-    ''' Space in the editor tabs plays or stops, before the focused control takes the key.
+    ''' Space in the editor tabs plays or stops, before the focused control takes the key, unless
+    ''' the keyboard focus is in a text entry, which takes the space.
     ''' </summary>
     Private Sub EditorTabControl_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles EditorTabControl.PreviewKeyDown
-        If e.Key = Key.Space AndAlso PlayBySpaceBarCommand IsNot Nothing AndAlso PlayBySpaceBarCommand.CanExecute() Then
+        If e.Key = Key.Space AndAlso Not TypeOf Keyboard.FocusedElement Is Primitives.TextBoxBase AndAlso PlayBySpaceBarCommand IsNot Nothing AndAlso PlayBySpaceBarCommand.CanExecute() Then
             PlayBySpaceBarCommand.Execute()
             e.Handled = True
         End If

@@ -287,6 +287,8 @@ Partial Public Class SmoothEditWindow
         _SaveCloseCommand = New DelegateCommand(AddressOf SaveAndCloseAsync)
         _SaveMediaItemCommand = New DelegateCommand(AddressOf SaveMediaItem, AddressOf CanSaveMediaItem)
         _DeleteMediaItemCommand = New DelegateCommand(AddressOf DeleteMediaItem, AddressOf CanDeleteMediaItem)
+        _PreviousMediaItemCommand = New DelegateCommand(AddressOf MoveToPreviousMediaItemAsync, AddressOf CanMoveToPreviousMediaItem)
+        _NextMediaItemCommand = New DelegateCommand(AddressOf MoveToNextMediaItemAsync, AddressOf CanMoveToNextMediaItem)
         _ShowPreviousVersionsCommand = New DelegateCommand(AddressOf ShowPreviousVersionsAsync, AddressOf CanShowPreviousVersions)
         _ImportImageCommand = New DelegateCommand(AddressOf ImportImage)
         _RemoveImageCommand = New DelegateCommand(Of MediaImage)(AddressOf RemoveImage, AddressOf CanRemoveImage)
