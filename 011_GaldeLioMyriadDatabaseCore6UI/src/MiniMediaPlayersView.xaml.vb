@@ -553,6 +553,16 @@ Partial Public Class MiniMediaPlayersView
 
 #End Region
 
+    ''' <summary>
+    ''' MuteButtonClicked is a plain event, which XAML joins nowhere inside an item template, so each
+    ''' player view of the list is joined to its handler here once it loads.
+    ''' </summary>
+    Private Sub PlayerView_Loaded(sender As Object, e As RoutedEventArgs)
+        Dim playerView As MiniMediaPlayerView = DirectCast(sender, MiniMediaPlayerView)
+        RemoveHandler playerView.MuteButtonClicked, AddressOf PlayerView_OnMuteButtonClicked
+        AddHandler playerView.MuteButtonClicked, AddressOf PlayerView_OnMuteButtonClicked
+    End Sub
+
     Private Sub PlayerView_OnMuteButtonClicked(sender As Object, e As RoutedEventArgs)
         ' If any link in the chain is Nothing, the nullable result is Nothing, which If treats as
         ' False, so nothing is unmuted.

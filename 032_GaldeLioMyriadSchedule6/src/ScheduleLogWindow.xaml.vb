@@ -14,8 +14,12 @@ Public Class ScheduleLogWindow
         _AppCallback = appCallback
         ScheduleLogControl.DisplayShowScheduledLogOption = displayShowScheduledLogOption
         ScheduleLogControl.ScheduleMode = mode
+        ' The view starts only once it has its station's information, as the log view gets it.
+        ScheduleLogControl.StationInfoViewModel = TryCast(database, MyriadDatabase)?.GetStationInfoViewModel(stationId)
         _AppCallback.SetupViewTile(ScheduleLogControl, database, stationId)
-        If startHourUtc.HasValue AndAlso endHourUtc.HasValue Then ScheduleLogControl.SetInitialDates(startHourUtc.Value, endHourUtc.Value)
+        ' SetInitialDates waits for the view's startup, which goes on on this thread, so the wait
+        ' is made on another.
+        If startHourUtc.HasValue AndAlso endHourUtc.HasValue Then Task.Run(Sub() ScheduleLogControl.SetInitialDates(startHourUtc.Value, endHourUtc.Value))
     End Sub
 
     Public Sub SetMode(mode As ScheduleLogViewModeEnum)

@@ -82,13 +82,13 @@ Partial Public Class EditClockWindow
 	Private _StoreClockInDatabase As Boolean
 	Private WithEvents _Clock As MyriadDatabaseCore6.Schedule.Clock
 	Private _IsEdited As Boolean
-	Private _SongCategorySettings As ObservableCollection(Of CategorySettings)
-	Private _LinkCategorySettings As ObservableCollection(Of CategorySettings)
+	Private _SongCategorySettings As New ObservableCollection(Of CategorySettings)
+	Private _LinkCategorySettings As New ObservableCollection(Of CategorySettings)
 	Private _DefaultChainType As LogItemChainTypeEnum
 
 	Private _SplitGroups As List(Of SplitGroup)
-	Private _ZeroWeightingsCommand As DelegateCommand(Of List(Of AttributeWeighting))
-	Private _ResetSettingsCommand As Prism.Commands.DelegateCommand
+	Private _ZeroWeightingsCommand As New DelegateCommand(Of List(Of AttributeWeighting))(AddressOf ExecuteZeroWeightings, AddressOf CanExecuteZeroWeightings)
+	Private _ResetSettingsCommand As New Prism.Commands.DelegateCommand(AddressOf ExecuteResetSettings, AddressOf CanExecuteResetSettings)
 
 	Private _NameIsReadOnly As Boolean
 	Private _DisplayLoaded As Boolean
@@ -100,19 +100,19 @@ Partial Public Class EditClockWindow
 	Private _RequestUpdateStartTimesCTS As CancellationTokenSource
 	Private _AdvancedClockDuration As TimeSpan
 	Private _AllItemsTree As FilterTreeRoot
-	Private _RemoveClockItemCommand As DelegateCommand(Of ClockItemViewModel)
-	Private _ChangeClockItemChainTypeCommand As DelegateCommand(Of ClockItemViewModel)
-	Private _EditClockItemCommand As DelegateCommand(Of ClockItemViewModel)
+	Private _RemoveClockItemCommand As New DelegateCommand(Of ClockItemViewModel)(AddressOf ExecuteRemoveClockItem, AddressOf CanExecuteRemoveClockItem)
+	Private _ChangeClockItemChainTypeCommand As New DelegateCommand(Of ClockItemViewModel)(AddressOf ExecuteChangeClockItemChainType, AddressOf CanExecuteChangeClockItemChainType)
+	Private _EditClockItemCommand As New DelegateCommand(Of ClockItemViewModel)(AddressOf ExecuteEditClockItemAsync, AddressOf CanExecuteEditClockItem)
 	Private _AllUsers As List(Of Contact)
 	Private _SelectedPresenters As ObservableCollection(Of Contact)
 	Private _AllStationRules As List(Of StationRulesInformation)
 	Private _UsePerClockRules As Boolean
 	Private _StationRulesReference As Integer
 	Private _SelectedStationRules As StationRules
-	Private _RefreshStationRulesCommand As Prism.Commands.DelegateCommand
-	Private _EditSelectedStationRulesCommand As Prism.Commands.DelegateCommand
-	Private _CreateNewStationRulesCommand As Prism.Commands.DelegateCommand
-	Private _EditRulesCommand As DelegateCommand(Of CategorySettings)
+	Private _RefreshStationRulesCommand As New Prism.Commands.DelegateCommand(AddressOf RefreshStationRules)
+	Private _EditSelectedStationRulesCommand As New Prism.Commands.DelegateCommand(AddressOf EditSelectedStationRules, AddressOf CanEditSelectedStationRules)
+	Private _CreateNewStationRulesCommand As New Prism.Commands.DelegateCommand(AddressOf CreateNewStationRules, AddressOf CanCreateNewStationRules)
+	Private _EditRulesCommand As New DelegateCommand(Of CategorySettings)(AddressOf ExecuteEditRulesAsync, AddressOf CanExecuteEditRules)
 	Private _AUSCts As CancellationTokenSource
 
 #Region "Controls"

@@ -454,7 +454,7 @@ Namespace Scheduling
 
 #Region "StartProcessCommand"
 
-        Private _StartProcessCommand As DelegateCommand
+        Private _StartProcessCommand As New DelegateCommand(AddressOf StartProcessAsync, AddressOf CanStart)
 
         Public ReadOnly Property StartProcessCommand As DelegateCommand
             Get
@@ -505,7 +505,7 @@ Namespace Scheduling
             End Get
         End Property
 
-        Private _CancelProcessCommand As DelegateCommand
+        Private _CancelProcessCommand As New DelegateCommand(AddressOf CancelProcess, AddressOf CanCancelProcess)
 
         Public ReadOnly Property CancelProcessCommand As DelegateCommand
             Get

@@ -361,9 +361,9 @@ Partial Public Class ScheduleLogView
             End If
         End Set
     End Property
-    Private _Params As ScheduleLogParams
+    Private _Params As New ScheduleLogParams
 
-    Private ReadOnly StartedResetEvent As ManualResetEventSlim
+    Private ReadOnly StartedResetEvent As New ManualResetEventSlim
 
 #End Region
 
@@ -376,15 +376,15 @@ Partial Public Class ScheduleLogView
 
 #Region "Commands"
 
-    Private _SelectDateRangeCommand As DelegateCommand(Of ScheduleLogViewDateTimeSelectionEnum?)
+    Private _SelectDateRangeCommand As New DelegateCommand(Of ScheduleLogViewDateTimeSelectionEnum?)(AddressOf SelectDateRange)
 #End Region
 
     Private _HourRestrictionsCellDownValue As Boolean?
 
-    Private _MoveCategoryUpCommand As DelegateCommand(Of Object)
+    Private _MoveCategoryUpCommand As New DelegateCommand(Of Object)(AddressOf MoveCategoryUp, AddressOf CanMoveCategoryUp)
 
 
-    Private _MoveCategoryDownCommand As DelegateCommand(Of ScheduleLogParams.CategoryDisplayTask)
+    Private _MoveCategoryDownCommand As New DelegateCommand(Of ScheduleLogParams.CategoryDisplayTask)(AddressOf MoveCategoryDown, AddressOf CanMoveCategoryDown)
 
     Private _SelectedCategory As ScheduleLogParams.CategoryDisplayTask
 
@@ -401,35 +401,6 @@ Partial Public Class ScheduleLogView
     Private _Cts As CancellationTokenSource
 #End Region
 
-#Region "controls"
-    Friend WithEvents ThisScheduleLogView As ScheduleLogView
-    Friend WithEvents trRibbonControl As Telerik.Windows.Controls.RadRibbonView
-    Friend WithEvents HomeTab As Telerik.Windows.Controls.RadRibbonTab
-    Friend WithEvents StationLogoGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents SchedulingGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents AdvertsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents PlayoutGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents PresetsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents CancelGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents ReportsTab As Telerik.Windows.Controls.RadRibbonTab
-    Friend WithEvents ReportsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents PresetsTab As Telerik.Windows.Controls.RadRibbonTab
-    Friend WithEvents PresetsTabGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents PresetsGallery As Telerik.Windows.Controls.RadRibbonGallery
-    Friend WithEvents EditPresetsGroup As Telerik.Windows.Controls.RadRibbonGroup
-    Friend WithEvents SetAsDefaultsButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents FromDateTimeButton As System.Windows.Controls.Button
-    Friend WithEvents StartDateTimePicker As Telerik.Windows.Controls.RadDateTimePicker
-    Friend WithEvents ToDateTimeButton As System.Windows.Controls.Button
-    Friend WithEvents EndDateTimePicker As Telerik.Windows.Controls.RadDateTimePicker
-    Friend WithEvents StartProcessButton As Telerik.Windows.Controls.RadButton
-    Friend WithEvents RemoveAllItemsCheckBox As System.Windows.Controls.CheckBox
-    Friend WithEvents UnscheduleGrid As System.Windows.Controls.Grid
-    Friend WithEvents SongCategoriesListBox As Telerik.Windows.Controls.RadListBox
-    Friend WithEvents LinkCategoriesListBox As Telerik.Windows.Controls.RadListBox
-    Friend WithEvents StationExportsListBox As Telerik.Windows.Controls.RadListBox
-    Friend WithEvents HourRestrictionsGrid As System.Windows.Controls.DataGrid
-#End Region
 
 End Class
 End Namespace
