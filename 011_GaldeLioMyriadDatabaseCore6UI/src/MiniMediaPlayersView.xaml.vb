@@ -554,13 +554,14 @@ Partial Public Class MiniMediaPlayersView
 #End Region
 
     ''' <summary>
-    ''' MuteButtonClicked is a plain event, which XAML joins nowhere inside an item template, so each
-    ''' player view of the list is joined to its handler here once it loads.
+    ''' MuteButtonClicked is a plain event of a type of this assembly, which the view's item template
+    ''' can't join, so each player view of the list is joined to its handler here once it loads.
     ''' </summary>
     Private Sub PlayerView_Loaded(sender As Object, e As RoutedEventArgs)
-        Dim playerView As MiniMediaPlayerView = DirectCast(sender, MiniMediaPlayerView)
-        RemoveHandler playerView.MuteButtonClicked, AddressOf PlayerView_OnMuteButtonClicked
-        AddHandler playerView.MuteButtonClicked, AddressOf PlayerView_OnMuteButtonClicked
+        For Each playerView As MiniMediaPlayerView In DirectCast(sender, Panel).Children.OfType(Of MiniMediaPlayerView)()
+            RemoveHandler playerView.MuteButtonClicked, AddressOf PlayerView_OnMuteButtonClicked
+            AddHandler playerView.MuteButtonClicked, AddressOf PlayerView_OnMuteButtonClicked
+        Next
     End Sub
 
     Private Sub PlayerView_OnMuteButtonClicked(sender As Object, e As RoutedEventArgs)
