@@ -77,7 +77,6 @@ Partial Friend Class DatabaseSettingsWindow
         End Get
         Set(value As ObservableCollection(Of CustomCopyrightFieldWrapper))
             _CustomCopyrightFields = value
-            CustomMediaCopyrightFieldsGridView.ItemsSource = value
             NotifyPropertyChanged(NameOf(CustomCopyrightFields))
         End Set
     End Property
@@ -101,7 +100,6 @@ Partial Friend Class DatabaseSettingsWindow
         End Get
         Set(value As ObservableCollection(Of SettingsBase))
             _RemoteConnectionSettings = value
-            ConnectionsListView.ItemsSource = value
             NotifyPropertyChanged(NameOf(RemoteConnectionSettings))
         End Set
     End Property
@@ -325,6 +323,10 @@ Partial Friend Class DatabaseSettingsWindow
 
     Private Sub RefreshLocationsListButton_Click(sender As Object, e As RoutedEventArgs) Handles RefreshLocationsListButton.Click
         ReadLocationsAsync()
+    End Sub
+
+    Private Sub NotificationSubscriberHelpButton_Click(sender As Object, e As RoutedEventArgs) Handles NotificationSubscriberHelpButton.Click
+        DbCoreShared.NotificationSubscriberHelp(Me)
     End Sub
 
     Private Sub RemoveNewsDatabaseLinkButton_Click(sender As Object, e As RoutedEventArgs) Handles RemoveNewsDatabaseLinkButton.Click

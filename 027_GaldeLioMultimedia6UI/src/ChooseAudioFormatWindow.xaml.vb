@@ -131,9 +131,6 @@ Partial Friend Class ChooseAudioFormatWindow
             ' requested rate is still there when it is looked up below.
             _UpdatingBitRate = True
             AllowedBitRates = list
-            ' BitrateCombo has no ItemsSource binding in XAML either, so its items come only from
-            ' here.
-            BitrateCombo.ItemsSource = AllowedBitRates
             _UpdatingBitRate = False
             If .HasBitRate Then
                 ' try to find the bitrate that the requested format provides
@@ -186,9 +183,6 @@ Partial Friend Class ChooseAudioFormatWindow
             list.Add(New EnumComboItem(s))
         Next
         AllowedSampleRates = list
-        ' The XAML gives SampleRateCombo no ItemsSource binding, so this assignment is the combo's
-        ' only item source.
-        SampleRateCombo.ItemsSource = AllowedSampleRates
         'work around to rebuild ItemsSource binding of editvalue.
         AudioFormat.SampleRate = 0
         ' Dropping SampleRate to 0 and then restoring the value saved before the refill forces a
