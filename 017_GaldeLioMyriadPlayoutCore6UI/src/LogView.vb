@@ -213,7 +213,7 @@ Partial Public Class LogView
    ''' <summary>
    ''' The log items read for the hours on view, from which the visible rows are taken.
    ''' </summary>
-   Public Property CurrentSequenceLogDisplayItems As LogItems
+   Private Property CurrentSequenceLogDisplayItems As LogItems
       Get
          SyncLock _CurrentSequenceLogDisplayItemsLock
             Return _CurrentSequenceLogDisplayItems

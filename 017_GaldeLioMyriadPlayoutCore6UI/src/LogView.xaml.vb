@@ -669,7 +669,7 @@ Partial Public Class LogView
     End Function
 
     Private Sub DoubleHeightRadioButton_Checked(sender As Object, e As RoutedEventArgs) _
-        Handles DoubleHeightRadioButton.Checked
+        Handles DoubleHeightRadioButton.Checked, SingleHeightRadioButton.Checked
         UserDisplayPrefsChangedAsync()
     End Sub
 

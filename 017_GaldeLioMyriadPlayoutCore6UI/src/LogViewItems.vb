@@ -94,6 +94,7 @@ Public Class LogViewItems
     ''' Tells listeners the highlit item changed, also when only its contents did.
     ''' </summary>
     Public Sub TriggerHighlitItemChanged()
+        OnPropertyChanged(New ComponentModel.PropertyChangedEventArgs(NameOf(HighlitItem)))
         RaiseEvent HighlitItemChanged(Me, HighlitItem)
     End Sub
 
