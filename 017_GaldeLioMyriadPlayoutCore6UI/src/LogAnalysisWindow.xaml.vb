@@ -59,4 +59,8 @@ Public Class LogAnalysisWindow
         MyriadDatabaseCore6.UI.Reports.ScheduledLog.RunScheduleLogHourSummaryReport(Me, log, _MyriadDatabase, StartDateLocal.ToUniversalTime(), EndDateLocal.ToUniversalTime(), False)
     End Sub
 
+    Private Sub CloseButton_Click(sender As Object, e As RoutedEventArgs) Handles CloseButton.Click
+        Close()
+    End Sub
+
 End Class
