@@ -335,8 +335,7 @@ Partial Public Class EditClockWindow
 
 				_Clock = value
 
-				' These calls dereference the command fields. All four commands must exist before
-				' Clock is first assigned, or the setter throws.
+				' The command fields are created with the window, before Clock is first assigned.
 				ResetSettingsCommand.RaiseCanExecuteChanged()
 				ZeroWeightingsCommand.RaiseCanExecuteChanged()
 				SelectClockTypeCommand.RaiseCanExecuteChanged()
