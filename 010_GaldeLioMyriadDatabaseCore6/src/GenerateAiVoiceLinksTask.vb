@@ -109,12 +109,12 @@ Public Class GenerateAiVoiceLinksTask
                     ' This reads the hour before through the hour after the item's sequence base
                     ' as context for the script and for placement.
                     Dim relatedItems = Await playoutLog.ReadDisplayItemsForHoursAsync(LogItemSequence.GetSequenceBaseFromUtcDateTime(item.SequenceBaseDateTimeUtc.AddHours(-1)),
-                                                                         LogItemSequence.GetSequenceBaseFromUtcDateTime(item.SequenceBaseDateTimeUtc.AddHours(1)), False, True)
+                                                                         LogItemSequence.GetSequenceBaseFromUtcDateTime(item.SequenceBaseDateTimeUtc.AddHours(1)), False, ReadDisplayItemsInfoEnum.Basic, Nothing, True)
 
                     Dim aiResult = Await GenerateAiVoiceLinkAsync(playoutLog, item, relatedItems)    ' items needs to be a reference type object to be updated
 
                     Me.TaskResult = aiResult
-                    If MyriadMediaEngineCore6.MediaEngineCoreMethods.IsSuccess(aiResult) = False Then
+                    If Common6.CommonMethods.IsSuccess(aiResult) = False Then
                         SetStatusWithException(TaskStatusEnum.Faulted, aiResult?.Exception)
                         Return aiResult
                     End If
@@ -152,8 +152,8 @@ Public Class GenerateAiVoiceLinksTask
                                 If item IsNot Nothing AndAlso New AiVoiceLinkItem(item).Status <> AiVoiceLinkStatusEnum.Ready Then
                                     ' This passes the whole widened list as related items,
                                     ' including the margin hours, not just the filtered links.
-                                    itemResult = Await GenerateAiVoiceLinkAsync(playoutLog, item, readResult.Result.LogItems)
-                                    If MyriadMediaEngineCore6.MediaEngineCoreMethods.IsSuccess(itemResult) Then
+                                    itemResult = Await GenerateAiVoiceLinkAsync(playoutLog, item, readResult.Result.LogItems.ToList)
+                                    If Common6.CommonMethods.IsSuccess(itemResult) Then
                                         success = True
 
                                     Else
@@ -198,7 +198,7 @@ Public Class GenerateAiVoiceLinksTask
     ''' then saves the item if anything changed. It returns success at once for a link that is
     ''' already Ready.
     ''' </summary>
-    Private Async Function GenerateAiVoiceLinkAsync(ByVal playoutLog As MyriadLog, logItem As LogItem, relatedItems As LogItems) As Task(Of GaldeLio.MyriadDatabaseCore6.MyriadLog.AiVoiceLinkResult)
+    Private Async Function GenerateAiVoiceLinkAsync(ByVal playoutLog As MyriadLog, logItem As LogItem, relatedItems As List(Of LogItem)) As Task(Of GaldeLio.MyriadDatabaseCore6.MyriadLog.AiVoiceLinkResult)
         ___BRDebug.EnterMethod2()
         Try
             Dim aiVoiceLink = New AiVoiceLinkItem(logItem)
@@ -210,7 +210,7 @@ Public Class GenerateAiVoiceLinksTask
             If aiVoiceLink.Status = AiVoiceLinkStatusEnum.Failed Then
                 aiVoiceLink.Status = AiVoiceLinkStatusEnum.PendingScriptGeneration
             End If
-            If aiVoiceLink.Status = AiVoiceLinkStatusEnum.NotInitiated Then
+            If aiVoiceLink.Status = AiVoiceLinkStatusEnum.PendingScriptGeneration Then
                 ' "g" gives the short date and time in the local culture, shown in local time.
                 Dim scriptProgress = New Common6.ProgressItem($"Generating AI Script ({logItem.EstimatedStartDateTimeUtc.ToLocalTime().ToString("g")})")
                 Progress?.AddAction(scriptProgress)
