@@ -222,6 +222,15 @@ Friend Class SearchForWikiPageWindow
     End If
   End Sub
 
+  ''' <summary>
+  ''' Opens the result's page (its page name after the article base URL) in the browser.
+  ''' </summary>
+  Private Sub ViewWikipediaPage_Click(sender As Object, e As RoutedEventArgs)
+    Dim Item As WikipediaResultItemClass = TryCast(TryCast(sender, FrameworkElement)?.DataContext, WikipediaResultItemClass)
+    If Item Is Nothing Then Return
+    Process.Start(_MyriadDatabase.DatabaseSettings.InternetServices.Urls(DatabaseSettings.InternetServicesSettings.UrlsEnum.WikipediaArticleBaseUrl).Url & Item.Url)
+  End Sub
+
 #End Region
 
   Private Sub ArtistNameTextBox_PreviewKeyDown(sender As Object, e As Input.KeyEventArgs) Handles ArtistNameTextBox.PreviewKeyDown
