@@ -87,14 +87,28 @@ Public Module EnumFunctions
   End Function
 
   ''' <summary>
-  ''' The name of the first member declared with the value, or ToString's text for a value no member has.
-  ''' Where members share a value, ToString and [Enum].GetName may give any of their names.
+  ''' The name of the first member declared with the value; for a combination of flags, the first
+  ''' names of its flags as ToString joins them; else ToString's text. Where members share a value,
+  ''' ToString and [Enum].GetName may give any of their names.
   ''' </summary>
   <System.Runtime.CompilerServices.Extension()> _
   Public Function EnumName(ByVal value As [Enum]) As String
-    For Each fi As Reflection.FieldInfo In value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+    Dim fields = value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+    For Each fi As Reflection.FieldInfo In fields
       If value.Equals(fi.GetValue(Nothing)) Then Return fi.Name
     Next
+    If value.GetType().IsDefined(GetType(FlagsAttribute), False) Then
+      Dim rest As Long = Convert.ToInt64(value)
+      Dim names As New List(Of String)
+      For Each fi As Reflection.FieldInfo In fields.OrderByDescending(Function(f) Convert.ToInt64(f.GetValue(Nothing)))
+        Dim bits As Long = Convert.ToInt64(fi.GetValue(Nothing))
+        If bits <> 0 AndAlso (rest And bits) = bits Then
+          names.Insert(0, fi.Name)
+          rest = rest And Not bits
+        End If
+      Next
+      If rest = 0 Then Return String.Join(", ", names)
+    End If
     Return value.ToString()
   End Function
 

@@ -2157,7 +2157,7 @@ Imports Newtonsoft.Json.Converters
                           Select <informationString index=<%= i %>><%= Me.InformationString(i) %></informationString>).ToArray)
             logItemX.Add((From i As Integer In Enumerable.Range(1, INFORMATION_ARRAYSIZE) Where Not Me.Information(i).Equals(0)
                           Select <information index=<%= i %>><%= Me.Information(i).ToString %></information>).ToArray)
-            logItemX.Add(<itemFlags><%= Me.ItemFlags.ToString %></itemFlags>)
+            logItemX.Add(<itemFlags><%= Me.ItemFlags.EnumName %></itemFlags>)
             logItemX.Add(<itemStatus><%= Me.ItemStatus.EnumName %></itemStatus>)
             logItemX.Add(<failureCode><%= Me.FailureCode.ToString %></failureCode>)
             logItemX.Add(If(Me._MediaId <> 0, <mediaId><%= ToInvariantString(Me._MediaId) %></mediaId>, Nothing))
@@ -2179,7 +2179,7 @@ Imports Newtonsoft.Json.Converters
                                                                                               </volumePoint>) %></volumePoints>)
             ' The autoTrim block is written only when a mode is set.
             logItemX.Add(If(_AutoTrimMode <> AutoTrimModeEnum.None, <autoTrim>
-                                                                            <%= XmlFn.ToXElement(Me.AutoTrimMode, "mode") %>
+                                                                            <%= XmlFn.ToXElement(Me.AutoTrimMode.EnumName, "mode") %>
                                                                             <%= XmlFn.ToXElement(Me.AutoTrim, "value") %>
                                                                             <%= XmlFn.ToXElement(Me.AutoTrimPlayRate, "playRate") %>
                                                                         </autoTrim>, Nothing))

@@ -118,7 +118,7 @@ Partial Public Class MyriadMedia
         If MediaRanges Is Nothing OrElse MediaRanges.Count = 0 Then
             Return New ObjectResult(Of List(Of Integer)) With {
                 .FailMessage = String.Format(My.Resources.DatabaseResources.NoMediaRangesFoundFor0Text,
-                    itemType.ToString)}
+                    itemType.EnumName)}
         End If
         If isSweeper.HasValue Then
             ' Keeps only the ranges whose sweeper flag matches isSweeper; when isSweeper is

@@ -30,7 +30,7 @@ Partial Public Class MyriadMedia
                 Next
             Case CueSheetFormatEnum.GaldeLioItemType
                 For index = 0 To items.Count - 1
-                    builder.AppendLine($"ITEM {index + 1} {items(index).ItemType}")
+                    builder.AppendLine($"ITEM {index + 1} {items(index).ItemType.EnumName}")
                     builder.AppendLine($"  TITLE ""{items(index).ItemTitle}""")
                     builder.AppendLine($"  ARTISTS {artists(items(index))}")
                     builder.AppendLine($"  START {items(index).Start}")
@@ -38,7 +38,7 @@ Partial Public Class MyriadMedia
                 Next
             Case CueSheetFormatEnum.CSV
                 For Each item In items
-                    builder.AppendLine(String.Join(",", {item.Start.ToString, item.End.ToString, item.ItemType.ToString, $"""{item.ItemTitle?.Replace("""", """""")}""", $"""{artists(item).Replace("""", """""")}"""}))
+                    builder.AppendLine(String.Join(",", {item.Start.ToString, item.End.ToString, item.ItemType.EnumName, $"""{item.ItemTitle?.Replace("""", """""")}""", $"""{artists(item).Replace("""", """""")}"""}))
                 Next
             Case Else
                 Return

@@ -126,7 +126,7 @@ Namespace MediaImportWizard
                 ' Forced item type, category and scheduling inhibit are listed in both import and
                 ' update modes.
                 If Me.SetItemType Then
-                    sb.AppendLine(String.Format("<tr><td>{0}:</td><td class='infoValue'>{1}</td></tr>", My.Resources.DatabaseResources.ForceItemTypeText, Me.ItemType.ToString))
+                    sb.AppendLine(String.Format("<tr><td>{0}:</td><td class='infoValue'>{1}</td></tr>", My.Resources.DatabaseResources.ForceItemTypeText, Me.ItemType.EnumName))
                 End If
                 If Me.SetCategory Then
                     sb.AppendLine(String.Format("<tr><td>{0}:</td><td class='infoValue'>{1}</td></tr>", My.Resources.DatabaseResources.ForceCategoryText, Me.Category.Description))

@@ -141,7 +141,7 @@ Namespace PlayHistory
                         .Station = pl.StationName,
                         .Location = pl.LocationName,
                         .MediaId = pl.PlayLog.MediaId,
-                        .ItemType = pl.PlayLog.ItemType.ToString,
+                        .ItemType = pl.PlayLog.ItemType.EnumName,
                         .Title = pl.ItemTitle,
                         .Artist = pl.FirstArtistName,
                         .PlayedSeconds = CInt(Math.Round(pl.PlayLog.PlayedDuration.TotalSeconds)),
