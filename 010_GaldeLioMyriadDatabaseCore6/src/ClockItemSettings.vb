@@ -145,7 +145,7 @@ Friend Class ClockItemSettings
 
             Select Case .ItemType
                 Case MyriadCore6.MyriadItemTypes.unknown, MyriadCore6.MyriadItemTypes.link, MyriadCore6.MyriadItemTypes.audio, MyriadCore6.MyriadItemTypes.sportBoundary, MyriadCore6.MyriadItemTypes.actuality
-                    For Each attrib As MyriadMediaEngineCore6.AttributeTypeInfo.AttributesTypeEnum In [Enum].GetValues(GetType(MyriadMediaEngineCore6.AttributeTypeInfo.AttributesTypeEnum))
+                    For Each attrib As MyriadMediaEngineCore6.AttributeTypeInfo.AttributesTypeEnum In [Enum].GetValues(GetType(MyriadMediaEngineCore6.AttributeTypeInfo.AttributesTypeEnum)).Cast(Of MyriadMediaEngineCore6.AttributeTypeInfo.AttributesTypeEnum).Distinct
                         If .SchedulerSettings Is Nothing Then .SchedulerSettings = New LogItemSchedulerSettings
                         With .SchedulerSettings
                             ' Appends without clearing, keeping entries already there; the

@@ -69,10 +69,8 @@ Partial Public Class MyriadDatabase
             Dim updateCommand = New SqlCommand("UPDATE [dbo].[ExternalInfoTypes] Set [Description]=@Description WHERE [ExternalInfoType]=@ExternalInfoType", connection)
             updateCommand.Parameters.Add("@ExternalInfoType", SqlDbType.Int).Value = 0
             updateCommand.Parameters.Add("@Description", SqlDbType.NVarChar).Value = ""
-            ' dbExternalInfoTypes is not updated after an insert. If GetValues yields the same
-            ' value twice, the second insert hits the row the first one just added, and that
-            ' failure is reported.
-            For Each externalinfoType As ExternalInfoTypesEnum In [Enum].GetValues(GetType(ExternalInfoTypesEnum))
+            ' Each value once: GetValues gives a value once for each of its names.
+            For Each externalinfoType As ExternalInfoTypesEnum In [Enum].GetValues(GetType(ExternalInfoTypesEnum)).Cast(Of ExternalInfoTypesEnum).Distinct
                 Dim inDatabase = From packagedTuple In dbExternalInfoTypes Where (packagedTuple.Item1 = externalinfoType)
                 ' FirstOrDefault returns Nothing only when no row with this value was read,
                 ' because the tuples are reference types.
@@ -156,7 +154,7 @@ Partial Public Class MyriadDatabase
             Dim updateCommand = New SqlCommand("UPDATE [dbo].[NoteTypes] Set [Description]=@Description WHERE [NoteType]=@NoteType", connection)
             updateCommand.Parameters.Add("@NoteType", SqlDbType.Int).Value = 0
             updateCommand.Parameters.Add("@Description", SqlDbType.NVarChar).Value = ""
-            For Each noteTypeEnum As NoteType.NotesTypeEnum In [Enum].GetValues(GetType(NoteType.NotesTypeEnum))
+            For Each noteTypeEnum As NoteType.NotesTypeEnum In [Enum].GetValues(GetType(NoteType.NotesTypeEnum)).Cast(Of NoteType.NotesTypeEnum).Distinct
                 'skip auto added types so they are not added to the database
                 If (noteTypeEnum = NoteType.NotesTypeEnum.ioAnnounce OrElse noteTypeEnum = NoteType.NotesTypeEnum.ioLookup) Then
                     Continue For
@@ -245,7 +243,7 @@ Partial Public Class MyriadDatabase
             Dim updateCommand = New SqlCommand("UPDATE [dbo].[AttributeTypes] Set [Description]=@Description WHERE [AttributeType]=@AttributeType", connection)
             updateCommand.Parameters.Add("@AttributeType", SqlDbType.Int).Value = 0
             updateCommand.Parameters.Add("@Description", SqlDbType.NVarChar).Value = ""
-            For Each attributeTypeEnum As AttributeTypeInfo.AttributesTypeEnum In [Enum].GetValues(GetType(AttributeTypeInfo.AttributesTypeEnum))
+            For Each attributeTypeEnum As AttributeTypeInfo.AttributesTypeEnum In [Enum].GetValues(GetType(AttributeTypeInfo.AttributesTypeEnum)).Cast(Of AttributeTypeInfo.AttributesTypeEnum).Distinct
                 Dim inDatabase = From attributeType In dbAttributeTypes Where (attributeType.AttributeType = attributeTypeEnum)
                 If inDatabase.FirstOrDefault() Is Nothing Then
                     addCommand.Parameters("@AttributeType").Value = attributeTypeEnum

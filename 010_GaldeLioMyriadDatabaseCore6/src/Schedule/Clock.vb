@@ -417,12 +417,12 @@ Public Class Clock
         ' Keys are built from the item type and attribute type names, for example
         ' "MusicItem.MustHaveStringCount", and a zero count adds no key.
         For Each logItemType In {MyriadItemTypes.Link, MyriadItemTypes.MusicItem}
-            For Each attributeType As AttributeTypeInfo.AttributesTypeEnum In [Enum].GetValues(GetType(AttributeTypeInfo.AttributesTypeEnum))
+            For Each attributeType As AttributeTypeInfo.AttributesTypeEnum In [Enum].GetValues(GetType(AttributeTypeInfo.AttributesTypeEnum)).Cast(Of AttributeTypeInfo.AttributesTypeEnum).Distinct
                 Dim mustHaveCount As Integer = ClockItems.Where(Function(i) i.ItemType = logItemType AndAlso
                                                             i.SchedulerSettings.ShouldSerializeItemAttributes AndAlso
                                                             i.SchedulerSettings.GetScheduledAttributes(attributeType).Count > 0).Count
                 If mustHaveCount > 0 Then
-                    retVal($"{logItemType.ToString()}.MustHave{attributeType.ToString()}Count") = mustHaveCount.ToInvariantString
+                    retVal($"{logItemType.EnumName}.MustHave{attributeType.EnumName}Count") = mustHaveCount.ToInvariantString
                 End If
 
                 Dim mustNotHaveCount As Integer = ClockItems.Where(Function(i) i.ItemType = logItemType AndAlso

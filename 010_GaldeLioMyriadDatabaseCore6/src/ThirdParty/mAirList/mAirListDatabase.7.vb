@@ -65,10 +65,10 @@ Partial Public Class mAirListDatabase
 
         ' One station attribute per enum value, described by the enum member name. GetValues
         ' yields boxed values, hence the CInt/CType conversion back to the enum.
-        For Each attributesTypeEnum In [Enum].GetValues(GetType(AttributeTypeInfo.AttributesTypeEnum))
+        For Each attributesTypeEnum In [Enum].GetValues(GetType(AttributeTypeInfo.AttributesTypeEnum)).Cast(Of AttributeTypeInfo.AttributesTypeEnum).Distinct
             mappingCollection.MediaAttributes.Add(New StationAttribute() With {
                 .AttributeType = CType(CInt(attributesTypeEnum), AttributeTypeInfo.AttributesTypeEnum),
-                .Description = attributesTypeEnum.ToString
+                .Description = attributesTypeEnum.EnumName
             })
         Next
 
