@@ -51,7 +51,8 @@ End Class
 
 Namespace Global.GaldeLio
 
-	Friend Class SharedMethods
+#If False Then ' A repeat of GaldeLio.SharedMethods, which Common6 builds (Public) for every part: it stays out of the build.
+	Public Class SharedMethods
 
 		''' <summary>
 		'''     Creates the given directory
@@ -102,6 +103,7 @@ Namespace Global.GaldeLio
 		End Function
 
 	End Class
+#End If
 
 	''' <summary>
 	'''     Common helper methods that are used by more than one component.
