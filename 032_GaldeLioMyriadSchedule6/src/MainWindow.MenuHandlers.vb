@@ -6,13 +6,17 @@ Imports GaldeLio.MyriadDatabaseCore6
 
 ''' <summary>
 ''' The menu items and controls that hand on to the program's jobs: login and logout, a change of
-''' station (from the File menu or the fast station switcher), and the Directory's users, history
-''' and settings.
+''' station (from the File menu or the fast station switcher), the Directory's users, history
+''' and settings, and the About window.
 ''' </summary>
 Partial Class MainWindow
 
     Private Async Sub LoginMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles LoginMenuItem.Click
         Await My.Application.PromptForLoginAsync(Application.LoginReasonEnum.MainMenuLogin, Nothing, False)
+    End Sub
+
+    Private Sub AboutMenu_Click(sender As Object, e As RoutedEventArgs) Handles AboutMenu.Click
+        AboutWindow.DisplayCommand.Execute(Me)
     End Sub
 
     Private Async Sub LogoutMenu_Click(sender As Object, e As RoutedEventArgs) Handles LogoutMenu.Click
