@@ -21,8 +21,13 @@ namespace Telerik.Windows.Controls
     {
     }
 
+    // Its submenu's items get RadMenuItem containers, as the library's do.
     public class RadMenuItem : MenuItem
     {
+        protected override DependencyObject GetContainerForItemOverride()
+        {
+            return new RadMenuItem();
+        }
     }
 
     public class RadMenuSeparatorItem : Separator
