@@ -58,7 +58,6 @@ Public Class ClockAssignmentSetWindow
         Set(value As Boolean)
             If Not _ShowClockAssignmentGrid.Equals(value) Then
                 _ShowClockAssignmentGrid = value
-                HoursGrid.Visibility = If(value, Visibility.Visible, Visibility.Collapsed)
                 NotifyPropertyChanged(NameOf(ShowClockAssignmentGrid))
             End If
         End Set
