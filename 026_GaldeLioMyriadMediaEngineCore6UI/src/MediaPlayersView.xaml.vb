@@ -238,9 +238,9 @@ Partial Public Class MediaPlayersView
         End Set
     End Property
 
-    ''' <summary>The name some views give ShowPlayerCaptionPanel; setting it sets that.</summary>
+    ''' <summary>The name some views give ShowPlayerCaptionPanel: False hides each player's caption panel too.</summary>
     Public Shared ReadOnly IsCaptionVisibleProperty As DependencyProperty =
-        DependencyProperty.Register("IsCaptionVisible", GetType(Boolean), GetType(MediaPlayersView), New PropertyMetadata(True, Sub(d, e) d.SetValue(ShowPlayerCaptionPanelProperty, e.NewValue)))
+        DependencyProperty.Register("IsCaptionVisible", GetType(Boolean), GetType(MediaPlayersView), New PropertyMetadata(True))
     Public Property IsCaptionVisible As Boolean
         Get
             Return CType(GetValue(IsCaptionVisibleProperty), Boolean)
