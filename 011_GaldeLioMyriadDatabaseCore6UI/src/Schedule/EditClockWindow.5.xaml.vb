@@ -87,10 +87,10 @@ Partial Public Class EditClockWindow
         Else
 
             If CType(Clock, ClockInfo)?.ShowPresenters IsNot Nothing Then
-                For Each PresenterLoginName As String In CType(Clock, ClockInfo).ShowPresenters
-                    ' Presenters are matched by login name, and login names with no matching
+                For Each PresenterReference As Integer In CType(Clock, ClockInfo).ShowPresenters
+                    ' Presenters are stored as contact references, and references with no matching
                     ' contact are dropped.
-                    Dim Presenter = AllUsers.Where(Function(w) w.LoginName = PresenterLoginName).FirstOrDefault()
+                    Dim Presenter = AllUsers.Where(Function(w) w.Reference = PresenterReference).FirstOrDefault()
                     If Presenter IsNot Nothing Then
                         ShowPresenterComboBox.SelectedItems.Add(Presenter)
                     End If
