@@ -153,7 +153,7 @@ Public Class LocationInfo
     End Enum
 
     Private _SoftwareType As SoftwareTypeEnum
-    <Newtonsoft.Json.JsonConverter(GetType(Newtonsoft.Json.Converters.StringEnumConverter))>
+    <Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
     Public Property SoftwareType As SoftwareTypeEnum
         Get
             Return _SoftwareType

@@ -1710,7 +1710,7 @@ Imports Newtonsoft.Json.Converters
         <DataMember(EmitDefaultValue:=False), DefaultValue(0), JsonConverter(GetType(StringEnumConverter))>
         Public Property TriggerType As TriggerTypeEnum = TriggerTypeEnum.None
 
-        <DataMember(EmitDefaultValue:=False), DefaultValue(0), JsonConverter(GetType(StringEnumConverter))>
+        <DataMember(EmitDefaultValue:=False), DefaultValue(0), JsonConverter(GetType(EnumNameConverter))>
         Public Property HWLineState As HardwareLineStateEnum
 
         <DataMember(EmitDefaultValue:=False), DefaultValue(0)>
@@ -1739,7 +1739,7 @@ Imports Newtonsoft.Json.Converters
             Get
                 Dim endTriggerX As XElement = <endTrigger>
                                                       <type><%= _TriggerType %></type>
-                                                      <hwLineState><%= _HWLineState %></hwLineState>
+                                                      <hwLineState><%= _HWLineState.EnumName %></hwLineState>
                                                       <hwLineNumber><%= _HWLineNumber %></hwLineNumber>
                                                   </endTrigger>
                 Return endTriggerX
@@ -2179,7 +2179,7 @@ Imports Newtonsoft.Json.Converters
                                                                                               </volumePoint>) %></volumePoints>)
             ' The autoTrim block is written only when a mode is set.
             logItemX.Add(If(_AutoTrimMode <> AutoTrimModeEnum.None, <autoTrim>
-                                                                            <%= XmlFn.ToXElement(Me.AutoTrimMode.EnumName, "mode") %>
+                                                                            <%= XmlFn.ToXElement(Me.AutoTrimMode, "mode") %>
                                                                             <%= XmlFn.ToXElement(Me.AutoTrim, "value") %>
                                                                             <%= XmlFn.ToXElement(Me.AutoTrimPlayRate, "playRate") %>
                                                                         </autoTrim>, Nothing))
@@ -2190,7 +2190,7 @@ Imports Newtonsoft.Json.Converters
             logItemX.Add(If(Me._CreatedDateTime > DateTime.MinValue, XmlFn.ToXElement(Me._CreatedDateTime, "created"), Nothing))
             logItemX.Add(If(Me._LastModifiedDateTime > DateTime.MinValue, XmlFn.ToXElement(Me._LastModifiedDateTime, "lastModified"), Nothing))
             logItemX.Add(If(Me._PlayingLocation <> 0, <playingLocation><%= ToInvariantString(Me._PlayingLocation) %></playingLocation>, Nothing))
-            logItemX.Add(If(Me._PlayingState <> 0, <playingState><%= Me.PlayingState.ToString %></playingState>, Nothing))
+            logItemX.Add(If(Me._PlayingState <> 0, <playingState><%= Me.PlayingState.EnumName %></playingState>, Nothing))
             logItemX.Add(If(Me._PlayedDateTime = DateTime.MinValue, Nothing, XmlFn.ToXElement(Me._PlayedDateTime, "played")))
             logItemX.Add(If(Me._PlayedLength = TimeSpan.Zero, Nothing, XmlFn.ToXElement(Me._PlayedLength, "playedLength")))
             logItemX.Add(If(Me._PlayedLocation <> 0, <playedLocation><%= ToInvariantString(Me._PlayedLocation) %></playedLocation>, Nothing))

@@ -94,7 +94,7 @@ Public Class ItemNote
     Public Overridable ReadOnly Property Xml As XElement
         Get
             Dim xo As New XElement(XName.Get("note", ""))
-            xo.Add(New XAttribute(XName.Get("type", ""), _NoteType.ToString))
+            xo.Add(New XAttribute(XName.Get("type", ""), _NoteType.EnumName))
             xo.Add(_Notes.ToXElementCData(XName.Get("notes", "")))
             Return xo
         End Get

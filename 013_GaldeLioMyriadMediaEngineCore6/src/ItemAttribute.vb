@@ -167,7 +167,7 @@ Public Class ItemAttribute
         ' together.
         Dim itemAttributeX As New XElement("itemAttribute")
         itemAttributeX.Add(New XAttribute("stationId", StationId))
-        itemAttributeX.Add(New XAttribute("type", AttributeType.ToString))
+        itemAttributeX.Add(New XAttribute("type", AttributeType.EnumName))
         itemAttributeX.Add(New XAttribute("index", AttributeIndex.ToString))
         itemAttributeX.Add(AttributeNumber.ToXElement("number"))
         itemAttributeX.Add(AttributeLevel.ToXElement("level"))

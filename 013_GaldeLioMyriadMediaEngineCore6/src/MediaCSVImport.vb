@@ -405,7 +405,7 @@ Public Class MediaItemInfo
         Get
             Dim infoX As New System.Xml.Linq.XElement(XName.Get("mediaInfo", ""))
 
-            infoX.Add(New XAttribute(XName.Get("type", ""), _InfoType.ToString))
+            infoX.Add(New XAttribute(XName.Get("type", ""), _InfoType.EnumName))
             infoX.Add(New XAttribute(XName.Get("index", ""), InfoIndex.ToString))
 
             ' XElement.Add ignores Nothing, so an unset StationId, zero state, zero value or

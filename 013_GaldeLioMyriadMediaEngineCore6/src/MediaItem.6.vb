@@ -62,7 +62,7 @@ Partial Public Class MediaItem
             ' entries. The extro is written only when its start differs from the media length end,
             ' and totalLength is always written.
             Dim xmlMedia = <mediaItem
-                               contentType=<%= _ContentType.ToString %>
+                               contentType=<%= _ContentType.EnumName %>
                                type=<%= Me(ItemDescriptionTypeEnum.PreBinding) %>>
                                <%= If(_MediaId <> Nothing, <mediaId><%= ToInvariantString(_MediaId) %></mediaId>, Nothing) %>
                                <guid>

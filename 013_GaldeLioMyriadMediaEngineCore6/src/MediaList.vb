@@ -469,7 +469,7 @@ Public Class MediaList
             Dim x As New System.Xml.Linq.XElement(System.Xml.Linq.XName.Get("mediaList"))
             ' Each element holds the type name and, when there is media, the media item's XML. An
             ' item with no media gives only the type element.
-            x.Add((From m In Me._Items Select New System.Xml.Linq.XElement(System.Xml.Linq.XName.Get("mediaListItem"), New System.Xml.Linq.XElement(System.Xml.Linq.XName.Get("type"), m.ListItemType.ToString), m.MediaItem?.Xml(fieldContents))))
+            x.Add((From m In Me._Items Select New System.Xml.Linq.XElement(System.Xml.Linq.XName.Get("mediaListItem"), New System.Xml.Linq.XElement(System.Xml.Linq.XName.Get("type"), m.ListItemType.EnumName), m.MediaItem?.Xml(fieldContents))))
             Return x
         End Get
         Set(value As System.Xml.Linq.XElement)

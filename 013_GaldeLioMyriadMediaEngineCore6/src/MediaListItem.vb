@@ -290,10 +290,10 @@ Public Class MediaListItem
             Return "(Pause)"
         Else
             If _MediaItem Is Nothing Then
-                Return String.Format(My.Resources.MediaResources.MediaListMissingMediaItemText, _ListItemType.ToString)
+                Return String.Format(My.Resources.MediaResources.MediaListMissingMediaItemText, _ListItemType.EnumName)
             Else
                 ' Combined flags show as a comma-separated list, for example "Hook, Section".
-                Return String.Format("({0}) '{1}' ({2})", _ListItemType.ToString, _MediaItem.ToString, TrimmedTime(ImpactLength, TrimTimeParts.HoursMinsSecsHundredths))
+                Return String.Format("({0}) '{1}' ({2})", _ListItemType.EnumName, _MediaItem.ToString, TrimmedTime(ImpactLength, TrimTimeParts.HoursMinsSecsHundredths))
             End If
         End If
     End Function

@@ -27,7 +27,7 @@ Public Class MediaNowPlayingItem
 
   <DataMember(Name:="Type", EmitDefaultValue:=False)>
   <DefaultValue(MediaItemTypes.Song)>
-  <JsonConverter(GetType(Newtonsoft.Json.Converters.StringEnumConverter))>
+  <JsonConverter(GetType(EnumNameConverter))>
   Public Property ItemType() As MediaItemTypes
     Get
       Return _ItemType

@@ -290,8 +290,8 @@ Public Class StationAttribute
         Get
             Dim stationAttributeX As New XElement("stationAttribute")
             stationAttributeX.Add(New XAttribute("stationId", _StationId))
-            stationAttributeX.Add(New XAttribute("itemType", _ItemType.ToString))
-            stationAttributeX.Add(New XAttribute("type", _AttributeType.ToString))
+            stationAttributeX.Add(New XAttribute("itemType", _ItemType.EnumName))
+            stationAttributeX.Add(New XAttribute("type", _AttributeType.EnumName))
             stationAttributeX.Add(New XAttribute("number", _AttributeNumber.ToString))
             stationAttributeX.Add(_Description.ToXElement("description"))
             stationAttributeX.Add(_BackColor?.ToString.ToXElement("backColor"))

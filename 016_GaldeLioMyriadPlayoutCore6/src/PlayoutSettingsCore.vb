@@ -63,15 +63,15 @@ Public Class PlayoutSettingsCore
 
 
 	Public Shared Function GetLastProfile(applicationType As LocationInfo.SoftwareTypeEnum) As String
-		' The subkey is the enum name. For example, Scheduling reads "...\(Shared)\Myriad
-		' v6\Scheduling", value LastProfile. A missing value gives "".
+		' The subkey is the enum name. For example, Schedule reads "...\(Shared)\Myriad
+		' v6\Schedule", value LastProfile. A missing value gives "".
 		Return BRRegistry.ReadString(BRRegistry.HiveConstants.HKEY_CURRENT_USER, _
-																 _SharedHkcuRegistryBaseKey & "\" & applicationType.ToString, _
+																 _SharedHkcuRegistryBaseKey & "\" & applicationType.EnumName, _
 																 "LastProfile", "")
 	End Function
 	Public Shared Sub SetLastProfile(applicationType As LocationInfo.SoftwareTypeEnum, value As String)
 		BRRegistry.WriteString(BRRegistry.HiveConstants.HKEY_CURRENT_USER, _
-													 _SharedHkcuRegistryBaseKey & "\" & applicationType.ToString, _
+													 _SharedHkcuRegistryBaseKey & "\" & applicationType.EnumName, _
 													 "LastProfile", value)
 	End Sub
 

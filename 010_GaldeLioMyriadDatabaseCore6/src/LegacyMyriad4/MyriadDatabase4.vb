@@ -229,7 +229,7 @@ Public Class MyriadDatabase4
                                 Dim externalSql = ""
 
                                 ' the source table name is built from the item type and the attribute type
-                                Dim externalTableName = itemType.ToString
+                                Dim externalTableName = itemType.EnumName
                                 ' SponsorCreditSegue tables use the "Audio" prefix, e.g.
                                 ' "AudioCategories".
                                 If itemType = MyriadItemTypes.SponsorCreditSegue Then

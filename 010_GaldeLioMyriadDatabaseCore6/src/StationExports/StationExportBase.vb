@@ -13,7 +13,7 @@ Namespace StationExports
 
 		Public MustOverride ReadOnly Property Settings As IStationExportSettings
 
-		<Newtonsoft.Json.JsonConverter(GetType(Newtonsoft.Json.Converters.StringEnumConverter))>
+		<Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
 		Public MustOverride ReadOnly Property ExportType As StationExportTypeEnum
 
 		Public MustOverride Function ExportAsUtc() As Boolean

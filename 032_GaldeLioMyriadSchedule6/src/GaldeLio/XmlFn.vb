@@ -446,7 +446,7 @@ Public Module XmlFn
     Public Function ToXElement(value As [Enum], nodeName As XName) As XElement
         ' This writes the member name. Flag combinations are written as "A, B", and Enum.TryParse
         ' reads both forms back.
-        Return New XElement(nodeName, value.ToString)
+        Return New XElement(nodeName, value.EnumName)
     End Function
 
 
