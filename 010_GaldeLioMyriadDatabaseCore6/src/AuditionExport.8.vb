@@ -149,7 +149,7 @@ Partial Public Class AuditionExport
                 ' Allowed
             Case Else
                 ' The message carries the media id and the enum name of the rejected format type.
-                Throw New ArgumentException(String.Format(My.Resources.DatabaseResources.AudioForMediaItemInFormatThatNotSupportedByThisMultitrackSessionText, track.MediaItem.MediaId, track.AudioFormat.FormatType.ToString))
+                Throw New ArgumentException(String.Format(My.Resources.DatabaseResources.AudioForMediaItemInFormatThatNotSupportedByThisMultitrackSessionText, track.MediaItem.MediaId, track.AudioFormat.FormatType.EnumName))
         End Select
     End Sub
     Public Sub CreateOutputFile(filename As String, tracks As List(Of MultiTrackTrack)) Implements IMultiTrackExportProvider.CreateOutputFile

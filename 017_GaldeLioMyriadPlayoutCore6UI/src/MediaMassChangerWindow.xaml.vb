@@ -20,7 +20,7 @@ Public Class MediaMassChangerWindow
             .StationId = stationId,
             .AttributesStationId = myriadDatabase.GetStationAttributesId(stationId),
             .ItemType = items.Select(Function(x) x.ItemType).FirstOrDefault()}
-        ItemTypeComboBox.ItemsSource = [Enum].GetValues(GetType(MediaItemTypes)).Cast(Of MediaItemTypes).Where(Function(t) t > 0).Distinct().ToList()
+        ItemTypeComboBox.ItemsSource = [Enum].GetValues(GetType(MediaItemTypes)).Cast(Of MediaItemTypes).Where(Function(t) t > 0).Distinct().Select(Function(t) New EnumComboItem(t)).ToList()
     End Sub
 
     ''' <summary>

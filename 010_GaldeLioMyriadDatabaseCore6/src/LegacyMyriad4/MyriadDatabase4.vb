@@ -253,7 +253,7 @@ Public Class MyriadDatabase4
                                         ' Other attribute types name the table as item type plus
                                         ' attribute type plus "s", e.g. Music with Artists reads
                                         ' "MusicArtists", and Music with Mood reads "MusicMoods".
-                                        externalTableName = externalTableName & attribType.ToString & "s"
+                                        externalTableName = externalTableName & attribType.EnumName & "s"
                                 End Select
 
                                 Dim externalSelectColumns = "[ItemNumber],[Description]"

@@ -76,8 +76,8 @@ Public Class AttributeWeighting
 
   Public Overrides Function ToString() As String
     ' Argument order must match the placeholders in the resource text.
-    If AttributeInfo IsNot Nothing Then Return String.Format(DatabaseResources.ValueCategory12WeightingColon3Text, ItemType.ToString(), ItemCategory, AttributeInfo.Description, Weighting)
-    Return String.Format(DatabaseResources.ValueCategory1WeightingColon2Text, ItemType.ToString(), ItemCategory, Weighting)
+    If AttributeInfo IsNot Nothing Then Return String.Format(DatabaseResources.ValueCategory12WeightingColon3Text, ItemType.EnumName, ItemCategory, AttributeInfo.Description, Weighting)
+    Return String.Format(DatabaseResources.ValueCategory1WeightingColon2Text, ItemType.EnumName, ItemCategory, Weighting)
   End Function
 
   Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged

@@ -310,7 +310,7 @@ Public Class ClockInfo
     Public Overrides Function ToString() As String
         ' Example: name "Breakfast" of type SimpleClock gives "'Breakfast' (SimpleClock) ",
         ' including the trailing space.
-        Return String.Format("'{0}' ({1}) ", ClockName, ClockType.ToString)
+        Return String.Format("'{0}' ({1}) ", ClockName, ClockType.EnumName)
     End Function
 
 #End Region

@@ -884,14 +884,14 @@ Namespace Schedule.Rules
                 wantsMax = True
               End If
 
-              Dim minMaxFilter = New FilterMinMaxItemCaption(String.Format(DatabaseResources.FilterMinMaxItemCaptionText, typeViewModel.AttributeType.ToString, If(wantsMax, "/Rules", "")), minMaxSelectedNodeType, typeViewModel)
+              Dim minMaxFilter = New FilterMinMaxItemCaption(String.Format(DatabaseResources.FilterMinMaxItemCaptionText, typeViewModel.AttributeType.EnumName, If(wantsMax, "/Rules", "")), minMaxSelectedNodeType, typeViewModel)
 
               .Add(minMaxFilter)
 
               ' Only Type, Gender and Era set a follow node type, so only they get a follow rules
               ' caption.
               If Not attrType = AttributeTypeInfo.AttributesTypeEnum.Tag And followSelectedNodeType <> SelectedNodeTypeEnum.None Then
-                Dim followTypes As New FilterItemCaption(String.Format(RuleResources.ValueFollowRulesText, typeViewModel.AttributeType.ToString), followSelectedNodeType)
+                Dim followTypes As New FilterItemCaption(String.Format(RuleResources.ValueFollowRulesText, typeViewModel.AttributeType.EnumName), followSelectedNodeType)
                 If Not Me._CurrentUser Is Nothing Then
                   ' The key combines item and attribute type, for example
                   ' "RulesEditorSongTypeFollowRulesIsExpanded", matching the key saved on closing.

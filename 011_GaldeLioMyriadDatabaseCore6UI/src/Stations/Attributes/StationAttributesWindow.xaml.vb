@@ -274,7 +274,7 @@ Partial Public Class StationAttributesWindow
         nextAttrNum = ati.Attributes.Last.Attribute.AttributeNumber + 1
       End If
 
-      Dim newAttr = New StationAttribute(_SelectedStationId, ati.ItemType, ati.Info.AttributeType, nextAttrNum, $"{ati.ItemType.ToString} {ati.Info.Description} {nextAttrNum.ToString()}")
+      Dim newAttr = New StationAttribute(_SelectedStationId, ati.ItemType, ati.Info.AttributeType, nextAttrNum, $"{ati.ItemType.EnumName} {ati.Info.Description} {nextAttrNum.ToString()}")
       If isCharacteristic Then
         ' Characteristic attributes are named by their number, for example "3". Others keep the
         ' default name from the constructor call above, for example item type MusicTrack and
