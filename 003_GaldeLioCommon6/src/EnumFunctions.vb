@@ -183,6 +183,14 @@ Public Module EnumFunctions
   Public Function EnumToKeyValuePairs(enumType As Type) As List(Of KeyValuePair(Of Integer, String))
     Return ModGeneral.EnumToKeyValuePairs(enumType)
   End Function
+
+  ''' <summary>
+  ''' One EnumComboItem for each value of an enum type, in value order, for lists that would
+  ''' otherwise show a value once for each of its names.
+  ''' </summary>
+  Public Function EnumComboItems(enumType As Type) As List(Of EnumComboItem)
+    Return [Enum].GetValues(enumType).Cast(Of [Enum]).Distinct.Select(Function(v) New EnumComboItem(v)).ToList
+  End Function
 End Module
 
 ''' <summary>

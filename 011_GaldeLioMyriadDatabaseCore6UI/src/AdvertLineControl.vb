@@ -20,7 +20,7 @@ Public Class AdvertLineControl
     Public Sub New()
         AddRow("Start date", New DatePicker, DatePicker.SelectedDateProperty, "StartDateLocal")
         AddRow("End date", New DatePicker, DatePicker.SelectedDateProperty, "EndDateLocal")
-        AddRow("Position in break", New ComboBox With {.ItemsSource = [Enum].GetValues(GetType(AdvertLine.PositionInBreakEnum)).Cast(Of [Enum]).Distinct.Select(Function(v) New EnumComboItem(v)).ToList, .SelectedValuePath = "EnumValue"}, ComboBox.SelectedValueProperty, NameOf(AdvertLine.PositionInBreak))
+        AddRow("Position in break", New ComboBox With {.ItemsSource = EnumComboItems(GetType(AdvertLine.PositionInBreakEnum)), .SelectedValuePath = "EnumValue"}, ComboBox.SelectedValueProperty, NameOf(AdvertLine.PositionInBreak))
         AddRow(Nothing, New CheckBox With {.Content = "Allow contact collisions"}, CheckBox.IsCheckedProperty, NameOf(AdvertLine.AllowContactCollisions))
         AddRow(Nothing, New CheckBox With {.Content = "Allow advert collisions"}, CheckBox.IsCheckedProperty, NameOf(AdvertLine.AllowAdvertCollisions))
         AddRow(Nothing, New CheckBox With {.Content = "Use tail media item"}, CheckBox.IsCheckedProperty, NameOf(AdvertLine.UseTailMediaItem))

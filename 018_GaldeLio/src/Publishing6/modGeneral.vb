@@ -524,7 +524,7 @@ Namespace Global.GaldeLio.Common6
 
             If Not enumType.IsEnum Then Return (retList)
 
-            vals = System.Enum.GetValues(enumType)
+            vals = System.Enum.GetValues(enumType).Cast(Of Object).Distinct.ToArray
             For Count As Integer = 0 To vals.Length - 1
                 ' Each value is narrowed to Integer, so an enum whose underlying type is Long with
                 ' values outside Integer range throws. A type that is not an enum returns an empty
