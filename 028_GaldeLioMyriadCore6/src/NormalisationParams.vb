@@ -69,7 +69,7 @@ Public Class NormalisationParams
 				Case NormaliseModeEnum.Disabled
 					Return Global.GaldeLio.MyriadCore6.My.Resources.GeneralResources.NotApplicableInitialsText
 				Case Else
-					Return String.Format(My.Resources.MyriadCoreResources.NormaliseTodBText, Mode, LeveldB)
+					Return String.Format(My.Resources.MyriadCoreResources.NormaliseTodBText, Common6.EnumFunctions.EnumName(Mode), LeveldB)
 			End Select
 		End Get
 	End Property

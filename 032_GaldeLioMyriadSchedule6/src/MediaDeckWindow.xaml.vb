@@ -18,7 +18,7 @@ Partial Public Class MediaDeckWindow
         _MyriadDatabase = database
         _StationId = stationId
         _ItemType = itemType
-        Title &= $" - {itemType}"
+        Title &= $" - {itemType.EnumName}"
     End Sub
 
     Protected Overrides Async Sub OnContentRendered(e As EventArgs)

@@ -183,7 +183,7 @@ Public Class StationManagement
             ' Permission is checked against the ID about to be used, because editing rights are
             ' granted per ID range.
             If DbCoreShared.CanEditMediaItem(newId, My.Application.CurrentUser, True) = False Then
-                MessageBox.Show(String.Format(DatabaseResources.UserNotAuthorisedToAddNewMediaItemToRangeErrorText, itemType), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+                MessageBox.Show(String.Format(DatabaseResources.UserNotAuthorisedToAddNewMediaItemToRangeErrorText, itemType.EnumName), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
             Else
                 'Use the shared method to open the smooth edit window
                 Using New WaitCursor

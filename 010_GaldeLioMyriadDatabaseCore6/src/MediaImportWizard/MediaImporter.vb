@@ -230,7 +230,7 @@ Namespace MediaImportWizard
                     Else
                         sb.AppendLine(String.Format("<td class='artistCol' title='{0}'>{1}</td>", Localisation.My.Resources.GeneralMediaResources.ArtistText, enc(item.DestSettings.ForceFirstArtistName)))
                     End If
-                    sb.AppendLine(String.Format("<td class='categoryCol' title='{0}'>{1}</td>", MyriadMediaEngineCore6.My.Resources.MediaResources.ItemTypeText, item.DestSettings.ForceItemType))
+                    sb.AppendLine(String.Format("<td class='categoryCol' title='{0}'>{1}</td>", MyriadMediaEngineCore6.My.Resources.MediaResources.ItemTypeText, item.DestSettings.ForceItemType?.EnumName))
                     sb.AppendLine(String.Format("<td class='categoryCol' title='{0}'>{1}</td>", Localisation.My.Resources.GeneralResources.CategoryText, enc(categoryName)))
                     ' When no length is forced, the duration cell stays empty.
                     If item.DestSettings.ForceMediaLength Is Nothing Then

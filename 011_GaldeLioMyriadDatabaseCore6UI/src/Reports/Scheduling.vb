@@ -202,7 +202,7 @@ Namespace Reports
 
                 ' itemType fills the first placeholder and the quoted station name the second. The
                 ' name is empty when the log has no station info.
-                .TitlePrefix = String.Format(My.Resources.DatabaseResources.TopValueRuleFailsPerHourForValueText, itemType, stationNameSuffix)
+                .TitlePrefix = String.Format(My.Resources.DatabaseResources.TopValueRuleFailsPerHourForValueText, itemType.EnumName, stationNameSuffix)
             End With
 
             Dim winReportWindow = New ReportWindow(mediaRotationReport)

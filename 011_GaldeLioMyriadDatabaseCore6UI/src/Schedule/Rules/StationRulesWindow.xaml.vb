@@ -807,7 +807,7 @@ Namespace Schedule.Rules
                 ' The key includes the item type name, for example
                 ' "RulesEditorSongCategoryRulesIsExpanded", the same key the Closing handler
                 ' writes.
-                .IsExpanded = CBool(_CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType}CategoryRulesIsExpanded", True))
+                .IsExpanded = CBool(_CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType.EnumName}CategoryRulesIsExpanded", True))
               End If
               For Each attributeDetails In attributeTypeVM.AllAttributes
                 Dim stationAttribute As StationAttribute = attributeDetails.Attribute
@@ -895,7 +895,7 @@ Namespace Schedule.Rules
                 If Not Me._CurrentUser Is Nothing Then
                   ' The key combines item and attribute type, for example
                   ' "RulesEditorSongTypeFollowRulesIsExpanded", matching the key saved on closing.
-                  followTypes.IsExpanded = CBool(Me._CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType}{attrType}FollowRulesIsExpanded", True))
+                  followTypes.IsExpanded = CBool(Me._CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType.EnumName}{attrType.EnumName}FollowRulesIsExpanded", True))
                 End If
                 With followTypes
                   Dim ruleType = followSelectedNodeType
