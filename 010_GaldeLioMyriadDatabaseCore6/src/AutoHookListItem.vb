@@ -22,7 +22,7 @@ Public Class AutoHookListItem
     ''' back; reordering members does not. The member with value 0 is left out.
     ''' </summary>
     <JsonProperty(PropertyName:="typ", DefaultValueHandling:=DefaultValueHandling.IgnoreAndPopulate)>
-    <JsonConverter(GetType(EnumNameConverter))>
+    <JsonConverter(GetType(EnumNameJsonConverter))>
     Public Property ListItemType As MyriadMediaEngineCore6.MediaListItem.ListItemTypeEnum
         Get
             Return _ListItemType

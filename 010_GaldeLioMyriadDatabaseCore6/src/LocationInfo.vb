@@ -153,7 +153,7 @@ Public Class LocationInfo
     End Enum
 
     Private _SoftwareType As SoftwareTypeEnum
-    <Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
+    <Newtonsoft.Json.JsonConverter(GetType(EnumNameJsonConverter))>
     Public Property SoftwareType As SoftwareTypeEnum
         Get
             Return _SoftwareType

@@ -1710,7 +1710,7 @@ Imports Newtonsoft.Json.Converters
         <DataMember(EmitDefaultValue:=False), DefaultValue(0), JsonConverter(GetType(StringEnumConverter))>
         Public Property TriggerType As TriggerTypeEnum = TriggerTypeEnum.None
 
-        <DataMember(EmitDefaultValue:=False), DefaultValue(0), JsonConverter(GetType(EnumNameConverter))>
+        <DataMember(EmitDefaultValue:=False), DefaultValue(0), JsonConverter(GetType(EnumNameJsonConverter))>
         Public Property HWLineState As HardwareLineStateEnum
 
         <DataMember(EmitDefaultValue:=False), DefaultValue(0)>

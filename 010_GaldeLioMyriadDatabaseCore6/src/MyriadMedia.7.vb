@@ -426,7 +426,7 @@ Partial Public Class MyriadMedia
             ''' is written as its enum name.
             ''' </summary>
             <Newtonsoft.Json.JsonProperty(Order:=0, PropertyName:="Type")>
-            <Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
+            <Newtonsoft.Json.JsonConverter(GetType(EnumNameJsonConverter))>
             Public Property AttributeType As AttributeTypeInfo.AttributesTypeEnum
             <Newtonsoft.Json.JsonProperty(Order:=1, PropertyName:="Number")>
             Public Property AttributeNumber As Integer
@@ -456,7 +456,7 @@ Partial Public Class MyriadMedia
         ''' The enum is read and written by name rather than by number. Nothing leaves the item type
         ''' unset.
         ''' </summary>
-        <Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
+        <Newtonsoft.Json.JsonConverter(GetType(EnumNameJsonConverter))>
         Public Property ItemType As MediaItemTypes?
 
         ''' <summary>
@@ -507,7 +507,7 @@ Partial Public Class MyriadMedia
         ''' Written as the enum name, and always present even at the enum's zero value.
         ''' </summary>
         <Newtonsoft.Json.JsonProperty(DefaultValueHandling:=Newtonsoft.Json.DefaultValueHandling.Include)>
-        <Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
+        <Newtonsoft.Json.JsonConverter(GetType(EnumNameJsonConverter))>
         Public Property ItemType As MyriadItemTypes
 
         <Newtonsoft.Json.JsonProperty(DefaultValueHandling:=Newtonsoft.Json.DefaultValueHandling.Ignore)>

@@ -15,6 +15,7 @@ Partial Public Class StationSettings
         ''' The numeric values are explicit, so reordering these members does not change the values
         ''' they stand for. New sources should take new numbers rather than reuse existing ones.
         ''' </summary>
+        <ComponentModel.TypeConverter(GetType(EnumNameTypeConverter))>
         Public Enum VoiceSourceEnum
             Disabled = 0
             Local = 1

@@ -40,6 +40,7 @@ End Enum
 ''' 6.
 ''' </summary>
 <Flags()>
+<ComponentModel.TypeConverter(GetType(EnumNameTypeConverter))>
 Public Enum LogItemStatusEnum
     Empty = 0
     Bad = 1
@@ -106,6 +107,7 @@ Public Enum LogItemPlayingStateEnum
     NotArmed = 70
 End Enum
 
+<ComponentModel.TypeConverter(GetType(EnumNameTypeConverter))>
 Public Enum LogItemChainTypeEnum
     ''' <summary>
     ''' Brackets are needed because Stop is a Visual Basic keyword.

@@ -3,6 +3,7 @@ Public Class AttributeTypeInfo
     ''' SimpleItemAttribute serialises these numbers as the integer "Type", so existing values must
     ''' not change.
     ''' </summary>
+    <ComponentModel.TypeConverter(GetType(EnumNameTypeConverter))>
     Public Enum AttributesTypeEnum
         Category = 1
         Type = 2

@@ -27,7 +27,7 @@ Public Class MediaNowPlayingItem
 
   <DataMember(Name:="Type", EmitDefaultValue:=False)>
   <DefaultValue(MediaItemTypes.Song)>
-  <JsonConverter(GetType(EnumNameConverter))>
+  <JsonConverter(GetType(EnumNameJsonConverter))>
   Public Property ItemType() As MediaItemTypes
     Get
       Return _ItemType

@@ -4,6 +4,7 @@ Imports System.ComponentModel
 ''' Each member equals its MyriadItemTypes value, so a cast in either direction keeps its
 ''' meaning. No member is 0, so a default value has no name.
 ''' </summary>
+<ComponentModel.TypeConverter(GetType(Common6.EnumNameTypeConverter))>
 Public Enum MediaItemTypes
     <Description("Basic item")> BasicMediaItem = MyriadItemTypes.BasicMediaItem
     Link = MyriadItemTypes.Link

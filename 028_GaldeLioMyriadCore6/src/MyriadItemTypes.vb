@@ -4,6 +4,7 @@ Imports System.ComponentModel
 ''' MediaItemTypes and MediaItemTypeFilterEnum take their values from here, so renumbering a
 ''' member renumbers them too. Gaps such as 12 and 15 to 20 are unassigned.
 ''' </summary>
+<ComponentModel.TypeConverter(GetType(Common6.EnumNameTypeConverter))>
 Public Enum MyriadItemTypes
     Empty = 0
 

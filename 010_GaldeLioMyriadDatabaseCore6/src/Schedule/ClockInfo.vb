@@ -203,6 +203,7 @@ Public Class ClockInfo
         End Set
     End Property
 
+    <ComponentModel.TypeConverter(GetType(EnumNameTypeConverter))>
     Enum ClockTypeEnum
         SimpleClock
         AdvancedClock

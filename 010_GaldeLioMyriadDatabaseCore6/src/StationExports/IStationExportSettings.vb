@@ -12,7 +12,7 @@ Public Interface IStationExportSettings
     ''' <summary>
     ''' Serialised by member name, so renaming a member breaks saved JSON.
     ''' </summary>
-    <JsonConverter(GetType(EnumNameConverter))>
+    <JsonConverter(GetType(EnumNameJsonConverter))>
     ReadOnly Property ExportType As StationExportTypeEnum
     Function GetSettingsString() As String
     Function SetFromSettingsString(settings As String) As BooleanResult
@@ -22,7 +22,7 @@ Public Interface IStationExportSettings
     ''' As a Flags value, a combination serialises as comma-separated names, e.g.
     ''' "LogExportDirectConnection, LogExportSupportsUtc".
     ''' </summary>
-    <JsonConverter(GetType(EnumNameConverter))>
+    <JsonConverter(GetType(EnumNameJsonConverter))>
     ReadOnly Property SupportedFeatures As StationExportSupportedFeaturesFlags
     ReadOnly Property ImageKey As String
     Property Description As String

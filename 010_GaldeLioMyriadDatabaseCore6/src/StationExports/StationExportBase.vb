@@ -13,7 +13,7 @@ Namespace StationExports
 
 		Public MustOverride ReadOnly Property Settings As IStationExportSettings
 
-		<Newtonsoft.Json.JsonConverter(GetType(EnumNameConverter))>
+		<Newtonsoft.Json.JsonConverter(GetType(EnumNameJsonConverter))>
 		Public MustOverride ReadOnly Property ExportType As StationExportTypeEnum
 
 		Public MustOverride Function ExportAsUtc() As Boolean

@@ -5,6 +5,7 @@ Namespace StationExports
 ''' Values are explicit and not in order, so they are fixed identifiers: never renumber them. New
 ''' members need a value not yet used.
 ''' </summary>
+<ComponentModel.TypeConverter(GetType(EnumNameTypeConverter))>
 Public Enum StationExportTypeEnum
     Unknown = 0
     <Description("Myriad Playout Station (Direct)")> MyriadDatabaseStation = 1001
