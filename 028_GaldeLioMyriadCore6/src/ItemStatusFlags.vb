@@ -29,6 +29,5 @@ Public Enum ItemStatusFlags
     ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     Active = 1
     Inactive = 2
-    None = Normal
 
 End Enum

@@ -129,7 +129,7 @@ Namespace Credentials
         ''' The converter writes the flags as names instead of a number.
         ''' </summary>
         Private _ItemStatus As ItemStatusFlags = 0
-        <JsonConverter(GetType(EnumNameJsonConverter))>
+        <JsonConverter(GetType(Converters.StringEnumConverter))>
         Public Property ItemStatus As ItemStatusFlags
             Get
                 Return _ItemStatus

@@ -34,7 +34,7 @@ Partial Public Class Storage
             .StationId = DatabaseMethods.SafeItem(Of Integer)(setReader, "StationId", 0)
             .SetName = DatabaseMethods.SafeItem(setReader, "SetName", "")
             .IsDefault = DatabaseMethods.SafeItem(Of Boolean)(setReader, "IsDefault", False)
-            .ItemStatus = DatabaseMethods.SafeItem(Of ItemStatusFlags)(setReader, "ItemStatus", ItemStatusFlags.None)
+            .ItemStatus = DatabaseMethods.SafeItem(Of ItemStatusFlags)(setReader, "ItemStatus", ItemStatusFlags.Normal)
             Dim setGuid As Guid = DatabaseMethods.SafeItem(Of Guid)(setReader, "guid", Guid.Empty)
             ' Guid.Empty marks a missing value, so the Guid already on info is not overwritten
             ' with an empty one.
