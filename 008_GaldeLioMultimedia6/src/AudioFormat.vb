@@ -666,7 +666,7 @@ Public Class AudioFormat
 
         ' Dictionary.Add throws ArgumentException if a key is already present, so pass
         ' dictionaries without these keys.
-        If props IsNot Nothing Then props.Add("formatType", FormatType.ToString)
+        If props IsNot Nothing Then props.Add("formatType", FormatType.EnumName)
         If metrics IsNot Nothing Then
             metrics.Add("formatType", CInt(FormatType))
             metrics.Add("sampleRate", CInt(SampleRate))

@@ -639,7 +639,7 @@ Partial Public Class AutoSchedule
                                 Dim additionalEventInfo As New Dictionary(Of String, String)
                                 Dim additionalValues As New Dictionary(Of String, Double)
 
-                                additionalEventInfo("ClockType") = showClock.ClockType.ToString
+                                additionalEventInfo("ClockType") = showClock.ClockType.EnumName
                                 additionalEventInfo("HourMode") = showClock.HourMode.ToString
 
                                 _ObjectWatcher.TrackEvent("ScheduleImportedHour", additionalEventInfo, additionalValues)
@@ -782,7 +782,7 @@ Partial Public Class AutoSchedule
                                 Dim eventInfo As New Dictionary(Of String, String)
                                 Dim eventValues As New Dictionary(Of String, Double)
 
-                                eventInfo("ClockType") = showClock.ClockType.ToString
+                                eventInfo("ClockType") = showClock.ClockType.EnumName
                                 eventInfo("HourMode") = showClock.HourMode.ToString
                                 Dim localHour = hourDateTimeUtc.ToLocalTime
                                 eventInfo("DayOfWeek") = localHour.DayOfWeek.ToString
@@ -792,7 +792,7 @@ Partial Public Class AutoSchedule
 
                                 For Each ig In itemGrouping
 
-                                    eventValues(ig.itemType.ToString) = ig.itemCount
+                                    eventValues(ig.itemType.EnumName) = ig.itemCount
 
                                 Next
                                 ' Whole hours ahead, rounded down. Example: 3.5 hours ahead gives
@@ -1306,7 +1306,7 @@ Partial Public Class AutoSchedule
                                             Dim additionalEventInfo As New Dictionary(Of String, String)
                                             Dim additionalValues As New Dictionary(Of String, Double)
 
-                                            additionalEventInfo("itemType") = mediaItemType.ToString
+                                            additionalEventInfo("itemType") = mediaItemType.EnumName
                                             additionalEventInfo("doShuffle") = CStr(changeCategoryDeckShuffle)
                                             additionalEventInfo("doKicks") = CStr(doCategoryDeckKicks > 0)
                                             additionalValues("kickCount") = doCategoryDeckKicks

@@ -225,7 +225,7 @@ Partial Public Class MyriadLog
             Next
          Else
             ' Metrics are sent only when the whole import succeeded.
-            _MyriadDatabase.MetricsWatcher.TrackEvent("ImportingLogSection", GetPropertiesFromPairsArray("FileType", LogFile.LogFileType.ToString, "HourCount", ToInvariantString(Math.Round((maxDateUtc - importBaseDateUtc).TotalHours)), "ItemsCount", ToInvariantString(LogFile.LogItems.Count)), Nothing)
+            _MyriadDatabase.MetricsWatcher.TrackEvent("ImportingLogSection", GetPropertiesFromPairsArray("FileType", LogFile.LogFileType.EnumName, "HourCount", ToInvariantString(Math.Round((maxDateUtc - importBaseDateUtc).TotalHours)), "ItemsCount", ToInvariantString(LogFile.LogItems.Count)), Nothing)
          End If
 
          logFileItems = Nothing

@@ -51,7 +51,7 @@ Partial Public Class MyriadLog
 
                 Dim aiVoiceLinkSettings = StationSettings.AiVoiceLink
                 Dim additionalInfo As New Dictionary(Of String, String) From {
-                {"voiceSource", aiVoiceLinkSettings?.VoiceSource.ToString},
+                {"voiceSource", aiVoiceLinkSettings?.VoiceSource.EnumName},
                 {"estimatedStartDate", logItem.EstimatedStartDateTimeUtc.ToUniversalTime.ToString("o")}}
 
                 Dim additionalMetrics As New Dictionary(Of String, Double)

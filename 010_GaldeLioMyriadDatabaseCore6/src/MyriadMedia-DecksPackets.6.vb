@@ -198,7 +198,7 @@ Partial Public Class MyriadMedia
 
           ' Log event to the metrics watcher
           _MyriadDatabase.MetricsWatcher.TrackEvent(NameOf(AddItemToMediaPacketAsync), Metrics.GetPropertiesFromPairsArray(
-            "ItemType", packet.ItemType.ToString()
+            "ItemType", packet.ItemType.EnumName
           ), Nothing)
 
           ' Finally, we are done!

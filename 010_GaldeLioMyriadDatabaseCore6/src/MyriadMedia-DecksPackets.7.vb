@@ -181,7 +181,7 @@ WHERE PacketReference=@PacketReference AND MediaId=@MediaId;"
 
                         Dim e As New MyriadMediaActionEventArgs(MyriadMediaEventArgsBase.ActionFlags.PacketItemsChanged) With {.StationId = packet.StationId, .ParamValue = packet.PacketReference, .ParamObject = packet}
                         RaiseEvent ActionEvent(Me, e)
-                        _MyriadDatabase.MetricsWatcher.TrackEvent("RemoveItemFromMediaPacketAsync", Metrics.GetPropertiesFromPairsArray("ItemType", packet.ItemType.ToString), Nothing)
+                        _MyriadDatabase.MetricsWatcher.TrackEvent("RemoveItemFromMediaPacketAsync", Metrics.GetPropertiesFromPairsArray("ItemType", packet.ItemType.EnumName), Nothing)
                     End If
                 End Using
 

@@ -120,7 +120,7 @@ Partial Public Class MyriadMedia
             'we notify about this event
             RaiseEvent ActionEvent(Me, info)
             _MyriadDatabase.MetricsWatcher.TrackEvent("DeleteMediaPacketAsync",
-                                            Metrics.GetPropertiesFromPairsArray("ItemType", packet.ItemType.ToString()), Nothing)
+                                            Metrics.GetPropertiesFromPairsArray("ItemType", packet.ItemType.EnumName), Nothing)
             DebugMode.ExitMethod("Success")
             Return New BooleanResult(True)
 

@@ -131,8 +131,8 @@ Partial Public Class MyriadMedia
             Dim properties As New Dictionary(Of String, String)
             ' Only the distinct type names are recorded, joined with ";", for example
             ' "Category;MixMinus". Attribute numbers are not included.
-            If futureMove.Settings.AttributesToAdd.HasItems Then properties("attributesAdded") = String.Join(";", futureMove.Settings.AttributesToAdd.Select(Function(attribute) attribute.AttributeType.ToString).Distinct.ToList)
-            If futureMove.Settings.AttributesToRemove.HasItems Then properties("attributesRemoved") = String.Join(";", futureMove.Settings.AttributesToRemove.Select(Function(attribute) attribute.AttributeType.ToString).Distinct.ToList)
+            If futureMove.Settings.AttributesToAdd.HasItems Then properties("attributesAdded") = String.Join(";", futureMove.Settings.AttributesToAdd.Select(Function(attribute) attribute.AttributeType.EnumName).Distinct.ToList)
+            If futureMove.Settings.AttributesToRemove.HasItems Then properties("attributesRemoved") = String.Join(";", futureMove.Settings.AttributesToRemove.Select(Function(attribute) attribute.AttributeType.EnumName).Distinct.ToList)
             Me._MyriadDatabase.MetricsWatcher.TrackEvent(TOKEN, properties, Nothing)
 
             ' The move is marked completed even when every add was skipped and nothing changed.

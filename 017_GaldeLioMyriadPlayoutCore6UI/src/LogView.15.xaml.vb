@@ -60,7 +60,7 @@ Partial Public Class LogView
             "ReplaceItem",
             New Dictionary(Of String, String) From {{"callerType", DbCoreUIShared.GetDelegateCommandCallerType(New StackTrace).ToString},
                                                     {"advancedLogDisplayMode", AdvancedLogDisplayMode.ToString},
-                                                    {"itemType", DirectCast(itemVm, LogItemViewModel).LogItem.ItemType.ToString}},
+                                                    {"itemType", DirectCast(itemVm, LogItemViewModel).LogItem.ItemType.EnumName}},
             Nothing)
 
         If _MyriadDatabaseBasic Is Nothing Then Exit Sub

@@ -58,7 +58,7 @@ Partial Public Class LogView
                 Dim trackingMetrics As New Dictionary(Of String, String)
                 trackingMetrics.Add("callerType", callerType.ToString())
                 trackingMetrics.Add("advancedLogDisplayMode", AdvancedLogDisplayMode.ToString())
-                trackingMetrics.Add("exportType", Settings.ExportType.ToString())
+                trackingMetrics.Add("exportType", Settings.ExportType.EnumName)
                 MetricsWatcher.TrackEvent("SendToStationExport", trackingMetrics, Nothing)
 
                 'CHECK USER WANTS TO EXPORT ENTIRE DAY OR JUST A HOUR

@@ -59,7 +59,7 @@ Partial Public Class LogView
 		' above.
 		Dim tel As New Dictionary(Of String, String) From {{"callerType", callerType.ToString}}
 		tel.Add("advancedLogDisplayMode", AdvancedLogDisplayMode.ToString)
-		tel.Add("itemType", itemVm.LogItem.ItemType.ToString)
+		tel.Add("itemType", itemVm.LogItem.ItemType.EnumName)
 		MetricsWatcher.TrackEvent("EditItem", tel, Nothing)
 
 		'Get the information associated with the log item.

@@ -619,7 +619,7 @@ Partial Public Class QuickPlayView
         End If
 
         ' Metrics are taken from the slot's item as it was before the re-read below.
-        Dim newData As New Dictionary(Of String, String) From {{"contentType", item.MediaItem.ContentType.ToString}}
+        Dim newData As New Dictionary(Of String, String) From {{"contentType", item.MediaItem.ContentType.EnumName}}
         Dim newMetrics As New Dictionary(Of String, Double) From {
             {"index", item.FavouriteIndex},
             {"length", item.MediaItem.MediaLength.Length.TotalSeconds}

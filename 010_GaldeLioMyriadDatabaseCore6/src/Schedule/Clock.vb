@@ -366,7 +366,7 @@ Public Class Clock
         Dim retVal As New Dictionary(Of String, String) From {
             {"clockName", ClockName},
             {"hourMode", HourMode.ToString},
-            {"clockType", ClockType.ToString}
+            {"clockType", ClockType.EnumName}
         }
 
         'SongCategories
@@ -429,7 +429,7 @@ Public Class Clock
                                                             i.SchedulerSettings.ShouldSerializePreventedAttributes AndAlso
                                                             i.SchedulerSettings.GetPreventedAttributes(attributeType).Count > 0).Count
                 If mustNotHaveCount > 0 Then
-                    retVal($"{logItemType.ToString()}.MustNotHave{attributeType.ToString()}Count") = mustNotHaveCount.ToInvariantString
+                    retVal($"{logItemType.EnumName}.MustNotHave{attributeType.EnumName}Count") = mustNotHaveCount.ToInvariantString
                 End If
             Next
         Next

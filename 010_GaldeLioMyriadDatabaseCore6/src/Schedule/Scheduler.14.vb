@@ -325,7 +325,7 @@ FOR XML PATH('a'),ROOT ('attrs')) as PerStationAttrs "
                ' Also Adds Song and Link Slots
 
                If params.ReadItemsProgress IsNot Nothing Then
-                  params.ReadItemsProgress.Caption = $"Reading {CategoryItemType.ToString}s"
+                  params.ReadItemsProgress.Caption = $"Reading {CategoryItemType.EnumName}s"
                   ' Progress rises by 40 for each item type read. A simple clock starts at 10, so
                   ' it reaches 50 or 90. An advanced clock starts at 0, so it reaches 40 or 80. It
                   ' is set to 100 once reading is done.

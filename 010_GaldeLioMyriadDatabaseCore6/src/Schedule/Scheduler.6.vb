@@ -222,7 +222,7 @@ Partial Public Class Scheduler
                 Dim rulesProperties = New Dictionary(Of String, String) From {
                     {"SchedulerMode", "Enhanced"},
                     {"SchedulePlus", isSchedulePlusEnabled.ToString()},
-                    {$"{itemType.ToString()}.RulesChecked", String.Join(",", rulesMetrics.Keys.Select(Function(key) key.ToString()))}
+                    {$"{itemType.EnumName}.RulesChecked", String.Join(",", rulesMetrics.Keys.Select(Function(key) key.ToString()))}
                 }
 
                 Dim rulesMeasurements As New Dictionary(Of String, Double)
@@ -239,7 +239,7 @@ Partial Public Class Scheduler
                     rulesMeasurements($"{kvp.Key.ToString()}.CatCount") = kvp.Value.GetCategoryCount()
                 Next
 
-                watcher.TrackEvent($"{itemType.ToString()}.RulesCheckedMetrics", rulesProperties, rulesMeasurements)
+                watcher.TrackEvent($"{itemType.EnumName}.RulesCheckedMetrics", rulesProperties, rulesMeasurements)
             Next
 
         End Sub

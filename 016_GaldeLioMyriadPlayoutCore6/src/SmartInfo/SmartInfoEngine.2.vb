@@ -155,7 +155,7 @@ Namespace SmartInfo
             Dim sendTelemetryEvents As Boolean = False
 
             Dim telemetryProperties As New Dictionary(Of String, String)
-            telemetryProperties.Add("itemType", info.ItemType.ToString)
+            telemetryProperties.Add("itemType", info.ItemType.EnumName)
 
             ' We don't immediately check for Music type, as we might want to access wikipages later for other types
 

@@ -1716,7 +1716,7 @@ Namespace Media.MassChange
 			If Me.UseDisplayBy Then props.Add("displayBy", Me.UseDisplayBy)
 
 			' Stored as the enum name. EndingType below is stored as its number.
-			If Me.UseItemType Then props.Add("itemType", Me.ItemType.ToString)
+			If Me.UseItemType Then props.Add("itemType", Me.ItemType.EnumName)
 			If Me.UseSetAsSweeper Then props.Add("setAsSweeper", Me.SetAsSweeper)
 
 			If Me.UseEndingType Then props.Add("ending", CInt(Me.EndingType))

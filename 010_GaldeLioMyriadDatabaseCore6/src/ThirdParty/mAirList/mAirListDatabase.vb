@@ -220,7 +220,7 @@ Namespace ThirdParty.mAirList
                             Dim message = String.Format(My.Resources.DatabaseResources.SourceAttribute0Has1DifferentValuesInTheMAirListDatabaseButTheSelectedDestinationMyriadMediaAttribute2CanOnlySupportUpTo3DifferentValuesText,
                                                     maiAttribute.Name,
                                                     minCounCheck,
-                                                    m.Destination.MediaAttribute.AttributeType.ToString,
+                                                    m.Destination.MediaAttribute.AttributeType.EnumName,
                                                     maxCount)
 
                             m.ValidationMessage = message

@@ -173,8 +173,8 @@ Partial Public Class StationAttributesWindow
           End If
 
           Dim properties = New Dictionary(Of String, String) From {
-            {"itemType", attrTypeInfo.ItemType.ToString},
-            {"attributeType", attrTypeInfo.Info.AttributeType.ToString}
+            {"itemType", attrTypeInfo.ItemType.EnumName},
+            {"attributeType", attrTypeInfo.Info.AttributeType.EnumName}
           }
           _WindowWatcher.TrackEvent("CopyAllAttributesFromStation", properties, Nothing)
 
@@ -242,8 +242,8 @@ Partial Public Class StationAttributesWindow
   Private Async Sub ImportSingleAttributesFromV4(attrTypeInfo As AttributeTypeInfoViewModel)
     If attrTypeInfo IsNot Nothing Then
       Dim properties = New Dictionary(Of String, String)
-      properties.Add("itemType", attrTypeInfo.ItemType.ToString)
-      properties.Add("attributeType", attrTypeInfo.Info.AttributeType.ToString)
+      properties.Add("itemType", attrTypeInfo.ItemType.EnumName)
+      properties.Add("attributeType", attrTypeInfo.Info.AttributeType.EnumName)
       _WindowWatcher.TrackEvent("ImportSingleAttributesFromAutoTrack", properties, Nothing)
 
       Dim thisItemType = SelectedStationPerItemTypeAttributes.FirstOrDefault
@@ -670,7 +670,7 @@ Partial Public Class StationAttributesWindow
 
               Dim properties = New Dictionary(Of String, String)
               properties.Add("fileType", Path.GetExtension(ofd.FileName))
-              properties.Add("itemType", SelectedItemTypeAttribute.ItemType.ToString)
+              properties.Add("itemType", SelectedItemTypeAttribute.ItemType.EnumName)
               Dim metrics = New Dictionary(Of String, Double)
               metrics.Add("itemsAddedCount", addedCount)
               _WindowWatcher.TrackEvent("ImportFromExcel", properties, metrics)
@@ -817,8 +817,8 @@ Partial Public Class StationAttributesWindow
 
                 Dim properties = New Dictionary(Of String, String)
                 properties.Add("fileType", Path.GetExtension(ofd.FileName))
-                properties.Add("itemType", thisItemType.ToString)
-                properties.Add("attributeType", attrTypeInfo.AttributeType.ToString)
+                properties.Add("itemType", thisItemType.EnumName)
+                properties.Add("attributeType", attrTypeInfo.AttributeType.EnumName)
                 Dim metrics = New Dictionary(Of String, Double)
                 metrics.Add("itemsAddedCount", addedCount)
                 _WindowWatcher.TrackEvent("ImportAttributeNames", properties, metrics)
