@@ -851,13 +851,13 @@ Partial Public Class AutoSchedule
                                             ' PreventFollowBy, as a rounded percent. Example: 3 of
                                             ' 8 gives 37.5, which rounds to 38. With no criteria
                                             ' the value is 0.
-                                            eventValues(mit.ToString & att.ToString & "WithPreventFollowsPercent") = Math.Round(If(criteriaOverrides.Count = 0, 0, (100 * criteriaOverridesWithPreventFollowsCount) / criteriaOverrides.Count), 0)
+                                            eventValues(mit.EnumName & att.EnumName & "WithPreventFollowsPercent") = Math.Round(If(criteriaOverrides.Count = 0, 0, (100 * criteriaOverridesWithPreventFollowsCount) / criteriaOverrides.Count), 0)
 
                                         Next
 
                                         Dim categoryRuleSets = If(mit = MyriadItemTypes.Song, rawStationRules.SongCategoriesRuleSet, rawStationRules.LinkCategoriesRuleSet)
                                         If categoryRuleSets IsNot Nothing Then
-                                            eventValues(mit.ToString & "CategoriesWithRuleOverridePercent") = Math.Round(If(categoryRuleSets.Values.Count = 0, 0, (100 * (From c In categoryRuleSets.Values Where c.OverrideDefaultRules).Count) / categoryRuleSets.Values.Count), 0)
+                                            eventValues(mit.EnumName & "CategoriesWithRuleOverridePercent") = Math.Round(If(categoryRuleSets.Values.Count = 0, 0, (100 * (From c In categoryRuleSets.Values Where c.OverrideDefaultRules).Count) / categoryRuleSets.Values.Count), 0)
                                         End If
 
                                     Next
@@ -946,7 +946,7 @@ Partial Public Class AutoSchedule
                                     eventAdditional("IsCustomLocation") = CStr(0)
                                 End If
 
-                                eventAdditional("LocationType") = x.SimulcastLogFilesLocation.LocationType.ToString
+                                eventAdditional("LocationType") = x.SimulcastLogFilesLocation.LocationType.EnumName
                                 eventAdditional("Suffix") = x.SimulcastLogFilesLocation.Suffix
                                 eventAdditional("UseUTCForFilenames") = x.SimulcastLogFilesLocation.UseUTCForFilenames.ToString
                                 eventAdditional("HourOffset") = CStr(If(x.SimulcastLogFilesLocation.UseHourOffset, x.SimulcastLogFilesLocation.HourOffset, 0))

@@ -422,7 +422,7 @@ Public Class DatabaseSettings
                         For Each searchurl In .SearchUrls
                             ' Keys use the enum member name, for example "Media.SearchUrls.ISRC",
                             ' not its number 5. Renaming a member leaves its stored value unread.
-                            searchurl.Value.Url = ReadSettingFromDataTable(dtSettings, "Media.SearchUrls." & searchurl.Key.ToString, searchurl.Value.DefaultUrl)
+                            searchurl.Value.Url = ReadSettingFromDataTable(dtSettings, "Media.SearchUrls." & searchurl.Key.EnumName, searchurl.Value.DefaultUrl)
                         Next
                         ' These Media flags are stored under the "InternetServices." prefix.
                         .IsPoolImportEnabled = ReadSettingFromDataTable(Of Boolean)(dtSettings, "InternetServices.IsPoolImportEnabled", False)

@@ -332,7 +332,7 @@ Partial Public Class DbCoreShared
                     ' from each entry's own DefaultUrl rather than a fixed value.
                     For Each SearchUrl In .SearchUrls
                         WriteSettingToDatabase(Connection,
-                                           "Media.SearchUrls." & SearchUrl.Key.ToString,
+                                           "Media.SearchUrls." & SearchUrl.Key.EnumName,
                                            SearchUrl.Value.Url,
                                            SearchUrl.Value.DefaultUrl,
                                            doSaveAllDatabaseSettings)

@@ -1055,8 +1055,8 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
         With MediaPlayers
             'Gather stats
             Dim metricProps As New Dictionary(Of String, String)(sharedProps) From {
-                    {"playersType", PlayersType.ToString},
-                    {"smxVersion", SMXVersion.ToString}
+                    {"playersType", PlayersType.EnumName},
+                    {"smxVersion", SMXVersion.EnumName}
                 }
 
             Dim metricMetrics As New Dictionary(Of String, Double) From {
@@ -1071,12 +1071,12 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
                                                                             )
 
             For Each playerType In playerTypeCounts
-                metricProps.Add(String.Format("playerOrder.{0}", playerType.playerType.ToString), playerType.order)
+                metricProps.Add(String.Format("playerOrder.{0}", playerType.playerType.EnumName), playerType.order)
             Next
 
             Dim playerTypesCount = .Players.Values.GroupBy(Function(p) p.DeviceContentType, Function(p) p, Function(dType, a) New With {.dType = dType, .Group = a}).Select(Function(a) New With {.playerType = a.dType, .playerCount = a.Group.Count})
             For Each ptc In playerTypesCount
-                metricMetrics.Add(String.Format("playerTypeCount.{0}", ptc.playerType.ToString), ptc.playerCount)
+                metricMetrics.Add(String.Format("playerTypeCount.{0}", ptc.playerType.EnumName), ptc.playerCount)
             Next
 
             Dim playerExample = .Players.Values.FirstOrDefault()
@@ -1099,7 +1099,7 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
         With MediaRecorders
             'Track host event + properties in a single call
             Dim metricProps As New Dictionary(Of String, String)(sharedProps) From {
-                    {"recordersType", PlayersType.ToString}
+                    {"recordersType", PlayersType.EnumName}
                 }
 
             Dim metricMetrics As New Dictionary(Of String, Double) From {
@@ -1109,7 +1109,7 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
             'How many recorders do we have?
             Dim recorderTypesCount = .Devices.Values.GroupBy(Function(p) p.DeviceContentType, Function(p) p, Function(deviceType, a) New With {.deviceType = deviceType, .Group = a}).Select(Function(a) New With {.recorderType = a.deviceType, .recorderCount = a.Group.Count})
             For Each ptc In recorderTypesCount
-                metricMetrics.Add(String.Format("recorderTypeCount.{0}", ptc.recorderType.ToString), ptc.recorderCount)
+                metricMetrics.Add(String.Format("recorderTypeCount.{0}", ptc.recorderType.EnumName), ptc.recorderCount)
             Next
 
             'Track host event with metric values and properties
@@ -1141,12 +1141,12 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
 
         Dim allPlayedDuration As TimeSpan
         For Each i As KeyValuePair(Of MyriadItemTypes, Integer) In _MediaItemsByTypePlayedCount
-            _MetricsWatcher.TrackMetric(String.Format("ItemsPlayedCount.{0}", i.Key.ToString()), i.Value)
+            _MetricsWatcher.TrackMetric(String.Format("ItemsPlayedCount.{0}", i.Key.EnumName), i.Value)
         Next
         _MetricsWatcher.TrackMetric("ItemsPlayedCount", _MediaItemsPlayedCount, sharedProps)
 
         For Each i As KeyValuePair(Of MyriadItemTypes, TimeSpan) In _MediaItemsByTypePlayedDuration
-            _MetricsWatcher.TrackMetric(String.Format("ItemsPlayedDuration.{0}", i.Key.ToString()), i.Value.TotalMilliseconds)
+            _MetricsWatcher.TrackMetric(String.Format("ItemsPlayedDuration.{0}", i.Key.EnumName), i.Value.TotalMilliseconds)
             allPlayedDuration += i.Value
         Next
         _MetricsWatcher.TrackMetric("ItemsPlayedDuration", allPlayedDuration.TotalMilliseconds, sharedProps)
@@ -1154,13 +1154,13 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
 
         'Handle Media Items recorded by Type and duration
         For Each i As KeyValuePair(Of MyriadItemTypes, Integer) In _MediaItemsByTypeRecordedCount
-            _MetricsWatcher.TrackMetric(String.Format("ItemsRecordedCount.{0}", i.Key.ToString()), i.Value)
+            _MetricsWatcher.TrackMetric(String.Format("ItemsRecordedCount.{0}", i.Key.EnumName), i.Value)
         Next
         _MetricsWatcher.TrackMetric("ItemsRecordedCount", _MediaItemsRecordedCount, sharedProps)
 
         Dim allRecordedDuration As TimeSpan
         For Each i As KeyValuePair(Of MyriadItemTypes, TimeSpan) In _MediaItemsByTypeRecordedDuration
-            _MetricsWatcher.TrackMetric(String.Format("ItemsRecordedDuration.{0}", i.Key.ToString()), i.Value.TotalMilliseconds)
+            _MetricsWatcher.TrackMetric(String.Format("ItemsRecordedDuration.{0}", i.Key.EnumName), i.Value.TotalMilliseconds)
             allRecordedDuration += i.Value
         Next
         _MetricsWatcher.TrackMetric("ItemsRecordedDuration", allRecordedDuration.TotalMilliseconds, sharedProps)

@@ -33,7 +33,7 @@ Partial Public Class LogView
             Dim prm As New Dictionary(Of String, String)()
             prm.Add("callerType", DbCoreUIShared.GetDelegateCommandCallerType(New StackTrace).ToString())
             prm.Add("advancedLogDisplayMode", AdvancedLogDisplayMode.ToString())
-            prm.Add("itemType", itemType.Value.ToString())
+            prm.Add("itemType", itemType.Value.EnumName)
             ' The event is tracked before the highlight is checked, so it is recorded even when
             ' nothing ends up being added.
             MetricsWatcher.TrackEvent("AddNewItem", prm)

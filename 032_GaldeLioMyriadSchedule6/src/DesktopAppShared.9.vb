@@ -36,7 +36,7 @@ Partial Friend Class DesktopAppShared
             End Select
 
             ' When yo is Nothing, nothing is logged, and Info events leave no trace at all.
-            yo?.Add(GaldeLio.MyriadMediaEngineCore6.AppLogItemStruct.SourceTypeEnum.Playout, level.ToString, eventText)
+            yo?.Add(GaldeLio.MyriadMediaEngineCore6.AppLogItemStruct.SourceTypeEnum.Playout, level.EnumName, eventText)
         End Sub
     End Class
 

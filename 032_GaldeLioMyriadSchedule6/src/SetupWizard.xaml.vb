@@ -374,7 +374,7 @@ Partial Class SetupWizard
     Private Sub TrackMetrics()
         _WindowMetrics.TrackEvent("SetupWizardFinished", New Dictionary(Of String, String) From {
                                       {"Completed", _SetupComplete.ToString},
-                                      {"SetupType", SetupType.ToString},
+                                      {"SetupType", SetupType.EnumName},
                                       {"NewDatabase", IsNewDatabase.ToString}},
                                   New Dictionary(Of String, Double) From {{"SetupDuration", _SetupDuration.TotalMilliseconds}})
     End Sub

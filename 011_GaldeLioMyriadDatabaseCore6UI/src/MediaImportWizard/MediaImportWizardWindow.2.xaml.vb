@@ -119,7 +119,7 @@ Namespace MediaImportWizard
             If xcount > 0 Then eventProperties(txtFileCount) = xcount
 
             'importer properties
-            eventProperties(mediaAllocType) = _ViewModel.Importer.MediaAllocationType.ToString
+            eventProperties(mediaAllocType) = _ViewModel.Importer.MediaAllocationType.EnumName
             ' Converting a Boolean to Integer gives -1 for True and 0 for False, so this property
             ' is "-1" or "0".
             eventProperties(useNormalisation) = CType(_ViewModel.Importer.UseNormalisation, Integer).ToString

@@ -1137,7 +1137,7 @@ Partial Public Class UpdateMediaInfoWizardWindow
 		numFiles = itemsOK.Where(Function(f) String.Compare(".txt", f.Model.ListFileRow?.ListFile?.FileInfo?.Extension, True) = 0).Select(Function(f) f.Model.ListFileRow?.ListFile).Distinct.Count
 		If numFiles > 0 Then props("txtFileCount") = CStr(numFiles)
 
-		props("mediaAllocType") = ViewModel.Importer.MediaAllocationType.ToString
+		props("mediaAllocType") = ViewModel.Importer.MediaAllocationType.EnumName
 		props("useNormalisation") = CStr(CInt(ViewModel.Importer.UseNormalisation))
 		props("postImportAction") = ViewModel.Importer.PostImportAction.ToString
 		' The update duration is sent in milliseconds.

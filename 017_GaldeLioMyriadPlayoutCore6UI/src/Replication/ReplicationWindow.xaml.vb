@@ -236,7 +236,7 @@ Namespace Replication
             ' VB string comparison treats Nothing as empty, so blank or null text is kept out of
             ' the progress window. Such text is still written to the app log below.
             If eventText > "" Then Me._ProgressBarWindow?.AddToEventLog(logPrefix & eventText)
-            Me._AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Multimedia, level.ToString(), eventText)
+            Me._AppLog?.Add(AppLogItemStruct.SourceTypeEnum.Multimedia, level.EnumName, eventText)
         End Sub
 
         Private _Progress As ProgressClass
