@@ -639,7 +639,7 @@ Partial Public Class AutoSchedule
                                 Dim additionalEventInfo As New Dictionary(Of String, String)
                                 Dim additionalValues As New Dictionary(Of String, Double)
 
-                                additionalEventInfo("ClockType") = showClock.ClockType.ToString
+                                additionalEventInfo("ClockType") = showClock.ClockType.EnumName
                                 additionalEventInfo("HourMode") = showClock.HourMode.ToString
 
                                 _ObjectWatcher.TrackEvent("ScheduleImportedHour", additionalEventInfo, additionalValues)
@@ -782,7 +782,7 @@ Partial Public Class AutoSchedule
                                 Dim eventInfo As New Dictionary(Of String, String)
                                 Dim eventValues As New Dictionary(Of String, Double)
 
-                                eventInfo("ClockType") = showClock.ClockType.ToString
+                                eventInfo("ClockType") = showClock.ClockType.EnumName
                                 eventInfo("HourMode") = showClock.HourMode.ToString
                                 Dim localHour = hourDateTimeUtc.ToLocalTime
                                 eventInfo("DayOfWeek") = localHour.DayOfWeek.ToString
@@ -792,7 +792,7 @@ Partial Public Class AutoSchedule
 
                                 For Each ig In itemGrouping
 
-                                    eventValues(ig.itemType.ToString) = ig.itemCount
+                                    eventValues(ig.itemType.EnumName) = ig.itemCount
 
                                 Next
                                 ' Whole hours ahead, rounded down. Example: 3.5 hours ahead gives
@@ -851,13 +851,13 @@ Partial Public Class AutoSchedule
                                             ' PreventFollowBy, as a rounded percent. Example: 3 of
                                             ' 8 gives 37.5, which rounds to 38. With no criteria
                                             ' the value is 0.
-                                            eventValues(mit.ToString & att.ToString & "WithPreventFollowsPercent") = Math.Round(If(criteriaOverrides.Count = 0, 0, (100 * criteriaOverridesWithPreventFollowsCount) / criteriaOverrides.Count), 0)
+                                            eventValues(mit.EnumName & att.EnumName & "WithPreventFollowsPercent") = Math.Round(If(criteriaOverrides.Count = 0, 0, (100 * criteriaOverridesWithPreventFollowsCount) / criteriaOverrides.Count), 0)
 
                                         Next
 
                                         Dim categoryRuleSets = If(mit = MyriadItemTypes.Song, rawStationRules.SongCategoriesRuleSet, rawStationRules.LinkCategoriesRuleSet)
                                         If categoryRuleSets IsNot Nothing Then
-                                            eventValues(mit.ToString & "CategoriesWithRuleOverridePercent") = Math.Round(If(categoryRuleSets.Values.Count = 0, 0, (100 * (From c In categoryRuleSets.Values Where c.OverrideDefaultRules).Count) / categoryRuleSets.Values.Count), 0)
+                                            eventValues(mit.EnumName & "CategoriesWithRuleOverridePercent") = Math.Round(If(categoryRuleSets.Values.Count = 0, 0, (100 * (From c In categoryRuleSets.Values Where c.OverrideDefaultRules).Count) / categoryRuleSets.Values.Count), 0)
                                         End If
 
                                     Next
@@ -946,7 +946,7 @@ Partial Public Class AutoSchedule
                                     eventAdditional("IsCustomLocation") = CStr(0)
                                 End If
 
-                                eventAdditional("LocationType") = x.SimulcastLogFilesLocation.LocationType.ToString
+                                eventAdditional("LocationType") = x.SimulcastLogFilesLocation.LocationType.EnumName
                                 eventAdditional("Suffix") = x.SimulcastLogFilesLocation.Suffix
                                 eventAdditional("UseUTCForFilenames") = x.SimulcastLogFilesLocation.UseUTCForFilenames.ToString
                                 eventAdditional("HourOffset") = CStr(If(x.SimulcastLogFilesLocation.UseHourOffset, x.SimulcastLogFilesLocation.HourOffset, 0))
@@ -1306,7 +1306,7 @@ Partial Public Class AutoSchedule
                                             Dim additionalEventInfo As New Dictionary(Of String, String)
                                             Dim additionalValues As New Dictionary(Of String, Double)
 
-                                            additionalEventInfo("itemType") = mediaItemType.ToString
+                                            additionalEventInfo("itemType") = mediaItemType.EnumName
                                             additionalEventInfo("doShuffle") = CStr(changeCategoryDeckShuffle)
                                             additionalEventInfo("doKicks") = CStr(doCategoryDeckKicks > 0)
                                             additionalValues("kickCount") = doCategoryDeckKicks

@@ -229,7 +229,7 @@ Public Class MyriadDatabase4
                                 Dim externalSql = ""
 
                                 ' the source table name is built from the item type and the attribute type
-                                Dim externalTableName = itemType.ToString
+                                Dim externalTableName = itemType.EnumName
                                 ' SponsorCreditSegue tables use the "Audio" prefix, e.g.
                                 ' "AudioCategories".
                                 If itemType = MyriadItemTypes.SponsorCreditSegue Then
@@ -253,7 +253,7 @@ Public Class MyriadDatabase4
                                         ' Other attribute types name the table as item type plus
                                         ' attribute type plus "s", e.g. Music with Artists reads
                                         ' "MusicArtists", and Music with Mood reads "MusicMoods".
-                                        externalTableName = externalTableName & attribType.ToString & "s"
+                                        externalTableName = externalTableName & attribType.EnumName & "s"
                                 End Select
 
                                 Dim externalSelectColumns = "[ItemNumber],[Description]"

@@ -807,7 +807,7 @@ Namespace Schedule.Rules
                 ' The key includes the item type name, for example
                 ' "RulesEditorSongCategoryRulesIsExpanded", the same key the Closing handler
                 ' writes.
-                .IsExpanded = CBool(_CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType}CategoryRulesIsExpanded", True))
+                .IsExpanded = CBool(_CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType.EnumName}CategoryRulesIsExpanded", True))
               End If
               For Each attributeDetails In attributeTypeVM.AllAttributes
                 Dim stationAttribute As StationAttribute = attributeDetails.Attribute
@@ -884,18 +884,18 @@ Namespace Schedule.Rules
                 wantsMax = True
               End If
 
-              Dim minMaxFilter = New FilterMinMaxItemCaption(String.Format(DatabaseResources.FilterMinMaxItemCaptionText, typeViewModel.AttributeType.ToString, If(wantsMax, "/Rules", "")), minMaxSelectedNodeType, typeViewModel)
+              Dim minMaxFilter = New FilterMinMaxItemCaption(String.Format(DatabaseResources.FilterMinMaxItemCaptionText, typeViewModel.AttributeType.EnumName, If(wantsMax, "/Rules", "")), minMaxSelectedNodeType, typeViewModel)
 
               .Add(minMaxFilter)
 
               ' Only Type, Gender and Era set a follow node type, so only they get a follow rules
               ' caption.
               If Not attrType = AttributeTypeInfo.AttributesTypeEnum.Tag And followSelectedNodeType <> SelectedNodeTypeEnum.None Then
-                Dim followTypes As New FilterItemCaption(String.Format(RuleResources.ValueFollowRulesText, typeViewModel.AttributeType.ToString), followSelectedNodeType)
+                Dim followTypes As New FilterItemCaption(String.Format(RuleResources.ValueFollowRulesText, typeViewModel.AttributeType.EnumName), followSelectedNodeType)
                 If Not Me._CurrentUser Is Nothing Then
                   ' The key combines item and attribute type, for example
                   ' "RulesEditorSongTypeFollowRulesIsExpanded", matching the key saved on closing.
-                  followTypes.IsExpanded = CBool(Me._CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType}{attrType}FollowRulesIsExpanded", True))
+                  followTypes.IsExpanded = CBool(Me._CurrentUser.Preferences.ScheduleEdit.CustomPreference($"RulesEditor{itemType.EnumName}{attrType.EnumName}FollowRulesIsExpanded", True))
                 End If
                 With followTypes
                   Dim ruleType = followSelectedNodeType
