@@ -1134,6 +1134,7 @@ Partial Public Class LogView
    ''' Only an editable item that holds a listener request position can take a waiting request.
    ''' </summary>
    Private Function CanUpdateItemWithListenerRequest(itemVm As QaeLogItemViewModel) As Boolean
+      itemVm = If(itemVm, _VisibleLogViewItems?.HighlitItem)
       If Not CanFullyEditItem(itemVm) Then Return False
       Return (itemVm.LogItem.ItemFlags And LogItemFlagsEnum.RequestPosition) <> 0
    End Function
