@@ -138,6 +138,8 @@ namespace Telerik.Windows.Controls
 
         public RadGridView()
         {
+            // Like RadGridView, which shows no insert row unless asked, the grid offers no new-item row.
+            CanUserAddRows = false;
             SortDescriptors.CollectionChanged += (s, e) => ApplyDescriptors();
             GroupDescriptors.CollectionChanged += (s, e) => ApplyDescriptors();
             MouseDoubleClick += (s, e) =>
