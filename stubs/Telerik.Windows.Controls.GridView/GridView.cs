@@ -133,6 +133,8 @@ namespace Telerik.Windows.Controls
             nameof(ShowGroupPanel), typeof(bool), typeof(RadGridView), new PropertyMetadata(true));
         public static readonly DependencyProperty RowIndicatorVisibilityProperty = DependencyProperty.Register(
             nameof(RowIndicatorVisibility), typeof(Visibility), typeof(RadGridView), new PropertyMetadata(Visibility.Visible, (d, e) => ((DataGrid)d).HeadersVisibility = (Visibility)e.NewValue == Visibility.Visible ? DataGridHeadersVisibility.All : DataGridHeadersVisibility.Column));
+        public static readonly DependencyProperty GroupRowIndicatorStyleProperty = DependencyProperty.Register(
+            nameof(GroupRowIndicatorStyle), typeof(Style), typeof(RadGridView));
         public static readonly DependencyProperty ShowColumnHeadersProperty = DependencyProperty.Register(
             nameof(ShowColumnHeaders), typeof(bool), typeof(RadGridView), new PropertyMetadata(true, (d, e) => ((DataGrid)d).HeadersVisibility = (bool)e.NewValue ? DataGridHeadersVisibility.Column : DataGridHeadersVisibility.None));
 
@@ -167,7 +169,7 @@ namespace Telerik.Windows.Controls
         public bool IsFilteringAllowed { get; set; }
         public bool ShowColumnFooters { get; set; }
         public bool ShowSearchPanel { get; set; }
-        public Style GroupRowIndicatorStyle { get; set; }
+        public Style GroupRowIndicatorStyle { get => (Style)GetValue(GroupRowIndicatorStyleProperty); set => SetValue(GroupRowIndicatorStyleProperty, value); }
         public string UserSortMode { get; set; }
         public int LeftFrozenColumnCount { get => FrozenColumnCount; set => FrozenColumnCount = value; }
         public int RightFrozenColumnCount { get; set; }
@@ -312,9 +314,12 @@ namespace Telerik.Windows.Controls.GridView
     {
     }
 
-    public class ColumnGroupDescriptor
+    // Column is a dependency property, so a view can bind it.
+    public class ColumnGroupDescriptor : DependencyObject
     {
-        public DataGridColumn Column { get; set; }
+        public static readonly DependencyProperty ColumnProperty = DependencyProperty.Register(
+            nameof(Column), typeof(DataGridColumn), typeof(ColumnGroupDescriptor));
+        public DataGridColumn Column { get => (DataGridColumn)GetValue(ColumnProperty); set => SetValue(ColumnProperty, value); }
         public ListSortDirection? SortDirection { get; set; }
     }
 
