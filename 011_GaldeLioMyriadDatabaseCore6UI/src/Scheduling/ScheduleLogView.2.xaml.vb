@@ -117,7 +117,7 @@ Namespace Scheduling
         End Sub
 
         Private Sub FromDateTimeButton_Click(sender As Object, e As RoutedEventArgs) Handles FromDateTimeButton.Click
-            Dim cur_dt As DateTime = Params.StartDateTimeUtc
+            Dim cur_dt As DateTime = Params.StartDateTimeUtc.ToLocalTime
 
             ' The picker only allows whole hours, so schedule boundaries fall on the hour.
             If SelectDateTimeWindow.Show(Me, cur_dt, My.Resources.DatabaseResources.ScheduleFromText, "Select date/time", New SelectDateTimeWindow.SelectDateTimeWindowParams With
@@ -128,7 +128,7 @@ Namespace Scheduling
         End Sub
 
         Private Sub ToDateTimeButton_Click(sender As Object, e As RoutedEventArgs) Handles ToDateTimeButton.Click
-            Dim cur_dt As DateTime = Params.StartDateTimeUtc
+            Dim cur_dt As DateTime = Params.EndDateTimeUtc.ToLocalTime
 
             If SelectDateTimeWindow.Show(Me, cur_dt, My.Resources.DatabaseResources.ScheduleToText, "Select date/time", New SelectDateTimeWindow.SelectDateTimeWindowParams With
                                          {.TimeCanOnlySelectHours = True}) Then
