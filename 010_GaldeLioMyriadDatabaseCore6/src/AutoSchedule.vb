@@ -278,6 +278,33 @@ Partial Public Class AutoSchedule
         Return Await ScheduleHoursIntoLogEnhancedAsync(params, thisStation, startHourUtc, endHourUtc, PlayoutLog, ct)
     End Function
 
+    ''' <summary>
+    ''' The whole schedule run: schedules the hours (AutoScheduleAsync), then merges the advert logs
+    ''' into them when ForceAdvertMerge is set, or TryAdvertMerge is and the station schedules or
+    ''' imports adverts, then sends the log to the station exports in SendToStationExportsOrder when
+    ''' SendToStationExports is set. A failed step ends the run; once the hours are scheduled the
+    ''' result stays a success and a failed merge or export gives its FailureReason.
+    ''' </summary>
+    Public Async Function AutoScheduleLogAsync(params As AutoScheduleParams, ct As CancellationToken) As Task(Of AutoScheduleResult)
+        Dim result = Await AutoScheduleAsync(params, ct)
+        If Not result.SchedulingResult Then Return result
+        If params.ForceAdvertMerge OrElse (params.TryAdvertMerge AndAlso PlayoutLog.StationSettings.IsAdvertScheduleOrImportEnabled()) Then
+            Dim mergeParams As New MyriadLog.MergeAdvertLogsParams(params.FirstHourUtc, params.LastHourUtc, True, params.CurrentUser, params.Reason) With {.SingleProgress = params.MergeAdvertsProgress}
+            Dim mergeResult = Await PlayoutLog.MergeAdvertLogAsync(mergeParams, MyriadLog.ImportLogReportingEnum.ReportAdvertLogProgress, params.Progress)
+            If Not mergeResult.Success Then
+                result.FailureReason = String.Format(My.Resources.DatabaseResources.FailedToMergedAdvertsFor0UtcText, params.FirstHourUtc)
+                Return result
+            End If
+        End If
+        If params.SendToStationExports Then
+            Dim exportParams As New StationExports.SendToStationExportsParams With {.StartDateUtc = params.FirstHourUtc, .EndDateUtc = params.LastHourUtc,
+                                                                                   .Stations = params.SendToStationExportsOrder, .ReadLogProgress = params.StationExportsProgress}
+            Dim numberLogs = Await New StationExports.StationExporter(MyriadDatabase, PlayoutLog.StationInfo).SendToStationExportsAsync(exportParams, ct)
+            If numberLogs?.FailOrExceptionMessage() > "" Then result.FailureReason = numberLogs.FailOrExceptionMessage()
+        End If
+        Return result
+    End Function
+
     Public Function Schedule(params As AutoScheduleParams) As AutoScheduleResult
         ' This blocks the calling thread until the async run finishes and cannot be cancelled.
         ' GetResult rethrows the original exception rather than an AggregateException.

@@ -140,7 +140,7 @@ Namespace Scheduling
 
               Dim CancelToken = InitialiseCancellation()
               'Task runs scheduling
-              Dim ScheduleResult = Await System.Threading.Tasks.Task.Run(Function() AutoScheduler.AutoScheduleAsync(ScheduleParams, CancelToken))
+              Dim ScheduleResult = Await System.Threading.Tasks.Task.Run(Function() AutoScheduler.AutoScheduleLogAsync(ScheduleParams, CancelToken))
 
               ' The warnings report and log view open only after a successful run. The Finally
               ' still refreshes dates and raises ProcessFinished on failure.
