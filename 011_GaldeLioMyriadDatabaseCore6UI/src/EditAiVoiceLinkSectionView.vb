@@ -9,17 +9,11 @@ Public Class EditAiVoiceLinkSectionView
 
     Public Shared ReadOnly VoiceLinkSectionProperty As DependencyProperty = DependencyProperty.Register(NameOf(VoiceLinkSection), GetType(AiVoiceLinkSection), GetType(EditAiVoiceLinkSectionView), New PropertyMetadata(Nothing, AddressOf OnVoiceLinkSectionChanged))
 
-    ''' <summary>
-    ''' Raised when the remove button is pressed; the editor removes the section.
-    ''' </summary>
-    Public Event RemoveElementClicked As EventHandler
-
     Private ReadOnly _ScriptBox As New TextBox With {.MinHeight = 60, .TextWrapping = TextWrapping.Wrap, .AcceptsReturn = True, .Margin = New Thickness(0, 0, 4, 0)}
     Private ReadOnly _MarkerText As New TextBlock With {.Text = "Start next item", .FontStyle = FontStyles.Italic, .VerticalAlignment = VerticalAlignment.Center}
 
     Public Sub New()
         Dim removeButton As New Button With {.Content = "Remove", .VerticalAlignment = VerticalAlignment.Top, .MinWidth = 60}
-        AddHandler removeButton.Click, Sub() RaiseEvent RemoveElementClicked(Me, EventArgs.Empty)
         Dim layout As New DockPanel With {.Margin = New Thickness(4)}
         DockPanel.SetDock(removeButton, Dock.Right)
         layout.Children.Add(removeButton)

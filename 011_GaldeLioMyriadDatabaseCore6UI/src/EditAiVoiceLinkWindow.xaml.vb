@@ -956,8 +956,8 @@ Public Class EditAiVoiceLinkWindow
     ''' Removal happens only when multiple sections are supported, but a validated status is
     ''' downgraded either way.
     ''' </summary>
-    Private Sub EditAiVoiceLinkSectionView_OnRemoveElementClicked(sender As Object, e As EventArgs)
-        Dim view As EditAiVoiceLinkSectionView = TryCast(sender, EditAiVoiceLinkSectionView)
+    Private Sub EditAiVoiceLinkSectionView_OnRemoveElementClicked(sender As Object, e As RoutedEventArgs)
+        Dim view As EditAiVoiceLinkSectionView = HelperWpf.FindParent(Of EditAiVoiceLinkSectionView)(e.OriginalSource)
 
         If view IsNot Nothing Then
             If Log?.StationSettings?.AiVoiceLink?.SupportsMultipleVoiceElements = True Then
