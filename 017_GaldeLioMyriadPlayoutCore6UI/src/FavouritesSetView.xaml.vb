@@ -381,7 +381,7 @@ Public Class FavouritesSetView
     Private Sub FavouriteItemClick(sender As Object, e As RoutedEventArgs)
         ' FavouriteItemMouseUp never reads its event args, so passing Nothing from a click is
         ' harmless.
-        FavouriteItemMouseUp(sender, Nothing)
+        FavouriteItemMouseUp(HelperWpf.FindParent(Of FavouriteItemView)(e.OriginalSource), Nothing)
     End Sub
     Private Sub FavouriteItemMouseDown(sender As Object, e As MouseButtonEventArgs)
     End Sub

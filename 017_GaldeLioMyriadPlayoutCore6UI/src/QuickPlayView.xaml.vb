@@ -522,7 +522,7 @@ Partial Public Class QuickPlayView
     Private Sub ItemClick(sender As Object, e As RoutedEventArgs)
         ' A click goes through the mouse-up path. The event arguments are not used there, so
         ' passing Nothing is fine.
-        ItemMouseUp(sender, Nothing)
+        ItemMouseUp(HelperWpf.FindParent(Of FavouriteItemView)(e.OriginalSource), Nothing)
     End Sub
 
     '' stuff to handle the play list 
