@@ -23,10 +23,11 @@ Partial Public Class SmoothEditWindow
 
     Private Sub SmoothEditWindow_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles Me.PreviewKeyDown
         ' This matches only when Control is the sole modifier, so Ctrl+Shift+Insert does not
-        ' trigger it. The key is marked handled so the focused control does not also act on it.
+        ' trigger it. The key is marked handled so the focused control does not also act on it;
+        ' the editor starts only when its command can run.
         If e.Key = Key.Insert AndAlso e.KeyboardDevice.Modifiers = ModifierKeys.Control Then
             e.Handled = True
-            ExternalEditorCommand.Execute()
+            If ExternalEditorCommand.CanExecute() Then ExternalEditorCommand.Execute()
         End If
     End Sub
 

@@ -487,6 +487,66 @@ Partial Public Class SmoothEditWindow
             _ExternalEditorCommand = value
         End Set
     End Property
+    ''' <summary>
+    ''' The external editor runs when the playout settings enable it and name its program, and the
+    ''' item has a file; one at a time, as the window watches one editor process.
+    ''' </summary>
+    Private Function CanExecuteExternalEditor() As Boolean
+        If ExternalEditorActive Then Return False
+        If Not _PlayoutSettings.AudioEditor.IsEnabled OrElse Not _PlayoutSettings.AudioEditor.EditorFilename > "" Then Return False
+        Return _MediaItem IsNot Nothing AndAlso _MediaItem.MediaLocation > ""
+    End Function
+    ''' <summary>
+    ''' Opens the item's audio file in the external editor, at the priority the settings give it.
+    ''' The player and the editor let go of the file first; when the editor closes, the audio is
+    ''' read again in the mode the window had.
+    ''' </summary>
+    Private Async Sub ExecuteExternalEditor()
+        _WasOpenBeforeExternalEdit = OpenEditorMode
+        If _Player IsNot Nothing AndAlso _Player.State.Status <> MediaPlayerState.StatusEnum.ValueNone Then
+            Await _Player.CloseAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.FromEditor)
+        End If
+        _AxEditor.Editor.Close()
+
+        ' The process is watched before it starts, so an editor that closes at once is still seen.
+        ExternalEditorActive = True
+        _ExternalEditorProcess = New Process With {.StartInfo = New ProcessStartInfo(_PlayoutSettings.AudioEditor.EditorFilename, """" & _MediaItem.MediaLocation & """"),
+                                                   .EnableRaisingEvents = True}
+        Try
+            _ExternalEditorProcess.Start()
+        Catch ex As Exception
+            _ExternalEditorProcess = Nothing
+            ExternalEditorActive = False
+            ExternalEditorCommand.RaiseCanExecuteChanged()
+            ReportError("starting the external editor", ex, False, False)
+            Exit Sub
+        End Try
+        ' The priority codes are Windows' own; an editor that has already closed takes none.
+        Try : _ExternalEditorProcess.PriorityClass = CType(_PlayoutSettings.AudioEditor.PriorityClass, ProcessPriorityClass) : Catch ex As Exception : End Try
+        DisplayProgressBar(PlayoutStringResources.ExternalEditorRunningText)
+        ExternalEditorCommand.RaiseCanExecuteChanged()
+    End Sub
+
+    Private Sub _ExternalEditorProcess_Exited(sender As Object, e As EventArgs) Handles _ExternalEditorProcess.Exited
+        ' Raised on a worker thread.
+        Dispatcher.BeginInvoke(New Action(AddressOf ReadAudioAfterExternalEdit))
+    End Sub
+
+    ''' <summary>
+    ''' The external editor has closed: the item is opened again in the mode it had, so its audio,
+    ''' length and waveform are read from the edited file.
+    ''' </summary>
+    Private Async Sub ReadAudioAfterExternalEdit()
+        _ExternalEditorProcess?.Dispose()
+        _ExternalEditorProcess = Nothing
+        ExternalEditorActive = False
+        HideProgressBar()
+        ExternalEditorCommand.RaiseCanExecuteChanged()
+        If _MyriadDatabase.DatabaseSettings.Media.PeakFilesEnabled Then
+            Await ScanWaveformAsync(True, True)
+        End If
+        Await OpenMediaAsync(_MediaItem.MediaId, MediaItemIdsList, _WasOpenBeforeExternalEdit, False)
+    End Sub
 
     Private Sub InternetSearchTitleButton_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles InternetSearchTitleButton.Click
         ' Comparing with "" gives False for both Nothing and an empty title, so no lookup runs

@@ -43,7 +43,7 @@ Partial Public Class SmoothEditWindow
     Private Sub UpdateButtons()
         For Each Command As Prism.Commands.DelegateCommandBase In New Prism.Commands.DelegateCommandBase() {PlayPauseCommand, PlayStopCommand, StopPlaybackCommand, PlayBySpaceBarCommand, SeekStartCommand, SeekEndCommand,
                              SeekForwardCommand, SeekBackwardCommand, PlayHookCommand, PlayIntroCommand, PlayEndingCommand, FindExtroCommand,
-                             ScanWaveformCommand, OpenFullEditCommand, SaveMediaItemCommand, SaveCloseCommand, ExportSectionToMediaItemCommand}
+                             ScanWaveformCommand, OpenFullEditCommand, SaveMediaItemCommand, SaveCloseCommand, ExportSectionToMediaItemCommand, ExternalEditorCommand}
             Command?.RaiseCanExecuteChanged()
         Next
         AudioEditorActionCommand?.RaiseCanExecuteChanged()
@@ -283,6 +283,7 @@ Partial Public Class SmoothEditWindow
         _SeekBackwardCommand = New DelegateCommand(AddressOf SeekBackward)
         _RecordActionCommand = New DelegateCommand(AddressOf RecordAction)
         _FindExtroCommand = New DelegateCommand(AddressOf FindExtroAsync, AddressOf CanFindExtro)
+        _ExternalEditorCommand = New DelegateCommand(AddressOf ExecuteExternalEditor, AddressOf CanExecuteExternalEditor)
         _CopyTitleToDisplayAsCommand = New DelegateCommand(AddressOf CopyTitleToDisplayAs)
         _SaveCloseCommand = New DelegateCommand(AddressOf SaveAndCloseAsync)
         _SaveMediaItemCommand = New DelegateCommand(AddressOf SaveMediaItem, AddressOf CanSaveMediaItem)
