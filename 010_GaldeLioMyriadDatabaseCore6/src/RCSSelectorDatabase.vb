@@ -398,7 +398,7 @@ ORDER BY SystemTypeId,CodeTable.seq,AttributeTypeName,  AttributeNumber"
                 Using result As SqlDataReader = Await DatabaseMethods.ExecuteReaderRetryAsync(cmd, 5, 250)
                     While Await result.ReadAsync
 
-                        Dim songId As Integer = SafeItem(Of Integer)(result, "MediaId", 0)
+                        Dim songId As Integer = SafeItem(Of Integer)(result, "ProgramElementId", 0)
                         Dim mi As New MyriadDatabaseCore6.MediaImportWizard.MediaImportItem
                         With mi.SourceSettings
                             .MediaId = songId
@@ -575,10 +575,10 @@ ORDER BY SystemTypeId,CodeTable.seq,AttributeTypeName,  AttributeNumber"
                                 End Select
                             End If
                             .ForceISRC = SafeItem(result, "ISRC", "")
-                            .ForceComposer = SafeItem(result, "Composer", "")
-                            .ForcePublisher = SafeItem(result, "Publisher", "")
+                            .ForceComposer = SafeItem(result, "Composers", "")
+                            .ForcePublisher = SafeItem(result, "Publishers", "")
                             .ForceRecordLabel = SafeItem(result, "RecordLabel", "")
-                            .ForceRecordingNumber = SafeItem(result, "RecordingNumber", "")
+                            .ForceRecordingNumber = SafeItem(result, "RecordNumber", "")
                             .ForceCopyrightTitle = SafeItem(result, "CopyrightTitle", "")
                         End With
                         items.Value.Add(mi)
