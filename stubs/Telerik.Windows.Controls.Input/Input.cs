@@ -4,29 +4,107 @@
 // and code use.
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Globalization;
+using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Data;
+using System.Windows.Documents;
 using System.Windows.Media;
 
 namespace Telerik.Windows.Controls
 {
     public class RadComboBox : ComboBox
     {
+        private readonly SelectionAdorner _adorner;
+        private List<object> _shownItems = new List<object>();
+
+        public RadComboBox()
+        {
+            _adorner = new SelectionAdorner(this);
+            SelectedItems.CollectionChanged += (s, e) => { if (AllowMultipleSelection) FollowSelectedItems(); };
+            Loaded += (s, e) => { if (AllowMultipleSelection && VisualTreeHelper.GetParent(_adorner) == null) AdornerLayer.GetAdornerLayer(this)?.Add(_adorner); };
+            Unloaded += (s, e) => (VisualTreeHelper.GetParent(_adorner) as AdornerLayer)?.Remove(_adorner);
+        }
+
         public bool AllowMultipleSelection { get; set; }
         public bool IsAutoCompleteEnabled { get; set; }
 
-        // The items chosen: with one selection at a time, the selected item.
+        // The items chosen: with one selection at a time, the selected item; with multiple selection
+        // allowed, the items picked from the list (picking a chosen item again drops it) or added here.
         public ObservableCollection<object> SelectedItems { get; } = new ObservableCollection<object>();
 
         protected override void OnSelectionChanged(SelectionChangedEventArgs e)
         {
+            if (AllowMultipleSelection)
+            {
+                // The list's own single selection only carries a pick, and is cleared again.
+                foreach (var item in e.AddedItems) if (!SelectedItems.Remove(item)) SelectedItems.Add(item);
+                if (e.AddedItems.Count > 0) SelectedIndex = -1;
+                return;
+            }
             foreach (var item in e.RemovedItems) SelectedItems.Remove(item);
             foreach (var item in e.AddedItems) if (!SelectedItems.Contains(item)) SelectedItems.Add(item);
             base.OnSelectionChanged(e);
+        }
+
+        protected override void PrepareContainerForItemOverride(DependencyObject element, object item)
+        {
+            base.PrepareContainerForItemOverride(element, item);
+            if (AllowMultipleSelection) MarkContainer(element, item);
+        }
+
+        // With multiple selection, the chosen items are bold in the list.
+        private void MarkContainer(DependencyObject element, object item)
+        {
+            if (element is Control container) container.FontWeight = SelectedItems.Contains(item) ? FontWeights.Bold : FontWeights.Normal;
+        }
+
+        // Raises SelectionChanged for the items added to or dropped from SelectedItems, and shows them.
+        private void FollowSelectedItems()
+        {
+            var removed = _shownItems.Where(item => !SelectedItems.Contains(item)).ToList();
+            var added = SelectedItems.Where(item => !_shownItems.Contains(item)).ToList();
+            _shownItems = SelectedItems.ToList();
+            foreach (var item in Items) MarkContainer(ItemContainerGenerator.ContainerFromItem(item), item);
+            _adorner.Text = string.Join(", ", SelectedItems.Select(TextOf));
+            _adorner.InvalidateVisual();
+            RaiseEvent(new SelectionChangedEventArgs(SelectionChangedEvent, removed, added));
+        }
+
+        // An item's text as the list shows it: its DisplayMemberPath, else the item itself.
+        private string TextOf(object item)
+        {
+            if (string.IsNullOrEmpty(DisplayMemberPath)) return item?.ToString();
+            var probe = new TextBlock { DataContext = item };
+            probe.SetBinding(TextBlock.TextProperty, DisplayMemberPath);
+            return probe.Text;
+        }
+
+        // Draws the chosen items, separated by commas, where the box shows a single selection.
+        private sealed class SelectionAdorner : Adorner
+        {
+            public string Text;
+
+            public SelectionAdorner(RadComboBox box) : base(box)
+            {
+                IsHitTestVisible = false;
+                SetBinding(VisibilityProperty, new Binding(nameof(IsVisible)) { Source = box, Converter = new BooleanToVisibilityConverter() });
+            }
+
+            protected override void OnRender(DrawingContext drawingContext)
+            {
+                var box = (RadComboBox)AdornedElement;
+                if (string.IsNullOrEmpty(Text)) return;
+                var left = box.BorderThickness.Left + box.Padding.Left;
+                var text = new FormattedText(Text, CultureInfo.CurrentCulture, FlowDirection.LeftToRight,
+                    new Typeface(box.FontFamily, box.FontStyle, box.FontWeight, box.FontStretch), box.FontSize, box.Foreground, VisualTreeHelper.GetDpi(this).PixelsPerDip)
+                { MaxTextWidth = Math.Max(1, box.ActualWidth - left - SystemParameters.VerticalScrollBarWidth), MaxLineCount = 1, Trimming = TextTrimming.CharacterEllipsis };
+                drawingContext.DrawText(text, new Point(left, (box.ActualHeight - text.Height) / 2));
+            }
         }
     }
 

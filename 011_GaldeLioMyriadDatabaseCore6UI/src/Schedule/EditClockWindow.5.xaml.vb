@@ -70,7 +70,9 @@ Partial Public Class EditClockWindow
         SongCategorySettings.Clear()
         LinkCategorySettings.Clear()
 
-        SelectedPresenters.Clear()
+        ' The presenters combo copies a list only when it is handed a new one, so the clock's
+        ' presenters are gathered in a new list and handed over once the clock is loaded.
+        Dim Presenters As New ObjectModel.ObservableCollection(Of Directory6.Contact)
 
         If _Clock Is Nothing Then
 
@@ -92,7 +94,7 @@ Partial Public Class EditClockWindow
                     ' contact are dropped.
                     Dim Presenter = AllUsers.Where(Function(w) w.Reference = PresenterReference).FirstOrDefault()
                     If Presenter IsNot Nothing Then
-                        ShowPresenterComboBox.SelectedItems.Add(Presenter)
+                        Presenters.Add(Presenter)
                     End If
                 Next
             End If
@@ -216,6 +218,8 @@ Partial Public Class EditClockWindow
             ClockItemViews = New ObjectModel.ObservableCollection(Of ClockItemViewModel)(NewItemViews)
 
         End If
+
+        SelectedPresenters = Presenters
 
         If StationSettings IsNot Nothing Then
             ' If new items stop at the end, the default chain type is Ignores. Otherwise it is
