@@ -66,6 +66,7 @@ Public Enum MyriadItemTypes
     MusicItem = Song
     SongTrack = Song
     MediaItemSong = Song
+    Media = Song
     VoiceTrack = VoiceLink
     MediaItemVoiceTrack = VoiceLink
     VoiceTrackPlaceholder = VTPlaceholder
@@ -232,7 +233,6 @@ Public Enum MyriadItemTypes
     MarkerAutomatic = 250
     MarkerInstruction = 251
     MarkerList = 252
-    Media = 253
     MediaFile = 254
     MediaItem = 255
     MediaItemAudio = 257
