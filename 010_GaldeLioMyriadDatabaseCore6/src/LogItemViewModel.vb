@@ -49,12 +49,22 @@ Public Class LogItemViewModel
     End Property
 
     ''' <summary>
-    ''' The scheduled category of the item; -2 marks a simulcast item and -101 a virtual category.
+    ''' The category of the item; -2 marks a simulcast item and -101 a virtual category. A
+    ''' scheduled category comes first, else Information(2), where the scheduler reads it. Setting
+    ''' it schedules the category, which link and song items also hold in Information(2).
     ''' </summary>
-    Public ReadOnly Property CategoryNumber As Integer
+    Public Property CategoryNumber As Integer
         Get
-            Return If(_LogItem?.SchedulerSettings.GetFirstScheduledAttribute(AttributeTypeInfo.AttributesTypeEnum.Category), 0)
+            If _LogItem Is Nothing Then Return 0
+            Dim scheduled As Integer = _LogItem.SchedulerSettings.GetFirstScheduledAttribute(AttributeTypeInfo.AttributesTypeEnum.Category)
+            Return If(scheduled <> 0, scheduled, CInt(_LogItem.Information(2)))
         End Get
+        Set(value As Integer)
+            If _LogItem IsNot Nothing AndAlso value <> CategoryNumber Then
+                _LogItem.SetFirstScheduledAttribute(AttributesStationId, AttributeTypeInfo.AttributesTypeEnum.Category, value)
+                NotifyPropertyChanged(NameOf(CategoryNumber))
+            End If
+        End Set
     End Property
 
     ''' <summary>
