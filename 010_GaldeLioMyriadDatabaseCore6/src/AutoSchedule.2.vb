@@ -86,7 +86,7 @@ Partial Public Class AutoSchedule
             ' given, including its IsActive flags.
             If .SongCategoryScheduleOrder Is Nothing OrElse .LinkCategoryScheduleOrder Is Nothing Then
 
-                Dim categories = Await MyriadDatabase.ReadStationAttributesAsync(stationAttributesId, MediaItemTypes.None, AttributeTypeInfo.AttributesTypeEnum.Category, .SilentMode)
+                Dim categories = Await MyriadDatabase.ReadStationAttributesAsync(stationAttributesId, MediaItemTypes.All, AttributeTypeInfo.AttributesTypeEnum.Category, .SilentMode)
 
                 If categories IsNot Nothing Then
 

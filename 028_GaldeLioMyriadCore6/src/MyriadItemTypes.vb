@@ -6,6 +6,7 @@ Imports System.ComponentModel
 ''' </summary>
 <ComponentModel.TypeConverter(GetType(Common6.EnumNameTypeConverter))>
 Public Enum MyriadItemTypes
+    All = -1
     Empty = 0
 
     <Description("Absolute time")> AbsoluteTime = 1
@@ -50,14 +51,23 @@ Public Enum MyriadItemTypes
 
     ' Other names of the members above, as the callers and ParseItemType use them.
     Null = Empty
+    [Nothing] = All
     Time = AbsoluteTime
     HardTime = AbsoluteTime
     Cart = BasicMediaItem
     MediaItemLink = Link
+    Links = Link
+    LinkTrack = Link
+    LinkRules = Link
+    LinkCategory = Link
+    LinkTypeFilterMask = Link
+    AdvertisementSpot = Link
     Ad = Advert
     Advertisement = Advert
     AudioAdvert = Advert
     MediaItemAdvert = Advert
+    AdvertLogItem = Advert
+    AdCategory = Advert
     Spot = Advert
     Rule = StationRules
     StationRule = StationRules
@@ -67,6 +77,10 @@ Public Enum MyriadItemTypes
     SongTrack = Song
     MediaItemSong = Song
     Media = Song
+    MusicTrack = Song
+    SongEntry = Song
+    SongItem = Song
+    SongFilterMask = Song
     VoiceTrack = VoiceLink
     MediaItemVoiceTrack = VoiceLink
     VoiceTrackPlaceholder = VTPlaceholder
@@ -86,6 +100,7 @@ Public Enum MyriadItemTypes
     StartOfHour = HourStart
     TopOfHour = HourStart
     HourMarker = HourStart
+    HourStartList = HourStart
 
     ' Members the callers use, numbered on from the ones above.
     AIVoiceLink = 99
@@ -97,7 +112,6 @@ Public Enum MyriadItemTypes
     AdvertBreakEnd = 106
     AdvertBreakMarker = 107
     AdvertBreakStart = 108
-    AdvertLogItem = 109
     AlbumSpot = 111
     AmpLink = 112
     AmpMediaItem = 113
@@ -186,7 +200,6 @@ Public Enum MyriadItemTypes
     Hidden = 200
     HorizonHour = 202
     HourSpan = 204
-    HourStartList = 205
     HourTime = 207
     ILog = 208
     IcsSplitID = 209
@@ -207,11 +220,8 @@ Public Enum MyriadItemTypes
     LinkClockReference = 224
     LinkFile = 225
     LinkMultipleLogs = 226
-    LinkRules = 227
     LinkSegment = 228
-    LinkTrack = 229
     Linked = 230
-    Links = 231
     ListenerRequest = 232
     Live = 233
     LiveAssist = 234
@@ -244,7 +254,6 @@ Public Enum MyriadItemTypes
     MicrophoneItem = 266
     MixerCommand = 267
     MusicDataTrigger = 269
-    MusicTrack = 271
     MyriadContainer = 272
     NetVtrInstruction = 273
     NewsCountdown = 275
@@ -398,12 +407,9 @@ Public Enum MyriadItemTypes
     sportBoundary = 443
     stationMessage = 444
     voicetracking = 445
-    AdCategory = 446
     AdvertCategory = 447
     AdvertItem = 448
-    AdvertisementSpot = 449
     Advertisements = 450
-    All = 451
     AllItems = 452
     AudioAdverts = 453
     Awdio = 454
@@ -418,9 +424,7 @@ Public Enum MyriadItemTypes
     FillerContent = 463
     HotSpot = 464
     Jingles = 465
-    LinkCategory = 466
     LinkItem = 467
-    LinkTypeFilterMask = 468
     LiveSegmentElement = 469
     Location = 470
     MixPoint = 471
@@ -428,16 +432,12 @@ Public Enum MyriadItemTypes
     MyriadTrafficSimulationNewsMedia = 473
     NetworkSchedule = 474
     NewsCategory = 475
-    [Nothing] = 476
     ProgrammeSegment = 477
     RadioAudio = 478
     SMS = 479
     ScheduleOfProgrammes = 480
     Show = 481
     SongCategory = 482
-    SongEntry = 483
-    SongFilterMask = 484
-    SongItem = 485
     Standard = 486
     StationID = 487
     StreamedSong = 488

@@ -405,7 +405,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
 							.MediaItem = (Await _ScheduleStorage.MyriadDatabase.Media.ReadItemAsync(
 							  .MediaId, p.PlayoutLog.StationId, p.PlayoutLog.AttributesStationId, MediaItemAdditionalInfoEnum.BasicItemFullInfo + MediaItemAdditionalInfoEnum.ReadExtendedCodes, 0))?.Result
 						End If
-						MyriadLog.FillLogItemFromMediaItem(clockItem, .MediaItem, MediaItemTypes.Log,
+						MyriadLog.FillLogItemFromMediaItem(clockItem, .MediaItem, CType(.ItemType, MediaItemTypes),
 						  If(.MediaItem?.IsSweeper, MyriadLog.FillLogItemChainTypeEnum.FromSweeper,
 						  MyriadLog.FillLogItemChainTypeEnum.Normal),
 						  _ScheduleStorage.MyriadDatabase, p.ChooseItemParams.StationId, p.ChooseItemParams.AttributesStationId)

@@ -176,7 +176,7 @@ ELSE
                      Next
 
                      'Write the Rules
-                     For Each itemType In {MyriadItemTypes.SongRules, MyriadItemTypes.LinkRules}
+                     For Each itemType In {MyriadItemTypes.Song, MyriadItemTypes.LinkRules}
                         'Remove any existing Rules
                         Using cmdRemoveRules = New SqlCommand("DELETE FROM ScheduleRules WHERE StationId=@stationId AND SetType=@SetType AND SetReference=@SetReference AND ItemType=@ItemType",
                                                               SQLconnection)
@@ -195,7 +195,7 @@ ELSE
                         'Write the New Rules
                         Dim ruleSets As List(Of RuleSet) = Nothing
                         Select Case itemType
-                           Case MyriadItemTypes.SongRules
+                           Case MyriadItemTypes.Song
                               ruleSets = .SongCategoryRules.Values.ToList
                            Case MyriadItemTypes.LinkRules
                               ruleSets = .LinkCategoryRules.Values.ToList

@@ -97,12 +97,11 @@ Namespace MyriadDatabaseCore6
         End Function
 
         <Fact>
-        Public Async Function PlayItLiveWritesHeaderAndHeldBreakAsMergeStartAndEnd() As Task
+        Public Async Function PlayItLiveSkipsSongsAndWritesHeldBreakAsMergeStartAndEnd() As Task
             Dim text = Await ExportAsync(New PlayItLive.PlayItLiveStationExport(Nothing, New PlayItLive.PlayItLiveStationExportSettings, Nothing),
                                          Item(MyriadItemTypes.Song, 1234, "Song A"), Item(MyriadItemTypes.AdBreak, 0, "Break", 200, LogItemStatusEnum.Bad))
 
             Assert.Equal({"-- PlayIt Playout Log Format 2.0 --", "-- Delimiter=TAB --",
-                          "10:00:00" & vbTab & "1234" & vbTab & vbTab & "0" & vbTab,
                           "10:03:20" & vbTab & vbTab & "Merge Start: StartTime=3m20s; Duration=3m20s" & vbTab & "0" & vbTab,
                           "10:03:20" & vbTab & vbTab & "Merge End" & vbTab & vbTab}, Lines(text))
         End Function

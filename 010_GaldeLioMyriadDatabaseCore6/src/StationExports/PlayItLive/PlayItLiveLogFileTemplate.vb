@@ -42,6 +42,9 @@ Namespace StationExports.PlayItLive
                         If entry.ItemStatus = LogItemStatusEnum.Bad Then sb.AppendLine(GetAdBreakEndMediaLine(entry))
                         Exit Select
 
+                    Case MyriadItemTypes.Media
+                        Exit Select
+
                     Case MyriadItemTypes.MusicTrack
                         Exit Select
 
