@@ -181,7 +181,7 @@ END
 
     ''' <summary>
     ''' Deletes the station attribute row, keyed as WriteStationAttributeByCn keys it, through the
-    ''' given connection. False when no row was deleted or the delete failed.
+    ''' given connection. False only when the delete failed: no row to delete is no failure.
     ''' </summary>
     Public Async Function DeleteStationAttributeByCnAsync(cn As SqlClient.SqlConnection, attribute As StationAttribute, silentMode As Boolean) As Task(Of Boolean)
         Using cmd As New SqlClient.SqlCommand("DELETE FROM [StationAttributes] WHERE StationId=@StationId AND ItemType=@ItemType AND AttributeType=@AttributeType AND AttributeNumber=@AttributeNumber", cn)
@@ -190,7 +190,7 @@ END
             cmd.Parameters.Add("@AttributeType", SqlDbType.Int).Value = attribute.AttributeType
             cmd.Parameters.Add("@AttributeNumber", SqlDbType.Int).Value = attribute.AttributeNumber
             Try
-                If Await DatabaseMethods.ExecuteNonQueryRetryAsync(cmd, 5, 250) = 0 Then Return False
+                Await DatabaseMethods.ExecuteNonQueryRetryAsync(cmd, 5, 250)
                 _StationCharacteristicStats.Clear()
                 Return True
             Catch ex As Exception

@@ -229,7 +229,9 @@ Public Class MyriadDatabase4
                                 Dim externalSql = ""
 
                                 ' the source table name is built from the item type and the attribute type
-                                Dim externalTableName = itemType.EnumName
+                                ' Music is another name of Song, and its tables are named Music,
+                                ' e.g. "MusicCategories".
+                                Dim externalTableName = If(itemType = MyriadItemTypes.Music, NameOf(MyriadItemTypes.Music), itemType.EnumName)
                                 ' SponsorCreditSegue tables use the "Audio" prefix, e.g.
                                 ' "AudioCategories".
                                 If itemType = MyriadItemTypes.SponsorCreditSegue Then

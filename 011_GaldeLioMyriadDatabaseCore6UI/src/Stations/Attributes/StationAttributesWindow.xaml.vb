@@ -484,6 +484,8 @@ Partial Public Class StationAttributesWindow
 
     ' Remove the control box on TOP of the ribbon control as it wastes valuable space
     HelperWpf.RemoveWindowControlBoxes(Me)
+
+    Call InitialiseWindowContent()
   End Sub
 
   Private Sub CancelButton_Click(sender As Object, e As RoutedEventArgs) Handles CancelButton.Click
@@ -1194,6 +1196,10 @@ Partial Public Class StationAttributesWindow
               If itemType <> MediaItemTypes.MusicTrack And itemType <> MediaItemTypes.Voicetrack And itemType <> MediaItemTypes.HotSpot Then
                 Continue For
               End If
+
+            Case Is < AttributeTypeInfo.AttributesTypeEnum.Category
+              ' All (-1) and Undefined (0) are no attribute type
+              Continue For
 
             Case Else
               ' The rest need SchedulePlus, and only for music tracks and voicetracks
