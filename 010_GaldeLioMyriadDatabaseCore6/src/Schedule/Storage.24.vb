@@ -52,14 +52,14 @@ Namespace Schedule
             ClockAssignmentSets
             Clock = Clocks
             ClockAssignmentSet = ClockAssignmentSets
-            ClockTemplate
-            DaySchedule
-            Clock_SchedulePlus
-            ClockForecast
-            ScheduleTracklist
-            ScheduleRuleset
-            ScheduleEvent
-            ScheduleTrackEntry
+            ClockTemplate = 4
+            DaySchedule = ClockAssignmentSets
+            Clock_SchedulePlus = 6
+            ClockForecast = 7
+            ScheduleTracklist = Clocks
+            ScheduleRuleset = ClocksWithRules
+            ScheduleEvent = ClockAssignmentSets
+            ScheduleTrackEntry = StationRules
         End Enum
 
     End Class

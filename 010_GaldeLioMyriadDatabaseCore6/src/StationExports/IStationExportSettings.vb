@@ -42,7 +42,7 @@ Public Enum StationExportSupportedFeaturesFlags
     LogExportDirectConnection = 1 << 8
     LogExportFileLocations = 1 << 9
     LogExportSupportsUtc = 1 << 12
-    CanUseFolderAsLogDestination = 1 << 13
+    CanUseFolderAsLogDestination = LogExportFileLocations
     HasLogExportFileLocations = LogExportFileLocations
 End Enum
 End Namespace

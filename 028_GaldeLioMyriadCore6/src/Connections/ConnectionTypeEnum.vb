@@ -18,18 +18,18 @@ Namespace Connections
 
         ' Members the callers use, numbered on from the ones above.
         BasicConnection = 102
-        DbConnection = 103
+        DbConnection = RemoteDatabase
         Encoder = 104
         None = 105
         Ocp = 106
-        RemoteBroadcastManager = 107
-        RemoteSchedule = 108
+        RemoteBroadcastManager = RemoteDatabase
+        RemoteSchedule = RemoteDatabase
         Split = 109
         Undefined = 110
         VirtualDatabase = 111
         eEncoder = 112
         eOcpDisplayUnit = 113
-        eRemoteDatabase = 114
+        eRemoteDatabase = RemoteDatabase
         AzureServiceBusOutgoing = 115
 
     End Enum

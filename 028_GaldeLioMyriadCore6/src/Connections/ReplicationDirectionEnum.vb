@@ -14,7 +14,7 @@ Namespace Connections
         Upload = 1
 
         ' Members the callers use, numbered on from the ones above.
-        BothDirections = 2
+        BothDirections = Bidirectional
         DownloadOnly = 3
         Export = 4
         Import = 5
