@@ -8,7 +8,7 @@ Public Enum ConversionStatusEnum
     Completed = 3
 
     ' Members the callers use, numbered on from the ones above.
-    Complete = 4
-    InProgress = 5
+    Complete = Completed
+    InProgress = Working
 
 End Enum

@@ -14,26 +14,26 @@ Public Enum MediaEndingEnum
     Auto = 9
     Cold = 10
     Cut = 11
-    [Default] = 12
+    [Default] = NonSpecific
     Eom = 13
-    Fade = 14
+    Fade = Fades
     FadeAndExtro = 15
     Fast = 16
     InfinityIntro = 17
     LiveFade = 18
     LongFade = 19
-    None = 20
-    NotSet = 21
+    None = NonSpecific
+    NotSet = NonSpecific
     QuickFade = 22
     ShortFadeSmooth = 23
     SoftStart = 24
     Timesout = 25
-    ToNext = 26
+    ToNext = Ends
     Track_C = 27
     Track_F = 28
     Track_LF = 29
     Undefined = 30
-    Unknown = 31
+    Unknown = NonSpecific
     UseItemAttribute = 32
 
 End Enum

@@ -47,12 +47,12 @@ Namespace Media
         [Boolean]
 
         ' Members the callers use, numbered on from the ones above.
-        [Decimal] = 4
-        [Double] = 5
-        FloatingPoint = 6
-        SimpleTextBox = 7
-        [String] = 8
-        TrueFalse = 9
+        [Decimal] = Number
+        [Double] = Number
+        FloatingPoint = Number
+        SimpleTextBox = Text
+        [String] = Text
+        TrueFalse = [Boolean]
 
     End Enum
 
