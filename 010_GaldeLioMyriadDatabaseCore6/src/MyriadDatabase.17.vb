@@ -141,7 +141,7 @@ Partial Public Class MyriadDatabase
 													"IsVisible," &
 													"IsTrainingStation " &
 										"FROM Stations WHERE StationId>=0 " &
-										If(params.StationType Is Nothing, "", " AND StationType=@StationType") &
+										If(params.StationType Is Nothing OrElse params.StationType.Value = StationInfo.StationTypeEnum.All, "", " AND StationType=@StationType") &
 										If(params.IsEnabled Is Nothing, "", " AND IsEnabled=@IsEnabled") &
 										If(params.IsVisible Is Nothing, "", If(params.IsVisible.Value, " AND (IsVisible=@IsVisible OR IsVisible IS NULL)", " AND IsVisible=@IsVisible")) &
 										" ORDER BY Stationid ASC", conn)

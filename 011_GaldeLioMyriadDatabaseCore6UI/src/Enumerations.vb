@@ -33,7 +33,7 @@ Namespace Scheduling
     SendToPlayout
     MergeHour = ScheduleAdverts
     RemoveHours = UnSchedule
-    Import
+    Import = Schedule
   End Enum
 
 End Namespace

@@ -44,7 +44,7 @@ Public Enum ExitCodesEnum
     ' Names the programs use: success is Ok; the failures are numbered on.
 	Success = Ok
 	NoError = Ok
-	ProfileNotSelected = 201
+	ProfileNotSelected = NoProfileSelected
 	UserCancelled = 202
 	CannotCreateDirectory = 203
 	CouldntReadSharedDatabaseSettings = 204
@@ -56,7 +56,7 @@ Public Enum ExitCodesEnum
 	CouldNotRegisterSoftwareLocation = 210
 	LoadDirectoryFailure = 211
 	LoadDatabaseFailure = 212
-	InsufficientDiskSpace = 213
+	InsufficientDiskSpace = NotEnoughDiskSpace
 
 End Enum
 

@@ -947,8 +947,8 @@ Public Class MediaPlayerState
 		PlayAll = 0
 		PlaySegment
 		' Members the callers use, numbered on from the ones above.
-		PlayEntireItem
-		Null
+		Null = 3
+		PlayEntireItem = PlayAll
 		[Default] = PlayAll
 	End Enum
 

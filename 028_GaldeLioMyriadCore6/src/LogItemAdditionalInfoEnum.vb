@@ -44,9 +44,9 @@ Public Enum LogItemAdditionalInfoEnum
     [End] = 2048
     ExternalSchedulerData = 4096
     ExtraTimings = 8192
-    FirstNoteReference = 16384
+    FirstNoteReference = HasNotes
     Information = 32768
-    ItemNotes = 65536
+    ItemNotes = FullNotes
     LiveDataSet = 131072
     MediaAndScheduled = 262144
     MediaExternalReference = 524288
@@ -54,8 +54,8 @@ Public Enum LogItemAdditionalInfoEnum
     MediaLibrary = 2097152
     MediaSong = 4194304
     Minimum = 8388608
-    NoteReferences = 16777216
-    Notes = 33554432
+    NoteReferences = HasNotes
+    Notes = FullNotes
     QaeMedItemLoadInfo = 67108864
     SegueInfo = 134217728
     SequenceTypeName = 268435456

@@ -13,7 +13,6 @@ Public Enum NormaliseModeEnum
 
     ' Members the callers use, numbered on from the ones above.
     DatabaseLevels = 2
-    Off = 3
     ''' <summary>The level is applied as a fixed gain, with no normalisation to a measured level.</summary>
     <Description("Gain")> Gain = 4
     <Description("Auto track")> AutoTrack = 5
@@ -23,6 +22,7 @@ Public Enum NormaliseModeEnum
     <Description("Peak normalise")> <EnumOrder(Order:=1)> PeakLevelNormalisation = Peak
     <Description("RMS normalise")> <EnumOrder(Order:=2)> RMSNormalisation = RMS
     <Description("No normalisation")> <EnumOrder(Order:=0)> NoNormalisation = Disabled
+    <Description("No normalisation")> <EnumOrder(Order:=0)> Off = Disabled
     <Description("Gain")> Fixed = Gain
 
 End Enum

@@ -48,12 +48,12 @@ Namespace Connections.Responses
         ' Members the callers use, numbered on from the ones above.
         AccessError = 65536
         AlreadyConnected = 65537
-        Connected = 65538
         NoResponse = 65539
         OnAirMyriadConnectFail = 65540
         OnAirMyriadDatabaseIncorrect = 65541
         SetAudioMediaEngineFail = 65542
         Success = 65543
+        Connected = Success
         TimeoutError = 65544
         UnknownError = 65545
 
