@@ -72,16 +72,16 @@ Public Class AttributeTypeInfo
         ' Further types, numbered on below 99: rule numbers carry the type in two digits.
         Genre = 30
         Filter = 31
-        TitularGenre = 32
+        <ComponentModel.Description("Category")> TitularGenre = Category
         ShowCategory = 33
         Style = 34
         Language = 35
         Region = 36
         ThemeCategory = 37
         GenreSubcategory = 38
-        Standard = 39
+        <ComponentModel.Description("Category")> Standard = Category
         Location = 40
-        Timeslot = 41
+        <ComponentModel.Description("Era")> Timeslot = Era
         Demographic = 42
         CustomHandling1 = 43
         CustomHandling2 = 44
@@ -146,7 +146,7 @@ Public Class AttributeTypeInfo
 
         ' Types that only imports and the item's own records use.
         MusicTemplate = 100
-        PacketItemType = 101
+        <ComponentModel.Description("Category")> PacketItemType = Category
         CollisionsDetail = 102
         Other = 103
         <ComponentModel.Description("Artist")> Artists = Artist
@@ -158,8 +158,8 @@ Public Class AttributeTypeInfo
         Advertiser = 109
         HourProfile = 110
         ImageColorType = 111
-        AttributeCategory = 112
-        CategoryLink = 113
+        <ComponentModel.Description("Category")> AttributeCategory = Category
+        <ComponentModel.Description("Category")> CategoryLink = Category
         MyriadKeyedAttribute = 114
         StationStages = 115
         Toggle = 116
@@ -191,7 +191,7 @@ Public Class AttributeTypeInfo
         None = Undefined
         UnCategorised = Undefined
         Unformatted = Undefined
-        Bookends = 121
+        <ComponentModel.Description("Category")> Bookends = Category
         ''' <summary>The attribute types of the station's own lists: every type, as the readers' filters take it.</summary>
         Normal = All
         <ComponentModel.Description("Category")> classAttribute = Category

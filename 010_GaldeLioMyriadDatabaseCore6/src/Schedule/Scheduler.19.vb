@@ -133,7 +133,8 @@ Namespace Schedule
                      AttributeTypeInfo.AttributesTypeEnum.SecondArtist,
                      AttributeTypeInfo.AttributesTypeEnum.ThirdArtist,
                      AttributeTypeInfo.AttributesTypeEnum.FourthArtist,
-                     AttributeTypeInfo.AttributesTypeEnum.FifthArtist
+                     AttributeTypeInfo.AttributesTypeEnum.FifthArtist,
+                     Is >= LogItem.INFORMATION_ARRAYSIZE
                   Dim aArtistId As Integer? = aSearchItem.MediaItem?.GetFirstAttribute(_AttributesStationId, aAttributeType)
                   If aArtistId.HasValue Then
                     attributeNumber = aArtistId.Value

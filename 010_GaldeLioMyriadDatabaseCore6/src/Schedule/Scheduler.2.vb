@@ -124,10 +124,10 @@ Partial Public Class Scheduler
                     For Each type As AttributeTypeInfo.AttributesTypeEnum In Storage.GetAvailableAttributeTypes(IsSchedulePlusEnabled, True, False)
                         Dim attributeNumber As Integer
                         Select Case type
-                            Case AttributeTypeInfo.AttributesTypeEnum.Custom, AttributeTypeInfo.AttributesTypeEnum.Genre, AttributeTypeInfo.AttributesTypeEnum.Mood, AttributeTypeInfo.AttributesTypeEnum.Orchestra
-                                ' These four types are read from the media item's first attribute
-                                ' for the attributes station. A missing media item or missing
-                                ' attribute gives 0.
+                            Case AttributeTypeInfo.AttributesTypeEnum.Custom, AttributeTypeInfo.AttributesTypeEnum.Genre, AttributeTypeInfo.AttributesTypeEnum.Mood, AttributeTypeInfo.AttributesTypeEnum.Orchestra, Is >= LogItem.INFORMATION_ARRAYSIZE
+                                ' These four types, and any type with no Information slot, are read
+                                ' from the media item's first attribute for the attributes station.
+                                ' A missing media item or missing attribute gives 0.
                                 Dim attributeValue As Integer? = item.MediaItem?.GetFirstAttribute(_AttributesStationId, type)
                                 attributeNumber = If(attributeValue.HasValue, attributeValue.Value, 0)
                             Case Else
