@@ -30,9 +30,9 @@ Public Enum LogItemFlagsEnum
     PlayAudioEvenWhenNotAllowed = 524288
     DefaultCollisionFlags = HourScheduled Or HourAdvertsMerged
     DoesntWantAdvertLogMergeAtItsHourStart = 1048576
-    ' Set on items with errors, and on hours whose adverts stay where they are.
+    ' Set on items with errors.
     HasErrors = 2097152
-    DontMoveAdverts = 4194304
+    DontMoveAdverts = HourAdvertsMerged
 End Enum
 
 ''' <summary>

@@ -101,7 +101,7 @@ Public Enum MediaItemAdditionalInfoEnum As Long
     LoadItemSchedulingBasic = ItemScheduling
     Location = 8796093022208L
     MediaCopyright = Copyright
-    MusicBrainzId = 17592186044416L
+    MusicBrainzId = ExtraFields
     NoteDocuments = FullNotes
     Notes = HasNotes
     NotesFull = FullNotes
@@ -115,7 +115,7 @@ Public Enum MediaItemAdditionalInfoEnum As Long
     Pointers = 281474976710656L
     ProductionEpisodes = 562949953421312L
     ReadExtendedCodes = 1125899906842624L
-    Release = 2251799813685248L
+    Release = FirstReleaseYear
     Scheduling = ItemScheduling
     Song = 4503599627370496L
     Status = 9007199254740992L
