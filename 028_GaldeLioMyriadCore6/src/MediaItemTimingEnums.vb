@@ -64,44 +64,44 @@ Public Enum MediaItemTimingPointsEnum
     ''' </summary>
     <Description("Now Playing Max")> NowPlayingItemMax = &HBB7&  '2999
 
-    ' Members the callers use, numbered on from the ones above.
+    ' Members the callers use: other names for a member above share its value; new ones are numbered on.
     BackTiming = 3000
-    EndPoint = 3001
+    EndPoint = Extro
     ExtroEnd = 3002
-    ExtroStart = 3003
+    ExtroStart = Extro
     ExtroStartMarker = 3004
-    FirstLoopStart = 3005
+    FirstLoopStart = LoopBase
     HookEnd = 3006
-    HookInfo = 3007
+    HookInfo = Hook
     HookMarker = 3008
-    HookPoint = 3009
-    HookStart = 3010
+    HookPoint = Hook
+    HookStart = Hook
     IntroEnd = 3011
     IntroEndMarker = 3012
-    IntroFinishPoint = 3013
+    IntroFinishPoint = IntroMid
     IntroIn = 3014
-    IntroItem = 3015
+    IntroItem = MediaLength
     IntroMidMarker = 3016
-    IntroMidTimingInfo = 3017
+    IntroMidTimingInfo = IntroMid
     IntroMiddle = 3018
-    IntroSevenTeen = 3019
-    IntroStart = 3020
-    IntroStartPoint = 3021
-    IntroTimingInfo = 3022
+    IntroSevenTeen = IntroMid
+    IntroStart = Intro
+    IntroStartPoint = Intro
+    IntroTimingInfo = Intro
     IntroZero = 3023
     LoopAllSections = 3024
-    LoopInfo = 3025
-    LoopInfoStartMax = 3026
-    LoopInfoStartMin = 3027
+    LoopInfo = LoopBase
+    LoopInfoStartMax = LoopMax
+    LoopInfoStartMin = LoopBase
     LoopMarker = 3028
-    NowPlayingInfo = 3029
+    NowPlayingInfo = NowPlayingItemBase
     NowPlayingItemMarker = 3030
-    NpInfoStartMax = 3031
-    NpInfoStartMin = 3032
-    Outro = 3033
+    NpInfoStartMax = NowPlayingItemMax
+    NpInfoStartMin = NowPlayingItemBase
+    Outro = Extro
     Start = 3034
-    StartPoint = 3035
-    StopPlay = 3036
-    Talk = 3037
+    StartPoint = MediaLength
+    StopPlay = MediaLength
+    Talk = IntroMid
 
 End Enum
