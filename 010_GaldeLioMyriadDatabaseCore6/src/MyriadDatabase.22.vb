@@ -45,6 +45,13 @@ Partial Public Class MyriadDatabase
     End Property
     Public Property DirectoryDatabase As DirectoryDatabase
     Public Property CurrentUser As MyriadUser
+        Get
+            Return TryCast(DirectoryDatabase?.CurrentUser, MyriadUser)
+        End Get
+        Set(value As MyriadUser)
+            If DirectoryDatabase IsNot Nothing Then DirectoryDatabase.CurrentUser = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' The name of the open database; empty until OpenDatabaseAsync succeeds.

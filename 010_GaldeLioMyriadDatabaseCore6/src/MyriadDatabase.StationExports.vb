@@ -33,7 +33,7 @@ Partial Public Class MyriadDatabase
                             Dim reference As Integer
                             If Not Integer.TryParse(DatabaseMethods.SafeItem(reader, "Item", "").Substring(StationExportPrefix.Length), reference) Then Continue While
                             Dim stored = JsonConvert.DeserializeObject(Of StoredStationExport)(DatabaseMethods.SafeItem(reader, "Value", "{}"))
-                            Dim known = DbCoreShared.GetAvailableMainLogStationExports().FirstOrDefault(Function(e) e.ExportType = stored?.ExportType)
+                            Dim known = DbCoreShared.GetAllAvailableStationExports().FirstOrDefault(Function(e) e.ExportType = stored?.ExportType)
                             If known Is Nothing Then Continue While
                             Dim export = CType(Activator.CreateInstance(known.GetType()), IStationExportSettings)
                             export.SetFromSettingsString(stored.Settings)

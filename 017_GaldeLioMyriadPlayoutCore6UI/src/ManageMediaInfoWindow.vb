@@ -509,6 +509,9 @@ Partial Public Class ManageMediaInfoWindow
             End If
         End Set
     End Property
+    Private Sub ArtistsGridView_SelectionChanged(sender As Object, e As SelectionChangeEventArgs) Handles ArtistsGridView.SelectionChanged
+        SelectedArtists = ArtistsGridView.SelectedItems.OfType(Of ArtistInfo).ToList
+    End Sub
     Private _SelectedArtistMediaItems As MediaItems
     Public Property SelectedArtistMediaItems As MediaItems
         Get
@@ -748,6 +751,9 @@ Partial Public Class ManageMediaInfoWindow
             End If
         End Set
     End Property
+    Private Sub ItemTitlesGridView_SelectionChanged(sender As Object, e As SelectionChangeEventArgs) Handles ItemTitlesGridView.SelectionChanged
+        SelectedItemTitles = ItemTitlesGridView.SelectedItems.OfType(Of ItemTitleInfo).ToList
+    End Sub
     Private _SelectedItemTitleMediaItems As MediaItems
     Public Property SelectedItemTitleMediaItems As MediaItems
         Get

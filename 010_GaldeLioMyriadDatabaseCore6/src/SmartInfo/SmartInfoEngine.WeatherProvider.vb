@@ -24,6 +24,8 @@ Namespace SmartInfo
                     Return New AusBomWeatherProvider()
                 Case StationSettings.WeatherProviderEnum.CanadaMSC
                     Return New CanadaMscWeatherProvider()
+                Case StationSettings.WeatherProviderEnum.Generic
+                    Return New RssFeedCustomProvider()
                 Case Else
                     Return Nothing
             End Select
