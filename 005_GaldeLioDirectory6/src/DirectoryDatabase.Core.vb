@@ -451,8 +451,8 @@ Partial Public Class DirectoryDatabase
     End Function
 
     ''' <summary>
-    ''' Fills the contact's permissions: its security group's, then its own rows over them
-    ''' (only the group's when UseSecurityGroupDefaults is set).
+    ''' Fills the contact's permissions: its security group's, then its own rows over them (while
+    ''' UseSecurityGroupDefaults is set, only its rows on the always-written list).
     ''' </summary>
     Private Async Function ReadPermissionsForContactAsync(contact As Contact, silentMode As Boolean) As Task
         Dim permissions As PermissionsList = Nothing
@@ -461,14 +461,13 @@ Partial Public Class DirectoryDatabase
         Catch ex As Exception
             permissions = New PermissionsList
         End Try
-        If Not contact.UseSecurityGroupDefaults Then
-            Dim personal = Await ReadContactPermissionsAsync(contact.Reference, silentMode)
-            If personal IsNot Nothing Then
-                For Each p In personal.Items
-                    permissions.Items.Remove(p)
-                    permissions.Items.Add(p)
-                Next
-            End If
+        Dim personal = Await ReadContactPermissionsAsync(contact.Reference, silentMode)
+        If personal IsNot Nothing Then
+            Dim alwaysWritten = GetAlwaysWrittenPersonalPermissions()
+            For Each p In personal.Items.Where(Function(own) Not contact.UseSecurityGroupDefaults OrElse alwaysWritten.Items.Contains(own))
+                permissions.Items.Remove(p)
+                permissions.Items.Add(p)
+            Next
         End If
         contact.PermissionsCollection = permissions
         contact.DirectoryPermissions.SyncFromPermissions(permissions)

@@ -5,7 +5,8 @@ Imports GaldeLio.MyriadDatabaseCore6.StationExports
 Imports Newtonsoft.Json
 
 ' A station's exports (the other playout systems its logs are sent to), kept as station settings
-' named "StationExports.<reference>", each holding the export's type and its own settings string.
+' named "StationExports.<reference>", each holding the export's type, description, enabled state
+' and its own settings string, under the station whose settings the station uses.
 Partial Public Class MyriadDatabase
     Inherits MyriadDatabaseBase
 
@@ -14,6 +15,8 @@ Partial Public Class MyriadDatabase
     Private Class StoredStationExport
         Public Property ExportType As StationExportTypeEnum
         Public Property Settings As String
+        Public Property Description As String
+        Public Property IsEnabled As Boolean = True
     End Class
 
     ''' <summary>
@@ -25,7 +28,7 @@ Partial Public Class MyriadDatabase
             Using connection = Await GetNewDbConnectionAsync(False)
                 If connection Is Nothing Then Return New ObjectResult(Of List(Of IStationExportSettings)) With {.FailMessage = My.Resources.DatabaseResources.NoDatabaseObjectText}
                 Using command As New SqlCommand("SELECT [Item],[Value] FROM [StationSettings] WHERE [StationId]=@StationId AND [Item] LIKE @Prefix", connection)
-                    command.Parameters.Add("@StationId", SqlDbType.Int).Value = stationId
+                    command.Parameters.Add("@StationId", SqlDbType.Int).Value = If(GetStationSettings(stationId, True)?.SettingsStationId, stationId)
                     command.Parameters.Add("@Prefix", SqlDbType.NVarChar).Value = StationExportPrefix & "%"
                     Dim exports As New List(Of IStationExportSettings)
                     Using reader = Await command.ExecuteReaderAsync()
@@ -37,6 +40,8 @@ Partial Public Class MyriadDatabase
                             If known Is Nothing Then Continue While
                             Dim export = CType(Activator.CreateInstance(known.GetType()), IStationExportSettings)
                             export.SetFromSettingsString(stored.Settings)
+                            export.Description = stored.Description
+                            export.IsEnabled = stored.IsEnabled
                             export.Reference = reference
                             export.StationId = stationId
                             exports.Add(export)
@@ -60,7 +65,7 @@ Partial Public Class MyriadDatabase
         Dim reference As Integer = If(existing.Result.Any, existing.Result.Max(Function(e) e.Reference), 0) + 1
         Dim settings = GetStationSettings(export.StationId, True)
         If settings Is Nothing Then Return New IntegerResult(0, My.Resources.DatabaseResources.NoDatabaseObjectText)
-        settings.Item(StationExportPrefix & reference.ToString(), "") = JsonConvert.SerializeObject(New StoredStationExport With {.ExportType = export.ExportType, .Settings = export.GetSettingsString()})
+        settings.Item(StationExportPrefix & reference.ToString(), "") = JsonConvert.SerializeObject(New StoredStationExport With {.ExportType = export.ExportType, .Settings = export.GetSettingsString(), .Description = export.Description, .IsEnabled = export.IsEnabled})
         Return New IntegerResult(reference)
     End Function
 

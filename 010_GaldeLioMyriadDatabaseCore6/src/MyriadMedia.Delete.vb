@@ -110,8 +110,7 @@ Partial Public Class MyriadMedia
         If String.IsNullOrWhiteSpace(recyclePath) Then Return
         Dim item As MediaItem = ReadItem(mediaId, 0, 0, MediaItemAdditionalInfoEnum.ALL, MediaItemExtraInfoEnum.None, False, True)
         If item IsNot Nothing AndAlso item.ContentExists <> -1 Then
-            Dim metadata As New XElement("mediaItem", item.Xml(FieldContentsTypeEnum.Full).Nodes)
-            metadata.Save(Path.Combine(recyclePath, GetMediaItemFileTitle(mediaId) & ".xml"))
+            item.Xml(FieldContentsTypeEnum.Full).Save(Path.Combine(recyclePath, GetMediaItemFileTitle(mediaId) & ".xml"))
         End If
         For Each file In GetItemOwnFiles(mediaId)
             IO.File.Move(file, Path.Combine(recyclePath, Path.GetFileName(file)))

@@ -56,7 +56,7 @@ Partial Friend Class StationSettingsWindow
                 Exit Sub
             End If
             If _StationExportsChanged Then
-                ' New exports (no reference yet) are written here; the list editors write the others.
+                ' New exports (no reference yet) are written here; a stored export is not changed here.
                 For Each stationExport In StationExports.Where(Function(ex) ex.Reference = 0)
                     Dim exportResult = Await _MyriadDatabase.WriteNewStationExportAsync(stationExport)
                     If exportResult?.FailOrExceptionMessage > "" Then

@@ -79,7 +79,7 @@ Public Enum MediaContentTypesEnum
     Collection = 32798
     CollectionRandom = 32799
     CollectionSequential = 32800
-    CommandExecute = 32801
+    CommandExecute = Command
     ConfigData = 32802
     ContentIsFile = 32803
     ContentMusic = 32804

@@ -66,7 +66,7 @@ Partial Public Class Storage
             Using connection = _MyriadDatabase.GetNewDbConnection(False)
                 If connection Is Nothing Then Return New ObjectResult(Of List(Of SchedulingPreset)) With {.FailMessage = My.Resources.DatabaseResources.NoDatabaseObjectText}
                 Using cmd As New SqlCommand("SELECT [Item],[Value] FROM [StationSettings] WHERE [StationId]=@StationId AND [Item] LIKE @Prefix ORDER BY [Item]", connection)
-                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = stationId
+                    cmd.Parameters.Add("@StationId", SqlDbType.Int).Value = If(_MyriadDatabase.GetStationSettings(stationId, True)?.SettingsStationId, stationId)
                     cmd.Parameters.Add("@Prefix", SqlDbType.NVarChar).Value = SchedulingPresetPrefix & "%"
                     Dim presets As New List(Of SchedulingPreset)
                     Using reader = cmd.ExecuteReader()
