@@ -28,7 +28,8 @@ namespace Microsoft.Web.WebView2.Core.DevToolsProtocolExtension
 
             // The result is assumed to hold the id as its first property. An empty result object
             // makes First throw InvalidOperationException.
-            JsonProperty extensionIdProperty = JsonDocument.Parse(await coreWebView2.CallDevToolsProtocolMethodAsync("Extensions.loadUnpacked", pathObjectToJSON)).RootElement.EnumerateObject().First();
+            using JsonDocument extensionIdDocument = JsonDocument.Parse(await coreWebView2.CallDevToolsProtocolMethodAsync("Extensions.loadUnpacked", pathObjectToJSON));
+            JsonProperty extensionIdProperty = extensionIdDocument.RootElement.EnumerateObject().First();
 
             return extensionIdProperty.Value.GetString();
         }
@@ -49,7 +50,8 @@ namespace Microsoft.Web.WebView2.Core.DevToolsProtocolExtension
             string getStorageItemObjectToJSON = JsonSerializer.Serialize(getStorageItemObject);
 
             // Only the first property of the result is returned. Any other properties are dropped.
-            JsonProperty storageJSONProperty = JsonDocument.Parse(await coreWebView2.CallDevToolsProtocolMethodAsync("Extensions.getStorageItems", getStorageItemObjectToJSON)).RootElement.EnumerateObject().First();
+            using JsonDocument storageJSONDocument = JsonDocument.Parse(await coreWebView2.CallDevToolsProtocolMethodAsync("Extensions.getStorageItems", getStorageItemObjectToJSON));
+            JsonProperty storageJSONProperty = storageJSONDocument.RootElement.EnumerateObject().First();
 
             // Deserializing to object yields a JsonElement, not a dictionary, so callers must read
             // it through the JsonElement API.
