@@ -55,10 +55,22 @@ namespace GaldeLio.IlmClient
                 resp.Dispose();
                 // On 401 the token is renewed at most once and the request is sent one more time;
                 // a second 401 is returned to the caller as is.
-                var refreshed = await TryRefreshAsync(cancellationToken).ConfigureAwait(false);
-                if (!refreshed)
+                await _gate.WaitAsync(cancellationToken).ConfigureAwait(false);
+                try
                 {
-                    await AcquirePasswordTokenAsync(cancellationToken).ConfigureAwait(false);
+                    // Renew only if no other request has already replaced the token sent.
+                    if (request.Headers.Authorization?.Parameter == _accessToken)
+                    {
+                        var refreshed = await TryRefreshAsync(cancellationToken).ConfigureAwait(false);
+                        if (!refreshed)
+                        {
+                            await AcquirePasswordTokenAsync(cancellationToken).ConfigureAwait(false);
+                        }
+                    }
+                }
+                finally
+                {
+                    _gate.Release();
                 }
 
                 // The header must be set again because the renewal replaced the token sent the
