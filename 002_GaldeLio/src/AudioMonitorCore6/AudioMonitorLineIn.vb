@@ -29,10 +29,10 @@ Public Class AudioMonitorLineIn
             ' Loop through 4 bytes at a time
             For index As Integer = 0 To e.BytesRecorded - 1 Step 4
                 ' when recording we get two bytes per channel
-                Dim sample32 As Integer = Math.Abs(BitConverter.ToInt16(e.Buffer, index))
+                Dim sample32 As Integer = Math.Abs(CInt(BitConverter.ToInt16(e.Buffer, index)))
                 ' Frames are 16-bit interleaved stereo: left at index, right at index + 2,
                 ' matching the format set in DoStartupWork.
-                Dim sampleRight32 As Integer = Math.Abs(BitConverter.ToInt16(e.Buffer, index + 2))
+                Dim sampleRight32 As Integer = Math.Abs(CInt(BitConverter.ToInt16(e.Buffer, index + 2)))
                 If sample32 > maxValueLeft Then maxValueLeft = CInt(sample32)
                 If sampleRight32 > maxValueRight Then maxValueRight = CInt(sampleRight32)
             Next
