@@ -129,7 +129,7 @@ Partial Public Class AudioMonitorLoopbackCapture
 
 
                 'WASAPI loopback doesn't send any notifications if the play system is silent, so we need to push some silence to the loopbak system to make it work
-                _LoopBackSilentPlayer = New WasapiOut(AudioClientShareMode.Shared, True, 100)
+                _LoopBackSilentPlayer = New WasapiOut(DeviceToCapture, AudioClientShareMode.Shared, True, 100)
 
                 With _LoopBackSilentPlayer
                     'Infinite length silence
