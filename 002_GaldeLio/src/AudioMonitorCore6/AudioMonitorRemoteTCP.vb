@@ -117,9 +117,9 @@ Partial Public Class AudioMonitorRemoteTCP
             Dim Host As String = Settings.Source.RemoteTcpAddress
             Dim Port As Integer = Settings.Source.RemoteTcpPort
 
-            ' Cleared so that a timestamp from before a restart cannot trigger an immediate
-            ' reconnect.
-            _LastMessageReceivedDateUtc = Nothing
+            ' Set to now so that a timestamp from before a restart cannot trigger an immediate
+            ' reconnect, while a connection that never delivers a message still times out.
+            _LastMessageReceivedDateUtc = Date.UtcNow
 
             Try
 
