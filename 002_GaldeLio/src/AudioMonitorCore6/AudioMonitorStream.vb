@@ -91,6 +91,13 @@ Namespace AudioMonitorCore6
 
 			Try
 
+				' Output is detached from its events before disposal so stopping it does not schedule another reconnect.
+				Dim previousOut As WasapiOut = _WasApiOut
+				_WasApiOut = Nothing
+				previousOut?.Dispose()
+				_MediaFoundationReader?.Dispose()
+				_MediaFoundationReader = Nothing
+
 				_MediaFoundationReader = New MediaFoundationReader(Me.Settings.Source.StreamUrl)
 
 				_MeterProvider = New MeteringSampleProvider(_MediaFoundationReader.ToSampleProvider())
@@ -133,6 +140,8 @@ Namespace AudioMonitorCore6
 			' reconnect.
 			_IsRunning = False
 
+			Dim result As Boolean = True
+
 			Try
 				If _MediaFoundationReader IsNot Nothing Then
 					_MediaFoundationReader?.Close()
@@ -141,7 +150,7 @@ Namespace AudioMonitorCore6
 					_MediaFoundationReader = Nothing
 				End If
 			Catch ex As Exception
-				Return False
+				result = False
 			End Try
 
 			Try
@@ -162,7 +171,7 @@ Namespace AudioMonitorCore6
 
 			End Try
 
-			Return True
+			Return result
 
 		End Function
 
