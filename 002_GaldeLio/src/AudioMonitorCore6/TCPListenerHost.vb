@@ -161,7 +161,9 @@ Friend Class TCPListenerHost
             Me._Listener.Stop()
             Me._Listener = Nothing
          End If
-         Me._ClientConnections.Clear()
+         SyncLock Me._ClientConnections
+            Me._ClientConnections.Clear()
+         End SyncLock
 
       Catch ex As Exception
 
@@ -242,7 +244,9 @@ Friend Class TCPListenerHost
             Dim client As TcpClient = Await listener.AcceptTcpClientAsync().ConfigureAwait(False)
             seq += 1
             If seq >= Long.MaxValue - 100 Then seq = 0
-            Me._ClientConnections.Add(client)
+            SyncLock Me._ClientConnections
+               Me._ClientConnections.Add(client)
+            End SyncLock
             HandleClientConnection(client, CInt(seq), ct)
          Catch
             ' ct triggered or listener stopped
@@ -346,7 +350,9 @@ Friend Class TCPListenerHost
       End Using
 
       Try
-         Me._ClientConnections.Remove(client)
+         SyncLock Me._ClientConnections
+            Me._ClientConnections.Remove(client)
+         End SyncLock
       Catch ex As Exception
       End Try
 
@@ -379,7 +385,10 @@ Friend Class TCPListenerHost
 
 
    Async Function SendMessageToAll(message As String) As Task
-      Dim aliveClients = _ClientConnections.ToList
+      Dim aliveClients As List(Of TcpClient)
+      SyncLock _ClientConnections
+         aliveClients = _ClientConnections.ToList
+      End SyncLock
       Dim broadcast = aliveClients.ToList
       Dim deadClients As New ConcurrentQueue(Of TcpClient)
 
@@ -398,7 +407,9 @@ Friend Class TCPListenerHost
       Dim deadClient As TcpClient = Nothing
       Do While deadClients.TryDequeue(deadClient)
          Try
-            _ClientConnections.Remove(deadClient)
+            SyncLock _ClientConnections
+               _ClientConnections.Remove(deadClient)
+            End SyncLock
          Catch ex As Exception
          End Try
       Loop
