@@ -1364,6 +1364,12 @@ Public Module DatabaseMethods
                     Using resetBrokerEnabledCommand As New SqlCommand($"ALTER DATABASE [{If(databaseName, "").Replace("]", "]]")}] Set ENABLE_BROKER With ROLLBACK IMMEDIATE", sqlConnection)
                         resetBrokerEnabledCommand.ExecuteNonQuery()
                     End Using
+                    ' Enabling the broker can turn snapshot off, so set it again when it was requested.
+                    If (options And CheckSQLDbOptionsFlags.ReadCommittedSnapshotIsOn) Then
+                        Using resetIsolationLevel As New SqlCommand($"ALTER DATABASE [{If(databaseName, "").Replace("]", "]]")}] Set READ_COMMITTED_SNAPSHOT {"On"}", sqlConnection)
+                            resetIsolationLevel.ExecuteNonQuery()
+                        End Using
+                    End If
                 Catch ex As Exception
                     ___BRDebug.ReportError("SQL altering the database To activate the SQL Broker", ex, silentMode, False)
                     ___BRDebug.ExitMethod2(DebugMode.Normal, "Failed To ALTER the database To ENABLE BROKER")
