@@ -285,7 +285,9 @@ Public Class Databases
                                     For Each entry In (From d In entries Where d.DatabaseSubType = 0 Select d).ToList()
                                         'create a basic database item and store that to the list of found databases
                                         If databaseType = DatabaseDescription.DatabaseTypeEnum.Any OrElse entry.DatabaseType = databaseType Then
-                                            If maximumNumberToFind <= 0 Or goodDatabases.Count < maximumNumberToFind Then goodDatabases.Add(entry)
+                                            SyncLock goodDatabases
+                                                If maximumNumberToFind <= 0 Or goodDatabases.Count < maximumNumberToFind Then goodDatabases.Add(entry)
+                                            End SyncLock
                                             ' This leaves the lambda after the first matching
                                             ' row, so each database contributes at most one
                                             ' entry, whether or not it was added.
@@ -973,7 +975,9 @@ Public Class Databases
                                           For Each entry In (From d In entries Where d.DatabaseSubType = 0 Select d).ToList()
                                               'create a basic database item and store that to the list of found databases
                                               If databaseType = DatabaseDescription.DatabaseTypeEnum.Any OrElse entry.DatabaseType = databaseType Then
-                                                  If maximumNumberToFind <= 0 Or goodDatabases.Count < maximumNumberToFind Then goodDatabases.Add(entry)
+                                                  SyncLock goodDatabases
+                                                      If maximumNumberToFind <= 0 Or goodDatabases.Count < maximumNumberToFind Then goodDatabases.Add(entry)
+                                                  End SyncLock
                                                   Return
                                               End If
 
