@@ -37,7 +37,7 @@ Namespace Email
       Dim addressList As List(Of MailAddress) = (From item In Items Select item.GetMailAddress).ToList
       Dim mailAddresses As New MailAddressCollection
       For Each address As MailAddress In addressList
-        mailAddresses.Add(address)
+        If address IsNot Nothing Then mailAddresses.Add(address)
       Next
       Return mailAddresses
     End Function
