@@ -64,9 +64,10 @@ Public Class Profiles
                 File.WriteAllText(settingsFile, xdoc.ToString)
                 _IsMultiProfilesEnabled = value
             Catch ex As Exception
-
+                Append(String.Format("Could not save multiProfilesEnabled: {0}", ex.Message))
+                Exit Property
             End Try
-            ' The cache takes the new value even if the write failed. Later reads in this process
+            ' The cache takes the new value only after the file is written. Later reads in this process
             ' return it regardless of the file.
             _IsMultiProfilesEnabled = value
         End Set
