@@ -241,7 +241,6 @@ Public Class ProgressClass
             If current Is Nothing OrElse Not current.Equals(value) Then
                 If _Actions.Count = 0 Then
                     AddAction(New ProgressItem(value))
-                    RaiseEvent CurrentActionCaptionChangedEvent(Me, value)
                 Else
                     ' No event is raised here. The caption event comes from
                     ' _Actions_ItemPropertyChangedEvent.
