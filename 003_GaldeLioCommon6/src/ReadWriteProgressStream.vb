@@ -36,8 +36,8 @@ Public Class ReadWriteProgressStream
   End Sub
 
     ''' <summary>
-    ''' In this constructor _hasLength is always True, so progress events are raised whatever the
-    ''' probe finds.
+    ''' In this constructor _hasLength is True when writing, or when reading and the probe finds a
+    ''' Length.
     ''' </summary>
     Public Sub New(baseStream As Stream, forWriting As Boolean, sourceLength As Integer)
 
@@ -49,16 +49,16 @@ Public Class ReadWriteProgressStream
             ' Write progress is measured against the caller's sourceLength, not the base stream's
             ' Length.
             _writeLength = sourceLength
+            _hasLength = True
         Else
             ' Test if we have a Length                    
             Try
                 Dim length As Long = _baseStream.Length
+                _hasLength = True
                 '' Yes we have                                 
             Catch ex As Exception
             End Try 'Pokemon handling for the exception that might be thrown
         End If
-
-        _hasLength = True
 
     End Sub
 
@@ -114,7 +114,7 @@ Public Class ReadWriteProgressStream
     _writePosition += count
 
     If _hasLength Then
-      If count > 0 Then
+      If count > 0 AndAlso _writeLength > 0 Then
             ' Percent is bytes written so far over the expected length, e.g. 512 of 2048 gives 25.
             RaiseEvent WriteProgress(Me, New ProgressChangedEventArgs(CInt(CDbl(_writePosition) / CDbl(_writeLength) * 100), Nothing))
         ElseIf _writePosition = _writeLength Then
@@ -145,13 +145,20 @@ Public Class ReadWriteProgressStream
     Return length
   End Function
 
-  Public Sub Dispose()
+  Public Overloads Sub Dispose()
     If _baseStream IsNot Nothing Then
       _baseStream.Dispose()
     End If
 
     ' Raised on every call, after the base stream has been disposed.
     RaiseEvent Disposed(Me, EventArgs.Empty)
+  End Sub
+
+  Protected Overrides Sub Dispose(disposing As Boolean)
+    If disposing AndAlso _baseStream IsNot Nothing Then
+      _baseStream.Dispose()
+    End If
+    MyBase.Dispose(disposing)
   End Sub
 
   Public Overrides Property ReadTimeout As Integer
