@@ -161,8 +161,8 @@ Public Class SqlConnectionSettings
         ' leave every setting as it is.
         If originalConnectionString > "" Then
 
-            ' SQL Server login is assumed until an Integrated Security entry is met. Only the key
-            ' is checked here, not its value.
+            ' SQL Server login is assumed until an Integrated Security entry turns it on. A value
+            ' of false or no keeps SQL Server login.
             AuthenticationMode = AuthenticationModeEnum.SQLServer
 
             Dim sLines() As String = Split(originalConnectionString, ";")
@@ -196,8 +196,10 @@ Public Class SqlConnectionSettings
                         ' We leave the provider option in the connection string for older versions, as it is ignored
 
                     Case "integrated security"
-                        ' Assume Windows Authentication
-                        Me.AuthenticationMode = AuthenticationModeEnum.Windows
+                        ' Assume Windows Authentication unless the value turns it off
+                        If LCase(Trim(value)) <> "false" AndAlso LCase(Trim(value)) <> "no" Then
+                            Me.AuthenticationMode = AuthenticationModeEnum.Windows
+                        End If
                         sLines(sCount) = ""
 
                     Case "uid"
@@ -266,8 +268,8 @@ Public Class SqlConnectionSettings
             Dim strConnectionString As String = "Data Source=" & _ServerNameInstance & ";"
 
             If _AuthenticationMode = AuthenticationModeEnum.SQLServer Then
-                strConnectionString &= "uid=" & Me.LoginName & ";"
-                strConnectionString &= "Pwd=" & Me.Password & ";"
+                strConnectionString &= "uid=" & QuoteConnectionValue(Me.LoginName) & ";"
+                strConnectionString &= "Pwd=" & QuoteConnectionValue(Me.Password) & ";"
             Else
                 ' using integrated security
                 strConnectionString &= "Integrated Security=SSPI;"
@@ -410,8 +412,11 @@ Public Class SqlConnectionSettings
 
         Dim fullConnectionString As String = Me._ConnectionString
 
-        ' Extras are appended directly, so they rely on the string ending in ';'. The Standard
+        ' Extras are appended directly, so the string is made to end in ';' first. The Standard
         ' build always does.
+        If Not fullConnectionString.TrimEnd().EndsWith(";") Then
+            fullConnectionString &= ";"
+        End If
         If allowMultipleActiveResultsSets Then
             fullConnectionString &= "MultipleActiveResultSets=True;"
         End If
@@ -433,6 +438,7 @@ Public Class SqlConnectionSettings
             Return DatabaseConnection
 
         Catch ex As Exception
+            DatabaseConnection.Dispose()
             If databaseName = "" Then
                 ReportError("opening a connection to SQL Server:" & vbLf & vbLf &
                             "(" & ConnectionStringForDisplay() & ")" & vbLf & vbLf, ex, silentMode, False)
@@ -472,6 +478,9 @@ Public Class SqlConnectionSettings
                 Using dbConnection As New SqlClient.SqlConnection
 
                     Dim fullConnectionString As String = Me._ConnectionString
+                    If Not fullConnectionString.TrimEnd().EndsWith(";") Then
+                        fullConnectionString &= ";"
+                    End If
                     ' Always added, unlike in GetDatabaseConnection. SqlClient treats 0 as waiting
                     ' without limit.
                     fullConnectionString &= $"Connection Timeout={timeoutSeconds.ToInvariantString()};"
@@ -557,6 +566,15 @@ Public Class SqlConnectionSettings
 
     End Function
 
+    Private Shared Function QuoteConnectionValue(value As String) As String
+        ' Only a value holding ';' is quoted; one already quoted is left as given.
+        If String.IsNullOrEmpty(value) OrElse value.IndexOf(";"c) < 0 OrElse
+           value.StartsWith("""") OrElse value.StartsWith("'") Then
+            Return value
+        End If
+        Return """" & value.Replace("""", """""") & """"
+    End Function
+
     Private Function ConnectionStringForDisplay() As String
         ' String.Replace throws on an empty search value, so an empty password returns the string
         ' unmasked.
@@ -627,6 +645,9 @@ Public Class SqlConnectionSettings
         Dim DatabaseConnection As New SqlClient.SqlConnection
 
         Dim fullConnectionString As String = Me._ConnectionString
+        If Not fullConnectionString.TrimEnd().EndsWith(";") Then
+            fullConnectionString &= ";"
+        End If
 
         If allowMultipleActiveResultsSets Then
             fullConnectionString &= "MultipleActiveResultSets=True;"
@@ -649,6 +670,7 @@ Public Class SqlConnectionSettings
             Return DatabaseConnection
 
         Catch ex As Exception
+            DatabaseConnection.Dispose()
             If databaseName = "" Then
                 ReportError("opening a connection to SQL Server:" & vbLf & vbLf &
                             "(" & ConnectionStringForDisplay() & ")" & vbLf & vbLf, ex, silentMode, False)
@@ -686,6 +708,9 @@ Public Class SqlConnectionSettings
                 Using dbConnection As New SqlClient.SqlConnection
 
                     Dim fullConnectionString As String = Me._ConnectionString
+                    If Not fullConnectionString.TrimEnd().EndsWith(";") Then
+                        fullConnectionString &= ";"
+                    End If
                     fullConnectionString &= $"Connection Timeout={timeoutSeconds.ToInvariantString()};"
 
                     If String.IsNullOrWhiteSpace(databaseName) = False Then

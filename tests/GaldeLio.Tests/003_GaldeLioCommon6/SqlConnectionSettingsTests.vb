@@ -18,7 +18,7 @@ Public Class SqlConnectionSettingsTests
 
     <Fact>
     Public Sub AuthenticationAndModeFollowTheGivenString()
-        ' any Integrated Security entry means Windows login, whatever its value
+        ' an Integrated Security entry that turns it on means Windows login
         Dim windows As New SqlConnectionSettings("Data Source=.;Integrated Security=True")
         Assert.Equal(SqlConnectionSettings.AuthenticationModeEnum.Windows, windows.AuthenticationMode)
         Assert.Equal("Data Source=.;Integrated Security=SSPI;Persist Security Info=False;", windows.ConnectionString)
@@ -27,6 +27,22 @@ Public Class SqlConnectionSettingsTests
         Dim advanced As New SqlConnectionSettings("Server=.;Database=x;Trusted_Connection=True")
         Assert.Equal(SqlConnectionSettings.SettingsModeEnum.Advanced, advanced.SettingsMode)
         Assert.Equal("Server=.;Database=x;Trusted_Connection=True", advanced.ConnectionString)
+    End Sub
+
+    <Fact>
+    Public Sub IntegratedSecurityFalseKeepsTheSqlLogin()
+        Dim settings As New SqlConnectionSettings("Data Source=srv;Integrated Security=False;uid=u;Pwd=p;")
+        Assert.Equal(SqlConnectionSettings.AuthenticationModeEnum.SQLServer, settings.AuthenticationMode)
+        Assert.Equal("Data Source=srv;uid=u;Pwd=p;Persist Security Info=False;", settings.ConnectionString)
+    End Sub
+
+    <Fact>
+    Public Sub PasswordWithSemicolonStaysOneValue()
+        Dim settings As New SqlConnectionSettings("Data Source=srv;uid=u;Pwd=p;")
+        settings.Password = "a;b"
+        Dim built As New System.Data.SqlClient.SqlConnectionStringBuilder(settings.ConnectionString)
+        Assert.Equal("a;b", built.Password)
+        Assert.Equal("u", built.UserID)
     End Sub
 
     ' Reading the XML back (SetXml) goes through XmlFn.ReadSettingFromXml(Of T), whose body names
