@@ -47,6 +47,18 @@ Public NotInheritable Class TrulyObservableCollection(Of T As INotifyPropertyCha
         End If
     End Sub
 
+    ''' <summary>
+    ''' Clear raises a Reset change without old items, so handlers are detached here before clearing.
+    ''' </summary>
+    Protected Overrides Sub ClearItems()
+        For Each item As T In Me
+            If item IsNot Nothing Then
+                RemoveHandler item.PropertyChanged, AddressOf ItemPropertyChanged
+            End If
+        Next
+        MyBase.ClearItems()
+    End Sub
+
     Public Class NotifyCollectionItemPropertyChangedEventArgs : Inherits NotifyCollectionChangedEventArgs
         Public Sub New(action As NotifyCollectionChangedAction, newItem As Object, oldItem As Object, index As Integer)
             MyBase.New(action, newItem, oldItem, index)
