@@ -113,6 +113,7 @@ Public Class WaitCursor : Implements IDisposable
 
 #Region " IDisposable Support "
     Public Sub Dispose() Implements IDisposable.Dispose
+        If _IsDisposed Then Exit Sub
         _IsDisposed = True
         ' Reset so that a read after Dispose reports False.
         _DisableCursorOverride = False
