@@ -46,7 +46,7 @@ Public Class BooleanConverter(Of T)
     Public Overridable Function ConvertBack(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
         ' True only when the value is a T equal to the True value; any other T or any other
         ' type gives False.
-        Return If(value Is Nothing, CObj(Me.False), TypeOf value Is T AndAlso EqualityComparer(Of T).Default.Equals(DirectCast(value, T), Me.True))
+        Return TypeOf value Is T AndAlso EqualityComparer(Of T).Default.Equals(DirectCast(value, T), Me.True)
     End Function
 End Class
 
@@ -206,7 +206,7 @@ Public Class InvEnumToBooleanConverter
     End Function
 
     Public Overrides Function ConvertBack(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object
-        Return Not MyBase.ConvertBack(value, targetType, parameter, culture)
+        Return MyBase.ConvertBack(value.Equals(False), targetType, parameter, culture)
     End Function
 End Class
 
