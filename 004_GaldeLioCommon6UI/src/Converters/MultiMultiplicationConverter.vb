@@ -43,7 +43,7 @@ Namespace Converters
                     End If
                 End If
 
-                prev = MultiplicationConverter.PerformMultiplication(result, cur.[GetType](), multiplier)
+                prev = MultiplicationConverter.PerformMultiplication(result, result.[GetType](), multiplier)
             Next
             Return prev
         End Function
