@@ -55,7 +55,7 @@ Namespace Converters
             Else
                 ' Test whether this type has a multiplication defined as a static method
                 ' that takes us as a first parameter and a double as the second.
-                Dim method As MethodInfo = valueType.GetMethod("op_Multiply", BindingFlags.[Static])
+                Dim method As MethodInfo = valueType.GetMethod("op_Multiply", BindingFlags.[Static] Or BindingFlags.[Public], Nothing, {valueType, GetType(Double)}, Nothing)
                 If method IsNot Nothing Then
                     Return method.Invoke(Nothing, New Object() {value, multiplier})
                 End If
