@@ -25,13 +25,13 @@ Public Class EnumerationExtension
 
         Private Set(ByVal value As Type)
             ' The enum check runs only when the type changes, so a non-enum type throws during
-            ' construction. The check looks through Nullable, but the type is stored as given.
+            ' construction. The check looks through Nullable, and the underlying enum type is stored.
             If Not (_enumType = value) Then
                 Dim underlyingType As Type = If(Nullable.GetUnderlyingType(value), value)
                 If Not underlyingType.IsEnum Then
                     Throw New ArgumentException("Type must be an Enum.")
                 End If
-                _enumType = value
+                _enumType = underlyingType
             End If
         End Set
     End Property
