@@ -217,8 +217,6 @@ Partial Public Class DirectoryDatabase
             Catch ex As Exception
                 ___BRDebug.Append(String.Format(My.Resources.DirectoryStringResources.FailedToCreateDatabaseTransactionWriteSecurityGroupPermissionsErrorText, ex.Message), DebugMode.Database, DebugIndent.None)
                 Throw
-            Finally
-                ___BRDebug.ExitMethod2(DebugMode.Database, "", "WriteSecurityGroupPermissionsAsync", "D:\Developer\Repos\Directory6\Directory6\Database\DirectoryDatabase-CategoriesGroups.vb", 997)
             End Try
 
         Catch ex As Exception
