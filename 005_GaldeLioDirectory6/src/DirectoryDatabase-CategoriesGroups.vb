@@ -98,7 +98,7 @@ Partial Public Class DirectoryDatabase
                 If theCategory.Reference = 0 Then
                     ' Reference 0 marks a new category. It gets one more than the highest stored
                     ' number, so a highest of 41 gives 42.
-                    Using fixerCommand As New SqlCommand("Select MAX([Reference]) + 1 FROM [ContactCategories]", conn)
+                    Using fixerCommand As New SqlCommand("Select ISNULL(MAX([Reference]), 0) + 1 FROM [ContactCategories]", conn)
                         theCategory.Reference = CInt(Await fixerCommand.ExecuteScalarAsync())
                         ' Children are written after this row using their ParentReference, so they
                         ' must point at the new number first.
