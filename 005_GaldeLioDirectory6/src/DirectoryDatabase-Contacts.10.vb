@@ -141,7 +141,7 @@ Partial Public Class DirectoryDatabase
         Try
             Dim result = Await WriteContactAsync(contact, True)
             Dim EventAdded = New EventItem With
-                    {.EventId = 13, .ApplicationAreaId = 201, .Notes = contact.ToString, .Status = DirectoryEventStatusEnum.Success}
+                    {.EventId = 13, .ApplicationAreaId = 201, .Notes = contact.ToString, .Status = If(result, DirectoryEventStatusEnum.Success, DirectoryEventStatusEnum.Failed)}
 
             If _CurrentUser IsNot Nothing Then
                 EventAdded.ContactReference = _CurrentUser.Reference
@@ -149,7 +149,9 @@ Partial Public Class DirectoryDatabase
 
             Await AddEventAsync(EventAdded)
 
-            MetricsWatcher.TrackEvent("ContactRestored")
+            If result Then
+                MetricsWatcher.TrackEvent("ContactRestored")
+            End If
 
             Return New BooleanResult(result)
         Catch ex As Exception
