@@ -85,7 +85,7 @@ FROM    Contacts
                   Do While Await sdr.ReadAsync
                      ' A missing or unparseable Guid leaves Guid.Empty.
                      Dim guidValue = Guid.Empty
-                     Guid.TryParse(CStr(sdr("Guid")), guidValue)
+                     Guid.TryParse(sdr("Guid").ToString(), guidValue)
 
                      Dim status As DirectoryItemStatusFlags = DirectoryItemStatusFlags.Normal
                      If sdr("Status") IsNot DBNull.Value Then
@@ -101,7 +101,7 @@ FROM    Contacts
                                                           DatabaseMethods.SafeItem(sdr, "Email1", ""), _
                                                           (CStr(sdr("ContactCategoryDescription") & "")), _
                                                           CStr((sdr("SecurityGroupDescription") & "")), _
-                                                          Convert.ToBoolean((sdr("LoginFlags") And Contact.LoginFlagsEnum.Disabled)), status))
+                                                          (Not IsDBNull(sdr("LoginFlags")) AndAlso Convert.ToBoolean((sdr("LoginFlags") And Contact.LoginFlagsEnum.Disabled))), status))
                   Loop
                End Using
             End Using
