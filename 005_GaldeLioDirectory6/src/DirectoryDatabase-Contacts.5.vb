@@ -37,7 +37,7 @@ Partial Public Class DirectoryDatabase
                             End If
 
                             ' Filter out disabled logins
-                            If (contactReader("LoginFlags") And Contact.LoginFlagsEnum.Disabled) <> 0 Then
+                            If Not IsDBNull(contactReader("LoginFlags")) AndAlso (contactReader("LoginFlags") And Contact.LoginFlagsEnum.Disabled) <> 0 Then
                                 Continue Do
                             End If
 
