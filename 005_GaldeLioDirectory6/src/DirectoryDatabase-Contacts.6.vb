@@ -28,7 +28,7 @@ Partial Public Class DirectoryDatabase : Implements INotifyPropertyChanged
                 Dim sqlQuery As String = "SELECT count([Reference]) FROM [Contacts] WHERE LEN([LoginName]) > 0 AND ((LoginFlags is NULL) or (LoginFlags & 1 = 0) ) "
 
                 'We use the current list of users to try to login as the ignore list
-                If loginNamesToIgnore IsNot Nothing AndAlso loginNamesToIgnore.Count > 0 Then
+                If loginNamesToIgnore IsNot Nothing AndAlso loginNamesToIgnore.Exists(Function(n) Not String.IsNullOrWhiteSpace(n)) Then
 
                     sqlQuery &= " AND LoginName NOT IN ("
 
