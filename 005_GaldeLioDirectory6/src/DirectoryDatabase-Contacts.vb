@@ -179,6 +179,7 @@ Partial Public Class DirectoryDatabase
                     t.Complete()
                 End Using
             Catch ex As Exception
+                Throw
             Finally
                 ExitMethod2()
             End Try
