@@ -29,11 +29,7 @@ Partial Public Class DirectoryDatabase
     End If
 
     ' The first event for an area starts its count at 1.
-    If _EventItemsAddedByTypeCount.ContainsKey(eventItem.ApplicationAreaId) Then
-      _EventItemsAddedByTypeCount(eventItem.ApplicationAreaId) += 1
-    Else
-      _EventItemsAddedByTypeCount.TryAdd(eventItem.ApplicationAreaId, 1)
-    End If
+    _EventItemsAddedByTypeCount.AddOrUpdate(eventItem.ApplicationAreaId, 1, Function(k, v) v + 1)
 
     ' Add task info to notes
     Try
@@ -46,6 +42,7 @@ Partial Public Class DirectoryDatabase
         eventItem.Notes = "Task: '" & ctx.TaskName & "'" & Environment.NewLine & "Started: " & ctx.StartedUtc.ToLocalTime() & Environment.NewLine & eventItem.Notes
         Dim hist As String = String.Join(Environment.NewLine, ctx.History)
         If hist.Length > 0 Then
+          If Not eventItem.Notes.EndsWith(Environment.NewLine) Then eventItem.Notes &= Environment.NewLine
           eventItem.Notes &= hist & Environment.NewLine
         End If
         eventItem.TaskId = ctx.TaskId
@@ -147,6 +144,11 @@ Partial Public Class DirectoryDatabase
                 If Not IsDBNull(_SQLDataReader("DateTime2Utc")) Then .DateTime2Utc = _SQLDataReader("DateTime2Utc")
                 .Notes = _SQLDataReader("Notes") & ""
                 .Status = CInt(_SQLDataReader("Status"))
+                If Not IsDBNull(_SQLDataReader("ContactReference")) Then .ContactReference = _SQLDataReader("ContactReference")
+                .ItemReference1 = _SQLDataReader("ItemReference1") & ""
+                .ItemReference2 = _SQLDataReader("ItemReference2") & ""
+                If Not IsDBNull(_SQLDataReader("TaskId")) Then .TaskId = CInt(_SQLDataReader("TaskId"))
+                If Not IsDBNull(_SQLDataReader("RunId")) Then .RunId = CInt(_SQLDataReader("RunId"))
                 If .DateTime1Utc > Nothing Then .DateTime1Utc = Date.SpecifyKind(.DateTime1Utc, DateTimeKind.Utc)
                 If .DateTime2Utc > Nothing Then .DateTime2Utc = Date.SpecifyKind(.DateTime2Utc, DateTimeKind.Utc)
               End With
