@@ -25,7 +25,7 @@ Partial Public Class DirectoryDatabase
             Await LogoutAsync()
         End If
 
-        Dim loginSucceeded As Boolean = True
+        Dim loginSucceeded As Boolean = False
         Dim loginName As String = ""
         Dim loginPassword As String = ""
         Dim s As String = ""
@@ -50,7 +50,7 @@ Partial Public Class DirectoryDatabase
 
             If ProductInfo?.ProductName Is Nothing Then
                 loginSucceeded = False
-                Throw New DirectoryException(String.Format(My.Resources.DirectoryStringResources.ProductNotSuppliedValidInfoErrorText, ProductInfo.ProductName, DirectoryShared.DIRECTORY_DESCRIPTION))
+                Throw New DirectoryException(String.Format(My.Resources.DirectoryStringResources.ProductNotSuppliedValidInfoErrorText, ProductInfo?.ProductName, DirectoryShared.DIRECTORY_DESCRIPTION))
             End If
 
             ' Get the generic username
@@ -91,7 +91,7 @@ Partial Public Class DirectoryDatabase
                             ' scales the UInt32 into [0, 1) before multiplying by 26 and
                             ' adding the code of A. For example, 0x80000000 gives 0.5, 65 + 13
                             ' = 78, which is "N".
-                            s = s & Chr(CInt(A + range * (BitConverter.ToUInt32(buffer, 0) / 4294967296.0)))
+                            s = s & Chr(A + CInt(Math.Floor(range * (BitConverter.ToUInt32(buffer, 0) / 4294967296.0))))
                         Next
                     End Using
                     ' Only the MD5 hash of the random string is kept. The same hash is later
@@ -172,7 +172,7 @@ Partial Public Class DirectoryDatabase
             Else
 
                 ' Password validation success!
-                loginSucceeded = False
+                loginSucceeded = True
             End If
 
         Catch ex As Exception
@@ -188,7 +188,7 @@ Partial Public Class DirectoryDatabase
 
         End Try
 
-        If Not loginSucceeded Then
+        If loginSucceeded Then
 
             ' Set the current user
             CurrentUser = existingRecord
