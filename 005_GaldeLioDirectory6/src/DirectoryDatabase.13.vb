@@ -156,6 +156,9 @@ Public Class LdapAuthenticator
         ___BRDebug.EnterMethod2(DebugMode.EnterExit, $"Trying to validate user '{contact.LDAPUsername}' via LDAP server")
         Try
             Dim ldapDomain As String = contact.LDAPUsername
+            If String.IsNullOrEmpty(password) Then
+                Throw New System.Security.SecurityException("A password is required for LDAP authentication")
+            End If
             Using directoryEntry As New System.DirectoryServices.DirectoryEntry(
                 $"LDAP://{settings.LDAPHost}:{settings.LDAPPort}/{settings.LDAPRoot}", ldapDomain, password, System.DirectoryServices.AuthenticationTypes.None)
                 Using directorySearcher As New System.DirectoryServices.DirectorySearcher(directoryEntry)
