@@ -202,7 +202,7 @@ Partial Public Class DirectoryDatabase
 
                 End Try
 
-                MetricsWatcher.TrackEvent("SecurityGroup.Statistics", eventProps, Nothing)
+                MetricsWatcher.TrackEvent("Event.Statistics", eventProps, Nothing)
 
             End Using
 
