@@ -16,7 +16,10 @@ Public NotInheritable Class EventHistoryContext
     Private ReadOnly _Items As Dictionary(Of String, Object)
     Public ReadOnly Property Items As IReadOnlyDictionary(Of String, Object)
         Get
-            Return _Items
+            ' Snapshot copy taken under the lock, so callers can read while items keep changing.
+            SyncLock _ItemsLock
+                Return New Dictionary(Of String, Object)(_Items, StringComparer.OrdinalIgnoreCase)
+            End SyncLock
         End Get
     End Property
     Private ReadOnly _History As New Concurrent.ConcurrentQueue(Of String)
