@@ -334,6 +334,7 @@ Public Class ContactCollectionView
                             End If
                         End If
                     Catch ex As Exception
+                        ReportError(ex.Message, ex, False)
                     End Try
                 End If
             End If
@@ -364,6 +365,7 @@ Public Class ContactCollectionView
                         e.Effects = DragDropEffects.Move
                     Catch ex As Exception
                         e.Effects = DragDropEffects.None
+                        ReportError(ex.Message, ex, False)
                     End Try
 
                 End If
@@ -394,6 +396,7 @@ Public Class ContactCollectionView
 
         If obj IsNot Nothing Then
             Dim Contact = Await ViewModel.DirectoryDatabase.ReadContactAsync(obj.Reference, False)
+            If Contact Is Nothing Then Exit Sub
             ' Reference 0, a new GUID and fresh timestamps make the receiver of OpenNewContact
             ' treat the copy as a new, unsaved contact. Nothing is written here. The name gets the
             ' CopyOfText prefix, e.g. "Reception" becomes CopyOfText & "Reception".
@@ -609,6 +612,7 @@ Public Class ContactCollectionView
                     Dialog.PrintDocument(Params.Paginator, Params.Title)
                 Catch ex As Exception
                     AppendException(___BRDebug.DebugMode, ex)
+                    ReportError(ex.Message, ex, False)
                 End Try
             End If
             ' This trace exit is reached whether or not the dialog was confirmed, so it always
