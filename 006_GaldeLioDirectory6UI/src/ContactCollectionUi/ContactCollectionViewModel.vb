@@ -216,8 +216,9 @@ Namespace ContactCollectionUi
             If IsInitialised Then Return
             ' Contacts and categories load at the same time. The flag is set only after both
             ' finish, so a second call made earlier loads again.
-            Await Task.WhenAll(FilterContactsAsync("", silentMode), ReadContactCategoriesAsync(silentMode))
-            IsInitialised = True
+            Dim categoriesTask As Task(Of Boolean) = ReadContactCategoriesAsync(silentMode)
+            Await Task.WhenAll(FilterContactsAsync("", silentMode), categoriesTask)
+            If categoriesTask.Result Then IsInitialised = True
 
         End Function
 
