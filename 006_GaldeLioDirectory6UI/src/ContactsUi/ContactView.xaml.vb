@@ -226,7 +226,7 @@ Partial Public Class ContactView
         If ParentRef <= 1 Then
             ParentRef = 1
         End If
-        Dim NewCat As New Category With {.Description = GI.AnswerText, .ParentReference = ParentRef, .IndentLevel = _ViewModel.SelectedContactCategory.IndentLevel + 1}
+        Dim NewCat As New Category With {.Description = GI.AnswerText, .ParentReference = ParentRef, .IndentLevel = If(_ViewModel.SelectedContactCategory?.IndentLevel, 0) + 1}
         Try
             NewCat = Await _ViewModel.DirectoryDatabase.WriteContactCategoryAsync(NewCat, False)
         Catch ex As Exception
@@ -265,13 +265,13 @@ Partial Public Class ContactView
                 ContactText.AppendLine(String.Format(GeneralResources.Email3ColonValueText, .Email3) & Environment.NewLine)
                 ContactText.AppendLine(String.Format(GeneralResources.AddressColonValueText, .Address) & Environment.NewLine)
 
-                ContactText.AppendLine(String.Format(GeneralResources.CategoryColonValueText, _ViewModel.SelectedContactCategory.Value) & Environment.NewLine)
+                ContactText.AppendLine(String.Format(GeneralResources.CategoryColonValueText, _ViewModel.SelectedContactCategory?.Value) & Environment.NewLine)
                 ContactText.AppendLine(GeneralResources.NotesColonText)
                 ContactText.AppendLine(.Notes)
                 Clipboard.SetText(ContactText.ToString())
             End With
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
         End Try
 
     End Sub
