@@ -55,6 +55,10 @@ Namespace Global.GaldeLio
                     If String.IsNullOrWhiteSpace(element.Value) Then element.Value = "0"
                     Return CTypeDynamic(Of T)(element.Value)
                 End If
+                If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                    ' ToXElement writes these in the invariant form, so they are read back the same way.
+                    Return DirectCast(Convert.ChangeType(element.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
+                End If
                 ' Every other type goes through Visual Basic conversion rules. Text that cannot
                 ' convert ends in the catch and returns the default.
                 Return CTypeDynamic(Of T)(element.Value)
@@ -85,6 +89,10 @@ Namespace Global.GaldeLio
                 End If
                 If GetType(T) Is GetType(Color) Then
                     Return DirectCast(ColorConverter.ConvertFromString(element.Value), T)
+                End If
+                If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                    ' ToXElement writes these in the invariant form, so they are read back the same way.
+                    Return DirectCast(Convert.ChangeType(element.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
                 End If
                 ' Unlike the XElement overload, blank Integer text here is not turned into 0. It
                 ' fails to convert and returns the default.
@@ -118,6 +126,10 @@ Namespace Global.GaldeLio
                 If GetType(T) Is GetType(Integer) Then
                     If String.IsNullOrWhiteSpace(element.Value) Then element.Value = "0"
                     Return CTypeDynamic(Of T)(element.Value)
+                End If
+                If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                    ' ToXElement writes these in the invariant form, so they are read back the same way.
+                    Return DirectCast(Convert.ChangeType(element.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
                 End If
                 Return CTypeDynamic(Of T)(element.Value)
             Catch ex As Exception

@@ -89,6 +89,10 @@ Public Module XmlFn
                 Return CTypeDynamic(Of T)(result.Value)
             End If
 
+            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                ' ToXElement writes these in the invariant form, so they are read back the same way.
+                Return DirectCast(Convert.ChangeType(result.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
+            End If
             'other
             Return CTypeDynamic(Of T)(result.Value)
         Catch ex As Exception
@@ -141,6 +145,10 @@ Public Module XmlFn
                 Return outValue
             End If
 
+            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                ' ToXElement writes these in the invariant form, so they are read back the same way.
+                Return DirectCast(Convert.ChangeType(result.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
+            End If
             'other
             Return CTypeDynamic(Of T)(result.Value)
         Catch ex As Exception
@@ -195,6 +203,10 @@ Public Module XmlFn
                 Return CTypeDynamic(Of T)(result.Value)
             End If
 
+            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                ' ToXElement writes these in the invariant form, so they are read back the same way.
+                Return DirectCast(Convert.ChangeType(result.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
+            End If
             'other
             Return CTypeDynamic(Of T)(result.Value)
         Catch ex As Exception
