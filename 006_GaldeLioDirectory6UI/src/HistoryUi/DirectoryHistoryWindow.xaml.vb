@@ -33,6 +33,9 @@ Partial Public Class DirectoryHistoryWindow
     Private Sub _DirectoryDatabase_ContactLogout(sender As Object, e As EventArgs) Handles _DirectoryDatabase.ContactLogout
         Me.Close()
     End Sub
+    Private Sub DirectoryHistoryWindow_Closed(sender As Object, e As EventArgs) Handles Me.Closed
+        _DirectoryDatabase = Nothing
+    End Sub
 
     Public Property DirectoryDatabase As DirectoryDatabase
         Get
@@ -57,7 +60,7 @@ Partial Public Class DirectoryHistoryWindow
                 NotifyPropertyChanged("ViewModel")
                 ' Setting the view model also sets DirectoryDatabase, which moves the close
                 ' handlers to that view model's directory.
-                DirectoryDatabase = _ViewModel.DirectoryDatabase
+                DirectoryDatabase = _ViewModel?.DirectoryDatabase
             End If
         End Set
     End Property
