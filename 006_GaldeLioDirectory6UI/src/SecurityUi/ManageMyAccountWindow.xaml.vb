@@ -102,11 +102,12 @@ Partial Friend Class ManageMyAccountWindow : Inherits Window : Implements INotif
 
   Private Async Sub ChangePasswordButton_Click(sender As Object, e As RoutedEventArgs) Handles ChangePasswordButton.Click
 
-    ' Every failure is swallowed. An exception leaving an Async Sub handler has no caller to catch
-    ' it.
+    ' Every failure is shown to the user. An exception leaving an Async Sub handler has no caller to
+    ' catch it.
     Try
       Await DirectoryUIMethods.ChangePasswordAsync(Me._DirectoryDatabase, Me)
-    Catch
+    Catch ex As Exception
+      MessageBox.Show(Me, ex.Message, Me.Title, MessageBoxButton.OK, MessageBoxImage.Error)
     End Try
 
   End Sub
@@ -114,9 +115,10 @@ Partial Friend Class ManageMyAccountWindow : Inherits Window : Implements INotif
   Private Async Sub ChangeOTPButton_Click(sender As Object, e As RoutedEventArgs) Handles ChangeOTPButton.Click
 
     Try
-      ' CurrentUser must be set. A Nothing user throws here, and the Catch hides it.
+      ' CurrentUser must be set. A Nothing user throws here, and the Catch shows it.
       Await DirectoryUIMethods.ShowManageContactOTPAsync(Me._DirectoryDatabase, Me, Me.CurrentUser.Reference)
-    Catch
+    Catch ex As Exception
+      MessageBox.Show(Me, ex.Message, Me.Title, MessageBoxButton.OK, MessageBoxImage.Error)
     End Try
 
   End Sub
