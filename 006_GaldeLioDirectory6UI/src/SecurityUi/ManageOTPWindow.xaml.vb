@@ -122,7 +122,7 @@ Public Class ManageOTPWindow
             Using qrCodeData As QRCodeData = _QrGenerator.CreateQrCode(OtpUrl, QRCodeGenerator.ECCLevel.Q),
                   qrCode As New QRCode(qrCodeData)
 
-                Dim qrCodeImage = qrCode.GetGraphic(20)
+                Using qrCodeImage = qrCode.GetGraphic(20)
 
                 Using memory As New IO.MemoryStream
                     qrCodeImage.Save(memory, Drawing.Imaging.ImageFormat.Bmp)
@@ -141,6 +141,7 @@ Public Class ManageOTPWindow
                         .EndInit()
                     End With
                     QrCodeImageControl.Source = BImage
+                End Using
                 End Using
             End Using
 
