@@ -583,7 +583,7 @@ Public Class AudioFormat
             ' Key names and the "=" and " " separators here must match those the setter reads
             ' back.
             Dim sbXML As New System.Text.StringBuilder
-            ' Snd, None, MfCompatible and All write no FormatType key.
+            ' None, MfCompatible and All write no FormatType key.
             Select Case FormatType
                 Case FormatTypeEnum.Wav
                     ModGeneral.AddStringSection2(sbXML, "FormatType", "WAV", "=", False, " ")
@@ -597,6 +597,8 @@ Public Class AudioFormat
                     ModGeneral.AddStringSection2(sbXML, "FormatType", "OPUS", "=", False, " ")
                 Case FormatTypeEnum.Flac
                     ModGeneral.AddStringSection2(sbXML, "FormatType", "FLAC", "=", False, " ")
+                Case FormatTypeEnum.Snd
+                    ModGeneral.AddStringSection2(sbXML, "FormatType", "SND", "=", False, " ")
             End Select
 
             ModGeneral.AddStringSection2(sbXML, "SampleRate", _SampleRate.ToString("d"), "=", False, " ")
@@ -707,6 +709,7 @@ Public Class AudioFormat
         ' those defaults; for example, BitRate stays 0 when copying a Wav format.
         Dim temp As New AudioFormat
         temp.LegacySerialisation = Me.LegacySerialisation
+        temp.BitsPerSample = Me.BitsPerSample
         Return temp
 
     End Function
@@ -744,9 +747,10 @@ Public Class AudioFormat
                    ByVal newSampleRate As SamplerateEnum,
                    ByVal newChannels As ChannelsEnum)
 
-        ' Does not chain to the parameterless constructor, so other fields start at zero and
-        ' BitsPerSample stays 0. Each setter marks the object Edited, and an Opus type forces
+        ' Does not chain to the parameterless constructor, so other fields start at zero;
+        ' BitsPerSample is set to 16 as there. Each setter marks the object Edited, and an Opus type forces
         ' 48kHz whatever rate is passed.
+        _BitsPerSample = 16
         FormatType = newFormatType
         SampleRate = newSampleRate
         Channels = newChannels
@@ -765,6 +769,7 @@ Public Class AudioFormat
                    ByVal newChannels As ChannelsEnum,
                    ByVal newBitRate As BitRateEnum)
 
+        _BitsPerSample = 16
         FormatType = newFormatType
         SampleRate = newSampleRate
         Channels = newChannels
@@ -813,7 +818,7 @@ Public Class AudioFormat
     ''' <remarks>We may use this in future to allow free form sorting.  For now, I just want to know if two Audio format structures are the same</remarks>
     Public Function CompareTo(ByVal other As AudioFormat) As Integer Implements IComparable(Of AudioFormat).CompareTo
         'basically we want to find out if the formats are different
-        Return CInt(Me.Equals(other))
+        Return If(Me.Equals(other), 0, 1)
 
     End Function
 
