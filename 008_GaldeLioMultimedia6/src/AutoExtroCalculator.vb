@@ -56,6 +56,11 @@ Public Class AutoExtroCalculator
         Dim BlockTotal As Double
         Dim SampleChannel As SampleChannel
         Dim BytesPerSecond As Integer
+        If TypeOf _Reader Is OpusWaveReader Then
+            DirectCast(_Reader, OpusWaveReader).Dispose()
+        Else
+            _Reader?.Dispose()
+        End If
         If _Filename.ToLower.EndsWith(".opus") Then
             _Reader = New OpusWaveReader(_Filename)
             Duration = TimeSpan.FromSeconds(_Reader.Length / 48000 / _Reader.WaveFormat.Channels)
@@ -83,7 +88,7 @@ Public Class AutoExtroCalculator
         ' The byte step per block assumes two bytes per value, so 88200 gives 176400.
         BlockTotal = Advance.TotalSeconds * BytesPerSecond * 2
         Dim LoopAdvance As TimeSpan = Advance
-        Dim Position As Long = _Reader.Length
+        Dim Position As Long = If(TypeOf _Reader Is OpusWaveReader, _Reader.Length, _Reader.Position)
 DoNext:
         ' Blocks step back from the end without overlapping. Once a full step would pass the
         ' start, the scan ends without a result, so a file shorter than one step is never read.
