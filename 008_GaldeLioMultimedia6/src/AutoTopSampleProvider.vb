@@ -67,7 +67,7 @@ REDO:   _floatsRead = _sourceProvider.Read(buffer, offset, count)
         ' Checks only the first two values of each frame, so the source needs at least two
         ' channels.
         For I = 0 To _floatsRead - 2 Step Channels
-            Dim IL = buffer(I), IR = buffer(I + 1)
+            Dim IL = buffer(offset + I), IR = buffer(offset + I + 1)
 
             If Math.Abs(IL) >= _Threshold OrElse Math.Abs(IR) >= _Threshold Then
                 _thresholdIndex = I : _aboveThreshold = True
@@ -83,7 +83,7 @@ IAFT:   ' Above Fade In Threshold
         _AutoTopTimeDiscarded += TimeSpan.FromSeconds((_thresholdIndex * 4) / _sourceProvider.WaveFormat.AverageBytesPerSecond)
         ' Moves the hit frame and everything after it to offset. The returned count excludes the
         ' dropped leading floats.
-        System.Buffer.BlockCopy(buffer, _thresholdIndex * 4, buffer, offset, _floatsRead * 4)
+        System.Buffer.BlockCopy(buffer, (offset + _thresholdIndex) * 4, buffer, offset * 4, _floatsRead * 4)
 FINISHED:
         Return _floatsRead
     End Function
