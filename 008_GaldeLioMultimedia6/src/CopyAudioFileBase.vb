@@ -635,8 +635,8 @@ Public MustInherit Class CopyAudioFileBase
         Dim levSum As LevelsSummary
 
         ' When a summary already exists, levSum refers to that same object, so the comparisons
-        ' below change it in place before it is assigned back. A new object is made only when
-        ' LevelsSummary is still Nothing.
+        ' below change it in place and the change is then notified directly. A new object is made
+        ' only when LevelsSummary is still Nothing.
         levSum = LevelsSummary  'copy or create it
         If levSum Is Nothing Then
             levSum = New LevelsSummary
@@ -649,7 +649,11 @@ Public MustInherit Class CopyAudioFileBase
         If maxRightRMSdB.HasValue AndAlso (Not levSum.RightRMSClassic.HasValue OrElse maxRightRMSdB > levSum.RightRMSClassic) Then levSum.RightRMSClassic = maxRightRMSdB
         ' I dont do modern or LUFS here, assume you use a discrete function for that
 
-        LevelsSummary = levSum  'send it
+        If levSum Is _LevelsSummary Then
+            NotifyPropertyChanged("LevelsSummary")
+        Else
+            LevelsSummary = levSum  'send it
+        End If
     End Sub
 
     ''' <summary>
