@@ -285,7 +285,7 @@ Public Class CopyAudioFileNAudio
                                 ' with no offset stage. The temp file written during the scan
                                 ' already covers only the selected range.
                                 startTime = TimeSpan.Zero
-                                endTime = TimeSpan.Zero
+                                endTime = tySource.Length
                                 offsetProcessing = False
 
                             ElseIf ScanForLevelSummary Then
@@ -331,6 +331,7 @@ Public Class CopyAudioFileNAudio
                             ' buffer.Length.
                             Dim bufferSize As Integer = BUFFER_READ_BYTES * _tyDestination.OutputWaveProvider.WaveFormat.AverageBytesPerSecond
                             buffer = ArrayPool(Of Byte).Shared.Rent(bufferSize)
+                            _progressArgs.Cancel = False
 
                             Dim i As Integer
                             Do
@@ -361,7 +362,7 @@ Public Class CopyAudioFileNAudio
 
                                 ' The discarded time is read back from the shared AutoTop provider
                                 ' only after a completed read.
-                                If AutoTop Then AutoTopTimeDiscarded = _autoTopProvider.AutoTopTimeDiscarded Else AutoTopTimeDiscarded = TimeSpan.Zero
+                                If AutoTop AndAlso AutoTopThreshold > 0 Then AutoTopTimeDiscarded = _autoTopProvider.AutoTopTimeDiscarded Else AutoTopTimeDiscarded = TimeSpan.Zero
 
                                 ' A final 100% progress event is sent before the end event, even
                                 ' if the last block reported less.
@@ -498,7 +499,7 @@ Public Class CopyAudioFileNAudio
             ' OpenDstAudioFile must have set that format before this chain is built.
             conversionProvider = New WaveFormatConversionProvider(_tyDestination.DestinationWaveFormat, New SampleToWaveProvider16(providers.Last))
 
-        ElseIf _tyDestination.AudioFormat.BitsPerSample = 16 Then
+        ElseIf _tyDestination.AudioFormat.BitsPerSample = 16 OrElse _tyDestination.AudioFormat.FormatType = AudioFormat.FormatTypeEnum.Mp3 Then
             conversionProvider = New SampleToWaveProvider16(providers.Last)
 
         ElseIf _tyDestination.AudioFormat.BitsPerSample = 24 Then
@@ -712,6 +713,7 @@ Public Class CopyAudioFileNAudio
             End Try
 
             Dim i As Integer
+            _progressArgs.Cancel = False
             Do
                 i = _AddSamplesOutputProvider.Read(buffer, 0, bufferSize)
 
@@ -726,7 +728,7 @@ Public Class CopyAudioFileNAudio
                     TriggerAddAudioProgressEvent(_progressArgs)
                 End If
 
-            Loop While _LastErrorCode <> CopyResultEnum.Cancelled
+            Loop While Not _progressArgs.Cancel
 
             ' This counts Short values, which for stereo input is two per sample frame.
             .TotalSamples += samplesArray.Length
@@ -737,6 +739,7 @@ Public Class CopyAudioFileNAudio
             ' rate, so it reflects what was actually written.
             .Length = TimeSpan.FromSeconds(CDbl(.Destination.Length) / .AudioFormat.BytesPerSecond)
 
+            If _progressArgs.Cancel Then Return CopyResultEnum.Cancelled
             Return CopyResultEnum.OK
         End With
     End Function
@@ -765,9 +768,12 @@ Public Class CopyAudioFileNAudio
         Select Case audioExtension
 
             Case ".opus"
-                ' Opus needs its own reader because Media Foundation is used for every other
-                ' extension.
+                ' Opus and Ogg need their own readers because Media Foundation is used for every
+                ' other extension.
                 source = New OpusWaveReader(params.Source.Filename)
+
+            Case ".ogg"
+                source = New OggWaveReader(params.Source.Filename)
 
             Case Else
                 source = New MediaFoundationReader(params.Source.Filename)
@@ -799,6 +805,7 @@ Public Class CopyAudioFileNAudio
         TriggerScanAudioStartEvent(cancelArgs)
         If cancelArgs.Cancel Then
             _LastErrorCode = CopyResultEnum.Cancelled
+            source.Dispose()
             Exit Sub
         End If
 
@@ -823,7 +830,14 @@ Public Class CopyAudioFileNAudio
         End If
 
         AddHandler calculator.ScanAudioProgressEvent, handler
-        calculator.Scan()
+        Try
+            calculator.Scan()
+        Catch
+            RemoveHandler calculator.ScanAudioProgressEvent, handler
+            waveWriter?.Dispose()
+            source.Dispose()
+            Throw
+        End Try
 
         If NormalisationMode = NormaliseModeEnum.RMS Then
             With CType(calculator, RMSCalculator)
@@ -1191,6 +1205,8 @@ Public Class CopyAudioFileNAudio
                     End Select
                     _tyDestination.DestinationWaveFormat = dstFormat
                 End If
+
+                If dstFormat Is Nothing Then Return CopyResultEnum.InvalidDestinationFormat
 
                 ' The writer reopens the empty file created above with exclusive access.
                 dstStream = New WaveFileWriter(New IO.FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write, IO.FileShare.None), dstFormat)
