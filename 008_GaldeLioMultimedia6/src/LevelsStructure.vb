@@ -10,14 +10,34 @@ Public Structure LevelsStructure
     ''' With EmitDefaultValue False a zero level is left out of the serialized data and reads back
     ''' as 0.
     ''' </summary>
+    Private _LeftLevel As Double
     <DataMember(EmitDefaultValue:=False)>
     Public Property LeftLevel As Double
+        Get
+            Return _LeftLevel
+        End Get
+        Set(value As Double)
+            _LeftLevel = value
+            _LeftLevelLogSet = False
+            _LeftLeveldBSet = False
+        End Set
+    End Property
 
+    Private _RightLevel As Double
     <DataMember(EmitDefaultValue:=False)>
     Public Property RightLevel As Double
+        Get
+            Return _RightLevel
+        End Get
+        Set(value As Double)
+            _RightLevel = value
+            _RightLevelLogSet = False
+            _RightLeveldBSet = False
+        End Set
+    End Property
 
     ''' <summary>
-    ''' Worked out once on first read and then kept in this copy of the structure.
+    ''' Worked out on first read and kept in this copy of the structure until the level changes.
     ''' </summary>
     Private _LeftLevelLog As Double, _LeftLevelLogSet As Boolean
     Public ReadOnly Property LeftLevelLog As Double
