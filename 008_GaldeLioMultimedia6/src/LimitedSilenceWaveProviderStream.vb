@@ -59,9 +59,9 @@ Public Class LimitedSilenceWaveProviderStream
             result = 0
         ElseIf count > _requiredBytes Then
             'Exceeded our allocated bytes
-            Array.Clear(buffer, offset, _requiredBytes)
-            _readBytes += _requiredBytes
-            result = _requiredBytes
+            result = _requiredBytes - _readBytes
+            Array.Clear(buffer, offset, result)
+            _readBytes = _requiredBytes
         ElseIf _readBytes + count > _requiredBytes Then
             'Read count would exceed allocated bytes
             Dim remaining As UInt32 = _requiredBytes - _readBytes

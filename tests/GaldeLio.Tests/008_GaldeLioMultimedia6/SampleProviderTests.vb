@@ -76,5 +76,15 @@ Namespace Multimedia6
             Assert.All(tail, Sub(v) Assert.Equal(0.2F, v))
         End Sub
 
+        <Fact>
+        Public Sub LimitedSilenceWaveProviderStream_EndsAfterItsLength()
+            Dim silence As New LimitedSilenceWaveProviderStream(New NAudio.Wave.WaveFormat(), 100)
+            Dim buffer(999) As Byte
+
+            Assert.Equal(10, silence.Read(buffer, 0, 10))
+            Assert.Equal(90, silence.Read(buffer, 0, 1000))
+            Assert.Equal(0, silence.Read(buffer, 0, 1000))
+        End Sub
+
     End Class
 End Namespace
