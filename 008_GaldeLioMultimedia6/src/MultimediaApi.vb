@@ -103,7 +103,7 @@ Public Module MultimediaApi
 #Enable Warning IDE1006 ' Naming Styles
             nBlockAlign = nChannels * (wBitsPerSample \ 8)
             nAvgBytesPerSec = nBlockAlign * nSamplesPerSec
-            cbSize = CUShort(Marshal.SizeOf(Me))
+            cbSize = 0
         End Sub
     End Structure
 
@@ -322,16 +322,15 @@ Public Module MultimediaApi
                 Try
 
                     Dim af = MultimediaMethods.ReadAudioFormatFromAudioFile(filename)
-                    ' A header that cannot be read sends the file to MF. However, an exception
-                    ' thrown while reading is swallowed below and falls through to False, so the
-                    ' two failures give opposite results.
+                    ' A header that cannot be read sends the file to MF, and so does an exception
+                    ' thrown while reading.
                     If af Is Nothing Then Return True
 
                     ' MF can't read MP3 with low sample rate
                     If af.FormatType = AudioFormat.FormatTypeEnum.Mp3 AndAlso af.SampleRate < 44100 Then Return True
 
                 Catch ex As Exception
-
+                    Return True
                 End Try
                 Return False
             Case ".opus"
