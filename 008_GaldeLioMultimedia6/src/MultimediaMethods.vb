@@ -1857,6 +1857,8 @@ Public Module MultimediaMethods
         result = MultimediaMethods.acmFormatSuggestDestVal(Nothing, sugwfx, pwfx.ToInt32(), cbFormatSize, FormatSuggestMasks.ACM_FORMATSUGGESTF_WFORMATTAG _
          Or FormatSuggestMasks.ACM_FORMATSUGGESTF_NCHANNELS Or FormatSuggestMasks.ACM_FORMATSUGGESTF_NSAMPLESPERSEC)
 
+        Dim fileCreated As Boolean = False
+
         ' On success pwfx holds a format of the requested tag, cbFormatSize bytes long, that ACM
         ' can convert to from the PCM suggestion.
         If result = MMSYSERREnum.MMSYSERR_NOERROR Then
@@ -1920,6 +1922,7 @@ Public Module MultimediaMethods
                                         ' The RIFF chunk is ascended last so that its size covers
                                         ' fmt and data.
                                         result = MultimediaMethods.mmioAscend(hmmio, ck, 0)
+                                        fileCreated = (result = MMSYSERREnum.MMSYSERR_NOERROR)
                                     End If
                                 End If
                             End If
@@ -1936,8 +1939,8 @@ Public Module MultimediaMethods
         Marshal.FreeHGlobal(pwfx)
         ___BRDebug.ExitMethod()
 
-        'Success! A Wav file exists with the specified parameters...
-        Return True
+        'True only when a Wav file exists with the specified parameters...
+        Return fileCreated
     End Function
 
     Public Function CreateAudioFile(filename As String, audioFormat As AudioFormat, SilentMode As Boolean) As Boolean
@@ -2015,7 +2018,7 @@ Public Module MultimediaMethods
                             End Using
 
                         Case Else
-                            GoTo Case_FileSuccess
+                            Exit Select
 
                     End Select
                 Case AudioFormat.FormatTypeEnum.Mp3
