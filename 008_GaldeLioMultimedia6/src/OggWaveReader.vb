@@ -32,16 +32,16 @@ Public Class OggWaveReader
 
     Public Overrides ReadOnly Property Length As Long
         Get
-            Return _reader.TotalSamples * 4
+            Return _reader.TotalSamples * 4 * _reader.Channels
         End Get
     End Property
 
     Public Overrides Property Position As Long
         Get
-            Return _reader.SamplePosition * 4
+            Return _reader.SamplePosition * 4 * _reader.Channels
         End Get
         Set(value As Long)
-            _reader.SamplePosition = value \ 4
+            _reader.SamplePosition = value \ (4 * _reader.Channels)
         End Set
     End Property
 
@@ -75,17 +75,18 @@ Public Class OggWaveReader
     Private disposedValue As Boolean
 
     ' IDisposable
-    Protected Sub Dispose(disposing As Boolean)
+    Protected Overrides Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
                 _reader?.Dispose()
             End If
         End If
         Me.disposedValue = True
+        MyBase.Dispose(disposing)
     End Sub
 
     ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overloads Sub Dispose() Implements IDisposable.Dispose
         ' Do not change this code. Put cleanup code in Dispose(disposing As Boolean) above.
         Dispose(True)
         GC.SuppressFinalize(Me)
