@@ -94,9 +94,9 @@ Public Class OpusFileWriter
                 oggOut.WriteSamples(buff, 0, read)
             Loop
 
-            ' Runs before the Using block closes fs, so anything the writer emits on disposal
+            ' Runs before the Using block closes fs, so anything the writer emits on finishing
             ' still reaches the file.
-            TryCast(oggOut, IDisposable)?.Dispose()
+            oggOut.Finish()
         End Using
     End Sub
 
@@ -186,7 +186,7 @@ Public Class OpusFileWriter
     ''' The Ogg writer is disposed before the file stream it writes to. IsInitialised then reads
     ''' False.
     ''' </summary>
-    Protected Sub Dispose(disposing As Boolean)
+    Protected Overrides Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
                 TryCast(_opusStream, IDisposable)?.Dispose()
@@ -201,7 +201,7 @@ Public Class OpusFileWriter
     End Sub
 
     ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overloads Sub Dispose() Implements IDisposable.Dispose
         ' Do not change this code. Put cleanup code in Dispose(disposing As Boolean) above.
         Dispose(True)
     End Sub
