@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports NAudio.Wave
 
 ''' <summary>
@@ -12,6 +13,8 @@ Public Class OpusWaveFormat
         Me.BitRate = bitRate
         Me.AverageBytesPerSecond = bitRate * 1000 / 8
         Me.BlockAlign = 2 * channels
+        waveFormatTag = CType(OpusFormatEncodingEnum.Opus, WaveFormatEncoding)
+        GetType(WaveFormat).GetField("averageBytesPerSecond", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Me, Me.AverageBytesPerSecond)
     End Sub
     Public ReadOnly Property BlockAlign As Integer
     Public ReadOnly Property AverageBytesPerSecond As Integer
