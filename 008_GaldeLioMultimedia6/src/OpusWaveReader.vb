@@ -29,6 +29,8 @@ Public Class OpusWaveReader
 
         Dim r As OpusAudio.OpusApi.OpusErrorCodeEnum = OpusAudio.OpusApi.OpenFile(_opusApi, filename)
         If r <> OpusAudio.OpusApi.OpusErrorCodeEnum.OK Then
+            OpusAudio.OpusApi.DestroyApi(_opusApi)
+            _opusApi = 0
             Throw New IOException($"Could not open file '{filename}': {r}")
         End If
 
@@ -36,12 +38,14 @@ Public Class OpusWaveReader
         r = OpusAudio.OpusApi.GetHeader(_opusApi, header)
 
         If r <> OpusAudio.OpusApi.OpusErrorCodeEnum.OK Then
+            Me.Close()
             Throw New IOException($"Could not read header of file '{filename}': {r}")
         End If
 
         Dim sc As Int64
         r = OpusAudio.OpusApi.GetSampleCount(_opusApi, sc)
         If r <> OpusAudio.OpusApi.OpusErrorCodeEnum.OK Then
+            Me.Close()
             Throw New IOException($"Could not read length of file '{filename}': {r}")
         End If
         _SampleCount = sc
@@ -51,6 +55,7 @@ Public Class OpusWaveReader
 
         r = OpusAudio.OpusApi.GetBitRate(_opusApi, _ActualBitRate)
         If r <> OpusAudio.OpusApi.OpusErrorCodeEnum.OK Then
+            Me.Close()
             Throw New IOException($"Could not get bit rate of file '{filename}': {r}")
         End If
         ' Divides by 1024, not 1000: 131072 bits per second give 128.
@@ -127,7 +132,7 @@ Public Class OpusWaveReader
         Set(value As TimeSpan)
             ' Clamped to 0..TotalTime so the seek stays inside the file.
             value = ToRange(value, TimeSpan.Zero, _duration)
-            Me.Position = value.TotalSeconds / _duration.TotalSeconds * Me.SampleCount * Me.WaveFormat.Channels
+            Me.Position = value.TotalSeconds / _duration.TotalSeconds * Me.SampleCount * 2
         End Set
     End Property
 
