@@ -150,7 +150,9 @@ Public Class PeakCalculator
       'Normalisation.
       If Not progressEventArgs.Cancel Then
          ' Example: a normalisation value of 0.9 over a peak of 0.45 gives a gain of 2.0.
-         _ScaleFactor = _normalisationValue / maxPeakFloat 'Calculate scaling to be done on whole file.
+         If maxPeakFloat > 0 Then
+            _ScaleFactor = _normalisationValue / maxPeakFloat 'Calculate scaling to be done on whole file.
+         End If
          ' Linear 1.0 becomes 100%, which is 0 dB.
          _MaxLeftdB = ConvertPercentageToDecibels(maxLeftAll * 100)
          _MaxRightdB = ConvertPercentageToDecibels(maxRightAll * 100)

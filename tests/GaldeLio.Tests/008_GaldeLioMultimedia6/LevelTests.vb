@@ -100,5 +100,14 @@ Namespace Multimedia6
             Assert.Equal(2.0F, loud.ScaleFactor, 3)
         End Sub
 
+        <Fact>
+        Public Sub PeakCalculator_SilentSourceKeepsUnityGain()
+            Dim calculator As New PeakCalculator(New FloatArraySampleProvider(8000, 2, FloatArraySampleProvider.QuietThenLoud(4000, 0, 0)), 1.0F, 8000 * 4, Nothing, -20)
+
+            calculator.Scan()
+
+            Assert.Equal(1.0F, calculator.ScaleFactor)
+        End Sub
+
     End Class
 End Namespace
