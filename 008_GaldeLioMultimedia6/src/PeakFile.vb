@@ -364,6 +364,7 @@ Public Class PeakFile
             End If
 
             If keepPeakFile Then
+                Dim headerWriteFailed As Boolean = False
                 If Not .FileBinaryWriter Is Nothing Then
                     Try
                         ' A connection opened for reading shares this path, so the header is
@@ -376,12 +377,14 @@ Public Class PeakFile
                         .FileBinaryWriter.Flush()
                         .FileBinaryWriter.Dispose()
                     Catch ex As Exception
+                        headerWriteFailed = True
+                        _LastErrorCode = PeakFileErrorEnum.OpenDestFileFail
                     Finally
                         .FileBinaryWriter = Nothing
                     End Try
                 End If
 
-                If .TempWriteFileName > "" Then  'If we wrote to a temp file, move it to the final destination
+                If .TempWriteFileName > "" AndAlso Not headerWriteFailed Then  'If we wrote to a temp file, move it to the final destination
                     Try
                         ' If the move fails, the method records InvalidPeakFile in _LastErrorCode
                         ' and the temp file stays where it is.
@@ -620,7 +623,7 @@ Public Class PeakFile
             skipAudio = False
             ' Rounds about 8 × sample rate up to the next multiple of SamplingInterval. At 44,100
             ' Hz and 500: 352,800 \ 500 = 705, plus 1 is 706, times 500 is 353,000.
-            audioToBeRead = (.GetSamplesPerSecond() * 2 * 4 \ .Header.SamplingInterval + 1) * .Header.SamplingInterval
+            audioToBeRead = (.GetSamplesPerSecond() * 2 * 4 \ (.Header.SamplingInterval * numChannels) + 1) * .Header.SamplingInterval * numChannels
             'Must be a multiple of the sampling interval.
 
             Try
@@ -628,7 +631,7 @@ Public Class PeakFile
                 Do While totalAudioRead < numAudioSamplesTotal
                     If progressInfo.Cancel Then Exit Do
 
-                    If (totalAudioRead + audioToBeRead) > numAudioSamplesTotal Then audioToBeRead = numAudioSamplesTotal - totalAudioRead
+                    If (totalAudioRead + audioToBeRead \ numChannels) > numAudioSamplesTotal Then audioToBeRead = (numAudioSamplesTotal - totalAudioRead) * numChannels
                     If audioToBeRead <= 0 Then Exit Do
                     arrReadSamples = ArrayPool(Of Short).Shared.Rent(audioToBeRead)
                     Dim samplesRead As ULong = .ReadSamples(audioToBeRead, arrReadSamples)
@@ -880,6 +883,7 @@ Public Class PeakFile
 
         ' Clears levels left over from an earlier file so that realtime appends start from zero.
         _PeakSamples = {}
+        _RealTimeAudioCacheList = Nothing
         Me.Scanning = True
 
         'Determine peakfile Filename (if not given) + directory
@@ -993,7 +997,7 @@ Public Class PeakFile
             ReDim Preserve _PeakSamples(0 To newCount - 1)
             Array.Copy(writtenPeakSamples.ToArray, 0, _PeakSamples, origCount, writtenPeakSamples.Count)
 
-            _RealtimeFileConnection.Header.NumberPeakSamples = newCount
+            _RealtimeFileConnection.Header.NumberPeakSamples = newCount \ numChannels
 
             RaiseEvent RealtimePeakFileSamplesWritten(Me, New RealtimePeakFileSamplesWrittenEventArgs(newCount))
 

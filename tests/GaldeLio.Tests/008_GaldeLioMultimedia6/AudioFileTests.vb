@@ -146,5 +146,16 @@ Namespace Multimedia6
             Assert.Equal(PeakFile.PeakFileErrorEnum.InvalidPeakFile, New PeakFile().ReadAudioPeakFile(audioFile, False))
         End Sub
 
+        <Fact>
+        Public Sub PeakFile_RealtimeHeaderCountsStereoRecordsOnce()
+            Dim writer As New PeakFile()
+            Assert.Equal(PeakFile.PeakFileErrorEnum.Ok, writer.CreateRealtimePeakFile(MakeWave("count.wav"), New AudioFormat()))
+            Assert.True(writer.WriteRealtimePeakFile(New Short(2999) {}))
+            writer.CloseRealTimePeakFile(Nothing)
+
+            ' 1500 stereo frames at one level per 500 frames make three records.
+            Assert.Equal(3.0, writer.CurrentHeader.NumberPeakSamples)
+        End Sub
+
     End Class
 End Namespace
