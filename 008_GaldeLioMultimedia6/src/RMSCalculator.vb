@@ -293,8 +293,6 @@ Public Class RMSCalculator
                     Next
             End Select
 
-            'Ensure last values are added
-            If nRMSCount > 0 Then AddRMSValues(dblLeft, dblRight, nRMSCount)
             pctProgress = ModGeneral.ToRange(nSampleBytes / _totalSamples, 0, 1)
             'Trigger progres event if % has changed
 
@@ -312,6 +310,9 @@ Public Class RMSCalculator
 
 
         Loop
+
+        'Ensure last values are added
+        If nRMSCount > 0 Then AddRMSValues(dblLeft, dblRight, nRMSCount)
 
         If _outputFile IsNot Nothing Then
             _outputFile.Flush()
