@@ -173,8 +173,8 @@ Public Class RetainAndMixProvider
 					Else
 						frameList.AddRange(samples.Take(bytesRead))
 					End If
-					_CurrentTime += TimeFrom(SourceProvider.WaveFormat, frameList.Count * 4)
-					samplesCounter += frameList.Count
+					_CurrentTime += TimeFrom(SourceProvider.WaveFormat, (frameList.Count - samplesCounter) * 4)
+					samplesCounter = frameList.Count
 					' Without retaining, one pass is returned. While retaining, reading
 					' continues until the source returns 0.
 					If Not blnRetain OrElse shortenRead Then
