@@ -151,6 +151,14 @@ Public Class RiffReader
 
         _RiffChunks.Clear()
         _RiffChunkTags.Clear()
+        _HasCartChunk = False
+        _CartChunk = Nothing
+        _CartChunkTagText = ""
+        _HasBextChunk = False
+        _BextChunk = Nothing
+        _BextChunkCodingHistory = ""
+        _ScotChunk = Nothing
+        _HasScotChunk = False
 
         If IO.File.Exists(filename) = False Then
             Return False
@@ -298,8 +306,7 @@ Public Class RiffReader
                                 Dim cf As Integer
                                 mmioReadInteger32(hf, cf, 4)
                                 ' Only a leading value of 1 produces a title tag. Any other
-                                ' value adds nothing, and the loop's progress check decides
-                                ' whether to continue.
+                                ' value adds nothing and ends the scan.
                                 If cf = 1 Then
                                     Dim tag As New RiffChunkTag
                                     With tag
@@ -315,6 +322,8 @@ Public Class RiffReader
                                         .Data = buffer
                                     End With
                                     _RiffChunkTags.Add(tag)
+                                Else
+                                    Exit While
                                 End If
                                 ' Stops the loop if the read position did not move forward, so
                                 ' a malformed chunk cannot cause an endless loop.
@@ -344,7 +353,7 @@ Public Class RiffReader
                                             Dim size As Integer = BoundedSize(hf, CLng(ckChunk.ckSize), fileLength)
                                             Dim buffer As String = Space(size)
                                             If size > 0 Then mmioReadString(hf, buffer, size)
-                                            .Data = buffer
+                                            .Data = buffer.Replace(Chr(0), "")
                                             ' The first matching entry wins. An unlisted ID
                                             ' keeps its four-character code as the friendly
                                             ' name.
