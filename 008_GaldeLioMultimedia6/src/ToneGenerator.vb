@@ -32,7 +32,7 @@ Public Class ToneGenerator
 
         ' Each pass adds one frame of two values, left then right, so the list length is twice the
         ' frame count.
-        Do While t1 < t2
+        Do While retBuffer.Count < numSamples * 2
             summpledValue = amplitude * Math.Sin(2 * Math.PI * sineFrequency * t1) * Short.MaxValue
             Select Case channel
                 Case ChannelEnum.LeftOnly
