@@ -217,7 +217,7 @@ Public Class AiVoiceLinkParams
 
     Private _PreviousSongListenerRequest As Boolean
     <JsonProperty("pslr", DefaultValueHandling:=DefaultValueHandling.IgnoreAndPopulate)>
-    <DefaultValue(0)>
+    <DefaultValue(False)>
     Public Property PreviousSongListenerRequest() As Boolean
         Get
             Return _PreviousSongListenerRequest
@@ -281,7 +281,7 @@ Public Class AiVoiceLinkParams
 
     Private _NextSongListenerRequest As Boolean
     <JsonProperty("nslr", DefaultValueHandling:=DefaultValueHandling.IgnoreAndPopulate)>
-    <DefaultValue(0)>
+    <DefaultValue(False)>
     Public Property NextSongListenerRequest() As Boolean
         Get
             Return _NextSongListenerRequest
@@ -375,7 +375,7 @@ Public Class AiVoiceLinkParams
             ' While the rate is Nothing, every assignment raises the event, even another Nothing.
             If Not _VoiceRate.HasValue OrElse Not _VoiceRate.Equals(value) Then
                 _VoiceRate = value
-                NotifyPropertyChanged("Rate")
+                NotifyPropertyChanged("VoiceRate")
             End If
         End Set
     End Property
