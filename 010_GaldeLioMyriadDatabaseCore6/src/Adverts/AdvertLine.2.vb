@@ -321,7 +321,7 @@ Namespace Adverts
                     Case Else : s &= "-"
                 End Select
             Next
-            s &= String.Format(" (A:{0} B:{1} C:{2} D:{3} E:{4} F:{5}))", Me.ARangeRequiredPlays, Me.BRangeRequiredPlays, Me.CRangeRequiredPlays, Me.DRangeRequiredPlays, Me.ERangeRequiredPlays, Me.FRangeRequiredPlays)
+            s &= String.Format(" (A:{0} B:{1} C:{2} D:{3} E:{4} F:{5})", Me.ARangeRequiredPlays, Me.BRangeRequiredPlays, Me.CRangeRequiredPlays, Me.DRangeRequiredPlays, Me.ERangeRequiredPlays, Me.FRangeRequiredPlays)
             Return s
         End Function
     End Class
