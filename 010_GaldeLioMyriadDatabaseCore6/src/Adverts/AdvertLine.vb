@@ -318,10 +318,10 @@ Public Class AdvertLine
                         Next
 
                         ' Calling Rnd(-1) just before Randomize(seed) makes the Rnd sequence
-                        ' repeatable, so the same instant, Reference and total always give the
+                        ' repeatable, so the same local day, Reference and total always give the
                         ' same spread.
                         Rnd(-1)
-                        s = testdateTimeUtc.ToFileTimeUtc()
+                        s = testdateTimeUtc.ToLocalTime.Date.Ticks
 
                         If Reference > 0 Then
                             ' Mixing in Reference and the total varies the seed between lines. The
