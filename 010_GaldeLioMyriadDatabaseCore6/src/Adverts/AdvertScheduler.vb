@@ -335,18 +335,19 @@ Namespace Adverts
             ' Opened here and shut down in the Finally below on every path.
             _Log = _MyriadDatabase.GetPlayoutLog(_Params.StationId, True)
 
-            ' Read once per run; each day builds its own AdvertInfos from this list.
-            Await ReadAllAdvertsAsync()
-
             Dim dayCount As Integer = 1
             ' Counts UTC calendar days and is used only for the total progress percentage.
             Dim totalDays As Integer = (_Params.LastHourToScheduleUtc.Date - _Params.FirstHourToScheduleUtc.Date).Days + 1
 
-            ' Set only from the merge result and used only for the progress success state; the
-            ' return value does not depend on it.
+            ' False only when the merge fails; it sets the progress success state and the return
+            ' value.
             Dim OK As Boolean = False
+            Dim mergeFailText As String = Nothing
 
             Try
+
+                ' Read once per run; each day builds its own AdvertInfos from this list.
+                Await ReadAllAdvertsAsync()
 
                 ' This connection serves the break-time updates in the read loop; rejections use
                 ' their own connection per day.
@@ -640,12 +641,14 @@ Namespace Adverts
                             SetSingleProgress(Nothing, 100, Nothing)
                             AddToAppLog(999, "", mergeResult.GetResultsString)
                         Else
+                            mergeFailText = mergeResult.GetResultsString
                             AddToAppLog(999, "", mergeResult.GetResultsString)
                         End If
 
                     Else
 
                         ' Without a merge, the hours are flagged the same way.
+                        OK = True
                         Dim insertHour As DateTime = _Params.RequestedStartTimeUtc
                         While insertHour <= _Params.RequestedEndTimeUtc
                             Dim seq = LogItemSequence.GetSequenceBaseFromUtcDateTime(insertHour)
@@ -670,6 +673,7 @@ Namespace Adverts
             AddToAppLog(999, "", s)
 
             ___BRDebug.ExitMethod2(DebugMode.Verbose, "")
+            If Not OK Then Return New BRCommon6.BooleanResult() With {.FailMessage = mergeFailText}
             Return BRCommon6.BooleanResult.TrueResult
 
         End Function
@@ -1125,7 +1129,7 @@ Namespace Adverts
         ''' <summary>
         ''' For each insertion position p, sums each candidate's friction against the entries that
         ''' would sit either side, destAds(p - 1) and destAds(p). Positions start at 1 when a top
-        ''' exists (else 0) and end at Count when a tail exists (else Count - 1). Returns Nothing
+        ''' exists (else 0) and end at Count - 1 when a tail exists (else Count). Returns Nothing
         ''' when destAds is empty. E.g. a previous neighbour from the same advertiser (4) and a next
         ''' one sharing a hard collision (2) gives 6.
         ''' </summary>
@@ -1134,7 +1138,7 @@ Namespace Adverts
             If destAds.Count = 0 Then Return Nothing
 
             Dim firstPos As Integer = If(hasTop, 1, 0)
-            Dim lastPos As Integer = If(hasTail, destAds.Count, destAds.Count - 1)
+            Dim lastPos As Integer = If(hasTail, destAds.Count - 1, destAds.Count)
 
             Dim result As New Dictionary(Of Integer, List(Of FrictionInfo))
 
@@ -1351,6 +1355,7 @@ SkipPass3:
             For Each adinfo In adInfos.Where(Function(ad) ad.AdvertLine?.Settings?.WeekAssignment?.HasSettings = True)
 
                 Dim dayAssignment As AdvertLineDayAssignment = adinfo.AdvertLine.Settings.WeekAssignment(testDateTimeUtc.ToLocalTime.DayOfWeek)
+                Dim rangeRequiredPlays As Integer?() = {dayAssignment.ARangeRequiredPlays, dayAssignment.BRangeRequiredPlays, dayAssignment.CRangeRequiredPlays, dayAssignment.DRangeRequiredPlays, dayAssignment.ERangeRequiredPlays, dayAssignment.FRangeRequiredPlays}
 
                 For Each kvp In lockedDayBreaks
 
@@ -1364,12 +1369,12 @@ SkipPass3:
                             ' range's total, floored at 0. Locked plays in numeric hours are
                             ' counted in AlreadyScheduledInfo alone.
                             Select Case dayAssignment.Hours(kvp.Key).RequiredPlays
-                                Case "A" : dayAssignment.ARangeRequiredPlays = Max(dayAssignment.ARangeRequiredPlays.Value - 1, 0)
-                                Case "B" : dayAssignment.BRangeRequiredPlays = Max(dayAssignment.BRangeRequiredPlays.Value - 1, 0)
-                                Case "C" : dayAssignment.CRangeRequiredPlays = Max(dayAssignment.CRangeRequiredPlays.Value - 1, 0)
-                                Case "D" : dayAssignment.DRangeRequiredPlays = Max(dayAssignment.DRangeRequiredPlays.Value - 1, 0)
-                                Case "E" : dayAssignment.ERangeRequiredPlays = Max(dayAssignment.ERangeRequiredPlays.Value - 1, 0)
-                                Case "F" : dayAssignment.FRangeRequiredPlays = Max(dayAssignment.FRangeRequiredPlays.Value - 1, 0)
+                                Case "A" : rangeRequiredPlays(0) = Max(rangeRequiredPlays(0).Value - 1, 0)
+                                Case "B" : rangeRequiredPlays(1) = Max(rangeRequiredPlays(1).Value - 1, 0)
+                                Case "C" : rangeRequiredPlays(2) = Max(rangeRequiredPlays(2).Value - 1, 0)
+                                Case "D" : rangeRequiredPlays(3) = Max(rangeRequiredPlays(3).Value - 1, 0)
+                                Case "E" : rangeRequiredPlays(4) = Max(rangeRequiredPlays(4).Value - 1, 0)
+                                Case "F" : rangeRequiredPlays(5) = Max(rangeRequiredPlays(5).Value - 1, 0)
                             End Select
 
                             adinfo.AlreadyScheduledInfo(kvp.Key) += 1
@@ -1409,7 +1414,7 @@ SkipPass3:
 
                     If rangeHours.Any Then
                         'Now calculate the current day's required plays, adjusting for days already fully scheduled
-                        Dim singleHourStuffCount As Object = Choose(range, dayAssignment.ARangeRequiredPlays, dayAssignment.BRangeRequiredPlays, dayAssignment.CRangeRequiredPlays, dayAssignment.DRangeRequiredPlays, dayAssignment.ERangeRequiredPlays, dayAssignment.FRangeRequiredPlays)
+                        Dim singleHourStuffCount As Object = Choose(range, rangeRequiredPlays(0), rangeRequiredPlays(1), rangeRequiredPlays(2), rangeRequiredPlays(3), rangeRequiredPlays(4), rangeRequiredPlays(5))
                         ' Choose picks the range total by range's value, counting from 1.
                         Dim tmp As New Dictionary(Of Integer, Integer)
                         Dim fakeDate As Double = testDateTimeUtc.ToOADate()
@@ -1900,7 +1905,7 @@ SkipPass3:
                 SetCurrentProgress(String.Format(My.Resources.DatabaseResources.SchedulingAdvertsColonValueText, dayLocal.ToShortDateString), 0, GaldeLio.Common6.ProgressItem.SuccessEnum.InProgress)
                 If Diagnostic Then
                     AddToAppLog(-1, "", LOG_SEP_1)
-                    AddToAppLog(-1, "", String.Format(My.Resources.DatabaseResources.FoundValueBreaksForValueText, dayAdvertBreaks.Count, _Params.FirstHourToScheduleUtc.ToLocalTime.ToShortDateString))
+                    AddToAppLog(-1, "", String.Format(My.Resources.DatabaseResources.FoundValueBreaksForValueText, dayAdvertBreaks.Count, dayLocal.ToShortDateString))
                 End If
 
             End If
@@ -1947,7 +1952,7 @@ SkipPass3:
                     Return False
                 End If
 
-                Dim percentage = hour * 100 / (1 + dayAdvertBreaks.Keys.Last - dayAdvertBreaks.Keys.First)
+                Dim percentage = (hour - firstHour) * 100 / (1 + dayAdvertBreaks.Keys.Last - dayAdvertBreaks.Keys.First)
                 SetCurrentProgress(String.Format(My.Resources.DatabaseResources.SchedulingForValueAndHourText, dayLocal.ToShortDateString, hour.ToString("00")), percentage, Nothing)
 
                 If dayAdvertBreaks.ContainsKey(hour) Then
