@@ -108,7 +108,7 @@ Namespace Adverts
             End If
 
             Dim SourceAdvertLines As New List(Of AdvertLine)
-            Using newConnection As SqlConnection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+            Using newConnection As SqlConnection = Await database.GetNewDbConnectionAsync(False)
                 ' This reads the lines stored under the given StationId as is, with no mapping
                 ' through GetStationAdvertLinesId.
                 Using selectComm As New SqlCommand("SELECT * FROM [AdvertLines] WHERE [StationId] = @StationId", newConnection)
@@ -325,7 +325,7 @@ WHERE [Media].[ItemType] = @ItemType")
             End If
             ' Adverts are sorted by the start of their earliest line. An advert without lines has
             ' a Nothing key and sorts first. Ties are broken by MediaId.
-            Return advertList.OrderBy(Function(ad) ad.Lines.FirstOrDefault?.StartDateUtc).ThenBy(Function(ad) ad.MediaId).ToList
+            Return advertList.OrderBy(Function(ad) ad.Lines?.FirstOrDefault?.StartDateUtc).ThenBy(Function(ad) ad.MediaId).ToList
 
         End Function
 
@@ -399,11 +399,11 @@ WHERE [Media].[ItemType] = @ItemType")
                                         End While
                                     End Using
                                 Catch ex As Exception
-                                    ' A failure while reading is reported but not rethrown, so the
-                                    ' caller gets the lines read up to that point. Nothing is
-                                    ' returned only when no connection can be had or the command
-                                    ' cannot be built.
+                                    ' A failure while reading is reported but not rethrown, and
+                                    ' Nothing is returned, as when no connection can be had or the
+                                    ' command cannot be built.
                                     ReportError(My.Resources.DatabaseResources.ReadingAdvertiserFromDatabaseErrorText, ex, silentMode)
+                                    Return Nothing
                                 End Try
                             End With
                             Return advertLines
@@ -434,7 +434,7 @@ WHERE [Media].[ItemType] = @ItemType")
                     ' Only the Inactive and All searches keep adverts that have no lines. Every
                     ' other search needs at least one line, because the cases below read
                     ' Lines.First.
-                    If (params.DateSearchType = AdvertLogDateTimeSelectionEnum.Inactive OrElse params.DateSearchType = AdvertLogDateTimeSelectionEnum.All) OrElse newAdvert.Lines.Count > 0 Then
+                    If (params.DateSearchType = AdvertLogDateTimeSelectionEnum.Inactive OrElse params.DateSearchType = AdvertLogDateTimeSelectionEnum.All) OrElse newAdvert.Lines?.Count > 0 Then
 
                         Dim newAdvertModel As New AdvertViewModel(newAdvert)
                         SetMediaItemViewModelFromDatabase(newAdvertModel, _MyriadDatabase, stationId, params.AttributesStationId)
@@ -523,6 +523,7 @@ WHERE [Media].[ItemType] = @ItemType")
             ' or roll back together. Leaving the Using without Complete, which is what the Catch
             ' path does, discards all of them.
             Using transScope As TransactionScope = DatabaseMethods.CreateTransactionScope(Transactions.IsolationLevel.ReadCommitted)
+                Dim addedLines As New List(Of AdvertLine)
                 Try
                     Using theConnection As SqlConnection = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
                         Dim existRefs() As Integer = Nothing
@@ -601,10 +602,10 @@ WHERE [Media].[ItemType] = @ItemType")
                                     End With
                                     ' The SCOPE_IDENTITY value is written back into the caller's
                                     ' line, so later saves update that row instead of inserting it
-                                    ' again. These references are set before the scope completes,
-                                    ' so they stay on the lines even if a later statement makes
-                                    ' the scope roll back.
+                                    ' again. If a later statement makes the scope roll back, the
+                                    ' Catch path resets these references to 0.
                                     aLine.Reference = Await DatabaseMethods.ExecuteScalarRetryAsync(sqlAddLine, 5, 250)
+                                    addedLines.Add(aLine)
                                 End Using
                             Next
                         End If
@@ -615,6 +616,9 @@ WHERE [Media].[ItemType] = @ItemType")
 
                     Return True
                 Catch ex As Exception
+                    For Each addedLine In addedLines
+                        addedLine.Reference = 0
+                    Next
                     ReportError(String.Format(My.Resources.DatabaseResources.GettingAnAsyncConectionToDatabaseToWriteAdvertlinesForMediaIdValueText, theMediaItem.MediaId), ex, silentMode)
                     ___BRDebug.ExitMethod2(DebugMode.Functions, "Failed to write (with exception)", "WriteAdvertLinesAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\Adverts\Storage.vb", 749)
                     Return False
