@@ -108,7 +108,7 @@ Public Class AuditionCCExport
                                 If faderNode IsNot Nothing Then
                                     Dim volumeNode = faderNode.Elements.Where(Function(n) n.Attribute("name") = "volume").FirstOrDefault
                                     If volumeNode IsNot Nothing Then
-                                        volumeNode.Attribute("parameterValue").Value = volume.ToString("F8")
+                                        volumeNode.Attribute("parameterValue").Value = volume.ToString("F8", Globalization.CultureInfo.InvariantCulture)
                                     End If
                                 End If
                             End If
@@ -134,14 +134,15 @@ Public Class AuditionCCExport
                             With keyFrame
                                 .Attribute("sampleOffset").Value = Math.Floor(volumePoint.Position.TotalSeconds * trackItem.AudioFormat.SampleRate)
                                 ' A volume of 100 gives about 0.65.
-                                .Attribute("value").Value = 0.2164 * Math.Log(20.158737 * volumePoint.Volume / 100)
+                                .Attribute("value").Value = (0.2164 * Math.Log(20.158737 * volumePoint.Volume / 100)).ToString(Globalization.CultureInfo.InvariantCulture)
                                 audioClipFaderParameter.Add(keyFrame)
                             End With
                         Next
                     Else
                         'add required parameters
+                        audioClipFaderParameter = audioClipFaderParameter.Parent
                         audioClipFaderParameter.Nodes.Remove()
-                        ' With no volume points, the volume parameter's children become a
+                        ' With no volume points, the fader component's parameters become a
                         ' fixed volume and static gain of 1.
                         audioClipFaderParameter.Add(New XElement("parameter",
                                                 New XAttribute("index", "0"),
@@ -167,9 +168,9 @@ Public Class AuditionCCExport
                         End With
                     End If
 
-                    ' Duration is the sum of clip lengths, not the latest end point; clips of
-                    ' 30 s and 20 s give 50 s whatever their offsets.
-                    maxSessionOffset += trackItem.AudioOffset.End - trackItem.AudioOffset.Start
+                    ' Duration is the latest clip end point, the session offset plus the clip
+                    ' length.
+                    If trackItem.SessionOffset + (trackItem.AudioOffset.End - trackItem.AudioOffset.Start) > maxSessionOffset Then maxSessionOffset = trackItem.SessionOffset + (trackItem.AudioOffset.End - trackItem.AudioOffset.Start)
 
                     trackIndex += 1
                 Next
