@@ -41,6 +41,7 @@ Partial Public Class AuditionExport
 
         Dim mainRand As New Random
         Dim counter As Int32 = 0
+        Dim totalItems As Int32 = Math.Min(tracks.Take(MAX_LOG_ITEMS).Sum(Function(x) x.Items.Count), MAX_LOG_ITEMS)
 
         Dim blockIDs As New List(Of Long)
         Dim entityIDs As New List(Of Long)
@@ -59,6 +60,7 @@ Partial Public Class AuditionExport
 
         ' At most MAX_LOG_ITEMS tracks are read, and items are capped separately by counter.
         For Each mtt In tracks.Take(MAX_LOG_ITEMS)
+            If counter >= MAX_LOG_ITEMS Then Exit For
             For t = 0 To mtt.Items.Count - 1
                 Dim Track As MultitrackItem = mtt.Items(t)
 
@@ -528,12 +530,12 @@ Partial Public Class AuditionExport
                 ' the track numbers, while counter caps the items and becomes the block count.
                 count += 1
                 counter += 1
-                ' Exit For leaves only the item loop, and the loop over tracks carries on with
-                ' the next track.
-                If counter > MAX_LOG_ITEMS Then Exit For
+                ' Exit For leaves only the item loop, and the check at the top of the loop over
+                ' tracks then stops that loop too.
+                If counter >= MAX_LOG_ITEMS Then Exit For
 
                 If _Progress IsNot Nothing Then
-                    _Progress.CurrentActionProgress = CInt(t + 1) / tracks.Take(MAX_LOG_ITEMS).Count * 100.0
+                    _Progress.CurrentActionProgress = CInt(counter / totalItems * 100.0)
                 End If
             Next t
 
@@ -620,12 +622,12 @@ Partial Public Class AuditionExport
                             ' AudioSampleCount. Any other point is placed at its position in
                             ' seconds times session frequency.
                             Dim dwAt = New XElement(XName.Get($"dwAt"), "") With {
-                                .Value = If(vol.Reference = 99, Track.AudioSampleCount, vol.Position.TotalSeconds * _Exporter.SessionFrequency).ToString()
+                                .Value = If(vol.Reference = 99, Track.AudioSampleCount, vol.Position.TotalSeconds * _Exporter.SessionFrequency).ToString(Globalization.CultureInfo.InvariantCulture)
                             }
                             .Add(dwAt)
 
                             Dim valueVolume0 = New XElement(XName.Get($"value"), "") With {
-                                .Value = vol.VolumeFactor.ToString()
+                                .Value = vol.VolumeFactor.ToString(Globalization.CultureInfo.InvariantCulture)
                             }
                             .Add(valueVolume0)
                         End With
