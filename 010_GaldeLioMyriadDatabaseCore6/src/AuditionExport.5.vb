@@ -19,9 +19,9 @@ Partial Public Class AuditionExport
     ''' GetNode_CommonTrackInfo, and item must not be Nothing because Title is read from it.
     ''' gainMultiplier becomes the fader volume. It is written with format "F3", which rounds to
     ''' three decimals: 0.70795 becomes 0.708, 1 becomes 1.000, and 0.0004 becomes 0.000. No
-    ''' range check is applied here, so whatever double is passed is written. ToString without a
-    ''' format provider uses the current culture, so the decimal separator in the output follows
-    ''' that culture.
+    ''' range check is applied here, so whatever double is passed is written. ToString uses the
+    ''' invariant culture, so the decimal separator in the output is always a dot, whatever the
+    ''' current culture.
     ''' </summary>
     Private Function GetNode_AudioTrack(ByRef TrackOrderIndex As Int32, ByRef TrackType As Int32, ByRef dwFlags As Int32, ByRef dwTrackHeight As Int32, ByRef id As Int32, ByVal item As MultitrackItem, gainMultiplier As Double) As XElement
         ' The outer element starts with only trackOrderIndex and trackType. AudioTrackInfo is
@@ -337,7 +337,7 @@ Partial Public Class AuditionExport
                                                                <EnvelopePointList_0>
                                                                    <EnvelopePoint>
                                                                        <dwAt>0</dwAt>
-                                                                       <value><%= gainMultiplier.ToString("F3") %></value>
+                                                                       <value><%= gainMultiplier.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) %></value>
                                                                    </EnvelopePoint>
                                                                </EnvelopePointList_0>
                                                            </EnvelopePointList>
@@ -351,7 +351,7 @@ Partial Public Class AuditionExport
                                                        </EnvelopeInfo>
                                                        <bIsAutomatable>1</bIsAutomatable>
                                                        <bSafeDuringWrite>0</bSafeDuringWrite>
-                                                       <parameterValueForRendering><%= gainMultiplier.ToString("F3") %></parameterValueForRendering>
+                                                       <parameterValueForRendering><%= gainMultiplier.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) %></parameterValueForRendering>
                                                    </AudioParamInfo>
                                                </AudioParamsList_0>
                                            </AudioParamsList>
