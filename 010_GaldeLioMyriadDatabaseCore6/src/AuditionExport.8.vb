@@ -141,7 +141,7 @@ Partial Public Class AuditionExport
     ''' </summary>
     Public Sub ValidateAudioFormat(track As MultitrackItem) Implements IMultiTrackExportProvider.ValidateAudioFormat
         If track?.AudioFormat Is Nothing Then
-            Throw New ArgumentException(String.Format(My.Resources.DatabaseResources.FormatOfTheAudioForMediaItemInvalidText, track.MediaItem.MediaId))
+            Throw New ArgumentException(String.Format(My.Resources.DatabaseResources.FormatOfTheAudioForMediaItemInvalidText, track?.MediaItem?.MediaId))
         End If
 
         Select Case track.AudioFormat.FormatType
