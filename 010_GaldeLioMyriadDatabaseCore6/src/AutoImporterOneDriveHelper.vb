@@ -43,6 +43,7 @@ Public Class AutoImporterOneDriveHelper
     Private _myriadDatabase As MyriadDatabase
     Private _appName As String
     Private _drive As Drive
+    Private _httpClient As HttpClient
 
     Public ReadOnly Property GraphClient As GraphServiceClient
         Get
@@ -188,12 +189,18 @@ Public Class AutoImporterOneDriveHelper
                                                                                         Return New AccessToken
                                                                                     End Function)
 
+        _httpClient?.Dispose()
         Dim client2 As HttpClient = New HttpClient
+        _httpClient = client2
         ' An infinite timeout stops long downloads from being cut off at HttpClient's default of
         ' 100 seconds. Cancellation relies on the tokens passed to each call.
         client2.Timeout = Timeout.InfiniteTimeSpan
 
         _client = New GraphServiceClient(client2, DeviceCodeProvider, _scopes)
+
+        ' This returns True even when the silent refresh fails. Callers must read IsAuthorised to
+        ' know whether a user is signed in.
+        Await RefreshTokenAsync()
 
         ' This can run before any token is loaded, for example on the first start or after
         ' LogoutAsync. An ODataError is ignored here and leaves DriveId as Nothing; other
@@ -202,10 +209,6 @@ Public Class AutoImporterOneDriveHelper
             Await EnsureDriveIdAsync()
         Catch odataException As Models.ODataErrors.ODataError
         End Try
-
-        ' This returns True even when the silent refresh fails. Callers must read IsAuthorised to
-        ' know whether a user is signed in.
-        Await RefreshTokenAsync()
 
         Return BooleanResult.TrueResult
     End Function
@@ -315,6 +318,7 @@ Public Class AutoImporterOneDriveHelper
 
             ' The returned list is flat, with each folder placed before its descendants.
             Dim r As BooleanResult = Await GetDescendantFilesExAsync(oodfParent, Result, includeSubDirs)
+            If Not r.Result Then Return New ObjectResult(Of List(Of OneDriveFolder))(r)
 
             Return New ObjectResult(Of List(Of OneDriveFolder))(Result)
         Catch ex As Exception
@@ -377,7 +381,13 @@ Public Class AutoImporterOneDriveHelper
                 folderChildren = Await _client.Drives(_drive.Id).Root.ItemWithPath(path).Children.GetAsync(Nothing, _CancellationToken.Token)
             End If
 
-            For Each item In folderChildren.Value
+            Dim allChildren As New List(Of DriveItem)(folderChildren.Value)
+            While Not String.IsNullOrEmpty(folderChildren.OdataNextLink)
+                folderChildren = Await _client.Drives(_drive.Id).Items("root").Children.WithUrl(folderChildren.OdataNextLink).GetAsync(Nothing, _CancellationToken.Token)
+                allChildren.AddRange(folderChildren.Value)
+            End While
+
+            For Each item In allChildren
                 If item.Folder IsNot Nothing AndAlso Not IsDriveItemDeleted(item) Then
                     Dim itemPath As String = item.ParentReference.Path
                     ' This strips the drive prefix from the parent path. "/drive/root:/Photos"
@@ -396,9 +406,10 @@ Public Class AutoImporterOneDriveHelper
             Result.Result = folderInfo.OrderBy(Function(di) di.DriveItem.Name).ToList
             Return Result
         Catch ex As Exception
-            ' On failure, the folders collected before the error are still returned, sorted by
-            ' name. The exception is only logged.
+            ' On failure the result is Nothing and carries only the message. The exception is
+            ' also logged.
             BRDebug2.Append(ex)
+            Return New ObjectResult(Of List(Of OneDriveFolder))(Nothing, ex.Message)
         End Try
 
         Result.Result = folderInfo.OrderBy(Function(di) di.DriveItem.Name).ToList
@@ -427,7 +438,13 @@ Public Class AutoImporterOneDriveHelper
                                                                                                          End Sub, _CancellationToken.Token)
 
 
-            For Each child As DriveItem In children.Value
+            Dim allChildren As New List(Of DriveItem)(children.Value)
+            While Not String.IsNullOrEmpty(children.OdataNextLink)
+                children = Await _client.Drives(_drive.Id).Items(rootFolder.DriveItem.Id).Children.WithUrl(children.OdataNextLink).GetAsync(Nothing, _CancellationToken.Token)
+                allChildren.AddRange(children.Value)
+            End While
+
+            For Each child As DriveItem In allChildren
                 If IsDriveItemDeleted(child) Then
                 Else
 
@@ -466,6 +483,7 @@ Public Class AutoImporterOneDriveHelper
 
         Catch ex As Exception
             BRDebug2.Append(ex)
+            br = New BooleanResult(ex)
         End Try
 
         BRDebug2.Leave()
@@ -518,8 +536,8 @@ Public Class AutoImporterOneDriveHelper
 
             ' The metadata is fetched by path first, because the content request is made by item
             ' id.
-            Dim item = Await _client.Drives(_drive.Id).Root.ItemWithPath(path).GetAsync()
-            Dim driveItemStream = Await _client.Drives(_drive.Id).Items(item.Id).Content.GetAsync()
+            Dim item = Await _client.Drives(_drive.Id).Root.ItemWithPath(path).GetAsync(Nothing, cancellationToken)
+            Dim driveItemStream = Await _client.Drives(_drive.Id).Items(item.Id).Content.GetAsync(Nothing, cancellationToken)
 
             Using driveItemStream
 
@@ -531,7 +549,7 @@ Public Class AutoImporterOneDriveHelper
 
                     Using writeStream = New FileStream(tempFilename, FileMode.Create, FileAccess.Write, FileShare.None)
                         Dim fileSize As UInt64 = CType(item.Size.Value, UInt64)
-                        Await readStream.CopyToAsync(writeStream)
+                        Await readStream.CopyToAsync(writeStream, 81920, cancellationToken)
                     End Using
                 End Using
             End Using
@@ -598,6 +616,7 @@ Public Class AutoImporterOneDriveHelper
 
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not disposedValue Then
+            If disposing Then _httpClient?.Dispose()
             disposedValue = True
         End If
     End Sub
