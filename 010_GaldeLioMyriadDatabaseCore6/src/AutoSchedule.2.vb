@@ -156,15 +156,26 @@ Partial Public Class AutoSchedule
                             .WaitCursor.DisableCursorOverride = False
                         End If
                     End If
+                    If havePriorScheduleProgress Then
+                        .AppCallback.ReleaseDockedProgressBar(.Sender, schedulingProgress)
+                        schedulingProgress = Nothing
+                    End If
                     ExitMethod2(DebugMode.Progress, "No Clock Assignment Sets")
                     Return New AutoScheduleResult With {.FailureReason = My.Resources.DatabaseResources.NoClockAssignmentSetsFoundText, .SchedulingResult = False}
                 End If
 
-                For Each scheduleElement As IScheduleElement In scheduleElements
-                    ' Any element that is not a ClockAssignmentSetInfo throws here, outside the
-                    ' Try below, so the exception goes to the caller.
-                    _ClockAssignmentSetCache.Add(scheduleElement.ElementReference, DirectCast(scheduleElement, ClockAssignmentSetInfo))
-                Next
+                Try
+                    For Each scheduleElement As IScheduleElement In scheduleElements
+                        ' Any element that is not a ClockAssignmentSetInfo throws here, outside the
+                        ' main Try below, so the exception goes to the caller.
+                        _ClockAssignmentSetCache.Add(scheduleElement.ElementReference, DirectCast(scheduleElement, ClockAssignmentSetInfo))
+                    Next
+                Catch
+                    If havePriorScheduleProgress Then
+                        .AppCallback.ReleaseDockedProgressBar(.Sender, schedulingProgress)
+                    End If
+                    Throw
+                End Try
 
             End If
 
@@ -180,6 +191,10 @@ Partial Public Class AutoSchedule
                     If .WaitCursor IsNot Nothing Then
                         .WaitCursor.DisableCursorOverride = False
                     End If
+                End If
+                If havePriorScheduleProgress Then
+                    .AppCallback.ReleaseDockedProgressBar(.Sender, schedulingProgress)
+                    schedulingProgress = Nothing
                 End If
                 ExitMethod2(DebugMode.Progress, "Clock Assignment Set missing")
                 Return New AutoScheduleResult With {.FailureReason = My.Resources.DatabaseResources.ClockAssignmentSetCouldNotBeFoundText, .SchedulingResult = False}
@@ -421,6 +436,7 @@ Partial Public Class AutoSchedule
 
                                 showClock = userClock
                             Catch ex As Exception
+                                Throw
                             Finally
                                 If .WaitCursor IsNot Nothing Then
                                     .WaitCursor.DisableCursorOverride = False
@@ -550,9 +566,9 @@ Partial Public Class AutoSchedule
                                         Exit Do
                                     End If
 
-                                    If nextClockAssignment.ClockInfo.ClockReference <> clockAssignment.ClockInfo.ClockReference Then
+                                    If nextClockAssignment.ClockInfo.ClockReference <> showClock.ClockReference Then
                                         Dim nextClock = Await MyriadDatabase.ScheduleStorage.ReadClockAsync(nextClockAssignment.ClockInfo.ClockReference, Nothing, destinationLog.AttributesStationId, True, .SilentMode)
-                                        If nextClock Is Nothing OrElse nextClock.ClockType <> ClockInfo.ClockTypeEnum.LogImportClock OrElse nextClock.Settings.SimulcastLogFilesLocation.IsImportEnabled Then
+                                        If nextClock Is Nothing OrElse nextClock.ClockType <> ClockInfo.ClockTypeEnum.LogImportClock OrElse (nextClock.Settings.SimulcastLogFilesLocation IsNot Nothing AndAlso nextClock.Settings.SimulcastLogFilesLocation.IsImportEnabled) Then
                                             Exit Do
                                         End If
                                     End If
@@ -667,6 +683,9 @@ Partial Public Class AutoSchedule
 
                                 If MessageBox.Show(String.Format(My.Resources.DatabaseResources.Hour0CouldNotBeImportedFromLogFilesDoYouWantToScheduleUsingMyriadScheduleInsteadQuestionText, hourDateTimeUtc.ToLocalTime.ToString("g")),
                                                    GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then
+                                    If .WaitCursor IsNot Nothing Then
+                                        .WaitCursor.DisableCursorOverride = False
+                                    End If
                                     hourDateTimeUtc += TimeSpan.FromHours(1)
                                     Continue Do
                                 End If
@@ -1424,7 +1443,7 @@ Partial Public Class AutoSchedule
                                             ' New Station Time Event detected
                                             Dim alternateStationRules = Await schedulingHelper.GetOrReadStationRulesAsync(CInt(currentLogItem.Information(1)))
 
-                                            If alternateStationRules IsNot Nothing AndAlso alternateStationRules.RulesReference <> activeStationRules.RulesReference Then
+                                            If alternateStationRules IsNot Nothing AndAlso (activeStationRules Is Nothing OrElse alternateStationRules.RulesReference <> activeStationRules.RulesReference) Then
 
                                                 activeStationRules = alternateStationRules
 
@@ -1908,6 +1927,7 @@ Partial Public Class AutoSchedule
 
             Catch ex As OperationCanceledException
                 sar.FailureReason = Localisation.My.Resources.GeneralResources.CancelledText
+                sar.SchedulingResult = False
                 ExitMethod2(DebugMode.Progress, "Cancelled during determination phase")
                 Return sar
             Catch ex As Exception
