@@ -79,7 +79,11 @@ Public Class AuthorizeByApiKeyAttribute
             'the only time we allow caching the failed negative result is when the API key properly returned a negative result.
             Return
         End If
-        AuthorizedOpenApiConnections.CacheValidatedApiKey(testApiKey, validatedUser)
+        'keys accepted from the configured lists are checked per permission level on each call, so only database-validated keys are cached.
+        Dim configuredApiKeys As List(Of String) = If(NeedsWritePermission, WriteAuthorizationApiKeys, ReadAuthorizationApiKeys)
+        If configuredApiKeys.Count > 0 AndAlso Not configuredApiKeys.Contains(testApiKey) Then
+            AuthorizedOpenApiConnections.CacheValidatedApiKey(testApiKey, validatedUser)
+        End If
 
 Validated:
         ' if we get here, we found the key and can authenticate the caller
