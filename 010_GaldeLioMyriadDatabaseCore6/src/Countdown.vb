@@ -22,20 +22,21 @@ Public Class Countdown : Implements IDisposable
     Private _Completed As Boolean
     Private _IsActive As Boolean
     Private _lastTime As TimeSpan?
+    Private ReadOnly _tickLock As New Object()
 
 
     Public Sub New()
         _timer = New Timer(DEF_LATENCY)
     End Sub
     Public Sub New(latency As Integer)
-        _timer = New Timer(Min(latency, 10))
+        _timer = New Timer(Math.Max(latency, 10))
     End Sub
     Public Sub New(time As TimeSpan)
         _timer = New Timer(DEF_LATENCY)
         Me.CountdownDuration = time
     End Sub
     Public Sub New(time As TimeSpan, latency As Integer)
-        _timer = New Timer(Min(latency, 10))
+        _timer = New Timer(Math.Max(latency, 10))
         Me.CountdownDuration = time
     End Sub
 
@@ -104,6 +105,7 @@ Public Class Countdown : Implements IDisposable
     Private Sub _timer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles _timer.Elapsed
 
         If _IsActive Then
+            SyncLock _tickLock
 
             ' The first tick only records a baseline and raises no change events.
             If _lastTime IsNot Nothing Then
@@ -133,6 +135,7 @@ Public Class Countdown : Implements IDisposable
 
             _lastTime = TimeRemaining
 
+            End SyncLock
         End If
     End Sub
 
