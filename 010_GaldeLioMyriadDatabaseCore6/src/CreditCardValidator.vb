@@ -154,10 +154,11 @@ Public Class SyndicationPodcastProvider
         'the SyndicationFeed class can pick the wrong link from the feed metadata
         'stripping the atom links out of the feed makes it fall back to the main link
         Try
-            ' This removes Atom link elements at every level of the document, not only in the
-            ' channel metadata.
+            ' This removes Atom link elements at every level of the document except those directly
+            ' inside Atom entries.
             Dim root As XNamespace = "http://www.w3.org/2005/Atom"
-            Dim linksToRemove = doc.Descendants(root + "link").ToList
+            Dim linksToRemove = doc.Descendants(root + "link") _
+                .Where(Function(l) l.Parent Is Nothing OrElse l.Parent.Name <> root + "entry").ToList
             For Each link In linksToRemove
                 link.Remove()
             Next
@@ -179,6 +180,7 @@ Public Class SyndicationPodcastProvider
                                 .Title = If(feedItem.Title?.Text, ""),
                                 .Description = If(feedItem.Summary?.Text, ""),
                                 .PubDateUtc = feedItem.PublishDate.UtcDateTime,
+                                .Link = feedItem.Links.FirstOrDefault(Function(l) l.RelationshipType Is Nothing OrElse l.RelationshipType = "alternate")?.Uri?.ToString,
                                 .UniqueId = feedItem.Id
                             }
                             newItem.AudioItems = feedItem.Links _

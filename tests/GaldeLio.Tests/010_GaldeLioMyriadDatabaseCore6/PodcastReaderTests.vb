@@ -69,6 +69,20 @@ Namespace MyriadDatabaseCore6
         End Sub
 
         <Fact>
+        Public Sub AtomEntryKeepsItsEnclosure()
+            File.WriteAllText(_FeedFile, "<?xml version=""1.0""?><feed xmlns=""http://www.w3.org/2005/Atom""><title>Show</title><id>urn:show</id><updated>2026-03-03T10:00:00Z</updated>" &
+                              "<link href=""http://example.com/""/><entry><title>ep1</title><id>ep1</id><updated>2026-03-03T10:00:00Z</updated>" &
+                              "<link rel=""enclosure"" href=""http://example.com/ep1.mp3"" length=""1000"" type=""audio/mpeg""/></entry></feed>")
+            Dim reader As New PodcastReader
+            reader.Init(New SyndicationPodcastProvider, _FeedFile)
+
+            Assert.True(reader.ReadFeed(Nothing))
+
+            Dim audio = Assert.Single(reader.GetLatestItem.AudioItems)
+            Assert.Equal("http://example.com/ep1.mp3", audio.Link.ToString)
+        End Sub
+
+        <Fact>
         Public Sub InitRefusesAMissingProviderOrAddress()
             Dim reader As New PodcastReader
             Assert.Equal(GaldeLio.MyriadDatabaseCore6.My.Resources.DatabaseResources.NoPodcastProviderSuppliedText, reader.Init(Nothing, _FeedFile).FailMessage)
