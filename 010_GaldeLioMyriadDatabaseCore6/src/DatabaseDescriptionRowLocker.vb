@@ -16,17 +16,24 @@ Public Class DatabaseDescriptionRowLocker : Implements IDisposable
     Public Sub New(connectionString As String, databaseTypeNumber As DatabaseDescription.DatabaseTypeEnum, newVersion As Single)
 
         _LockCn = New SqlConnection(connectionString)
-        _LockCn.Open()
+        Try
+            _LockCn.Open()
 
-        _LockTn = _LockCn.BeginTransaction
-        ' The UPDATE takes an exclusive lock on the row, held until the transaction ends.
-        ' ExecuteNonQuery discards the rows returned by the SELECT.
-        Const lockSql As String = "UPDATE Descriptionv5 SET [Version] = @NewVersion WHERE Type = @TypeValue; SELECT * FROM Descriptionv5 WITH (ROWLOCK, UPDLOCK, READPAST) WHERE Type = @TypeValue;"
-        _LockCmd = New SqlCommand(lockSql, _LockCn, _LockTn)
-        _LockCmd.Parameters.AddWithValue("@TypeValue", CInt(databaseTypeNumber))
-        _LockCmd.Parameters.AddWithValue("@NewVersion", newVersion)
+            _LockTn = _LockCn.BeginTransaction
+            ' The UPDATE takes an exclusive lock on the row, held until the transaction ends.
+            ' ExecuteNonQuery discards the rows returned by the SELECT.
+            Const lockSql As String = "UPDATE Descriptionv5 SET [Version] = @NewVersion WHERE Type = @TypeValue; SELECT * FROM Descriptionv5 WITH (ROWLOCK, UPDLOCK, READPAST) WHERE Type = @TypeValue;"
+            _LockCmd = New SqlCommand(lockSql, _LockCn, _LockTn)
+            _LockCmd.Parameters.AddWithValue("@TypeValue", CInt(databaseTypeNumber))
+            _LockCmd.Parameters.AddWithValue("@NewVersion", newVersion)
 
-        _LockCmd.ExecuteNonQuery()
+            _LockCmd.ExecuteNonQuery()
+        Catch
+            _LockCmd?.Dispose()
+            _LockTn?.Dispose()
+            _LockCn.Dispose()
+            Throw
+        End Try
 
     End Sub
 
@@ -73,7 +80,11 @@ Public Class DatabaseDescriptionRowLocker : Implements IDisposable
                     End If
 
                     If _LockTn IsNot Nothing Then
-                        _LockTn.Rollback()
+                        Try
+                            _LockTn.Rollback()
+                        Catch ex As Exception
+                            Append($"Rolling back the version change failed: {ex.Message}", DebugMode.Warning, DebugIndent.None)
+                        End Try
                         _LockTn.Dispose()
                         _LockTn = Nothing
                     End If
@@ -133,7 +144,7 @@ Public Class DatabaseDescriptionRowLocker : Implements IDisposable
                 Try
                     writeSubtypeCmd.ExecuteNonQuery()
                     Return BooleanResult.TrueResult
-                Catch ex As Exception When ex.HResult = -2146232060
+                Catch ex As SqlException When ex.Number = -2
                     Append($"Timeout getting Write Access to database '{connection.Database}'", DebugMode.Warning, DebugIndent.None)
                     Return New BooleanResult(False) With {.FailMessage = My.Resources.GeneralResources.TimeoutCouldNotGetWriteAccessToDatabaseText}
                 Catch ex As Exception
