@@ -169,7 +169,7 @@ Public Class DatabaseSettings
                     End Using
                 End Using
             Catch ex As Exception
-                Return CStr(0)
+                Return defaultValue
             End Try
         End Get
         Set(value As String)
@@ -1445,9 +1445,9 @@ Public Class DatabaseSettings
                 ps = Replace(ps, "%TI", If(.ItemTitle, ""), , , CompareMethod.Text)
                 ps = Replace(ps, "%AR", If(.ItemSubTitle, ""), , , CompareMethod.Text)
                 ps = Replace(ps, "%DE", If(.ItemDescription, ""), , , CompareMethod.Text)
-                ps = Replace(ps, "%TM", Format(Now, "hh-nn-ss"), , , CompareMethod.Text)
+                ps = Replace(ps, "%TM", Format(Now, "HH-mm-ss"), , , CompareMethod.Text)
                 ps = Replace(ps, "%SD", Format(Now, "ddddd"), , , CompareMethod.Text)
-                ps = Replace(ps, "%MD", Format(Now, "yyyy-mm-dd"), , , CompareMethod.Text)
+                ps = Replace(ps, "%MD", Format(Now, "yyyy-MM-dd"), , , CompareMethod.Text)
                 ps = Replace(ps, "%LD", Format(Now, "dddddd"), , , CompareMethod.Text)
                 ps = Replace(ps, "%XD", DateTime.Now.ToString("s"), , , CompareMethod.Text) ' important not to replace XD and XG with TM, SD
                 ps = Replace(ps, "%XG", DateTime.UtcNow.ToString("s"), , , CompareMethod.Text) ' Since local time could be used erroneously
@@ -1824,7 +1824,11 @@ Public Class DatabaseSettings
             If String.IsNullOrWhiteSpace(dtStr) Then Return Nothing
             Dim dt As DateTime
             If DateTime.TryParse(dtStr, dt) Then
-                Return DateTime.SpecifyKind(dt, DateTimeKind.Utc)
+                If dt.Kind = DateTimeKind.Unspecified Then
+                    Return DateTime.SpecifyKind(dt, DateTimeKind.Utc)
+                Else
+                    Return dt.ToUniversalTime
+                End If
             Else
                 Return Nothing
             End If
@@ -2016,7 +2020,7 @@ Public Class DatabaseSettings
         Set(value As SecuritySettings)
             If Me._Security Is Nothing OrElse Not Me._Security.Equals(value) Then
                 Me._Security = value
-                Me.NotifyPropertyChanged("Command")
+                Me.NotifyPropertyChanged("Security")
             End If
         End Set
     End Property
@@ -2029,7 +2033,7 @@ Public Class DatabaseSettings
         Set(value As CommandsSettings)
             If Me._Commands Is Nothing OrElse Not Me._Commands.Equals(value) Then
                 Me._Commands = value
-                Me.NotifyPropertyChanged("Command")
+                Me.NotifyPropertyChanged("Commands")
             End If
         End Set
     End Property
