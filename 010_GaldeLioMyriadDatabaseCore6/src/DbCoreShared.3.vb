@@ -143,6 +143,7 @@ ORDER BY indexstats.avg_fragmentation_in_percent desc"
         Dim reorganiseTally As Integer = 0
         Dim rebuildDone As Integer = 0
         Dim reorganiseDone As Integer = 0
+        Dim reorganiseErrors = ""
 
         For Each table In tables
             ' A successful rebuild sets fragmentation to 0, so the reorganise test below fails
@@ -202,14 +203,14 @@ ORDER BY indexstats.avg_fragmentation_in_percent desc"
                         If doneIt <> 0 Then
                             table.fragmentation = 0
                         Else
-                            noIndexNeedsDoing &= $"{String.Format(My.Resources.DatabaseResources.FailedToReorganiseIndex0OnTable1Text, table.indexName, table.tableName)}" & vbNewLine
+                            reorganiseErrors &= $"{String.Format(My.Resources.DatabaseResources.FailedToReorganiseIndex0OnTable1Text, table.indexName, table.tableName)}" & vbNewLine
                         End If
 
                         reorganiseDone += 1
 
                     Catch ex As Exception
                         Dim err = ReportError($"{String.Format(My.Resources.DatabaseResources.ReorganisingIndex0OnTable1Text, table.indexName, table.tableName)}", ex, True)
-                        noIndexNeedsDoing &= $"{err}" & vbNewLine
+                        reorganiseErrors &= $"{err}" & vbNewLine
                     End Try
                 End Using
             End If
@@ -232,6 +233,9 @@ ORDER BY indexstats.avg_fragmentation_in_percent desc"
         ElseIf reorganiseDone > 0 Then
             If noIndexNeedsDoing > "" Then noIndexNeedsDoing &= ", "
             noIndexNeedsDoing &= $"{reorganiseDone} indexes were reorganised"
+        Else
+            If noIndexNeedsDoing > "" Then noIndexNeedsDoing &= ", "
+            noIndexNeedsDoing &= reorganiseErrors
         End If
 
 
