@@ -115,6 +115,8 @@ Partial Public Class DbCoreShared
                     multiProgress.AddAction(My.Resources.DatabaseResources.CopyingMediaItemAttributesText)
                 End If
 
+                Dim updatedMediaItems As New List(Of MediaItem)
+
                 Using sqlTrans As SqlTransaction = conn.BeginTransaction
 
                     For mediaNum As Integer = 0 To tmpResults.Items.Count - 1
@@ -188,12 +190,16 @@ Partial Public Class DbCoreShared
                         If schedulingUpdated Then tmpDb.Media.WriteItemSchedulingInternal(mediaItem, conn, sqlTrans, silentMode) 'Write scheduling
 
                         If updateSuccessful OrElse schedulingUpdated Then
-                            Await tmpDb.Media.WriteItemLastUpdatedAsync(mediaItem.MediaId, Date.UtcNow, silentMode)
+                            updatedMediaItems.Add(mediaItem)
                         End If
                     Next
 
                     ' Commits only after every media item succeeded.
                     sqlTrans.Commit()
+
+                    For Each updatedItem In updatedMediaItems
+                        Await tmpDb.Media.WriteItemLastUpdatedAsync(updatedItem.MediaId, Date.UtcNow, silentMode)
+                    Next
 
                     If multiProgress IsNot Nothing Then
                         multiProgress.CurrentActionProgress = 100.0#
