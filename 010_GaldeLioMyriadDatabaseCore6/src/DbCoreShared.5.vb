@@ -41,7 +41,7 @@ Partial Public Class DbCoreShared
                         Common6.DatabaseMethods.WriteSettingToDatabase(conn, "Events.AutoRemoveAfterDays", .DirectorySettings.AutoRemoveLogEventsAfterDays, 365, False)
                     End Using
                 Catch ex As Exception
-
+                    ReportError("Failed to save the event clean-up settings to the Directory Database", ex, False)
                 End Try
 
             End If
@@ -61,7 +61,7 @@ Partial Public Class DbCoreShared
                         NewApplicationAreaCreated = True
 
                         Try
-                            Await .RegisterApplicationAreaAsync(AppArea.AppAreaId, EnumFunctions.EnumDescription(AppArea.AppAreaId), 6.00701F, silentMode)
+                            Await .RegisterApplicationAreaAsync(AppArea.AppAreaId, EnumFunctions.EnumDescription(AppArea.AppAreaId), 0F, silentMode)
                         Catch ex As Exception
                             ReportError(String.Format(My.Resources.DatabaseResources.RegisteringApplicationAreaValueWithDirectoryText, EnumFunctions.EnumDescription(AppArea.AppAreaId)), ex, False)
                             ExitMethod2(DebugMode.Enabled, $"failed to register the Application Area '{EnumFunctions.EnumDescription(AppArea.AppAreaId)}'")
@@ -81,13 +81,14 @@ Partial Public Class DbCoreShared
                             Await .RegisterApplicationEventInfosAsync(AppArea.AppAreaId, AppArea.EventsEnum, silentMode)
                         Catch ex As Exception
                             Append($"Failed to register application events for '{EnumFunctions.EnumDescription(AppArea.AppAreaId)}' in the Directory Database", DebugMode.Enabled, DebugIndent.None)
+                            Continue For
                         End Try
 
                     End If
 
-                    ' An outdated area gets its events registered first, then its stored
-                    ' version is raised to 6.00701. A version of 0 skips this branch.
-                    If MyAppAreaVersion > 0 And MyAppAreaVersion < 6.00701F Then
+                    ' A new or outdated area gets its events registered first, then its stored
+                    ' version is raised to 6.00701.
+                    If MyAppAreaVersion < 6.00701F Then
 
                         Try
                             Await .RegisterApplicationAreaAsync(AppArea.AppAreaId, EnumFunctions.EnumDescription(AppArea.AppAreaId), 6.00701F, silentMode)
