@@ -43,8 +43,8 @@ Partial Public Class DbCoreShared
     Public Shared Async Function CheckBasicDirectorySecurityAsync(db As GaldeLio.Directory6.DirectoryDatabase, silentMode As Boolean) As Task(Of Boolean)
         Dim directoryDb = db
         Try
-            ' Any exception from this contact check is dropped, and the method goes on to the
-            ' group 1 check as if no contacts had been read.
+            ' Any exception from this contact check is passed to the outer catch, which reports
+            ' it, and nothing is written.
             Try
                 Dim supervisors = Await (directoryDb.ReadContactsWithLoginNameAsync(silentMode))
                 If supervisors IsNot Nothing Then
@@ -69,6 +69,7 @@ Partial Public Class DbCoreShared
                     End If
                 End If
             Catch ex As Exception
+                Throw
             End Try
 
             'the supervisor account will have default admin rights (duh)
