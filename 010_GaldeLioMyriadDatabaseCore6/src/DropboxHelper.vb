@@ -57,7 +57,7 @@ Public Class DropboxHelper
         Set(value As IDropboxSettings)
             If _Settings Is Nothing OrElse Not _Settings.Equals(value) Then
                 _Settings = value
-                NotifyPropertyChanged("GroupSettings")
+                NotifyPropertyChanged("Settings")
             End If
         End Set
     End Property
@@ -167,6 +167,7 @@ Public Class DropboxHelper
         ' Any previous client is disposed first so its connection is not leaked. Missing stored
         ' tokens are passed as empty strings.
         _client = New DropboxClient(If(Me.Settings.AccessToken, ""), If(Me.Settings.RefreshToken, ""), appKey, appSecret, New DropboxClientConfig(appName))
+        _lastTokenRefreshUtc = Date.MinValue
         _useTeamSpace = teamSpace
 
         ' The stored token is tried first. A refresh is only attempted when the echo check fails.
@@ -272,16 +273,16 @@ Public Class DropboxHelper
         If result IsNot Nothing Then
             If HasItems(result.Entries) Then
                 folderContents.AddRange(result.Entries)
-                hasMore = result.HasMore
-                cursor = result.Cursor
             End If
+            hasMore = result.HasMore
+            cursor = result.Cursor
         End If
 
         While hasMore
             result = Await client.Files.ListFolderContinueAsync(New ListFolderContinueArg(cursor))
-            ' An empty page ends the listing even if HasMore was set.
-            If result Is Nothing OrElse Not HasItems(result.Entries) Then Exit While
-            folderContents.AddRange(result.Entries)
+            ' A missing result ends the listing; an empty page continues while HasMore is set.
+            If result Is Nothing Then Exit While
+            If HasItems(result.Entries) Then folderContents.AddRange(result.Entries)
             hasMore = result.HasMore
             cursor = result.Cursor
         End While
