@@ -69,12 +69,12 @@ Public Class DuplicateMediaResult
     End Property
 
     ''' <summary>
-    ''' Depends only on whether DuplicateCount has been assigned, not on its value. It stays
+    ''' True only when DuplicateCount has been assigned and is above zero. It stays
     ''' False until Duplicates is set or UpdateDuplicateCount runs.
     ''' </summary>
     Public ReadOnly Property HasDuplicates As Boolean
         Get
-            Return DuplicateCount.HasValue
+            Return DuplicateCount.HasValue AndAlso DuplicateCount.Value > 0
         End Get
     End Property
 
