@@ -436,7 +436,7 @@ Public Class ClockAssignmentSetInfo
     <JsonProperty(PropertyName:="StartDateTimeUtc", DefaultValueHandling:=DefaultValueHandling.IgnoreAndPopulate)>
     Private Property StartDateTimeUtcSerializer As DateTime?
         Get
-            Return New Nullable(Of DateTime)(If(_StartDateTimeUtc > DateTime.MinValue, _StartDateTimeUtc, DateTime.MinValue))
+            Return If(_StartDateTimeUtc > DateTime.MinValue, New Nullable(Of DateTime)(_StartDateTimeUtc), Nothing)
         End Get
         Set(value As DateTime?)
             If value.HasValue Then
@@ -463,7 +463,7 @@ Public Class ClockAssignmentSetInfo
     <JsonProperty(PropertyName:="EndDateTimeUtc", DefaultValueHandling:=DefaultValueHandling.IgnoreAndPopulate)>
     Private Property EndDateTimeUtcSerializer As DateTime?
         Get
-            Return New Nullable(Of DateTime)(If(_EndDateTimeUtc > DateTime.MinValue, _EndDateTimeUtc, DateTime.MinValue))
+            Return If(_EndDateTimeUtc > DateTime.MinValue, New Nullable(Of DateTime)(_EndDateTimeUtc), Nothing)
         End Get
         Set(value As DateTime?)
             If value.HasValue Then
