@@ -258,6 +258,10 @@ Public Class ElevenLabsAiVoiceLinkGenerator
 
                     Dim completePhrase = ParseLine(processedSsml, index + 1, "]", curPos, True, True) & "]"
                     Debug.WriteLine("Complete phrase: " & completePhrase)
+                    If processedSsml.IndexOf(completePhrase, StringComparison.InvariantCultureIgnoreCase) < 0 Then
+                        index = processedSsml.IndexOf(BreakText, index + 1, StringComparison.InvariantCultureIgnoreCase)
+                        Continue While
+                    End If
 
                     Dim lengthValue = Val(completePhrase.Substring("[pause(".Length))
 
