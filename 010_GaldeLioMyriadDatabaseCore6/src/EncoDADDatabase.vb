@@ -33,6 +33,7 @@ Public Class EncoDADDatabase
     Private Function DetectEncoding(dbfPath As String) As Text.Encoding
         Dim enc As System.Text.Encoding =
             System.Text.Encoding.GetEncoding(1250) ' CP-1250 for legacy ENCO DADs
+        _TreatAsUnicode = False
 
         Try
             Using fs = System.IO.File.OpenRead(dbfPath)

@@ -78,6 +78,22 @@ Namespace MyriadDatabaseCore6
             Assert.Equal(EncoCut.EncoTransition.Unknown, last.DefaultTransition)
         End Sub
 
+        <Fact>
+        Public Sub AnOrdinaryCutsFileReadAfterAZeroPaddedOneIsNotTakenAsUnicode()
+            ' A table of one short record is mostly zero bytes, which reads as UTF-16.
+            WriteDbf("CUTS.DBF", {"CUT", "TITLE", "GROUP", "GROUP2", "STARTTIME", "RECORDDATE", "RECORDTIME", "DEFTRANS"},
+                     {"", "1", "", "", "", "", "", "", ""})
+            Dim database = New EncoDADDatabase(_Folder, Nothing)
+            database.ReadCuts(Nothing, Nothing)
+            WriteDbf("CUTS.DBF", {"CUT", "TITLE", "GROUP", "GROUP2", "STARTTIME", "RECORDDATE", "RECORDTIME", "DEFTRANS"},
+                     {"", "1234", "  First song", "", "H_POP", "1.5", "03/15/24", "14:05:30", " s"},
+                     {"", "2500", "Out of range", "H_POP", "", "", "", "", ""},
+                     {"", "2501", "Out of range", "H_POP", "", "", "", "", ""},
+                     {"", "2502", "Out of range", "H_POP", "", "", "", "", ""})
+
+            Assert.Equal("First song", database.ReadCuts(1000, 1999).Single.TITLE)
+        End Sub
+
     End Class
 
 End Namespace
