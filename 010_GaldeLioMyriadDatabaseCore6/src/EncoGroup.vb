@@ -143,6 +143,7 @@ Public Class EncoGroup
             If Not _MediaItemType.Equals(value) Then
                 _MediaItemType = value
                 NotifyPropertyChanged("MediaItemType")
+                NotifyPropertyChanged("IsNewsMedia")
                 NotifyPropertyChanged("IsSongCategory")
                 NotifyPropertyChanged("IsLinkCategory")
                 NotifyPropertyChanged("IsAdvertCategory")
@@ -216,6 +217,7 @@ Public Class EncoGroup
         End Get
         Set(value As Boolean)
             If value Then MediaItemType = MediaItemTypes.NewsMedia
+            NotifyPropertyChanged("IsNewsMedia")
             NotifyPropertyChanged("IsSongCategory")
             NotifyPropertyChanged("IsLinkCategory")
             NotifyPropertyChanged("IsAdvertCategory")
