@@ -414,7 +414,7 @@ Public Class EventSubscriber
     End Sub
 
     Public Overridable Sub Unsubscribe()
-        _UnSubscriber.Dispose()
+        _UnSubscriber?.Dispose()
     End Sub
 
 End Class
