@@ -243,7 +243,8 @@ Public Class BroadcastDotRadio
                         ' JSON number and a numeric string. API values 0 to 3 are shifted up by
                         ' one onto the enum, because enum 0 means None. For example, type 2
                         ' becomes Pro (3). Any other number leaves CloudType at None.
-                        Select Case Val(If(jsonObject.SelectToken("body.stations[0].features.cloud.type").Value(Of String)(), ""))
+                        Dim cloudTypeText As String = jsonObject.SelectToken("body.stations[0].features.cloud.type").Value(Of String)()
+                        Select Case If(IsNumeric(cloudTypeText), Val(cloudTypeText), -1)
                             Case 0
                                 stationInformation.CloudType = MyriadCloudSubscriptionEnum.Basic
                             Case 1
