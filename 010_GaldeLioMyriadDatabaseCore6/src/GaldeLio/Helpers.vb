@@ -33,7 +33,7 @@ Namespace Global.GaldeLio
             Try
                 ' The URL is passed as given, with no scheme added as OpenWebpage does, and launch
                 ' failures are silently ignored.
-                System.Diagnostics.Process.Start(url)
+                System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(url) With {.UseShellExecute = True})
             Catch ex As Exception
             End Try
         End Sub
@@ -53,7 +53,7 @@ Namespace Global.GaldeLio
             End Try
 
             Try
-                System.Diagnostics.Process.Start(HelpUrl)
+                System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(HelpUrl) With {.UseShellExecute = True})
             Catch ex As Exception
             End Try
         End Sub
