@@ -71,15 +71,19 @@ Namespace Global.GaldeLio
         Private Shared Sub InitialiseSharedHttpClient()
             ' Buffered reads are capped at 1,000,000 bytes, so a larger body fails
             ' GetByteArrayAsync and ResponseContentRead requests.
-            _SharedHttpClient = New HttpClient With {.MaxResponseContentBufferSize = 1000000}
-            _SharedHttpClient.DefaultRequestHeaders.UserAgent.Clear()
-            Dim appName As String = GetSanitizedAppName()
-            Dim AppVerString As String = GetApplicationVersionString()
-            ' ParseAdd throws FormatException on a malformed value. The sanitised name and the
-            ' "6.0" fallback keep the header in a parseable product/version form.
-            If String.IsNullOrWhiteSpace(AppVerString) Then AppVerString = "6.0"
-            Dim userAgent As String = GetUserAgent(AppVerString, appName)
-            _SharedHttpClient.DefaultRequestHeaders.UserAgent.ParseAdd(userAgent)
+            SyncLock _SharedHttpClientLock
+                If _SharedHttpClient IsNot Nothing Then Return
+                Dim client As New HttpClient With {.MaxResponseContentBufferSize = 1000000}
+                client.DefaultRequestHeaders.UserAgent.Clear()
+                Dim appName As String = GetSanitizedAppName()
+                Dim AppVerString As String = GetApplicationVersionString()
+                ' ParseAdd throws FormatException on a malformed value. The sanitised name and the
+                ' "6.0" fallback keep the header in a parseable product/version form.
+                If String.IsNullOrWhiteSpace(AppVerString) Then AppVerString = "6.0"
+                Dim userAgent As String = GetUserAgent(AppVerString, appName)
+                client.DefaultRequestHeaders.UserAgent.ParseAdd(userAgent)
+                Threading.Volatile.Write(_SharedHttpClient, client)
+            End SyncLock
         End Sub
 
         Private Shared Function GetUserAgent(ByVal verString As String, appName As String) As String
@@ -187,6 +191,7 @@ Namespace Global.GaldeLio
         ''' </summary>
         Private Shared _SharedHttpClient As HttpClient
         Private Shared _SharedPreSignedHttpClient As HttpClient
+        Private Shared ReadOnly _SharedHttpClientLock As New Object()
 
 #End Region
 
