@@ -107,7 +107,7 @@ Public Class GenerateAiVoiceLinksMyriadTask
 
                 Case GenerateAiVoiceLinksTaskParams.GenerateModeEnum.DateRange
                     ' Start equal to end is accepted as a valid range.
-                    If _Params.StartDateUtc < Date.MinValue OrElse _Params.EndDateUtc < Date.MinValue OrElse _Params.StartDateUtc > _Params.EndDateUtc Then
+                    If _Params.StartDateUtc = Date.MinValue OrElse _Params.EndDateUtc = Date.MinValue OrElse _Params.StartDateUtc > _Params.EndDateUtc Then
                         Return New BooleanResult(False) With {.FailMessage = My.Resources.TaskResources.InvalidDateRangeSpecifiedText}
                     End If
                     ' The subtitle shows local times, though the stored range is UTC.

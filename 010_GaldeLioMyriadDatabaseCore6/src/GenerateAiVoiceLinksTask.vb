@@ -317,7 +317,7 @@ Public Class GenerateAiVoiceLinksTask
                     SubTitle = "Single log item"
                 Case GenerateAiVoiceLinksTask.GenerateAiVoiceLinksTaskParams.GenerateModeEnum.DateRange
                     ' A start after the end is rejected, and equal start and end are accepted.
-                    If _Params.StartDateUtc < Nothing OrElse _Params.EndDateUtc < Nothing OrElse _Params.StartDateUtc > _Params.EndDateUtc Then
+                    If _Params.StartDateUtc = Nothing OrElse _Params.EndDateUtc = Nothing OrElse _Params.StartDateUtc > _Params.EndDateUtc Then
                         Return New Common6.BooleanResult(False) With {.FailMessage = "Invalid date range specified"}
                     End If
                     SubTitle = $"All Links from {_Params.StartDateUtc.ToLocalTime().ToString("g")} to {_Params.EndDateUtc.ToLocalTime().ToString("g")} "
