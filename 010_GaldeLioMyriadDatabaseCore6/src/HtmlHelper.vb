@@ -62,7 +62,7 @@ Public Class HtmlHelper
                                 ' CRLF is collapsed to LF first so that each line break becomes
                                 ' exactly one <br>, with no stray CR left behind. For example,
                                 ' "a\r\nb" becomes "a<br>b".
-                                text = text.Replace(vbCrLf, vbLf)
+                                text = System.Net.WebUtility.HtmlEncode(text.Replace(vbCrLf, vbLf))
                                 text = text.Replace(vbLf, "<br>")
                                 _browser.Document.Write(text)
                                 ' The result is the body's outer HTML, so it includes the <body>
@@ -170,6 +170,8 @@ Public Class HtmlHelper
                 Try
                     _Transform.Load(xr)
                 Catch ex As Exception
+                    _Transform = Nothing
+                    Throw
                 End Try
             End Using
         End If
