@@ -115,20 +115,23 @@ Public Class ImportSourceFiles
                         sErrorMessage = ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.DeletingSourceFileValueText, fileInfo.AbsoluteOriginalPath), ex)
                         Call Me.ImporterGroup.AddToLog(sErrorMessage)
                     End Try
-                    ' Every file in the same folder sharing the base name is deleted, e.g.
-                    ' show.mp3 also removes show.txt. This runs even when the main delete failed,
-                    ' and each failure is ignored.
-                    For Each sFile As String In IO.Directory.GetFiles(
-                      IO.Path.GetDirectoryName(fileInfo.AbsoluteOriginalPath),
-                      IO.Path.GetFileNameWithoutExtension(fileInfo.AbsoluteOriginalPath) &
-                        ".*")
-                        Try
-                            Call GeneralEx.DFSDelete(sFile)
-                        Catch ex1 As Exception
-                            ' ignore for now?
-                        End Try
+                    ' Every other file in the same folder sharing the base name is deleted, e.g.
+                    ' show.mp3 also removes show.txt. This runs only when the main delete succeeded,
+                    ' files the group imports too are kept, and each failure is ignored.
+                    If fileInfo.PostImportDone Then
+                        For Each sFile As String In IO.Directory.GetFiles(
+                          IO.Path.GetDirectoryName(fileInfo.AbsoluteOriginalPath),
+                          IO.Path.GetFileNameWithoutExtension(fileInfo.AbsoluteOriginalPath) &
+                            ".*")
+                            If Me.ImporterGroup.CheckImportAllowed(New ImporterGroups.ImporterGroup.FileInformation With {.AbsoluteOriginalPath = sFile}) Then Continue For
+                            Try
+                                Call GeneralEx.DFSDelete(sFile)
+                            Catch ex1 As Exception
+                                ' ignore for now?
+                            End Try
 
-                    Next
+                        Next
+                    End If
                     Dim cueSourceFilePath As String
                     ' The cue companion, e.g. show.mp3 to show.cue, is deleted if it still exists,
                     ' and a failure is ignored.

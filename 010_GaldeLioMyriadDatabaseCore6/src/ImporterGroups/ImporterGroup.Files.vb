@@ -22,7 +22,7 @@ Namespace ImporterGroups
         ''' True when the file is one the group imports: the specific file it names, or a file with
         ''' one of its extensions, its prefix and its suffix.
         ''' </summary>
-        Private Function CheckImportAllowed(file As FileInformation) As Boolean
+        Friend Function CheckImportAllowed(file As FileInformation) As Boolean
             If file Is Nothing OrElse Settings Is Nothing Then Return False
             Dim fileName As String = If(file.Name, Path.GetFileName(file.AbsoluteOriginalPath))
             If String.IsNullOrWhiteSpace(fileName) Then Return False
