@@ -117,9 +117,11 @@ Public Class ImportSourceHttp
 
         ' Ensure the HTTP client is prepared
         EnsureHttpSourceHttpClient()
+        Dim downloaded As Boolean
         Try
             ' Start the download
-            Using response = Await _httpClient.GetAsync(url, HttpCompletionOption.ResponseHeadersRead)
+            Using response = Await _httpClient.GetAsync(url, HttpCompletionOption.ResponseHeadersRead, cancellationToken)
+                response.EnsureSuccessStatusCode()
                 ' An extension is added only when the name has none, and only to
                 ' fileInfo.LocalPath. Media types not listed leave the path unchanged.
                 If String.IsNullOrWhiteSpace(Path.GetExtension(fileInfo.LocalPath)) Then
@@ -144,6 +146,7 @@ Public Class ImportSourceHttp
                         Case "audio/flac"
                             fileInfo.LocalPath &= ".flac"
                     End Select
+                    localFilePath = fileInfo.LocalPath
                 End If
 
                 Using stream = Await response.Content.ReadAsStreamAsync
@@ -154,7 +157,7 @@ Public Class ImportSourceHttp
                     ' Open the file stream (update if file already exists)
                     Using fileStream As New FileStream(localFilePath, FileMode.Create, FileAccess.ReadWrite)
                         Do
-                            bytesRead = stream.Read(buffer, 0, buffer.Length)
+                            bytesRead = Await stream.ReadAsync(buffer, 0, buffer.Length, cancellationToken)
                             If bytesRead = 0 Then Exit Do ' End of file
                             fileStream.Write(buffer, 0, CInt(bytesRead))
                             ' Update total bytes read and report progress
@@ -171,9 +174,12 @@ Public Class ImportSourceHttp
                     End Using
                 End Using
             End Using
+            downloaded = True
 
             ' Handle renaming on timestamp change
-            Dim newPath As String = Path.Combine(Path.GetDirectoryName(localFilePath), Path.GetFileName(fileInfo.AbsoluteOriginalPath))
+            Dim newName As String = Path.GetFileName(fileInfo.AbsoluteOriginalPath)
+            If newName > "" AndAlso String.IsNullOrWhiteSpace(Path.GetExtension(newName)) Then newName &= Path.GetExtension(localFilePath)
+            Dim newPath As String = Path.Combine(Path.GetDirectoryName(localFilePath), newName)
 
             ' Check if the file already exists and delete it if necessary
             Try
@@ -186,11 +192,14 @@ Public Class ImportSourceHttp
             End Try
 
             ' Rename the file and update the FileInfo path
-            My.Computer.FileSystem.RenameFile(localFilePath, Path.GetFileName(fileInfo.AbsoluteOriginalPath))
+            My.Computer.FileSystem.RenameFile(localFilePath, newName)
 
             fileInfo.LocalPath = newPath
         Catch
             fileInfo.LocalPath = localFilePath
+            ' A failed rename keeps the downloaded file under its temporary name; a failed
+            ' download is reported, unless it was cancelled, which the caller checks itself.
+            If Not downloaded AndAlso Not cancellationToken.IsCancellationRequested Then Throw
         End Try
 
     End Function
@@ -225,6 +234,7 @@ Public Class ImportSourceHttp
         Await Task.CompletedTask
         ' Dropping the client makes the next download build a new one from the current group
         ' settings.
+        _httpClient?.Dispose()
         _httpClient = Nothing
     End Function
 End Class
