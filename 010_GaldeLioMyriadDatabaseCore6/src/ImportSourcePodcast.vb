@@ -109,7 +109,7 @@ Public Class ImportSourcePodcast
         EnsureHttpClient()
         ' ResponseHeadersRead lets status and length be checked before any of the body is read,
         ' and the body is then streamed, not buffered.
-        Using sentMessage As New Net.Http.HttpRequestMessage(Net.Http.HttpMethod.Get, fileInfo.AbsoluteOriginalPath.ToString), response = Await _HttpClient.SendAsync(sentMessage, Net.Http.HttpCompletionOption.ResponseHeadersRead)
+        Using sentMessage As New Net.Http.HttpRequestMessage(Net.Http.HttpMethod.Get, fileInfo.AbsoluteOriginalPath.ToString), response = Await _HttpClient.SendAsync(sentMessage, Net.Http.HttpCompletionOption.ResponseHeadersRead, cancellationToken)
             ' Ensure the download was successful
             If response.StatusCode <> Net.HttpStatusCode.OK Then
                 Throw New Exception(String.Format(My.Resources.DatabaseResources.CouldNotDownloadValueErrorText, fileInfo.AbsoluteOriginalPath, CInt(response.StatusCode), response.StatusCode))
@@ -126,7 +126,7 @@ Public Class ImportSourcePodcast
             fileInfo.LocalPath = Path.Combine(Path.GetTempPath, "podcast")
             ' The extension comes from the response's Content-Type, not the feed's type; an
             ' unlisted type leaves the path with no extension.
-            Select Case response.Content.Headers.ContentType.MediaType.ToLower
+            Select Case response.Content.Headers.ContentType?.MediaType?.ToLower
                 Case "audio/x-wav"
                     fileInfo.LocalPath &= ".wav"
                 Case "audio/mpeg", "audio/mp3", "audio/x-mp3"
@@ -155,7 +155,7 @@ Public Class ImportSourcePodcast
                 Dim count As Long
                 Using outstream As New FileStream(fileInfo.LocalPath, FileMode.Create, FileAccess.ReadWrite)
                     Do
-                        count = input.Read(buffer, 0, buffer.Length)
+                        count = Await input.ReadAsync(buffer, 0, buffer.Length, cancellationToken)
                         If count = 0 Then
                             ' EOF reached
                             Exit Do
