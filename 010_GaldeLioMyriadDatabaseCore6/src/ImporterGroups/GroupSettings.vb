@@ -460,7 +460,7 @@ Namespace ImporterGroups
             Set(value As String)
                 If (_DropboxAccessToken Is Nothing) OrElse Not _DropboxAccessToken.Equals(value) Then
                     _DropboxAccessToken = value
-                    NotifyPropertyChanged("DropboxAccessToken")
+                    NotifyPropertyChanged("AccessToken")
                 End If
             End Set
         End Property
@@ -473,7 +473,7 @@ Namespace ImporterGroups
             Set(value As String)
                 If (_DropboxRefreshToken Is Nothing) OrElse Not _DropboxRefreshToken.Equals(value) Then
                     _DropboxRefreshToken = value
-                    NotifyPropertyChanged("DropboxRefreshToken")
+                    NotifyPropertyChanged("RefreshToken")
                 End If
             End Set
         End Property
@@ -490,7 +490,7 @@ Namespace ImporterGroups
             Set(value As Date)
                 If Not _DropboxTokenExpiryUtc.Equals(value) Then
                     _DropboxTokenExpiryUtc = value
-                    NotifyPropertyChanged("DropboxTokenExpiryUtc")
+                    NotifyPropertyChanged("TokenExpiryUtc")
                 End If
             End Set
         End Property
@@ -503,7 +503,7 @@ Namespace ImporterGroups
             Set(value As String)
                 If (_DropboxAccountId Is Nothing) OrElse Not _DropboxAccountId.Equals(value) Then
                     _DropboxAccountId = value
-                    NotifyPropertyChanged("DropboxAccountId")
+                    NotifyPropertyChanged("AccountId")
                 End If
             End Set
         End Property
@@ -516,7 +516,7 @@ Namespace ImporterGroups
             Set(value As String)
                 If (_DropboxAccountName Is Nothing) OrElse Not _DropboxAccountName.Equals(value) Then
                     _DropboxAccountName = value
-                    NotifyPropertyChanged("DropboxAccountName")
+                    NotifyPropertyChanged("AccountName")
                 End If
             End Set
         End Property
