@@ -470,6 +470,7 @@ Partial Public Class ImporterGroup
                                 End Using
                             End Using
                         Catch ex As Exception
+                            successful = False
                             BRDebug.Append($"Exception {ex.Message} reading csv file '{File}'")
                             AddToLog(String.Format(My.Resources.ImporterGroupResources.FailedToReadCsvFile01Text, File, ex.Message))
                         End Try
@@ -529,9 +530,12 @@ Partial Public Class ImporterGroup
                                 If Not BRGeneral.CheckFileExists(item.Filename) Then
                                     Await _Source.DownloadFileAsync(item.FileInfo, _cts.Token)
 
-                                    ' Cancellation only leaves the item loop; the rest of this
-                                    ' file's handling still runs.
-                                    If _cts.IsCancellationRequested Then Exit For
+                                    ' Cancellation leaves the item loop and marks this file as
+                                    ' not fully imported.
+                                    If _cts.IsCancellationRequested Then
+                                        successful = False
+                                        Exit For
+                                    End If
 
                                     'Now change filename to the local one just to be sure.
                                     item.Filename = item.FileInfo.LocalPath
@@ -547,9 +551,9 @@ Partial Public Class ImporterGroup
                                 Else
                                     successful = False
                                 End If
-                                ' The item's post-import action runs whether or not its import
+                                ' The item's post-import action only runs when its import
                                 ' succeeded.
-                                If item.FileInfo IsNot Nothing Then
+                                If importOk AndAlso item.FileInfo IsNot Nothing Then
                                     Await _Source.DoPostImportAsync(item.FileInfo)
                                 End If
                             Next
@@ -566,7 +570,10 @@ Partial Public Class ImporterGroup
                                         If Not BRGeneral.CheckFileExists(item.Filename) Then
                                             Await _Source.DownloadFileAsync(item.FileInfo, _cts.Token)
 
-                                            If _cts.IsCancellationRequested Then Exit For
+                                            If _cts.IsCancellationRequested Then
+                                                successful = False
+                                                Exit For
+                                            End If
 
                                             'Now change filename to the local one just to be sure.
                                             item.Filename = item.FileInfo.LocalPath
@@ -580,17 +587,19 @@ Partial Public Class ImporterGroup
                                             targetFile = Path.Combine(destinationFolder,
                                                     Path.GetFileName(File.LocalPath))
                                         End If
+                                        Dim delivered As Boolean = False
                                         Try
                                             ' An existing file with the same name in the
                                             ' destination is replaced.
                                             System.IO.File.Copy(item.Filename, targetFile, True)
+                                            delivered = True
                                             AddToLog(String.Format(My.Resources.ImporterGroupResources.DeliveredFile0To1Text, item.Filename, targetFile))
                                         Catch ex As Exception
                                             successful = False
                                             Dim logString As String = BRDebug.ReportError($"delivering file {item.Filename} to {targetFile}", ex, True, False)
                                             AddToLog(logString)
                                         End Try
-                                        If item.FileInfo IsNot Nothing Then
+                                        If delivered AndAlso item.FileInfo IsNot Nothing Then
                                             Await _Source.DoPostImportAsync(item.FileInfo)
                                         End If
                                     Next
