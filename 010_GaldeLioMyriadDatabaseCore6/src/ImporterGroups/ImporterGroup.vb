@@ -87,6 +87,9 @@ Namespace ImporterGroups
                             Me._HasFlaggedNoMediaStorageAvailable = False
                         End If
                     End If
+                ElseIf Me._HasFlaggedNoMediaStorageAvailable Then
+                    'Storage was last found full, so do not proceed with Importing until the next check
+                    Return False
                 End If
 
                 Await Me._Source.BeginSourceCheckAsync()
