@@ -44,6 +44,7 @@ Partial Public Class IxdeLinDatabase
 
             End Using
         Catch ex As Exception
+            ___BRDebug.AppendException2(ex)
         End Try
 
         ' Returning Nothing instead of an empty list means no assignment was read.
