@@ -24,7 +24,7 @@ Partial Public Class IxdeLinDatabase
             Using _Connection As SqlConnection = Await GetConnectionAsync
                 ' Filtering on Categories drops uncategorised items from both counts; a NULL Title
                 ' or Artist1 makes the concatenation NULL, skipping the item.
-                Dim SQL As String = "SELECT DISTINCT COUNT(Library.LibraryID) FROM [Library] 
+                Dim SQL As String = "SELECT COUNT(DISTINCT Library.LibraryID) FROM [Library] 
 LEFT JOIN [LibraryCategories] ON [Library].[LibraryId] = [LibraryCategories].LibraryId
 LEFT JOIN [Categories] ON [Categories].[CategoryId] = [LibraryCategories].[CategoryId] 
 WHERE [Categories].[CategoryType] = 'Non-Music'
@@ -38,7 +38,7 @@ AND LEN(Title + Artist1) > 0"
 
                 ' An item with both a Non-Music and another category is counted here and as a
                 ' jingle.
-                SQL = "SELECT DISTINCT COUNT(Library.LibraryID) FROM [Library] 
+                SQL = "SELECT COUNT(DISTINCT Library.LibraryID) FROM [Library] 
 LEFT JOIN [LibraryCategories] ON [Library].[LibraryId] = [LibraryCategories].LibraryId
 LEFT JOIN [Categories] ON [Categories].[CategoryId] = [LibraryCategories].[CategoryId] 
 WHERE [Categories].[CategoryType] <> 'Non-Music'
