@@ -81,7 +81,7 @@ Partial Public Class IxdeLinDatabase
                                         Dim minSec As TimeSpan
                                         ' Expects "mm:ss"; for example, "03:25" gives 3 minutes 25
                                         ' seconds. If parsing fails, minSec stays TimeSpan.Zero.
-                                        TimeSpan.TryParseExact(CStr(itemReader("MinSec")), {"mm\:ss"}, CultureInfo.InvariantCulture, minSec)
+                                        TimeSpan.TryParseExact(itemReader("MinSec") & "", {"mm\:ss"}, CultureInfo.InvariantCulture, minSec)
 
 
                                         Dim parent As String = itemReader("CategoryID") & ""
