@@ -214,6 +214,7 @@ Public Class MyriadAudioWall4
                 FileOpen(freeFileNumber, cartFilename, OpenMode.Random, OpenAccess.Read, OpenShare.Shared, 300)
             Catch ex As Exception
                 ReportError(String.Format(GeneralResources.OpeningCartFromFileValueText, cartFilename), ex, False)
+                Return audioWallCart
             End Try
             Try
                 FileGet(freeFileNumber, audioWallCart.Classic, 1)
@@ -292,7 +293,7 @@ Public Class MyriadAudioWall4
             ' as local time.
             Dim changeDateTime As DateTime = DateTime.FromOADate(.LastModifiedDate)
             changeDateTime += TimeSpan.FromSeconds(.LastModifiedTime)
-            If changeDateTime > DateTime.MinValue Then
+            If .LastModifiedDate <> 0 Then
                 mediaItem.LastModifiedDateTime = DateTime.SpecifyKind(changeDateTime, DateTimeKind.Local)
                 mediaItem.CreatedDateTime = mediaItem.LastModifiedDateTime
             End If
