@@ -111,7 +111,7 @@ Public Class LogFilesDropboxHelper
 
                     Using fileStream = fileInfo.OpenRead
 
-                        readWriteStream = New ReadWriteProgressStream(fileStream, False, CInt(fileInfo.Length))
+                        readWriteStream = New ReadWriteProgressStream(fileStream, False, CInt(Math.Min(fileInfo.Length, CLng(Integer.MaxValue))))
                         AddHandler readWriteStream.ReadProgress, progressHandler
 
                         numBytes = readWriteStream.Read(buffer, 0, buffer.Length)
@@ -329,7 +329,7 @@ Public Class LogFilesDropboxHelper
 
                             ' Progress is scaled against the size reported in the download
                             ' metadata.
-                            readWriteStream = New ReadWriteProgressStream(fileStream, True, CInt(response.Response.Size))
+                            readWriteStream = New ReadWriteProgressStream(fileStream, True, CInt(Math.Min(response.Response.Size, CULng(Integer.MaxValue))))
                             AddHandler readWriteStream.WriteProgress, progressHandler
 
                             Await dboxStream.CopyToAsync(readWriteStream)
