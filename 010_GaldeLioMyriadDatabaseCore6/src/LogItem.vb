@@ -379,7 +379,7 @@ Imports Newtonsoft.Json.Converters
         Set(value As Integer)
             If value <> _PlayingLocation Then
                 _PlayingLocation = value
-                NotifyPropertyChanged("ItemStatus")
+                NotifyPropertyChanged("PlayingLocation")
             End If
         End Set
     End Property
