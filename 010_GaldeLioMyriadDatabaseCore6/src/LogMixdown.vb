@@ -149,6 +149,7 @@ Public Class LogMixdown
 
         Dim disposables As New List(Of Object)
         disposables.Add(mtsp)
+        Try
 
         Select Case AudioFormat.FormatType
             Case AudioFormat.FormatTypeEnum.Wav
@@ -169,7 +170,6 @@ Public Class LogMixdown
 
         ' An existing target is deleted first because File.Copy does not overwrite.
         If IO.File.Exists(filename) Then Call GeneralEx.DFSDelete(filename)
-        Try
             IO.File.Copy(tempOutFile, filename)
         Finally
             ' The temporary file is removed even when the copy fails. A failure to delete it is
