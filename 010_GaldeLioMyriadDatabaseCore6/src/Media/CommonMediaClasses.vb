@@ -47,7 +47,7 @@ Public Class CategoryDeckShifts
     Public Function GetHourShift(dayNumber As Integer, hourNumber As Integer) As Integer
         If Not IsInRange(dayNumber, 1, DayShifts.Count) Then Return 0
         Dim DayShift As DeckShiftPerDaySettings = DayShifts(dayNumber - 1)
-        If Not IsInRange(hourNumber, 0, DayShift.ItemCount.Count) Then Return 0
+        If Not IsInRange(hourNumber, 0, DayShift.ItemCount.Count - 1) Then Return 0
         Return DayShift.ItemCount(hourNumber)
     End Function
     Public Function GetHourShift(dateTimeLocal As Date) As Integer
