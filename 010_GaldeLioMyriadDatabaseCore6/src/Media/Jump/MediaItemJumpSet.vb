@@ -305,21 +305,26 @@ Public Class MediaItemJumpSet
     Private Sub _FileWatcher_Changed(sender As Object, e As IO.FileSystemEventArgs) Handles _FileWatcher.Changed
         ' Each Changed event restarts a 100 ms one-shot timer, so a burst of writes causes a
         ' single reload.
-        If _ReloadFileTimer Is Nothing Then
-            _ReloadFileTimer = New Timers.Timer(100) With {.AutoReset = False}
-        Else
-            _ReloadFileTimer.Stop()
-        End If
-        _ReloadFileTimer.Start()
+        SyncLock _ReloadFileTimerLock
+            If _ReloadFileTimer Is Nothing Then
+                _ReloadFileTimer = New Timers.Timer(100) With {.AutoReset = False}
+            Else
+                _ReloadFileTimer.Stop()
+            End If
+            _ReloadFileTimer.Start()
+        End SyncLock
     End Sub
     Private Sub _FileWatcher_Deleted(sender As Object, e As IO.FileSystemEventArgs) Handles _FileWatcher.Deleted
 
     End Sub
     Private WithEvents _ReloadFileTimer As Timers.Timer
+    Private ReadOnly _ReloadFileTimerLock As New Object
     Private Sub _ReloadFileTimer_Elapsed(sender As Object, e As Timers.ElapsedEventArgs) Handles _ReloadFileTimer.Elapsed
-        _ReloadFileTimer.Stop()
-        ' Drop the timer so the next change creates a fresh one.
-        _ReloadFileTimer = Nothing
+        SyncLock _ReloadFileTimerLock
+            If _ReloadFileTimer IsNot Nothing Then _ReloadFileTimer.Stop()
+            ' Drop the timer so the next change creates a fresh one.
+            _ReloadFileTimer = Nothing
+        End SyncLock
         RefreshFromFile()
     End Sub
 
