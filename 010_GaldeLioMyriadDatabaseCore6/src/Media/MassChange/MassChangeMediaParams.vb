@@ -160,7 +160,7 @@ Namespace Media.MassChange
 		End Sub
 
 		Public Sub New(mediaIds As IEnumerable(Of Integer))
-			Me.MediaIds = mediaIds
+			Me.MediaIds = If(TryCast(mediaIds, List(Of Integer)), mediaIds?.ToList())
 		End Sub
 
 
@@ -267,6 +267,7 @@ Namespace Media.MassChange
 				If Me._UseRemoveArtist.Equals(value) = False Then
 					Me._UseRemoveArtist = value
 					Me.NotifyPropertyChanged("UseRemoveArtist")
+					Me.NotifyPropertyChanged("HasAnyChanges")
 				End If
 			End Set
 		End Property
@@ -1809,6 +1810,7 @@ Namespace Media.MassChange
 				If Me._ImagesType.Equals(value) = False Then
 					Me._ImagesType = value
 					Me.NotifyPropertyChanged("ImagesType")
+					Me.NotifyPropertyChanged("HasAnyChanges")
 				End If
 			End Set
 		End Property
