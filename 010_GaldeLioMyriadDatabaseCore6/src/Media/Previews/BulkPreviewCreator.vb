@@ -107,6 +107,8 @@ Public Class BulkPreviewCreator
 			' count times three, e.g. StartId 1 and EndId 10 give 30.
 			Dim zTotalIdCount = (zEnd - zStart + 1) * 3
 
+			Dim zCount As Integer = 0
+
 			Do While zStart <= zEnd
 				' Items are read in batches of at most 500 IDs, e.g. 1 to 1200 gives batches
 				' 1-500, 501-1000 and 1001-1200.
@@ -116,12 +118,11 @@ Public Class BulkPreviewCreator
 				Dim zItems As MyriadMediaEngineCore6.MediaItems = Await database.Media.ReadItemsRangeAsync(zIdList(0), zIdList(zIdList.Count - 1), 0, 0, False, MyriadCore6.MediaItemAdditionalInfoEnum.None, MyriadCore6.MediaItemExtraInfoEnum.None, zParams.SilentMode)
 				If zItems Is Nothing OrElse zItems.Count = 0 Then
 					zStart += zIdList.Count
+					zCount += zIdList.Count * 3
 					If OverallProgress Is Nothing Then Continue Do
-					OverallProgress.Progress = 100 * (zStart / zTotalIdCount)
+					OverallProgress.Progress = 100 * (zCount / zTotalIdCount)
 					Continue Do
 				End If
-
-				Dim zCount As Integer = 0
 
 				For Each zItem In zItems
 					If _StopRequested Then Exit For
@@ -162,7 +163,7 @@ Public Class BulkPreviewCreator
 								' counts as current and is kept; an older one is deleted and made
 								' again.
 								If zDestInfo.LastWriteTimeUtc >= zLastWriteTimeUtc Then
-									CurrentProgress.Progress = 100
+									If CurrentProgress IsNot Nothing Then CurrentProgress.Progress = 100
 									zFilesAlreadyUpToDate += 1
 									Continue For
 								End If
@@ -200,7 +201,7 @@ Public Class BulkPreviewCreator
 								' rather than encoded again.
 								If zIntroCopyDone Then
 									IO.File.Copy(zIntroCopyFile, zDestItem.Item2)
-									CurrentProgress.Progress = 100
+									If CurrentProgress IsNot Nothing Then CurrentProgress.Progress = 100
 									zFilesCreated += 1
 									Continue For
 								End If
