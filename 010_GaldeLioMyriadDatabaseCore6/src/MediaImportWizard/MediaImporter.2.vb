@@ -66,7 +66,7 @@ Partial Public Class MediaImporter
                 .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.ItemTypeId, "content", "ItemType".ToLower, "item type"))
                 .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.ExternalReferenceId, "externalref", "externalreference", "ExtRef".ToLower, "reference"))
                 .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.SourceReferenceId, "sourceref", "sourcereference"))
-                .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.CustomFieldId, "customField"))
+                .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.CustomFieldId, "customField".ToLower))
                 .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.StartDateId, "startdate"))
                 .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.EndDateId, "enddate"))
                 .Add(New FieldDef(MediaImportSourceSettings.MediaItemFieldId.DeleteAfterDateId, "deletedate"))
