@@ -121,6 +121,7 @@ Namespace MediaImportWizard
                             ' The shared transport params get this item's settings before every
                             ' call for the same reason.
                             importTransportFileParams.Settings = importItem.DestSettings
+                            If Me.SetSchedulingInhibited Then importTransportFileParams.Settings.ForceSchedulingInhibited = Me.SchedulingInhibited
                             importResult = Await MyriadDatabase.Media.ImportTransportFileAsync(importItem.DestSettings.MediaId.Value, importItem.ResolvedMediaFile, importTransportFileParams, True)
 
                             If importResult.Success = False Then
@@ -137,7 +138,6 @@ Namespace MediaImportWizard
                             importItem.DidImport = True
                             importCount += 1
 
-                            If writeUpdate Then MoveItemToImported(importItem)
                             ' Jumps past the shared success check and counting below, which this
                             ' branch has already done.
                             GoTo continuePoint
@@ -179,6 +179,7 @@ Namespace MediaImportWizard
                             End If
 
                             importParams.Settings = importItem.DestSettings
+                            If Me.SetSchedulingInhibited Then importParams.Settings.ForceSchedulingInhibited = Me.SchedulingInhibited
                             ' Update mode rewrites the existing database record instead of
                             ' importing the file. A successful write builds its own result so the
                             ' shared success path below treats it like an import.
