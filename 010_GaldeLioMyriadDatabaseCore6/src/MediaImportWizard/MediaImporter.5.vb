@@ -234,8 +234,10 @@ Partial Public Class MediaImporter
 							End If
 					End Select
 					' The next item starts one past this ID; for example, 1000 gives 1001.
-					_RollingSpecificId = (itemMediaId + 1).Value
-					If Not MyriadDatabase.IsMediaIdValid(itemMediaId.Value) Then
+					If itemMediaId > 0 Then
+						_RollingSpecificId = (itemMediaId + 1).Value
+					End If
+					If status = MediaImportItem.StatusEnum.OK AndAlso Not MyriadDatabase.IsMediaIdValid(itemMediaId.Value) Then
 						status = MediaImportItem.StatusEnum.MediaIdOutOfRange
 					End If
 
@@ -244,7 +246,7 @@ Partial Public Class MediaImporter
 						status = MediaImportItem.StatusEnum.NoSourceMediaId
 						Exit Select
 					Else
-						itemMediaId = importItem.SourceSettings.MediaId.Value
+						itemMediaId = itemSettings.MediaId.Value
 						If UseMediaIdOffset Then
 							' For example, cut 42 with offset 10000 gives 10042. With an offset, a
 							' non-positive source ID is not rejected here; the zero and range
@@ -343,12 +345,14 @@ Partial Public Class MediaImporter
 				' Edit rights are checked only for OK items, once the destination ID is known.
 				If Not DbCoreShared.CanEditMediaItem(itemMediaId.Value, CurrentUser, True) Then
 					importItem.Status = MediaImportItem.StatusEnum.AccessDenied
-				End If
-
-				importItem.WillImport = True
-				updatedCount += 1
-				If importItem.WillOverwrite Then
-					willOverwriteCount += 1
+					importItem.WillImport = False
+					badCount += 1
+				Else
+					importItem.WillImport = True
+					updatedCount += 1
+					If importItem.WillOverwrite Then
+						willOverwriteCount += 1
+					End If
 				End If
 			Else
 				'  Import item has a problem and will not be imported.
@@ -359,7 +363,7 @@ Partial Public Class MediaImporter
 
 		' These totals replace any set by the summary pass.
 		GoodItemCount = updatedCount
-		BadItemCount = badCount
+		BadItemCount = badCount - noDestIdCount
 		WillOverwriteItemCount = willOverwriteCount
 	End Function
 
