@@ -72,6 +72,9 @@ Public Class MediaItemAttributeCopier
         Dim somethingChanged = False
 
         For Each destStation In destStations
+            If destStation.Key = sourceAttributesStationId Then
+                Continue For
+            End If
             Dim newAttributesToAdd As New List(Of ItemAttribute)
             For Each attributeType In selectedAttributes
                 ' If a sub-station, don't remove Theme/Genre attributes if they are not enabled for SchedulePlus - leave them alone
