@@ -232,7 +232,7 @@ Public Class MultiTrackExport
             ' NoFades turns AddFadeOut off entirely.
             _applyFading = _Log.StationSettings.AutoTrim.AutoTrimRules <> StationSettings.AutoTrimRulesEnum.NoFades
         Catch ex As Exception
-            _SessionVolume = 100
+            _SessionVolume = 1
             _sessionFrequency = 44100
             AppendException2(ex)
         Finally
@@ -473,11 +473,11 @@ Public Class MultiTrackExport
             ' The fade would end past the audio, so the end point moves onto the media end, with
             ' the volume the linear ramp still has there. For example, running 1 s past the end of
             ' a 4 s fade at 100 leaves 25.
-            If pt.Position >= track.LogItem.MediaItem.MediaLength.End Then
+            If pt.Position >= mi.MediaLength.End - mi.MediaLength.Start Then
                 'The normal point could be the one at the end of the volume layout
                 track.VolumeInstructionPoints.Remove(normalPoint)
-                pt.Volume = CSng((pt.Position - track.LogItem.MediaItem.MediaLength.End).TotalSeconds / _NormalFadeDuration.TotalSeconds * _SessionVolume * 100)
-                pt.Position = track.LogItem.MediaItem.MediaLength.End
+                pt.Volume = CSng((pt.Position - (mi.MediaLength.End - mi.MediaLength.Start)).TotalSeconds / _NormalFadeDuration.TotalSeconds * _SessionVolume * 100)
+                pt.Position = mi.MediaLength.End - mi.MediaLength.Start
                 pt.Reference = MediaVolumePoint.ReferenceEnum.MediaEnd
             Else
                 If IsNothing(normalPoint) Then
@@ -621,7 +621,7 @@ Public Class MultiTrackExport
             End If
             Dim mi = audioFilesList(item.MediaItem.MediaId)
             If IsNothing(mi) Then
-                Append2(DebugMode, $"The Media Item {track.LogItem.MediaItem.MediaId} could not be read from the database.")
+                Append2(DebugMode, $"The Media Item {item.MediaItem.MediaId} could not be read from the database.")
                 Continue For
             End If
             If mi.MediaLength.Length <= TimeSpan.Zero Then
