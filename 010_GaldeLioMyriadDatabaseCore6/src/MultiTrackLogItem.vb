@@ -108,7 +108,7 @@ Public Class MultitrackItem
                 ' pointLaterBefore.
                 Dim volumeDiff = Math.Abs(pointLaterBefore.Volume - pointBefore.Volume)
                 Dim offsetDiff = pointLaterBefore.Position - pointBefore.Position
-                Dim percentageComplete = (Me.SessionOffset - pointBefore.Position.Duration()).Ticks / offsetDiff.Ticks
+                Dim percentageComplete = (Me.SessionOffset - pointBefore.Position).Ticks / offsetDiff.Ticks
 
                 Dim amountToSubstract As Double
                 If pointBefore.Volume < pointLaterBefore.Volume Then
@@ -183,7 +183,7 @@ Public Class MultitrackItem
         For index = startPoints.Count - 1 To 0 Step -1
             Dim item = startPoints(index)
 
-            If item.Position < TimeSpan.Zero _
+            If item.Position < Me.SessionOffset _
             OrElse item.Position > Me.SessionOffset + Me.AudioOffset.Length Then
                 startPoints.RemoveAt(index)
             End If
@@ -364,11 +364,11 @@ Public Class ReaperExport
                     ' The same GUID fills both TRACK and TRACKID, so the two identifiers
                     ' match. NAME is the file name uppercased with its extension removed.
                     data &= $"  <TRACK {{{readableGuid.ToUpper()}}}
-        NAME {audioFile.Name.ToUpper.Replace(audioFile.Extension.ToUpper, "")}
+        NAME {IO.Path.GetFileNameWithoutExtension(audioFile.Name).ToUpper}
         PEAKCOL 16576
         BEAT -1
         AUTOMODE 0
-        VOLPAN {gain} 0 -1 -1 1
+        VOLPAN {gain.ToString(Globalization.CultureInfo.InvariantCulture)} 0 -1 -1 1
         MUTESOLO 0 0 0
         IPHASE 0
         ISBUS 0 0
@@ -396,7 +396,7 @@ Public Class ReaperExport
                     For Each vol In item.VolumeInstructionPoints
                         ' Envelope points are written in session seconds, with volume divided
                         ' by 100.
-                        data &= $"      PT {(item.SessionOffset + vol.Position).TotalSeconds} {vol.Volume / 100} 0" & Environment.NewLine
+                        data &= $"      PT {(item.SessionOffset + vol.Position).TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)} {(vol.Volume / 100).ToString(Globalization.CultureInfo.InvariantCulture)} 0" & Environment.NewLine
                     Next
 
                     ' Closes the VOLENV2 block opened above.
@@ -418,9 +418,9 @@ Public Class ReaperExport
                     ' length, and SOFFS is where playback starts within the file. IID counts
                     ' from 1 within each track.
                     data &= $"    <ITEM
-          POSITION {item.SessionOffset.TotalSeconds}
+          POSITION {item.SessionOffset.TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)}
           SNAPOFFS 0
-          LENGTH {item.AudioOffset.Length.TotalSeconds}
+          LENGTH {item.AudioOffset.Length.TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)}
           LOOP 1
           ALLTAKES 0
           FADEIN 1 0.01 0 1 0 0
@@ -431,7 +431,7 @@ Public Class ReaperExport
           IID {index + 1}
           NAME ""{item.Title}""
           VOLPAN 1 0 1 -1
-          SOFFS {item.AudioOffset.Start.TotalSeconds}
+          SOFFS {item.AudioOffset.Start.TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)}
           PLAYRATE 1 1 0 -1 0 0.0025
           CHANMODE 0
           GUID {{{Guid.NewGuid().ToString().ToUpper}}}
@@ -442,7 +442,7 @@ Public Class ReaperExport
       >" & Environment.NewLine
 
                     If _Progress IsNot Nothing Then
-                        _Progress.CurrentActionProgress = ((index + 1) / tracks.Count) * 100
+                        _Progress.CurrentActionProgress = ((tracks.IndexOf(track) + 1) / tracks.Count) * 100
                     End If
                 Next
             Next
