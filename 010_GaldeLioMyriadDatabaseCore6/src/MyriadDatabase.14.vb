@@ -352,7 +352,8 @@ Partial Public Class MyriadDatabase
                         End If
 
                     Catch ex As Exception
-
+                        Dim errMsg As String = ReportError($"importing Clocks into the new database '{DatabaseName}'", ex, True, False)
+                        Return New BooleanResult(errMsg, ex)
                     End Try
                 End If
 
