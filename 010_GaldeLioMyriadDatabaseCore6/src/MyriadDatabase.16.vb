@@ -125,7 +125,7 @@ Private Async Function CheckStationsTableAsync(connection As SqlConnection, sile
           sStationName = Replace(sStationName, "'s database", "", , , CompareMethod.Text)
           sStationName = Replace(sStationName, "database", "", , , CompareMethod.Text)
         End If
-        sStationName = sStationName.Trim
+        sStationName = If(sStationName, "").Trim
         ' An empty description, or one that was only the word "database", falls back to the
         ' resource default name.
         If String.IsNullOrWhiteSpace(sStationName) Then
