@@ -105,10 +105,10 @@ Partial Public Class MyriadDatabase
 		' visibility.
 		Dim result = Await ReadStationInfosAsync(New ReadStationsParams With {.StationType = stationType, .IsEnabled = isEnabledState})
 
-		' Failures show a warning dialog and return Nothing. A query with no matching rows
+		' Failures show a warning dialog unless silentMode is set, and return Nothing. A query with no matching rows
 		' returns an empty list.
 		If result?.FailOrExceptionMessage > "" Then
-			MessageBox.Show(result.FailOrExceptionMessage, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+			If Not silentMode Then MessageBox.Show(result.FailOrExceptionMessage, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
 			Return Nothing
 		End If
 
