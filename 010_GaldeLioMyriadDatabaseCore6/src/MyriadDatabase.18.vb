@@ -21,7 +21,7 @@ Partial Public Class MyriadDatabase
     Public Async Function ReadAllStationsWithAttributesAsync(ByVal silentMode As Boolean) As Task(Of List(Of StationInfo))
         ' Using disposes the wait cursor even when the read throws.
         Using w As New WaitCursor
-            Dim l As List(Of StationInfo) = (Await ReadStationInfosAsync(StationInfo.StationTypeEnum.Playout, True, silentMode)).ToList
+            Dim l As List(Of StationInfo) = (Await ReadStationInfosAsync(StationInfo.StationTypeEnum.Playout, True, silentMode))?.ToList
             If l IsNot Nothing Then l = l.Where(AddressOf FilterStationsByLicense).ToList
             Return l
         End Using

@@ -108,6 +108,7 @@ Namespace Reports
                 ' MyriadDatabaseBase, so only a MyriadDatabase instance can run this report.
                 Dim database As MyriadDatabase = CType(Me.MyriadDatabase, MyriadDatabase)
                 Dim stations As List(Of StationInfo) = Await database.ReadStationInfosAsync(Nothing, Nothing, Me.SilentMode)
+                If stations Is Nothing Then Return False
                 For Each info As StationInfo In stations
                     Dim value As New StationInformationReportItem(info)
                     ' The enabler code is read once per station, one await after another, so there

@@ -239,7 +239,7 @@ Public Class EditReplicationStationsWindow
 				' This picks the suggested id. If the remote station's id is free locally, the
 				' same id is offered. Otherwise the highest local id + 1 is offered, e.g. local
 				' ids 1, 2, 5 and remote id 2 give 6.
-				Dim match = currentLocalStations.FirstOrDefault(Function(s) s.StationId = vars.SelectedStation.StationId)
+				Dim match = currentLocalStations?.FirstOrDefault(Function(s) s.StationId = vars.SelectedStation.StationId)
 				If match IsNot Nothing Then
 					'Get the highest id of the local stations +1 - to get ready for a new station
 					If currentLocalStations IsNot Nothing AndAlso currentLocalStations.Count > 0 Then
