@@ -105,7 +105,7 @@ Partial Public Class MyriadDatabase
                             Using stream As IO.Stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(sqlscriptresourcename)
                                 If (stream Is Nothing) Then
                                     Dim s As String = _brdebug.ReportError(String.Format(My.Resources.DatabaseResources.FindingDatabaseCreationScriptResourceToCreateLognotesForStation0Text, params.StationInfo.ToString()), Nothing, silentMode)
-                                    _brdebug.ExitMethod2(, "Failed to find sql script")
+                                    _brdebug.append("Failed to find sql script")
                                     Return New Common6.BooleanResult With {.FailMessage = s}
                                 End If
                                 Using reader As New IO.StreamReader(stream)
@@ -114,7 +114,7 @@ Partial Public Class MyriadDatabase
                             End Using
                         Catch ex As Exception
                             Dim errstr As String = _brdebug.ReportError(String.Format(My.Resources.DatabaseResources.ReadingDatabaseCreationScriptResourceToCreateLognotesForStation0Text, params.StationInfo.ToString()), ex, silentMode)
-                            _brdebug.ExitMethod2(, "Failed to read sql script")
+                            _brdebug.append("Failed to read sql script")
                             Return New Common6.BooleanResult(ex) With {.FailMessage = errstr}
                         End Try
 
@@ -147,7 +147,7 @@ Partial Public Class MyriadDatabase
                                 Using stream As IO.Stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(sscriptResourceName)
                                     If (stream Is Nothing) Then
                                         Dim p As String = _brdebug.ReportError(String.Format(My.Resources.DatabaseResources.FindingDatabaseCreationScriptResourceToCreateTimingStoredProcedureForStation0Text, params.StationInfo.ToString()), Nothing, silentMode)
-                                        _brdebug.ExitMethod2(, "Failed to find sql script")
+                                        _brdebug.append("Failed to find sql script")
                                         Return New Common6.BooleanResult With {.FailMessage = p}
                                     End If
                                     Using reader As New IO.StreamReader(stream)
@@ -156,7 +156,7 @@ Partial Public Class MyriadDatabase
                                 End Using
                             Catch ex As Exception
                                 Dim p As String = _brdebug.ReportError(String.Format(My.Resources.DatabaseResources.ReadingDatabaseCreationScriptResourceToCreateTimingStoredProcedureForStation0Text, params.StationInfo.ToString()), ex, silentMode)
-                                _brdebug.ExitMethod2(, "Failed to read sql script")
+                                _brdebug.append("Failed to read sql script")
                                 Return New Common6.BooleanResult(ex) With {.FailMessage = p}
                             End Try
 
