@@ -87,9 +87,9 @@ Partial Public Class MyriadDatabase
                     Dim customFieldTypes As New List(Of MediaCustomFieldType)
                     Dim safeSql As String = String.Format("SELECT * FROM [MediaCustomFieldTypes] ORDER BY {0} ASC", "FieldType")
                     Using dbCommand As New SqlCommand(safeSql.ToString, dbConnection)
-                        ' Reader errors are swallowed here, so the caller gets whatever rows were
-                        ' read before the failure, possibly an empty list. Nothing is returned
-                        ' only when the connection or command cannot be created.
+                        ' Reader errors return Nothing, so the caller never gets a partial list.
+                        ' Nothing is also returned when the connection or command cannot be
+                        ' created.
                         Try
                             Using dbReader As SqlDataReader = dbCommand.ExecuteReader()
                                 While dbReader.Read
@@ -100,6 +100,7 @@ Partial Public Class MyriadDatabase
                                 End While
                             End Using
                         Catch ex As Exception
+                            Return Nothing
                         End Try
                     End Using
                     Return customFieldTypes
@@ -297,14 +298,18 @@ Partial Public Class MyriadDatabase
     End Function
     Public Function RefreshStationSettings(stationId As Integer, silentMode As Boolean) As Boolean
         ' True here means there was nothing cached to refresh, not that anything was read.
-        If Not _SharedStationSettingsDictionary.ContainsKey(stationId) Then
-            Return True     'if it doesnt exist, we do not need to refresh settings
-        End If
+        SyncLock _SharedStationSettingsLock
+            If Not _SharedStationSettingsDictionary.ContainsKey(stationId) Then
+                Return True     'if it doesnt exist, we do not need to refresh settings
+            End If
+        End SyncLock
         Dim newStationSettings As StationSettings
         Try
             ' The cached instance is re-read in place, so everyone already holding it sees the new
             ' values. It reads from the SettingsStationId that instance was built with.
-            newStationSettings = _SharedStationSettingsDictionary(stationId)                '_MyriadPlayLog, MediaEngineSettings, Media_StationSettings.StationSettings
+            SyncLock _SharedStationSettingsLock
+                newStationSettings = _SharedStationSettingsDictionary(stationId)                '_MyriadPlayLog, MediaEngineSettings, Media_StationSettings.StationSettings
+            End SyncLock
             Using dbConnection As SqlConnection = GetNewDbConnection
                 If dbConnection IsNot Nothing Then
                     Return newStationSettings.ReadSettings(dbConnection, newStationSettings.SettingsStationId, silentMode)
@@ -313,7 +318,7 @@ Partial Public Class MyriadDatabase
             ' Reached only when no connection was returned, which leads to the False result below.
             newStationSettings = Nothing
         Catch ex As Exception
-            ReportError(String.Format(My.Resources.DatabaseResources.RefreshingStationSettingsFromDatabaseForStationText, stationId), ex, False)
+            ReportError(String.Format(My.Resources.DatabaseResources.RefreshingStationSettingsFromDatabaseForStationText, stationId), ex, silentMode)
         End Try
         Return False
     End Function
@@ -327,15 +332,17 @@ Partial Public Class MyriadDatabase
 #End Region
 
     Public Overrides Function GetSharedPlayoutLog(stationId As Integer, silentMode As Boolean) As MyriadLog
-        If _SharedPlayoutLogDictionary.ContainsKey(stationId) = True Then : Return _SharedPlayoutLogDictionary.Item(stationId)
-        Else
-            If stationId < 0 Then Return Nothing 'if we do not know the station
-            Dim stationInfo As StationInfo = Nothing
-            ' Unlike GetStationSettings, an unknown station is not refilled here. No shared log is
-            ' created for it.
-            If Not Stations.TryGetValue(stationId, stationInfo) Then Return Nothing
-            Return InitialisePlayoutLog(stationId, silentMode)
-        End If
+        SyncLock _SharedPlayoutLogDictionary
+            If _SharedPlayoutLogDictionary.ContainsKey(stationId) = True Then : Return _SharedPlayoutLogDictionary.Item(stationId)
+            Else
+                If stationId < 0 Then Return Nothing 'if we do not know the station
+                Dim stationInfo As StationInfo = Nothing
+                ' Unlike GetStationSettings, an unknown station is not refilled here. No shared log is
+                ' created for it.
+                If Not Stations.TryGetValue(stationId, stationInfo) Then Return Nothing
+                Return InitialisePlayoutLog(stationId, silentMode)
+            End If
+        End SyncLock
     End Function
     Private Function InitialisePlayoutLog(stationId As Integer, silentMode As Boolean) As MyriadLog
         Dim thisStationSettings = GetStationSettings(stationId, silentMode)
