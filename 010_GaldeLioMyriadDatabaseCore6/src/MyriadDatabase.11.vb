@@ -165,7 +165,7 @@ Partial Public Class MyriadDatabase
                         ' The parameter is added only when the clause above added the placeholder.
                         ' The two stationId.HasValue checks must stay paired.
                         If stationId.HasValue Then _
-                            command.Parameters.AddWithValue("@stationid", stationId.Value)
+                            command.Parameters.AddWithValue("@stationId", stationId.Value)
 
                         Try
                             Using reader = Await command.ExecuteReaderAsync()

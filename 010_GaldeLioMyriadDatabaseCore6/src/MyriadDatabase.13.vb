@@ -41,7 +41,7 @@ Partial Public Class MyriadDatabase
 					 ("SELECT COUNT (Reference) FROM [ScheduledRejectedItems] " _
 					 & " WHERE StationId=@StationId AND LogSequenceBase<@UpToSequenceBase",
 					 connection)
-						utilitiesCommand.Parameters.AddWithValue("@stationid", stationId)
+						utilitiesCommand.Parameters.AddWithValue("@StationId", stationId)
 						utilitiesCommand.Parameters.AddWithValue("@UpToSequenceBase", lastSequenceBase)
 
 						' A failed count is ignored and leaves count at 0, so the purge still runs

@@ -37,7 +37,7 @@ Partial Public Class MyriadDatabase
 													"IsTrainingStation " &
 										"FROM Stations WHERE StationId=@stationId", conn)
 
-						cmd.Parameters.AddWithValue("@stationid", stationId)
+						cmd.Parameters.AddWithValue("@stationId", stationId)
 						Try
 							' This single-station read goes through ExecuteReaderRetryAsync,
 							' but the list read calls ExecuteReaderAsync directly.

@@ -382,7 +382,7 @@ ELSE
           If attributeType <> -1 Then s.Append(" AND AttributeType=@attributeType")
           s.Append(" ORDER BY StationId ASC, ItemType ASC, AttributeType ASC, AttributeNumber ASC")
           Using sqlCommand As New SqlCommand(s.ToString, cn)
-            If stationId <> -1 Then sqlCommand.Parameters.AddWithValue("@stationid", stationId)
+            If stationId <> -1 Then sqlCommand.Parameters.AddWithValue("@stationId", stationId)
             If itemType <> -1 Then sqlCommand.Parameters.AddWithValue("@itemType", itemType)
             If attributeType <> -1 Then sqlCommand.Parameters.AddWithValue("@attributeType", attributeType)
             'read the data, if any, return item(s), if any

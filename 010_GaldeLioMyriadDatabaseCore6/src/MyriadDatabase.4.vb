@@ -250,7 +250,7 @@ END
                     sb.Append(" AND MediaAttributes.AttributeType=@attributeType")
                     sb.Append(" AND MediaAttributes.AttributeNumber=@attributeNumber")
                     Using cmd As New SqlClient.SqlCommand(sb.ToString, cn)
-                        cmd.Parameters.AddWithValue("@stationid", stationId)
+                        cmd.Parameters.AddWithValue("@StationId", stationId)
                         cmd.Parameters.AddWithValue("@itemType", itemType)
                         cmd.Parameters.AddWithValue("@attributeType", attributeType)
                         cmd.Parameters.AddWithValue("@attributeNumber", attributeNumber)

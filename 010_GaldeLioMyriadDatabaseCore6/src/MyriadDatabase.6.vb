@@ -359,7 +359,7 @@ Partial Public Class MyriadDatabase
 
                     Using cmd As New SqlCommand(strSql.ToString, conn)
 
-                        If stationId IsNot Nothing Then cmd.Parameters.AddWithValue("@stationid", stationId.Value)
+                        If stationId IsNot Nothing Then cmd.Parameters.AddWithValue("@stationId", stationId.Value)
 
                         Try
 

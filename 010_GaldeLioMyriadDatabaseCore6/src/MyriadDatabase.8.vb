@@ -105,7 +105,7 @@ Partial Public Class MyriadDatabase
                         ' clause above. If the two checks differ, the command fails or carries
                         ' an unused parameter.
                         If stationId <> -1 Then
-                            command.Parameters.AddWithValue("@stationid", stationId)
+                            command.Parameters.AddWithValue("@stationId", stationId)
                         End If
 
                         If itemType <> CType(-1, MediaItemTypes) Then
@@ -180,6 +180,8 @@ Partial Public Class MyriadDatabase
         Const debugLevel As DebugMode = DebugMode.Critical
         EnterMethod2(debugLevel, "", methodName, "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\Database\MyriadDatabase.vb", 5628)
 
+        Try
+
         If stationId > 0 Then
             stationId = GetStationAttributesId(stationId)
             If stationId < 0 Then
@@ -188,16 +190,14 @@ Partial Public Class MyriadDatabase
         End If
 
         ' Only attributes used by at least one media item and also defined in
-        ' StationAttributes for the same station, item type and number are listed. DISTINCT
+        ' StationAttributes for the same station, item type, attribute type and number are listed. DISTINCT
         ' gives one row per combination however many items use it.
         Dim sql = "SELECT DISTINCT Media.ItemType, MediaAttributes.AttributeType, MediaAttributes.AttributeNumber
 FROM            MediaAttributes INNER JOIN
                          Media ON MediaAttributes.MediaId = Media.MediaId INNER JOIN
-                         StationAttributes ON MediaAttributes.StationId = StationAttributes.StationId AND Media.ItemType = StationAttributes.ItemType AND MediaAttributes.AttributeNumber = StationAttributes.AttributeNumber
+                         StationAttributes ON MediaAttributes.StationId = StationAttributes.StationId AND Media.ItemType = StationAttributes.ItemType AND MediaAttributes.AttributeType = StationAttributes.AttributeType AND MediaAttributes.AttributeNumber = StationAttributes.AttributeNumber
 WHERE        (MediaAttributes.StationId = @stationId) 
 ORDER BY Media.ItemType, MediaAttributes.AttributeType,MediaAttributes.AttributeNumber"
-
-        Try
 
             Dim attributeTypes As New List(Of AttributeType)
 

@@ -353,7 +353,7 @@ WHERE [Media].[ItemType] = @ItemType")
                                     ' mapped value.
                                     Dim stationAdvertLinesId As Integer = _MyriadDatabase.GetStationAdvertLinesId(stationId)
                                     myCommTxt.Append(" AND StationId=@stationId")
-                                    .Parameters.AddWithValue("@stationid", stationAdvertLinesId)
+                                    .Parameters.AddWithValue("@stationId", stationAdvertLinesId)
                                 End If
                                 ' Callers treat Lines.First as the earliest line, for sorting
                                 ' adverts and for all the date filters in ReadAdvertsDisplayAsync,

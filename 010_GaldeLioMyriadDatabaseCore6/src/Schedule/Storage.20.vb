@@ -134,7 +134,7 @@ WHERE        (MediaDeck.StationId = @StationId) AND (MediaDeck.ItemType = @itemT
 					End Select
 					Dim returnList As New List(Of MediaDeckItemExtended)
 					Using sqlCommand1 As New SqlCommand(sqlText, myConnection)
-						sqlCommand1.Parameters.AddWithValue("@stationid", stationId)
+						sqlCommand1.Parameters.AddWithValue("@StationId", stationId)
 						sqlCommand1.Parameters.AddWithValue("@itemType", CInt(itemType))
 						sqlCommand1.Parameters.AddWithValue("@categoryNumber", categoryNumber)
 						Using myReader As SqlDataReader = Await DatabaseMethods.ExecuteReaderRetryAsync(sqlCommand1, 5, 250)

@@ -47,7 +47,7 @@ Namespace Schedule
 
                             Dim deleteCommand As New SqlCommand(commandText, connection, dbTransaction)
 
-                            deleteCommand.Parameters.Add("@stationid", SqlDbType.Int).Value = shifts.StationId
+                            deleteCommand.Parameters.Add("@StationId", SqlDbType.Int).Value = shifts.StationId
                             deleteCommand.Parameters.Add("@itemType", SqlDbType.Int).Value = shifts.ItemType
                             deleteCommand.Parameters.Add("@categoryNumber", SqlDbType.Int).Value = shifts.CategoryNumber
                             deleteCommand.Parameters.Add("@shiftType", SqlDbType.Int).Value = shifts.ShiftType
@@ -70,7 +70,7 @@ VALUES
            (@StationId, @ItemType, @CategoryNumber, @ShiftType, @DayNumber, @HourNumber, @ShiftValue)
 ", connection, dbTransaction)
 
-                        writeCommand.Parameters.Add("@stationid", SqlDbType.Int).Value = shifts.StationId
+                        writeCommand.Parameters.Add("@StationId", SqlDbType.Int).Value = shifts.StationId
                         writeCommand.Parameters.Add("@itemType", SqlDbType.Int).Value = shifts.ItemType
                         writeCommand.Parameters.Add("@categoryNumber", SqlDbType.Int).Value = shifts.CategoryNumber
                         writeCommand.Parameters.Add("@ShiftType", SqlDbType.Int).Value = shifts.ShiftType
