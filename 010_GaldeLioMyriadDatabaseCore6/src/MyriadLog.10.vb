@@ -352,7 +352,7 @@ Partial Public Class MyriadLog
             If logItem.AutoTrimMode Then
                 .Item("@AutoTrimMode").Value = logItem.AutoTrimMode
                 .Item("@AutoTrim").Value = logItem.AutoTrim.TotalSeconds
-                .Item("@AutoTrimPlayRate").Value = If(logItem.HasAutoTrimPlayRate, DBNull.Value, CObj(logItem.AutoTrimPlayRate))
+                .Item("@AutoTrimPlayRate").Value = If(logItem.HasAutoTrimPlayRate, CObj(logItem.AutoTrimPlayRate), DBNull.Value)
             Else
                 .Item("@AutoTrimMode").Value = DBNull.Value
                 .Item("@AutoTrim").Value = DBNull.Value
@@ -548,7 +548,7 @@ Partial Public Class MyriadLog
         If notes > "" Then notesSb.Append(notes)
         ' Example: " A ", Nothing and "moved" join to "A moved". The trailing space left after the
         ' last part is trimmed before the call.
-        LogActionWithDatesToHistory(eventId, dateTime1Utc, dateTime2Utc, notesSb.ToString.Trim, status)
+        LogActionWithDatesToHistory(eventId, dateTime1Utc, dateTime2Utc, notesSb.ToString.Trim, isSystemEvent, status)
 
     End Sub
 
