@@ -410,12 +410,12 @@ Partial Public Class MyriadLog
 
         ''' <summary>
         ''' The advert wording follows TotalAdvertsMerged, and the break wording's singular or
-        ''' plural follows TotalBreaksFound. For example, 5 found and 3 filled gives missingBreaks =
+        ''' plural follows TotalBreaksFilled. For example, 5 found and 3 filled gives missingBreaks =
         ''' 2 and adds the leaving-empty clause. Zero or a negative difference adds nothing.
         ''' </summary>
         Public Function GetResultsString() As String
             Dim advertText = String.Format(If(TotalAdvertsMerged = 1, My.Resources.DatabaseResources.ValueAdvertWasText, My.Resources.DatabaseResources.ValueAdvertsWereText), TotalAdvertsMerged.ToString)
-            Dim breakText = String.Format(If(TotalBreaksFound = 1, My.Resources.DatabaseResources.ValueBreakText, My.Resources.DatabaseResources.ValueBreaksText), TotalBreaksFilled.ToString)
+            Dim breakText = String.Format(If(TotalBreaksFilled = 1, My.Resources.DatabaseResources.ValueBreakText, My.Resources.DatabaseResources.ValueBreaksText), TotalBreaksFilled.ToString)
             Dim missingBreaks = TotalBreaksFound - TotalBreaksFilled
             Dim leavingEmptyText = ""
             If missingBreaks > 0 Then
