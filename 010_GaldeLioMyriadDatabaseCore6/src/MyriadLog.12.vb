@@ -140,6 +140,8 @@ Partial Public Class MyriadLog
                     End If
                 Next
             Catch ex As Exception
+                Dim errorMessage As String = ___BRDebug.ReportError("populating the Category Analysis predictions", ex, True, False)
+                Return New BooleanResult With {.FailMessage = errorMessage}
             End Try
 
             Return New BooleanResult(True)
