@@ -3,4 +3,5 @@ Friend Class ItemAttributesDto
     Public Property t As Integer
     Public Property i As Integer
     Public Property n As Integer
+    Public Property l As Integer
 End Class

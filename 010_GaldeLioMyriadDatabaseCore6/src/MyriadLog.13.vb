@@ -103,7 +103,7 @@ Partial Public Class MyriadLog
                             ' The JSON text "null" deserializes to Nothing, which would otherwise
                             ' break the Select below.
                             If dtos Is Nothing Then dtos = New List(Of ItemAttributesDto)
-                            lia.MediaAttributes = dtos.Select(Function(dto) New ItemAttribute With {.StationId = dto.s, .AttributeType = CType(dto.t, AttributeTypeInfo.AttributesTypeEnum), .AttributeIndex = dto.i, .AttributeNumber = dto.n}).ToList()
+                            lia.MediaAttributes = dtos.Select(Function(dto) New ItemAttribute With {.StationId = dto.s, .AttributeType = CType(dto.t, AttributeTypeInfo.AttributesTypeEnum), .AttributeIndex = dto.i, .AttributeNumber = dto.n, .AttributeLevel = dto.l}).ToList()
                         End If
                         logItemsMediaAttributesList.Add(lia)
                     End While
