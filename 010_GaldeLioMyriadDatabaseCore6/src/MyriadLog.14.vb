@@ -181,7 +181,7 @@ Partial Public Class MyriadLog
                             RaiseEvent ItemChangedEvent(Me, (New ILog.LogItemChangedEventArgs(logItem.ItemSequence, ILog.ItemChangeTypeEnum.PlayingStateChanged, LogItemPlayingStateEnum.None)))
                             RaiseEvent ItemChangedEvent(Me, (New ILog.LogItemChangedEventArgs(logItem.ItemSequence, ILog.ItemChangeTypeEnum.PlayedStateChanged, item)))
                         End If
-                        Return True
+                        Return updated > 0
                     Catch sqlExc As SqlException
                         ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.MarkingLogItem0AsPlayedInSqlDatabaseText, logItem.Reference), sqlExc, True, False)
                         ___BRDebug.ExitMethod2(DEBUG_MODE, "failed")
