@@ -185,7 +185,7 @@ Partial Public Class MyriadLog
 
                   ' The returned task is not awaited, so the method can return before the
                   ' notification is sent.
-                  MyriadDatabase.NotificationManager.TriggerNotificationAsync(type, StationInfo.FamilySettingsStationId,
+                  MyriadDatabase.NotificationManager.TriggerNotificationAsync(type, If(StationInfo IsNot Nothing, StationInfo.FamilySettingsStationId, StationId),
                                                                          args)
                 End If
 
