@@ -53,7 +53,7 @@ Partial Public Class MyriadLog
 							item.IsRequestUnmatched = True
 							wasWriteNeeded = True
 						End If
-						If allRequests.FailOrExceptionMessage > "" Then
+						If allRequests IsNot Nothing AndAlso allRequests.FailOrExceptionMessage > "" Then
 							result = New BooleanResult(allRequests)
 						Else
 							result = New BooleanResult With {.FailMessage = "There are no Listener Requests available for this log position"}
@@ -197,8 +197,9 @@ Partial Public Class MyriadLog
 
 					End If
 				Catch ex As Exception
-					___BRDebug.ReportError("processing the B.R Request data {0}", ex, True, True)
+					Dim errorMessage = ___BRDebug.ReportError("processing the B.R Request data {0}", ex, True, True)
 					item.IsRequestUnmatched = True
+					result = New BooleanResult(errorMessage, ex)
 
 				End Try
 			End If
