@@ -492,10 +492,13 @@ MergeBreaks:
                             SetHourEditFlags(currentHourSeq.SequenceBase, LogItemFlagsEnum.HourAdvertsMerged)
 
                         Catch ex As Exception
-                            ' An exception here is reported for this hour only. The loop
-                            ' continues with the next hour, which is left without a merged
-                            ' flag.
+                            ' An exception here is reported for this hour, and the partial
+                            ' result is returned with Success still False. The hour is left
+                            ' without a merged flag.
                             ReportError(String.Format(My.Resources.DatabaseResources.StartingNewTransactionToMergeAdvertsFor0Text, currentHour.ToLocalTime.ToString("g")), ex, noPopups, False)
+                            If noAdvertsProgressItem IsNot Nothing Then noAdvertsProgressItem.Success = ProgressItem.SuccessEnum.Failure
+                            DebugMode.ExitMethod("failed to merge adverts")
+                            Return result
                         End Try
                     ElseIf params.Reason = ScheduleReasonEnum.EmergencySchedule Then
                         ' if we are not merging results (because the advert logs could not be found), then we still need to set the edit flag
@@ -553,7 +556,7 @@ MergeBreaks:
                                             newparams.LastHourUtc.ToLocalTime.ToString)
                     ' The returned task is not awaited, so the method returns without waiting
                     ' for the notification to be sent.
-                    MyriadDatabase.NotificationManager.TriggerNotificationAsync(notificationType, CStr(StationInfo.FamilySettingsStationId), parametersNotification)
+                    MyriadDatabase.NotificationManager.TriggerNotificationAsync(notificationType, CStr(If(StationInfo IsNot Nothing, StationInfo.FamilySettingsStationId, CObj(StationId))), parametersNotification)
                 End If
 
                 If currentItem IsNot Nothing Then
