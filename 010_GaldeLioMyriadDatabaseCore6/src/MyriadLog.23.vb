@@ -93,6 +93,8 @@ Partial Public Class MyriadLog
         ' until the Finally block releases it.
         Await _WriteAdRecLockSemaphore.WaitAsync()
 
+        Try
+
         If _StationSettings.AdvertLogs.LocationType <> LogFilesLocation.LocationTypeEnum.Local Then
 
             Dim resolvedFilename = _MyriadDatabase.AdvertBreaksStorage.GetLocalAdLogFilename(PrimaryReconciliationLogFileName, _StationSettings.AdvertLogs.LocationType)
@@ -103,8 +105,6 @@ Partial Public Class MyriadLog
             End If
 
         End If
-
-        Try
 
             Dim filed As String = ToInvariantString(i.MediaId)
             ' The media field is MediaId unless the settings ask for ExternalReference and a
