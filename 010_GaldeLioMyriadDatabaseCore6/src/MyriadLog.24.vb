@@ -228,9 +228,11 @@ and [Log].SequenceBase>=@StartSequence AND [Log].SequenceBase<=@EndSequence"
 
             Dim artistCountResults As List(Of Schedule.Storage.ReadStationArtistCountsResult)
             artistCountResults = task1.Result.Result
+            If artistCountResults Is Nothing Then Return New ObjectResult(Of Schedule.CategoriesAnalysisResults) With {.FailMessage = task1.Result.FailMessage}
 
             Dim playsOnMoreThanOneHourCounts As List(Of ReadAttributesCountResult)
             playsOnMoreThanOneHourCounts = task2.Result.Result
+            If playsOnMoreThanOneHourCounts Is Nothing Then Return New ObjectResult(Of Schedule.CategoriesAnalysisResults) With {.FailMessage = task2.Result.FailMessage}
 
             Dim result As New Schedule.CategoriesAnalysisResults
             result.Categories = New List(Of Schedule.CategoryAnalysisSummary)
