@@ -61,6 +61,7 @@ Partial Public Class MyriadLog
                     Catch ex As Exception
                         ' A read failure and "no earlier item" both return Nothing, so callers
                         ' cannot tell them apart.
+                        DebugOnly.ReportError(String.Format("Reading previous log item sequence from reference {0}", startReference), ex, True, False)
                         Return Nothing
 
                     Finally
@@ -73,6 +74,7 @@ Partial Public Class MyriadLog
             End Using
 
         Catch ex As Exception
+            DebugOnly.ReportError(String.Format("Reading previous log item sequence from reference {0}", startReference), ex, True, False)
             Return Nothing
 
         End Try
@@ -170,6 +172,7 @@ Partial Public Class MyriadLog
                         End Using
 
                     Catch ex As Exception
+                        DebugOnly.ReportError(String.Format("Reading log item sequence at offset {0} from {1}:{2}", offset, sequence.SequenceBase, sequence.SequenceIndex), ex, silentMode, False)
                         Return Nothing
 
                     Finally
@@ -182,6 +185,7 @@ Partial Public Class MyriadLog
             End Using
 
         Catch ex As Exception
+            DebugOnly.ReportError(String.Format("Reading log item sequence at offset {0} from {1}:{2}", offset, sequence.SequenceBase, sequence.SequenceIndex), ex, silentMode, False)
             Return Nothing
 
         End Try
@@ -237,11 +241,11 @@ Partial Public Class MyriadLog
         'Read the previous item (insert point)
         Dim prevItemSequence As LogItemSequence = ReadItemSequenceByOffset(itemSequence, -1, False)
         ' Callers detect "not found" by SequenceBase = 0. A previous item in a different hour
-        ' cannot be split against, so the hour-start sequence of the hour before
-        ' currentDateTime is used instead.
+        ' cannot be split against, so the hour-start sequence of the currentDateTime
+        ' hour is used instead.
         If prevItemSequence.SequenceBase = 0 Or prevItemSequence.SequenceBase <> itemSequence.SequenceBase Then
             'At the start of the hour so can't return the previous reference or previous hour is empty
-            prevItemSequence = Me.GetSequenceWithHourStartIndex(currentDateTime.AddHours(-1))
+            prevItemSequence = Me.GetSequenceWithHourStartIndex(currentDateTime)
 
         End If
 
@@ -268,8 +272,12 @@ Partial Public Class MyriadLog
         ' VB "/" is floating-point division, so 1 / SequenceSplitFactor() keeps fractions. For
         ' example, with a factor of 2 between indexes 100 and 200 the result is 150. CInt
         ' rounds halves to even, so between 100 and 101 the value 100.5 becomes 100, which
-        ' equals the previous index.
+        ' equals the previous index, and then Nothing is returned.
         Dim newSequenceIndex As Integer = CInt(prevItemSequence.SequenceIndex + (postItemSequence.SequenceIndex - prevItemSequence.SequenceIndex) * (1 / SequenceSplitFactor()))
+        If newSequenceIndex <= prevItemSequence.SequenceIndex OrElse newSequenceIndex >= postItemSequence.SequenceIndex Then
+            'Sequence is full
+            Return Nothing
+        End If
         Return New LogItemSequence(postItemSequence.SequenceBase, newSequenceIndex)
 
     End Function

@@ -103,6 +103,18 @@ Namespace MyriadDatabaseCore6
             Assert.Null(MyriadLog.GetSweeperImpact(TimeSpan.Zero, nextItem, Nothing))
         End Sub
 
+        ''' <summary>
+        ''' A new item goes an eighth of the way between its neighbours; neighbours with no room
+        ''' between them give no position, never one of theirs.
+        ''' </summary>
+        <Fact>
+        Public Sub SequenceBetweenNeighboursIsFreeOrNone()
+            Dim log = CType(System.Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MyriadLog)), MyriadLog)
+
+            Assert.Equal(112, log.GetSequenceBetween(New LogItemSequence(2024031014, 100), New LogItemSequence(2024031014, 200)).SequenceIndex)
+            Assert.Equal(0, log.GetSequenceBetween(New LogItemSequence(2024031014, 5), New LogItemSequence(2024031014, 6)).SequenceBase)
+        End Sub
+
     End Class
 
 End Namespace
