@@ -54,9 +54,9 @@ Partial Public Class MyriadLog
                     sequenceSQL = New System.Text.StringBuilder($"SELECT TOP {numberItems} {fieldSql} ")
                     whereSQL = "WHERE ( (([Log].[SequenceBase]=@EndBaseHour And [Log].[SequenceIndex]<=@EndHourIndex) Or [Log].[SequenceBase]<@EndbaseHour)" &
                           IIf(addionalWhereSQL > "", " And " & addionalWhereSQL, "") & ")"
-                    ' Rows come back newest hour first, so reversed makes the read loop insert
+                    ' Rows come back newest first, so reversed makes the read loop insert
                     ' each row at the front of the list instead of appending it.
-                    orderSql = "ORDER BY [Log].[SequenceBase] DESC, [Log].[SequenceIndex];"
+                    orderSql = "ORDER BY [Log].[SequenceBase] DESC, [Log].[SequenceIndex] DESC;"
                     reversed = True
                 Else
                     Return Nothing
@@ -327,7 +327,7 @@ Partial Public Class MyriadLog
             If ((additionalInfo And LogItemAdditionalInfoEnum.Notes) <> 0) Then
 
                 ' Notes are read on a separate connection for each item, and every error here is
-                ' swallowed. Notes may therefore be missing or partial without any report.
+                ' reported. Notes may therefore be missing or partial after an error.
                 Try
 
                     Using theDbConnection = _MyriadDatabase.GetNewDbConnection(False)
@@ -352,12 +352,12 @@ Partial Public Class MyriadLog
                                 intReader.Close()
 
                             Catch ex As Exception
-
+                                ___BRDebug.ReportError("reading Log Item notes from the database", ex, silentMode, False)
                             End Try
                         End Using
                     End Using
                 Catch ex As Exception
-
+                    ___BRDebug.ReportError("opening connection to read Log Item notes from the database", ex, silentMode, False)
                 End Try
             End If
 
