@@ -243,6 +243,7 @@ Partial Public Class MyriadLog
                     End If
                 Catch ex As Exception
                     BrReport(String.Format(My.Resources.DatabaseResources.SettingSplitBreakLogItem0LengthTo1InDatabaseText, splitBreak.BreakDateTimeUtc.ToString, splitBreak.EffectiveLength.ToString), ex, True)
+                    Return False
                 End Try
                 ' The update matches only when ActualLength or ItemStatus differs from the new
                 ' value. A break whose length and status are unchanged returns False and raises no
