@@ -170,12 +170,14 @@ Partial Public Class MyriadLog
                                                     If (nextLogItemTiming.ItemStatus And LogItemStatusEnum.SoftDeleted) <> 0 Then Exit For
                                                     nextLogItemTiming.ItemStatus = nextLogItemTiming.ItemStatus Or LogItemStatusEnum.SoftDeleted
                                                     nextLogItemTiming.SaveStatus = LogItemTiming.SaveStatusEnum.SaveNeeded
+                                                    params.RetChangesMade = True
                                                     Exit For
                                                 Else
                                                     '  This out cue is Good - Undelete a previously deleted intro/outro to exit
                                                     If (nextLogItemTiming.ItemStatus And LogItemStatusEnum.SoftDeleted) = 0 Then Exit For
                                                     nextLogItemTiming.ItemStatus = nextLogItemTiming.ItemStatus And Not LogItemStatusEnum.SoftDeleted
                                                     nextLogItemTiming.SaveStatus = LogItemTiming.SaveStatusEnum.SaveNeeded
+                                                    params.RetChangesMade = True
                                                     Exit For
                                                 End If
                                             End If
@@ -199,12 +201,14 @@ Partial Public Class MyriadLog
                                                 If (nextLogItemTiming.ItemStatus And LogItemStatusEnum.SoftDeleted) <> 0 Then Exit For
                                                 nextLogItemTiming.ItemStatus = nextLogItemTiming.ItemStatus Or LogItemStatusEnum.SoftDeleted
                                                 nextLogItemTiming.SaveStatus = LogItemTiming.SaveStatusEnum.SaveNeeded
+                                                params.RetChangesMade = True
                                                 Exit For
                                             Else
                                                 '  This out cue is Good - Undelete a previously deleted intro/outro to exit
                                                 If (nextLogItemTiming.ItemStatus And LogItemStatusEnum.SoftDeleted) = 0 Then Exit For
                                                 nextLogItemTiming.ItemStatus = nextLogItemTiming.ItemStatus And Not LogItemStatusEnum.SoftDeleted
                                                 nextLogItemTiming.SaveStatus = LogItemTiming.SaveStatusEnum.SaveNeeded
+                                                params.RetChangesMade = True
                                                 Exit For
                                             End If
                                         End If
@@ -474,6 +478,7 @@ Partial Public Class MyriadLog
                                         sweeperStartTimeUtc = rollingStartTimeUtc
                                         sweeperLogItemTiming = logItemTiming2       '  This is the main log item, not the following sweeper
                                         logItemTiming2 = sweeperLogItem3                          '  This is the following sweeper
+                                        status = logItemTiming2.ItemStatus
                                         mainTrackLength = logItemTiming2.MediaItemTiming.GetMainLength()
                                         relativeExtroLength = TimeSpan.Zero
 
@@ -483,6 +488,8 @@ Partial Public Class MyriadLog
                                         retSweeperInfo = GetSweeperImpact(sweeperOffset, logItemTiming2.MediaItemTiming, sweeperLogItemTiming.MediaItemTiming)
                                         If retSweeperInfo IsNot Nothing Then
                                             incrementAmount = retSweeperInfo.SweeperImpact
+                                        Else
+                                            incrementAmount = TimeSpan.Zero
                                         End If
 
                                         If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
