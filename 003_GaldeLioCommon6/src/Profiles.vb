@@ -62,7 +62,6 @@ Public Class Profiles
                                                            </profiles>
                                                        </globalSettings>
                 File.WriteAllText(settingsFile, xdoc.ToString)
-                _IsMultiProfilesEnabled = value
             Catch ex As Exception
                 Append(String.Format("Could not save multiProfilesEnabled: {0}", ex.Message))
                 Exit Property

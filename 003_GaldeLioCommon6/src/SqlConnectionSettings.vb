@@ -410,13 +410,10 @@ Public Class SqlConnectionSettings
 
         Dim DatabaseConnection As New SqlClient.SqlConnection
 
-        Dim fullConnectionString As String = Me._ConnectionString
+        Dim fullConnectionString As String = ConnectionStringEndingInSemicolon()
 
         ' Extras are appended directly, so the string is made to end in ';' first. The Standard
         ' build always does.
-        If Not fullConnectionString.TrimEnd().EndsWith(";") Then
-            fullConnectionString &= ";"
-        End If
         If allowMultipleActiveResultsSets Then
             fullConnectionString &= "MultipleActiveResultSets=True;"
         End If
@@ -477,10 +474,7 @@ Public Class SqlConnectionSettings
             Using New WaitCursor
                 Using dbConnection As New SqlClient.SqlConnection
 
-                    Dim fullConnectionString As String = Me._ConnectionString
-                    If Not fullConnectionString.TrimEnd().EndsWith(";") Then
-                        fullConnectionString &= ";"
-                    End If
+                    Dim fullConnectionString As String = ConnectionStringEndingInSemicolon()
                     ' Always added, unlike in GetDatabaseConnection. SqlClient treats 0 as waiting
                     ' without limit.
                     fullConnectionString &= $"Connection Timeout={timeoutSeconds.ToInvariantString()};"
@@ -566,6 +560,11 @@ Public Class SqlConnectionSettings
 
     End Function
 
+    Private Function ConnectionStringEndingInSemicolon() As String
+        If Me._ConnectionString.TrimEnd().EndsWith(";") Then Return Me._ConnectionString
+        Return Me._ConnectionString & ";"
+    End Function
+
     Private Shared Function QuoteConnectionValue(value As String) As String
         ' Only a value holding ';' is quoted; one already quoted is left as given.
         If String.IsNullOrEmpty(value) OrElse value.IndexOf(";"c) < 0 OrElse
@@ -644,10 +643,7 @@ Public Class SqlConnectionSettings
         ' Mirrors GetDatabaseConnection; keep the two in step.
         Dim DatabaseConnection As New SqlClient.SqlConnection
 
-        Dim fullConnectionString As String = Me._ConnectionString
-        If Not fullConnectionString.TrimEnd().EndsWith(";") Then
-            fullConnectionString &= ";"
-        End If
+        Dim fullConnectionString As String = ConnectionStringEndingInSemicolon()
 
         If allowMultipleActiveResultsSets Then
             fullConnectionString &= "MultipleActiveResultSets=True;"
@@ -707,10 +703,7 @@ Public Class SqlConnectionSettings
             Using New WaitCursor
                 Using dbConnection As New SqlClient.SqlConnection
 
-                    Dim fullConnectionString As String = Me._ConnectionString
-                    If Not fullConnectionString.TrimEnd().EndsWith(";") Then
-                        fullConnectionString &= ";"
-                    End If
+                    Dim fullConnectionString As String = ConnectionStringEndingInSemicolon()
                     fullConnectionString &= $"Connection Timeout={timeoutSeconds.ToInvariantString()};"
 
                     If String.IsNullOrWhiteSpace(databaseName) = False Then

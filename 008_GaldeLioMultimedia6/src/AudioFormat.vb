@@ -769,10 +769,7 @@ Public Class AudioFormat
                    ByVal newChannels As ChannelsEnum,
                    ByVal newBitRate As BitRateEnum)
 
-        _BitsPerSample = 16
-        FormatType = newFormatType
-        SampleRate = newSampleRate
-        Channels = newChannels
+        Me.New(newFormatType, newSampleRate, newChannels)
         BitRate = CInt(newBitRate)
 
     End Sub

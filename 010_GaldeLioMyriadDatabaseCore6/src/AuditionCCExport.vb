@@ -170,7 +170,8 @@ Public Class AuditionCCExport
 
                     ' Duration is the latest clip end point, the session offset plus the clip
                     ' length.
-                    If trackItem.SessionOffset + (trackItem.AudioOffset.End - trackItem.AudioOffset.Start) > maxSessionOffset Then maxSessionOffset = trackItem.SessionOffset + (trackItem.AudioOffset.End - trackItem.AudioOffset.Start)
+                    Dim clipEnd As TimeSpan = trackItem.SessionOffset + (trackItem.AudioOffset.End - trackItem.AudioOffset.Start)
+                    If clipEnd > maxSessionOffset Then maxSessionOffset = clipEnd
 
                     trackIndex += 1
                 Next

@@ -381,13 +381,7 @@ Public Class AutoImporterOneDriveHelper
                 folderChildren = Await _client.Drives(_drive.Id).Root.ItemWithPath(path).Children.GetAsync(Nothing, _CancellationToken.Token)
             End If
 
-            Dim allChildren As New List(Of DriveItem)(folderChildren.Value)
-            While Not String.IsNullOrEmpty(folderChildren.OdataNextLink)
-                folderChildren = Await _client.Drives(_drive.Id).Items("root").Children.WithUrl(folderChildren.OdataNextLink).GetAsync(Nothing, _CancellationToken.Token)
-                allChildren.AddRange(folderChildren.Value)
-            End While
-
-            For Each item In allChildren
+            For Each item In Await ReadAllChildrenAsync(folderChildren)
                 If item.Folder IsNot Nothing AndAlso Not IsDriveItemDeleted(item) Then
                     Dim itemPath As String = item.ParentReference.Path
                     ' This strips the drive prefix from the parent path. "/drive/root:/Photos"
@@ -438,13 +432,7 @@ Public Class AutoImporterOneDriveHelper
                                                                                                          End Sub, _CancellationToken.Token)
 
 
-            Dim allChildren As New List(Of DriveItem)(children.Value)
-            While Not String.IsNullOrEmpty(children.OdataNextLink)
-                children = Await _client.Drives(_drive.Id).Items(rootFolder.DriveItem.Id).Children.WithUrl(children.OdataNextLink).GetAsync(Nothing, _CancellationToken.Token)
-                allChildren.AddRange(children.Value)
-            End While
-
-            For Each child As DriveItem In allChildren
+            For Each child As DriveItem In Await ReadAllChildrenAsync(children)
                 If IsDriveItemDeleted(child) Then
                 Else
 
@@ -610,6 +598,19 @@ Public Class AutoImporterOneDriveHelper
             End If
         End Set
     End Property
+
+    ''' <summary>
+    ''' The items of every page of a children listing: the next-page link is followed until the
+    ''' last page.
+    ''' </summary>
+    Private Async Function ReadAllChildrenAsync(page As DriveItemCollectionResponse) As Task(Of List(Of DriveItem))
+        Dim allChildren As New List(Of DriveItem)(page.Value)
+        While Not String.IsNullOrEmpty(page.OdataNextLink)
+            page = Await _client.Drives(_drive.Id).Items("root").Children.WithUrl(page.OdataNextLink).GetAsync(Nothing, _CancellationToken.Token)
+            allChildren.AddRange(page.Value)
+        End While
+        Return allChildren
+    End Function
 
 #Region "Disposal"
     Private disposedValue As Boolean

@@ -297,19 +297,16 @@ Partial Public Class MyriadDatabase
         End Try
     End Function
     Public Function RefreshStationSettings(stationId As Integer, silentMode As Boolean) As Boolean
+        ' The cached instance is re-read in place, so everyone already holding it sees the new
+        ' values. It reads from the SettingsStationId that instance was built with.
+        Dim newStationSettings As StationSettings = Nothing       '_MyriadPlayLog, MediaEngineSettings, Media_StationSettings.StationSettings
         ' True here means there was nothing cached to refresh, not that anything was read.
         SyncLock _SharedStationSettingsLock
-            If Not _SharedStationSettingsDictionary.ContainsKey(stationId) Then
+            If Not _SharedStationSettingsDictionary.TryGetValue(stationId, newStationSettings) Then
                 Return True     'if it doesnt exist, we do not need to refresh settings
             End If
         End SyncLock
-        Dim newStationSettings As StationSettings
         Try
-            ' The cached instance is re-read in place, so everyone already holding it sees the new
-            ' values. It reads from the SettingsStationId that instance was built with.
-            SyncLock _SharedStationSettingsLock
-                newStationSettings = _SharedStationSettingsDictionary(stationId)                '_MyriadPlayLog, MediaEngineSettings, Media_StationSettings.StationSettings
-            End SyncLock
             Using dbConnection As SqlConnection = GetNewDbConnection
                 If dbConnection IsNot Nothing Then
                     Return newStationSettings.ReadSettings(dbConnection, newStationSettings.SettingsStationId, silentMode)

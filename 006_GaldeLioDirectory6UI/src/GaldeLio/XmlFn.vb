@@ -19,6 +19,15 @@ Namespace Global.GaldeLio
             End Try
         End Function
 
+        ' ToXElement writes Double, Decimal and Single in the invariant form, so they are read back
+        ' the same way; every other type goes through Visual Basic conversion rules.
+        Private Function FromXmlText(Of T)(text As String) As T
+            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+                Return DirectCast(Convert.ChangeType(text, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
+            End If
+            Return CTypeDynamic(Of T)(text)
+        End Function
+
         ''' <summary>
         ''' Converts an element's text to T, and returns defaultValue when parent or the element is
         ''' missing or the text does not convert. Exceptions are never passed to the caller.
@@ -55,13 +64,9 @@ Namespace Global.GaldeLio
                     If String.IsNullOrWhiteSpace(element.Value) Then element.Value = "0"
                     Return CTypeDynamic(Of T)(element.Value)
                 End If
-                If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
-                    ' ToXElement writes these in the invariant form, so they are read back the same way.
-                    Return DirectCast(Convert.ChangeType(element.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
-                End If
                 ' Every other type goes through Visual Basic conversion rules. Text that cannot
                 ' convert ends in the catch and returns the default.
-                Return CTypeDynamic(Of T)(element.Value)
+                Return FromXmlText(Of T)(element.Value)
             Catch ex As Exception
                 Return defaultValue
             End Try
@@ -90,13 +95,9 @@ Namespace Global.GaldeLio
                 If GetType(T) Is GetType(Color) Then
                     Return DirectCast(ColorConverter.ConvertFromString(element.Value), T)
                 End If
-                If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
-                    ' ToXElement writes these in the invariant form, so they are read back the same way.
-                    Return DirectCast(Convert.ChangeType(element.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
-                End If
                 ' Unlike the XElement overload, blank Integer text here is not turned into 0. It
                 ' fails to convert and returns the default.
-                Return CTypeDynamic(Of T)(element.Value)
+                Return FromXmlText(Of T)(element.Value)
             Catch ex As Exception
                 Return defaultValue
             End Try
@@ -127,11 +128,7 @@ Namespace Global.GaldeLio
                     If String.IsNullOrWhiteSpace(element.Value) Then element.Value = "0"
                     Return CTypeDynamic(Of T)(element.Value)
                 End If
-                If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
-                    ' ToXElement writes these in the invariant form, so they are read back the same way.
-                    Return DirectCast(Convert.ChangeType(element.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
-                End If
-                Return CTypeDynamic(Of T)(element.Value)
+                Return FromXmlText(Of T)(element.Value)
             Catch ex As Exception
                 Return defaultValue
             End Try

@@ -89,12 +89,8 @@ Public Module XmlFn
                 Return CTypeDynamic(Of T)(result.Value)
             End If
 
-            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
-                ' ToXElement writes these in the invariant form, so they are read back the same way.
-                Return DirectCast(Convert.ChangeType(result.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
-            End If
             'other
-            Return CTypeDynamic(Of T)(result.Value)
+            Return FromXmlText(Of T)(result.Value)
         Catch ex As Exception
         End Try
         ' Every conversion failure ends here, including bad format and overflow such as
@@ -102,6 +98,15 @@ Public Module XmlFn
         Return defaultValue
     End Function
 
+
+    ' ToXElement writes Double, Decimal and Single in the invariant form, so they are read back
+    ' the same way; every other type goes through Visual Basic conversion rules.
+    Private Function FromXmlText(Of T)(text As String) As T
+        If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
+            Return DirectCast(Convert.ChangeType(text, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
+        End If
+        Return CTypeDynamic(Of T)(text)
+    End Function
 
     '===== Loading settings from XML ========================================
 
@@ -145,12 +150,8 @@ Public Module XmlFn
                 Return outValue
             End If
 
-            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
-                ' ToXElement writes these in the invariant form, so they are read back the same way.
-                Return DirectCast(Convert.ChangeType(result.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
-            End If
             'other
-            Return CTypeDynamic(Of T)(result.Value)
+            Return FromXmlText(Of T)(result.Value)
         Catch ex As Exception
         End Try
         Return defaultValue
@@ -203,12 +204,8 @@ Public Module XmlFn
                 Return CTypeDynamic(Of T)(result.Value)
             End If
 
-            If GetType(T) Is GetType(Double) OrElse GetType(T) Is GetType(Decimal) OrElse GetType(T) Is GetType(Single) Then
-                ' ToXElement writes these in the invariant form, so they are read back the same way.
-                Return DirectCast(Convert.ChangeType(result.Value, GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
-            End If
             'other
-            Return CTypeDynamic(Of T)(result.Value)
+            Return FromXmlText(Of T)(result.Value)
         Catch ex As Exception
         End Try
         Return defaultValue
