@@ -372,6 +372,7 @@ Partial Public Class MyriadLog
         If recordItem IsNot Nothing Then
           returnResult.RecordingMediaItem = recordItem
         Else
+          _MyriadDatabase.Media.WriteItem(newMediaItem, MediaItemAdditionalInfoEnum.All, MyriadMedia.WriteMediaItemFlags.BypassSecurity)
           Dim updateRelated As Integer = _MyriadDatabase.Media.FindFirstAvailableIdByItemType(MyriadCore6.MyriadItemTypes.VoiceTrack, False, True, False)
           If updateRelated = 0 Then
             ___BRDebug.ExitMethod2(DebugMode.Database, "Failed to find available media Id for per-station item")
@@ -402,8 +403,10 @@ Partial Public Class MyriadLog
           vtLogItem.SaveNeeded = False
         End If
 
+        ___BRDebug.ExitMethod2(DebugMode.Database, "")
         Return returnResult
       Case Else
+        ___BRDebug.ExitMethod2(DebugMode.Database, "")
         Return New ReadOrCreateVtPlaceholderResult With {.FailMessage = "VT Placeholder is not set to Split Stations mode"}
     End Select
   End Function
