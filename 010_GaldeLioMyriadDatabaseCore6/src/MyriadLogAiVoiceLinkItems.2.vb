@@ -27,6 +27,10 @@ Partial Public Class MyriadLog
 
         'Read the VT media item
         Dim vtItem As MediaItem = Me._MyriadDatabase.Media.ReadEntireItem(vtMediaId, True)
+        If vtItem Is Nothing Then
+            BrErrorDebug("VT Media item could not be read")
+            Return New BooleanResult(False, "VT Media item could not be read")
+        End If
 
         'Make sure that it really is a playlist that contains several station-specific weathers:
         If vtItem.TotalLength < TimeSpan.Zero OrElse vtItem.ContentType <> MediaContentTypesEnum.MediaListPerStation Then
