@@ -445,6 +445,12 @@ Partial Public Class MyriadLog
                 Catch
                 End Try
 
+                If Not success Then
+                    Dim message = "Could not import the audio for the AI Voice Link"
+                    _MyriadDatabase.NotificationManager.TriggerNotificationAsync(NotificationTypeEnum.AiVoiceLinkGenerateMediaFailed, StationInfo.FamilySettingsStationId, Notifications.Manager.GetNotificationParams(NotificationTypeEnum.AiVoiceLinkGenerateMediaFailed, If(StationInfo IsNot Nothing, StationInfo.StationName, StationId), $"{logItem.EstimatedStartDateTimeUtc.ToLocalTime} {logItem.ItemTitle}", message))
+                    Return New ObjectResult(Of MediaItem) With {.FailMessage = message}
+                End If
+
                 _MyriadDatabase.NotificationManager.TriggerNotificationAsync(NotificationTypeEnum.AiVoiceLinkGenerateMediaSuccess, StationInfo.FamilySettingsStationId, Notifications.Manager.GetNotificationParams(NotificationTypeEnum.AiVoiceLinkGenerateMediaSuccess, If(StationInfo IsNot Nothing, StationInfo.StationName, StationId), logItem.SequenceBaseDateTimeUtc.ToLocalTime, logItem.MediaId, logItem.ItemTitle))
 
 
