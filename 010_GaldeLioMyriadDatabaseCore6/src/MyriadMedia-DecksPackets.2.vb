@@ -184,7 +184,7 @@ Partial Public Class MyriadMedia
         Catch ex As Exception
             ' The message names the station, plus the category only when one was given.
             Dim userErrorString = ___BRDebug.ReportError(String.Format(DatabaseResources.ReadingPacketsForStationValueCategoryValueText,
-                                                               stationId, If(CStr(categoryNumber), "")), ex, True, False)
+                                                               stationId, If(categoryNumber.HasValue, CStr(categoryNumber.Value), "")), ex, True, False)
             Return New ObjectResult(Of List(Of MediaPacket))(userErrorString, ex)
         Finally
             ___BRDebug.ExitMethod2(DebugMode.Database, "", callName)

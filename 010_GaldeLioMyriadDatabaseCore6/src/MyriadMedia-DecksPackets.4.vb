@@ -120,7 +120,7 @@ Partial Public Class MyriadMedia
     Catch ex As Exception
       ' The failure result carries both the reported message and the exception, so callers can
       ' show or rethrow it.
-      Return New ObjectResult(Of List(Of MediaPacketViewModel))(ReportError(String.Format(My.Resources.DatabaseResources.ReadingPacketsForStationValueCategoryValueText, stationId, If(CStr(categoryNumber), "")), ex, True, False), ex)
+      Return New ObjectResult(Of List(Of MediaPacketViewModel))(ReportError(String.Format(My.Resources.DatabaseResources.ReadingPacketsForStationValueCategoryValueText, stationId, If(categoryNumber.HasValue, CStr(categoryNumber.Value), "")), ex, True, False), ex)
     Finally
       ExitMethod2(DebugMode.Database, "")
     End Try
