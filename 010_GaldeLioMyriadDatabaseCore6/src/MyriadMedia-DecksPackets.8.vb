@@ -85,6 +85,8 @@ Partial Public Class MyriadMedia
                     ' updated item.
                     _MyriadDatabase.Media.TriggerActionEvent(New MyriadMedia.MyriadMediaActionEventArgs(packetRead.MediaId,
                                                                 MyriadMedia.MyriadMediaEventArgsBase.ActionFlags.WriteMediaItem) With {.ParamObject = packetRead})
+                Else
+                    Return New BooleanResult(False)
                 End If
 
             End Using
