@@ -246,9 +246,8 @@ Partial Public Class MyriadMedia
 
                     Using command As New SqlClient.SqlCommand(query.ToString, connection)
 
-                        ' A failure while reading is swallowed, so callers may get an empty or
-                        ' partial list. Nothing is returned only when the connection or command
-                        ' setup fails.
+                        ' A failure while reading returns Nothing, the same as a failure in the
+                        ' connection or command setup, so callers never get a partial list.
                         Try
                             Using reader = Await command.ExecuteReaderAsync()
                                 Do While reader.Read
@@ -257,6 +256,7 @@ Partial Public Class MyriadMedia
                                 Loop
                             End Using
                         Catch ex As Exception
+                            Return Nothing
                         End Try
 
                     End Using

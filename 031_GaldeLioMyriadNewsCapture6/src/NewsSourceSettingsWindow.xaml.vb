@@ -156,7 +156,7 @@ Public Class NewsSourceSettingsWindow
                     MessageBox.Show("The Capture Media range Start ID must be less than the Capture Media range End ID.", GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                 Else
                     Dim theMediaRanges = Await Source.NewsDatabase.MyriadDatabase.Media.ReadMediaRangesAsync
-                    Dim myriadNewsRanges = theMediaRanges.Where(Function(r) (r.ItemType = MediaItemTypes.News)).ToList
+                    Dim myriadNewsRanges = If(theMediaRanges, New List(Of MediaRange)).Where(Function(r) (r.ItemType = MediaItemTypes.News)).ToList
                     Dim isWithin As Boolean = False
                     For Each mediaRange In myriadNewsRanges
                         ' The capture range must fit inside a single News range. For example, 100
