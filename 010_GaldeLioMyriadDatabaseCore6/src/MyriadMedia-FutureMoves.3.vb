@@ -56,7 +56,8 @@ Partial Public Class MyriadMedia
                                 For Each mediaPacket In mediaPackets5
                                     ' This only runs when at least one category attribute was
                                     ' actually removed.
-                                    Await Me.AddItemToDeckAsync(futureMove.MediaId, mediaPacket.StationId, 0, AddItemToDeckActionEnum.Add, 0)
+                                    Dim mediaPacketInfo = New Packets.MediaPacketInfo With {.StationId = mediaPacket.StationId, .PacketReference = mediaPacket.PacketReference, .ItemType = mediaItem.ItemType, .CategoryNumber = mediaPacket.CategoryNumber}
+                                    Await Me.RemoveItemFromMediaPacketAsync(mediaPacketInfo, futureMove.MediaId)
                                 Next
                             End If
                         End If
