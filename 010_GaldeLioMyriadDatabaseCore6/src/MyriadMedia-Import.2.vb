@@ -87,9 +87,9 @@ Partial Public Class MyriadMedia
     End If
     If fileprocessMode <> FileProcessModeEnum.ConvertFile AndAlso primaryAudioFormat IsNot Nothing Then
       If newMediaItem.AudioFormat Is Nothing Then
-        ' The format is read from the item's current MediaLocation, not from importFileName. If it
-        ' cannot be read, the file is converted below.
-        newMediaItem.AudioFormat = MultimediaMethods.ReadAudioFormatFromAudioFile(newMediaItem.MediaLocation)
+        ' The format is read from importFileName, the file being imported. If it cannot be read,
+        ' the file is converted below.
+        newMediaItem.AudioFormat = MultimediaMethods.ReadAudioFormatFromAudioFile(importFileName)
       End If
       If Not canProcessDuringImport Then
         If newMediaItem.AudioFormat Is Nothing Then
@@ -182,6 +182,7 @@ Partial Public Class MyriadMedia
           .DestFileAttributes = FileAttributes.Normal Or FileAttributes.Temporary 'we set to temporary while under construction
         }
         Append($"Copying audio into {destFileName} with T attribute", Common6.DebugMode.FileCopy, DebugIndent.None)
+        Dim copyError As Exception = Nothing
         Try
           ' Any result other than None is a failure the copier has already reported. The
           ' reservation is released so the item is not left locked, and the method returns early.
@@ -202,18 +203,21 @@ Partial Public Class MyriadMedia
             Return New ImportMediaFileResult(False, String.Format(My.Resources.DatabaseResources.ValueCouldNotBeImportedBecause1Text, importFileName, copier.GetLastErrorDescription))
           End If
         Catch ex As Exception
+          copyError = ex
+        End Try
+        If copyError IsNot Nothing Then
           If isReserved Then
-            Call ReleaseReservedItemAsync(mediaId, silentMode)
+            Await ReleaseReservedItemAsync(mediaId, silentMode)
             isReserved = False
           End If
           If params.WriteHistory Then
             LogActionToHistory(SecurityLogging.MediaWallEventIdsEnum.ImportedMediaFile, mediaId, params.InformationFilename, copier.GetLastErrorDescription(), Directory6.DirectoryEventStatusEnum.None)
           End If
           If Not silentMode AndAlso params.ImportFileProgress IsNot Nothing Then params.ImportFileProgress.Success = ProgressItem.SuccessEnum.Failed
-          Dim errorMessage As String = ReportError(String.Format(My.Resources.DatabaseResources.ImportingValueText, importFileName), ex, silentMode, False)
+          Dim errorMessage As String = ReportError(String.Format(My.Resources.DatabaseResources.ImportingValueText, importFileName), copyError, silentMode, False)
           ExitMethod2(debugMode, "exception during copyAudioFile call", "ImportMediaFileIntoMediaLocationAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\Database\Media\MyriadMedia-Import.vb", 3125)
           Return New ImportMediaFileResult(False, errorMessage)
-        End Try
+        End If
         With newMediaItem
           .MediaLocation = destFilename
           ' A length of -1 second marks a converted file whose length could not be read.
@@ -312,6 +316,7 @@ Partial Public Class MyriadMedia
       If importFileName Is Nothing Then importFileName = ""
       destFilename = GetItemFilename(mediaId, MultimediaMethods.GetAudioFormatTypeFromFileExtension(importFileName))
       Dim createdFilename As String = destFilename
+      Dim copyError As Exception = Nothing
       Try
         If Not String.IsNullOrWhiteSpace(importFileName) Then
           ' The destination is deleted first because none of the copy or move calls below
@@ -365,8 +370,9 @@ Partial Public Class MyriadMedia
                   End If
                   newMediaItem.Levels = newLevels
                 End If
-                ' A forced media length always wins over the scanned first-audio start.
-                If params.Settings.ForceMediaLength Is Nothing Then
+                ' A forced media length, or a start that is already set, always wins over the
+                ' scanned first-audio start.
+                If params.Settings.ForceMediaLength Is Nothing AndAlso newMediaItem.MediaLength.Start.Equals(TimeSpan.Zero) Then
                   If scan.FirstAudioTime IsNot Nothing Then
                     newMediaItem.MediaLength.Start = scan.FirstAudioTime.Value
                     newMediaItem.CheckTimings()
@@ -387,19 +393,22 @@ Partial Public Class MyriadMedia
           End If
         End If
       Catch ex As Exception
+        copyError = ex
+      End Try
+      If copyError IsNot Nothing Then
         ' Every failure path releases the reservation itself, so callers only see a failed result.
         If isReserved Then
-          Call ReleaseReservedItemAsync(mediaId, silentMode)
+          Await ReleaseReservedItemAsync(mediaId, silentMode)
           isReserved = False
         End If
         If params.ImportFileProgress IsNot Nothing Then params.ImportFileProgress.Success = ProgressItem.SuccessEnum.Failed
         If params.WriteHistory Then
           LogActionToHistory(SecurityLogging.MediaWallEventIdsEnum.ImportedMediaFile, mediaId, params.InformationFilename, GeneralResources.FileNotFoundText, Directory6.DirectoryEventStatusEnum.None)
         End If
-        Dim reportError As String = ReportErrorTopMost(String.Format(My.Resources.DatabaseResources.CopyingFile0To1Text, importFileName, destFilename), ex, silentMode, False)
+        Dim reportError As String = ReportErrorTopMost(String.Format(My.Resources.DatabaseResources.CopyingFile0To1Text, importFileName, destFilename), copyError, silentMode, False)
         ExitMethod2(debugMode, "failed during copy/move file into place", "ImportMediaFileIntoMediaLocationAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\Database\Media\MyriadMedia-Import.vb", 3421)
         Return New ImportMediaFileResult(False, reportError)
-      End Try
+      End If
       If Not canProcessDuringImport Then
         newMediaItem.MediaLocation = destFilename
       End If
@@ -447,7 +456,7 @@ Partial Public Class MyriadMedia
               copier.CopyDescription = String.Format(My.Resources.DatabaseResources.Scanning0ForExtroText, newMediaItem.ItemTitle)
               ' When the file was left in place, MediaLocation was never pointed at destFilename,
               ' so the scan reads the source file.
-              Dim scanFilename As String = If(canProcessDuringImport, importFileName, newMediaItem.MediaLocation)
+              Dim scanFilename As String = If(canProcessDuringImport AndAlso fileProcessMode <> FileProcessModeEnum.ConvertFile, importFileName, newMediaItem.MediaLocation)
               Dim foundExtroTime As TimeSpan
               Dim result = copier.AutoFindExtroBydB(scanFilename, newMediaItem.MediaLength.End, _MyriadDatabase.DatabaseSettings.Media.AutoExtroThresholddB, newMediaItem.Levels?.CustomGaindB, foundExtroTime)
               Select Case result
