@@ -124,7 +124,7 @@ Partial Public Class MyriadMedia
                 End If
 
                 ' Only a non-empty location replaces the current one.
-                If importMediaFileResult.MediaItem.MediaLocation > "" Then
+                If importMediaFileResult.MediaItem IsNot Nothing AndAlso importMediaFileResult.MediaItem.MediaLocation > "" Then
                     .MediaLocation = importMediaFileResult.MediaItem.MediaLocation
                 End If
 
