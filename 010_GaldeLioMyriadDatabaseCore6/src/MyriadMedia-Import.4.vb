@@ -202,16 +202,20 @@ Partial Public Class MyriadMedia
                 ' Normally absent because the folder name is a fresh GUID. Any leftovers are
                 ' cleared so extraction does not meet existing files.
                 If Directory.Exists(workingFolder) Then
+                    Dim emptyError As Exception = Nothing
                     Try
                         ' get rid of working folder if already exists
                         My.Computer.FileSystem.DeleteDirectory(workingFolder, FileIO.DeleteDirectoryOption.DeleteAllContents)
                     Catch ex As Exception
+                        emptyError = ex
+                    End Try
+                    If emptyError IsNot Nothing Then
                         If reservedItem Then
-                            ReleaseReservedItemAsync(mediaId, silentMode)
+                            Await ReleaseReservedItemAsync(mediaId, silentMode)
                             reservedItem = False
                         End If
                         If params.WriteHistory Then LogActionToHistory(SecurityLogging.MediaWallEventIdsEnum.ImportedTransportFile, mediaId, transportFileName, String.Format(My.Resources.DatabaseResources.CouldntEmptyWorkingFolder0Text, workingFolder))
-                        Dim report As String = ___BRDebug.ReportErrorTopMost(String.Format(My.Resources.DatabaseResources.EmptyingWorkingFolder0ToUnpackTransportFile1IntoText, workingFolder, transportFileName), ex, silentMode)
+                        Dim report As String = ___BRDebug.ReportErrorTopMost(String.Format(My.Resources.DatabaseResources.EmptyingWorkingFolder0ToUnpackTransportFile1IntoText, workingFolder, transportFileName), emptyError, silentMode)
                         Try
                             ' Only removes the folder if it is already empty. Errors are ignored
                             ' because the import is failing anyway.
@@ -220,7 +224,7 @@ Partial Public Class MyriadMedia
                         End Try
                         If doDebug Then ___BRDebug.ExitMethod2(DebugMode.Trace, "failed to empty working folder")
                         Return New ImportMediaFileResult(False, report)
-                    End Try
+                    End If
                 End If
 
                 ' If the folder cannot be created, the reservation is released so the slot is not
@@ -235,6 +239,7 @@ Partial Public Class MyriadMedia
                     Return New ImportMediaFileResult(False, String.Format(My.Resources.DatabaseResources.CouldntCreateWorkingFolder0Text, workingFolder))
                 End If
 
+                Dim unpackError As Exception = Nothing
                 Try
                     Dim filesInZipWithinFolder As ReadOnlyCollection(Of ZipArchiveEntry)
                     Dim importFilenameWithoutExt As String = Path.GetFileNameWithoutExtension(importFilename)
@@ -279,6 +284,7 @@ Partial Public Class MyriadMedia
                             End If
                             ' Any failure on a single entry, including a file already existing at
                             ' the target, only skips that entry. The rest still extract.
+                            Directory.CreateDirectory(Path.GetDirectoryName(targetFile))
                             file.ExtractToFile(targetFile)
                             GeneralEx.SetTemporaryFileAttribute(targetFile)
                             ' Progress runs from 25 to 100 across the entries. "/" is floating
@@ -292,19 +298,22 @@ Partial Public Class MyriadMedia
 
                     If params.CheckUnpackTransportFileProgress IsNot Nothing Then params.CheckUnpackTransportFileProgress.Success = ProgressItem.SuccessEnum.Success
                 Catch ex As Exception
+                    unpackError = ex
+                End Try
+                If unpackError IsNot Nothing Then
                     If reservedItem Then
-                        ReleaseReservedItemAsync(mediaId, silentMode)
+                        Await ReleaseReservedItemAsync(mediaId, silentMode)
                         reservedItem = False
                     End If
                     If params.WriteHistory Then LogActionToHistory(SecurityLogging.MediaWallEventIdsEnum.ImportedTransportFile, mediaId, transportFileName, String.Format(My.Resources.DatabaseResources.CouldntUnpackIntoWorkingFolder0Text, workingFolder))
-                    Dim report As String = ___BRDebug.ReportErrorTopMost(String.Format(My.Resources.DatabaseResources.UnpackingTransportFile0IntoFolder1Text, transportFileName, workingFolder), ex, silentMode)
+                    Dim report As String = ___BRDebug.ReportErrorTopMost(String.Format(My.Resources.DatabaseResources.UnpackingTransportFile0IntoFolder1Text, transportFileName, workingFolder), unpackError, silentMode)
                     Try
                         Directory.Delete(workingFolder)
                     Catch ex2 As Exception
                     End Try
                     If doDebug Then ___BRDebug.ExitMethod2(DebugMode.Trace, "failed to unpack transport file")
                     Return New ImportMediaFileResult(False, report)
-                End Try
+                End If
             End Using
 
 
