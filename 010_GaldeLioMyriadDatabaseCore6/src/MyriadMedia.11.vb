@@ -69,7 +69,7 @@ Partial Public Class MyriadMedia
                     ' Ids are integers, so they are formatted straight into the text. Each
                     ' distinct uncached id adds one "Or Media.MediaId=" term, e.g. ids 5 and 9
                     ' give "Media.MediaId=5 Or Media.MediaId=9".
-                    SQLText.AppendFormat(" WHERE {0}", New StringBuilder("Media.MediaId=" & String.Join(" Or Media.MediaId=", otherMediaIds.Select(Function(x) x.ToString)).ToArray).ToString)
+                    SQLText.AppendFormat(" WHERE ({0})", New StringBuilder("Media.MediaId=" & String.Join(" Or Media.MediaId=", otherMediaIds.Select(Function(x) x.ToString)).ToArray).ToString)
                     ' Rows with a NULL ItemStatus are kept explicitly, because "<>" never matches
                     ' NULL.
                     SQLText.Append(" And (ItemStatus Is NULL Or ItemStatus<>@NotItemStatus)")
