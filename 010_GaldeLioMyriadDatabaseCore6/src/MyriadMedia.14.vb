@@ -58,6 +58,10 @@ Partial Public Class MyriadMedia
                 Continue For
             End If
             Dim itemsResult = Await ReadItemsByItemTitleAsync(itemTitleInfo.ItemTitleId)
+            If itemsResult?.Result Is Nothing Then
+                ' DATABASE ERROR
+                Return New IntegerResult(TotalChanged) With {.FailMessage = itemsResult?.FailMessage}
+            End If
 
             If itemsResult?.Result IsNot Nothing Then
                 For Each item In itemsResult.Result
