@@ -23,15 +23,6 @@ Partial Public Class MyriadMedia
             Return New BooleanResult(res)
         End If
 
-        If res?.Result IsNot Nothing Then
-            ' Any existing destination item is deleted before the recycle folder is checked. A
-            ' failure after this point leaves the slot empty.
-            If Not Await DeleteItemAsync(destMediaId, progress, True) Then
-                ___BRDebug.ExitMethod2(DebugMode.Exit, $"Failed to remove existing media item {destMediaId}", NameOf(RestorePreviousVersionAsync))
-                Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ExistingItemIn0CouldNotBeDeletedText, destMediaId)}
-            End If
-        End If
-
         ' Only the first progress action is used. It is shared by every import stage below.
         Dim progressItem As ProgressItem = progress?.Actions?.FirstOrDefault
         If progressItem IsNot Nothing Then
@@ -63,6 +54,15 @@ Partial Public Class MyriadMedia
                 Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ThereNoValidPreviousVersionMediaItemOrMetadataIn0Text, previousPath)}
             End If
 
+            If res?.Result IsNot Nothing Then
+                ' Any existing destination item is deleted only once the recycle folder has been
+                ' checked. A failure after this point leaves the slot empty.
+                If Not Await DeleteItemAsync(destMediaId, progress, True) Then
+                    ___BRDebug.ExitMethod2(DebugMode.Exit, $"Failed to remove existing media item {destMediaId}", NameOf(RestorePreviousVersionAsync))
+                    Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ExistingItemIn0CouldNotBeDeletedText, destMediaId)}
+                End If
+            End If
+
             Try
                 Dim item As New MediaItem(destMediaId)
                 Dim xItem As XElement = XDocument.Load(existingXmlFile).Elements("mediaItem").FirstOrDefault
@@ -81,6 +81,15 @@ Partial Public Class MyriadMedia
         If String.IsNullOrWhiteSpace(existingFile) Then
             ___BRDebug.ExitMethod2(DebugMode.Exit, $"No files found in {previousPath}", NameOf(RestorePreviousVersionAsync))
             Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ThereNoValidPreviousVersionMediaItemIn0Text, previousPath)}
+        End If
+
+        If res?.Result IsNot Nothing Then
+            ' Any existing destination item is deleted only once the recycle folder has been
+            ' checked. A failure after this point leaves the slot empty.
+            If Not Await DeleteItemAsync(destMediaId, progress, True) Then
+                ___BRDebug.ExitMethod2(DebugMode.Exit, $"Failed to remove existing media item {destMediaId}", NameOf(RestorePreviousVersionAsync))
+                Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ExistingItemIn0CouldNotBeDeletedText, destMediaId)}
+            End If
         End If
 
         Dim params As New ImportMediaFileParams With {.ScanFileProgress = progressItem, .ImportFileProgress = progressItem, .CreatePeakFileProgress = progressItem, .GenerateRemotePreviewsProgress = progressItem, .PostImportActionsProgress = progressItem, .NormaliseModeOverride = ImportItemBase.NormaliseModeOverrideEnum.Disabled}
