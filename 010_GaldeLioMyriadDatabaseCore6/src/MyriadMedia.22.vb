@@ -67,6 +67,7 @@ Partial Public Class MyriadMedia
                 End If
             End If
         Catch ex As Exception
+            _IlmClient = Nothing
             Dim msg = ReportError(My.Resources.MediaSourceResources.CreatingILikeMusicClientErrorText, ex, True, False)
             Return New BooleanResult(False, msg)
         End Try
