@@ -116,6 +116,7 @@ Partial Public Class MyriadMedia
                     Return New BooleanResult(False, My.Resources.MediaSourceResources.CouldNotConnectToPromoOnlyWithCurrentCredentialsFailedText)
                 End If
             Catch ex As Exception
+                _PoolClient = Nothing
                 Dim message = BRDebug.ReportError("creating the Promo Only download client", ex, True, False)
                 Return New BooleanResult(False, message)
             End Try
