@@ -79,8 +79,6 @@ Partial Public Class MyriadMedia
                 & "FirstReleaseYear = @FirstReleaseYear, AlbumId = @AlbumId, DeleteDateUtc = @DeleteDateUtc, OriginalMediaLocation = @OriginalMediaLocation, MusicBrainzId = @MusicBrainzId " _
                 & "WHERE StationId = @StationId AND MediaId = @MediaId",
                 connection, transaction, _MyriadDatabase.Timeouts.LiveScheduleEventDatabaseTimeout)
-
-            _MyriadDatabase.StartProcessingItem()
         End If
 
         AddStationIdParameterToCommand(cmd, StationId)
@@ -202,13 +200,16 @@ Partial Public Class MyriadMedia
             cmd.Parameters.Add("@EndDateUtc", Data.SqlDbType.DateTime).Value = If(.EndDateTime.HasValue, Truncate(.EndDateTime.Value.ToUniversalTime, TimeSpan.FromSeconds(1)), CType(DBNull.Value, Object))
 
             ' info is tested with bitwise And, so any combination of these flags can be passed.
-            ' Each parameter is added only when its flag is set.
-            If (info And MediaItemAdditionalInfoEnum.FirstReleaseYear) <> 0 Then cmd.Parameters.Add("@FirstReleaseYear", Data.SqlDbType.SmallInt).Value = If(Not .FirstReleaseYear.HasValue, CType(DBNull.Value, Object), .FirstReleaseYear.Value)
-            If (info And MediaItemAdditionalInfoEnum.AlbumId) <> 0 Then cmd.Parameters.Add("@AlbumId", Data.SqlDbType.Int).Value = If(.AlbumId = 0, CType(DBNull.Value, Object), .AlbumId)
-            If (info And MediaItemAdditionalInfoEnum.DeletedDateTime) <> 0 Then cmd.Parameters.Add("@DeleteDateUtc", Data.SqlDbType.DateTime).Value = If(.DeleteDateTime.HasValue, CType(.DeleteDateTime.Value.ToUniversalTime, Object), CType(DBNull.Value, Object))
+            ' Each parameter takes the item's value only when its flag is set, and is null otherwise.
+            If (info And MediaItemAdditionalInfoEnum.FirstReleaseYear) <> 0 Then cmd.Parameters.Add("@FirstReleaseYear", Data.SqlDbType.SmallInt).Value = If(Not .FirstReleaseYear.HasValue, CType(DBNull.Value, Object), .FirstReleaseYear.Value) Else cmd.Parameters.Add("@FirstReleaseYear", Data.SqlDbType.SmallInt).Value = DBNull.Value
+            If (info And MediaItemAdditionalInfoEnum.AlbumId) <> 0 Then cmd.Parameters.Add("@AlbumId", Data.SqlDbType.Int).Value = If(.AlbumId = 0, CType(DBNull.Value, Object), .AlbumId) Else cmd.Parameters.Add("@AlbumId", Data.SqlDbType.Int).Value = DBNull.Value
+            If (info And MediaItemAdditionalInfoEnum.DeletedDateTime) <> 0 Then cmd.Parameters.Add("@DeleteDateUtc", Data.SqlDbType.DateTime).Value = If(.DeleteDateTime.HasValue, CType(.DeleteDateTime.Value.ToUniversalTime, Object), CType(DBNull.Value, Object)) Else cmd.Parameters.Add("@DeleteDateUtc", Data.SqlDbType.DateTime).Value = DBNull.Value
             If (info And MediaItemAdditionalInfoEnum.OriginalMediaLocation) <> 0 Then
                 cmd.Parameters.Add("@OriginalMediaLocation", Data.SqlDbType.NVarChar).Value = If(String.IsNullOrWhiteSpace(.OriginalMediaLocation), DBNull.Value, CType(Left(.OriginalMediaLocation, 1024), Object))
                 cmd.Parameters.Add("@MusicBrainzId", Data.SqlDbType.NVarChar).Value = If(String.IsNullOrWhiteSpace(.MusicBrainzId), DBNull.Value, CType(Left(.MusicBrainzId, 1024), Object))
+            Else
+                cmd.Parameters.Add("@OriginalMediaLocation", Data.SqlDbType.NVarChar).Value = DBNull.Value
+                cmd.Parameters.Add("@MusicBrainzId", Data.SqlDbType.NVarChar).Value = DBNull.Value
             End If
             If info = MediaItemAdditionalInfoEnum.AllReadWrite Then
                 cmd.Parameters.Add("@Guid", Data.SqlDbType.UniqueIdentifier).Value = .Guid
@@ -217,14 +218,18 @@ Partial Public Class MyriadMedia
             End If
         End With
 
-        _MyriadDatabase.ExecuteNonQuery(cmd)
-        cmd.Dispose()
+        _MyriadDatabase.StartProcessingItem()
+        Try
+            _MyriadDatabase.ExecuteNonQuery(cmd)
+        Finally
+            cmd.Dispose()
 
-        If selectCmd IsNot Nothing Then
-            selectCmd.Dispose()
-        End If
+            If selectCmd IsNot Nothing Then
+                selectCmd.Dispose()
+            End If
 
-        _MyriadDatabase.StopProcessingItem()
+            _MyriadDatabase.StopProcessingItem()
+        End Try
     End Sub
 
     Private Sub WriteMediaCopyright(ByVal connection As SqlClient.SqlConnection, transaction As SqlClient.SqlTransaction, ByVal copyright As MediaCopyright)
@@ -330,10 +335,12 @@ Partial Public Class MyriadMedia
 
         Me._MyriadDatabase.ReadRecords(Sub(dr As SqlClient.SqlDataReader)
                                            Dim r As New ReadMediaPacketsForItemResult
-                                           ' This overwrites the schema version that the
+                                           ' This keeps the schema version that the
                                            ' constructor set from
                                            ' MediaItem.CurrentMediaSchemaVersion.
-                                           r.DocumentSchemaVersion = 99
+                                           r.DocumentSchemaVersion = MediaItem.CurrentMediaSchemaVersion
+                                           r.StationId = CInt(dr("StationId"))
+                                           If mediaId <> 0 Then r.MediaId = CInt(dr("MediaId")) Else r.CategoryNumber = CInt(dr("ItemTitleId"))
                                            ' TryCast gives Nothing when Payload is DBNull or is
                                            ' not a byte array, so the result can hold no data.
                                            r.DocumentData = TryCast(dr("Payload"), Byte())
