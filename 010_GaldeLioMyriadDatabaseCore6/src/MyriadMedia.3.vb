@@ -206,7 +206,7 @@ Partial Public Class MyriadMedia
                                                                                             Return Nothing
                                                                                         End If
 
-                                                                                    End Function).ToList
+                                                                                    End Function).Where(Function(i) i IsNot Nothing).ToList
 
                         Select Case .ContentType
                             Case MediaContentTypesEnum.Clock, MediaContentTypesEnum.EventPlaceholder, MediaContentTypesEnum.GroupVisual, MediaContentTypesEnum.GroupContainer
