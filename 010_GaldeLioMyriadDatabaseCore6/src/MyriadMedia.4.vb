@@ -702,8 +702,9 @@ Partial Public Class MyriadMedia
 
                     ' Rotator types store one MediaItemId info per related item, with
                     ' InfoIndex as its list position and the related MediaId as value; the
-                    ' selected one is flagged Selected. A StationBreak stores only
-                    ' RequireAllMediaItemsValid with value 1 when required. CommandExecute
+                    ' selected one is flagged Selected. A StationBreak stores one MediaItemId
+                    ' info per related item with its station, and RequireAllMediaItemsValid
+                    ' with value 1 when required. CommandExecute
                     ' stores CommandText.
                     Select Case mediaItem.ContentType 'Check the ContentType
                         Case MediaContentTypesEnum.RotatorRandom,
@@ -729,6 +730,12 @@ Partial Public Class MyriadMedia
                             Next
 
                         Case MediaContentTypesEnum.StationBreak
+
+                            For vIndex As Integer = 0 To (mediaItem.RelatedMediaItems.Count - 1)
+                                Dim vInfo = New MediaItemInfo(MediaItemInfo.InfoTypeEnum.MediaItemId, vIndex, mediaItem.RelatedMediaItems.Item(vIndex).MediaId)
+                                vInfo.StationId = mediaItem.RelatedMediaItems.Item(vIndex).RelatedMediaItemStationId
+                                vItemInfos.Add(vInfo)
+                            Next
 
                             If mediaItem.RequireAllRelatedMediaItemsToBeValid Then
                                 vItemInfos.Add(New MediaItemInfo(MediaItemInfo.InfoTypeEnum.RequireAllMediaItemsValid, 0, 1))
@@ -1196,7 +1203,8 @@ VALUES
                     'lets write our Copyright
                     If (additionalInfo And MediaItemAdditionalInfoEnum.MediaCopyright) And (vMediaItem.Copyright IsNot Nothing) Then
 
-                        If (Not vMediaItem.Copyright.HasContent) AndAlso (Not NoItemsMode) Then
+                        If (Not vMediaItem.Copyright.HasContent) Then
+                            If (Not NoItemsMode) Then
 
                             'Delete pre-existing copyright for this target MediaItem if existing
                             Dim vSqlString2 As String = "DELETE FROM [MediaCopyright] WHERE MediaId=@MediaId" 'template to delete
@@ -1211,6 +1219,7 @@ VALUES
                                     Return False
                                 End Try
                             End Using
+                            End If
                         Else
 
                             ' now update or insert copyright for this item
