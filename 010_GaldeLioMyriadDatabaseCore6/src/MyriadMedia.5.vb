@@ -339,6 +339,9 @@ ELSE
         ' Layout is base path, then Recycle, then the item file title, then optionally one folder
         ' per recycle time.
         Dim strPath As New Text.StringBuilder(GetMediaItemBasePath(mediaId, LocationTypeEnum.LocalPrimary))
+        If strPath.Length = 0 Then
+            Return ""
+        End If
 
         strPath.Append("\Recycle")
         strPath.Append("\" & GetMediaItemFileTitle(mediaId))
