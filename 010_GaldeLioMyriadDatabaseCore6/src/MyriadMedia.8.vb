@@ -445,10 +445,10 @@ Partial Public Class MyriadMedia
         ret &= String.Format(My.Resources.DatabaseResources.SpaceYearColon0Text, Me.FirstReleaseYear.ToString)
       End If
       If Me.HasISRC Then
-        ret &= " ISRC: " & Me.ISRC.ToString()
+        ret &= " ISRC: " & Me.ISRC
       End If
       If Me.HasMusicBrainzId Then
-        ret &= " MBID: " & Me.MusicBrainzId.ToString()
+        ret &= " MBID: " & Me.MusicBrainzId
       End If
       Return ret
     End Function
