@@ -441,7 +441,7 @@ Partial Public Class MyriadMedia
         Dim imageFn As String = Nothing
 
         If MyriadDatabase.IsLocalCacheActive Then
-          If Not locationType.HasValue Then
+          If Not locationType.HasValue OrElse locationType.Value = LocationTypeEnum.Cached Then
             ' Check cache first to see if we have a local copy. If we find one we'll then read all subsequent
             ' images from the cache too.
             Dim cachedImageFn = GetMediaItemImageFilename(mediaId, LocationTypeEnum.Cached, imageNumber, MediaImage.ImageTypeEnum.UncroppedImage)
