@@ -353,7 +353,7 @@ Partial Public Class MyriadMedia
 							End If
 						End If
 
-						For Each field As MassChangeCustomField In .CustomFields
+						For Each field As MassChangeCustomField In If(.CustomFields, Enumerable.Empty(Of MassChangeCustomField)())
 							' Values are stored as invariant-culture strings, with Boolean as "1"
 							' or "0". An existing key is overwritten; disabled fields are left
 							' alone.
@@ -391,6 +391,7 @@ Partial Public Class MyriadMedia
 											Using ms As New MemoryStream(imageData)
 												MyriadDatabase.Media.ImportImageForMediaItemFromStream(mediaId, ms, iCount)
 											End Using
+											iCount += 1
 										Next
 									End If
 								End If
