@@ -247,7 +247,7 @@ Partial Public Class MyriadMedia
                         ' selects the column NumericIntValue1 to NumericIntValue7. The hour
                         ' becomes one bit: for example, 14:00 local time gives 2^14 = 16384. An
                         ' item passes when that bit is clear or the column is NULL.
-                        Dim restrictionsDayOfTheWeek = Weekday(restrictionsDateUtc, vbMonday)
+                        Dim restrictionsDayOfTheWeek = Weekday(restrictionsDateUtc.ToLocalTime, vbMonday)
                         Dim restrictionsHourNo As Double = Math.Pow(2, restrictionsDateUtc.ToLocalTime.Hour)
                         .AppendLine($" AND ((MediaScheduling.NumericIntValue{ToInvariantString(restrictionsDayOfTheWeek)} & {restrictionsHourNo} =0) OR (MediaScheduling.NumericIntValue{ToInvariantString(restrictionsDayOfTheWeek)} IS NULL)) ")
                     ElseIf searchParams.UseHourRestrictions Then
@@ -265,7 +265,7 @@ Partial Public Class MyriadMedia
                     ' match at least one of its entries. Empty sets add nothing.
                     If params.AlternativeAttributes?.Any() Then
                         For Each attributeSet In params.AlternativeAttributes
-                            If attributeSet Is Nothing OrElse attributeSet.Any() Then
+                            If attributeSet IsNot Nothing AndAlso attributeSet.Any() Then
                                 selectSql.AppendLine(" AND (")
 
                                 ' In presence mode, each entry's AttributeNumber decides the test.
