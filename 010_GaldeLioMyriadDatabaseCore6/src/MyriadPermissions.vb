@@ -36,6 +36,7 @@ Public Class MyriadPermissions
         Set(value As FavouritesPermissions)
             If _Favourites Is Nothing OrElse Not _Favourites.Equals(value) Then
                 _Favourites = value
+                NotifyPropertyChanged("Favourites")
             End If
         End Set
     End Property
@@ -49,6 +50,7 @@ Public Class MyriadPermissions
         Set(value As MediaItemPermissions)
             If _MediaItems Is Nothing OrElse Not _MediaItems.Equals(value) Then
                 _MediaItems = value
+                NotifyPropertyChanged("MediaItems")
             End If
         End Set
     End Property
@@ -62,6 +64,7 @@ Public Class MyriadPermissions
         Set(value As LogPermissions)
             If _Log Is Nothing OrElse Not _Log.Equals(value) Then
                 _Log = value
+                NotifyPropertyChanged("Log")
             End If
         End Set
     End Property
