@@ -115,8 +115,7 @@ Public Class MyriadTaskManager
             Next
             RaiseEvent TasksRemoved(Me, New MyriadTaskEventArgs(removed.Value))
         End If
-        ' Always True, whether or not anything was removed.
-        Return True
+        Return removed.IsValueCreated
     End Function
 
     ''' <summary>
@@ -163,7 +162,7 @@ Public Class MyriadTaskManager
                 Next
             ElseIf runningTasks = 1 Then
                 ' One task is running
-                runningTask = _Tasks.First
+                runningTask = _Tasks.First(Function(t) t.Status = MyriadTaskBase.TaskStatusEnum.Starting OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Running OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Preparing OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Prepared OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Cancelling)
             End If
         End SyncLock
         If runningTasks > 1 Then
@@ -191,29 +190,35 @@ Public Class MyriadTaskManager
     ''' Sweepup tasks we have finished with
     ''' </summary>
     Public Sub Sweepup() Implements IMyriadTaskManager.Sweepup
-        If _Tasks.Count = 0 Then Exit Sub
-        For i As Integer = _Tasks.Count - 1 To 0 Step -1
-            Dim tsk As MyriadTaskBase = _Tasks(i)
-            If tsk Is Nothing Then
-                _Tasks.RemoveAt(i)
-            Else
-                Select Case tsk.Status
-                    ' Created and Prepared tasks are swept too. Age is measured from creation,
-                    ' not completion: with 24 hours, a task created 25 hours ago is removed
-                    ' and one created 23 hours ago stays.
-                    Case MyriadTaskBase.TaskStatusEnum.Created, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Finished, MyriadTaskBase.TaskStatusEnum.Cancelled, MyriadTaskBase.TaskStatusEnum.Faulted
-                        ' Completed. Check time
-                        If tsk.CreatedDateTimeUtc + TimeSpan.FromHours(_CleanupFreqHours) < DateTime.UtcNow Then
-                            ' Remove it
-                            ___BRDebug.Append2(DebugMode.Info, $"Removing task ({tsk.SubTitle}, {tsk.Summary}) as it was created more than {_CleanupFreqHours} hours ago")
-                            tsk.Dispose()
-                            _Tasks.RemoveAt(i)
-                            ' Raises one event per task, unlike RemoveAllFinishedTasks, which
-                            ' raises a single event for the whole batch.
-                            RaiseEvent TasksRemoved(Me, New MyriadTaskEventArgs({tsk}))
-                        End If
-                End Select
-            End If
+        Dim removed As New List(Of MyriadTaskBase)
+        SyncLock _TasksLockObject
+            If _Tasks.Count = 0 Then Exit Sub
+            For i As Integer = _Tasks.Count - 1 To 0 Step -1
+                Dim tsk As MyriadTaskBase = _Tasks(i)
+                If tsk Is Nothing Then
+                    _Tasks.RemoveAt(i)
+                Else
+                    Select Case tsk.Status
+                        ' Created and Prepared tasks are swept too. Age is measured from creation,
+                        ' not completion: with 24 hours, a task created 25 hours ago is removed
+                        ' and one created 23 hours ago stays.
+                        Case MyriadTaskBase.TaskStatusEnum.Created, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Finished, MyriadTaskBase.TaskStatusEnum.Cancelled, MyriadTaskBase.TaskStatusEnum.Faulted
+                            ' Completed. Check time
+                            If tsk.CreatedDateTimeUtc + TimeSpan.FromHours(_CleanupFreqHours) < DateTime.UtcNow Then
+                                ' Remove it
+                                ___BRDebug.Append2(DebugMode.Info, $"Removing task ({tsk.SubTitle}, {tsk.Summary}) as it was created more than {_CleanupFreqHours} hours ago")
+                                _Tasks.RemoveAt(i)
+                                removed.Add(tsk)
+                            End If
+                    End Select
+                End If
+            Next
+        End SyncLock
+        For Each tsk As MyriadTaskBase In removed
+            tsk.Dispose()
+            ' Raises one event per task, unlike RemoveAllFinishedTasks, which
+            ' raises a single event for the whole batch.
+            RaiseEvent TasksRemoved(Me, New MyriadTaskEventArgs({tsk}))
         Next
     End Sub
 
@@ -226,8 +231,13 @@ Public Class MyriadTaskManager
 
     Private Sub NonDispatcherTimerElapsed(sender As Object, e As Timers.ElapsedEventArgs)
         _NonDispatcherTimer.Stop()
-        Sweepup()
-        _NonDispatcherTimer.Start()
+        Try
+            Sweepup()
+        Catch ex As Exception
+            ___BRDebug.AppendException2(ex)
+        Finally
+            _NonDispatcherTimer.Start()
+        End Try
     End Sub
 
     ''' <summary>
