@@ -152,8 +152,9 @@ Public Class ScheduleLogsParamsWithDatesBase
         If LastHourUtcString > "" Then LastHourUtc = GetLastHourUtc()
         ' Defaults to the start of the current UTC hour. For example, at 14:37 UTC this gives
         ' 14:00:00 here and 14:59:59 on the next line.
-        If FirstHourUtc <= DateTime.MinValue Then FirstHourUtc = New DateTime(DateTime.UtcNow.Year, DateTime.UtcNow.Month, DateTime.UtcNow.Day, DateTime.UtcNow.Hour, 0, 0, DateTimeKind.Utc)
-        If LastHourUtc <= DateTime.MinValue Then LastHourUtc = New DateTime(DateTime.UtcNow.Year, DateTime.UtcNow.Month, DateTime.UtcNow.Day, DateTime.UtcNow.Hour, 59, 59, DateTimeKind.Utc)
+        Dim nowUtc As DateTime = DateTime.UtcNow
+        If FirstHourUtc <= DateTime.MinValue Then FirstHourUtc = New DateTime(nowUtc.Year, nowUtc.Month, nowUtc.Day, nowUtc.Hour, 0, 0, DateTimeKind.Utc)
+        If LastHourUtc <= DateTime.MinValue Then LastHourUtc = New DateTime(nowUtc.Year, nowUtc.Month, nowUtc.Day, nowUtc.Hour, 59, 59, DateTimeKind.Utc)
     End Sub
 
     Public Sub New()

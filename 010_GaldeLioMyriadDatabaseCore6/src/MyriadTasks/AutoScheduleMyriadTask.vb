@@ -176,8 +176,9 @@ Public Class AutoScheduleMyriadTask
 
          ' If only one end resolved, the other falls back to the current UTC hour. At 09:20 UTC
          ' the defaults are 09:00:00 to 09:59:59.
-         If FirstHourUtc <= Date.MinValue Then FirstHourUtc = New Date(Date.UtcNow.Year, Date.UtcNow.Month, Date.UtcNow.Day, Date.UtcNow.Hour, 0, 0, DateTimeKind.Utc)
-         If LastHourUtc <= Date.MinValue Then LastHourUtc = New Date(Date.UtcNow.Year, Date.UtcNow.Month, Date.UtcNow.Day, Date.UtcNow.Hour, 59, 59, DateTimeKind.Utc)
+         Dim nowUtc As Date = Date.UtcNow
+         If FirstHourUtc <= Date.MinValue Then FirstHourUtc = New Date(nowUtc.Year, nowUtc.Month, nowUtc.Day, nowUtc.Hour, 0, 0, DateTimeKind.Utc)
+         If LastHourUtc <= Date.MinValue Then LastHourUtc = New Date(nowUtc.Year, nowUtc.Month, nowUtc.Day, nowUtc.Hour, 59, 59, DateTimeKind.Utc)
       End Sub
 
    End Class
@@ -197,7 +198,11 @@ Public Class AutoScheduleMyriadTask
    ''' </summary>
    Private Async Sub _PlayoutLog_ItemChangedEvent(sender As ILog, e As ILog.LogItemChangedEventArgs) Handles _PlayoutLog.ItemChangedEvent
       If PlayoutLogItemChangedEventDelegate IsNot Nothing Then
-         Await PlayoutLogItemChangedEventDelegate(sender, e)
+         Try
+            Await PlayoutLogItemChangedEventDelegate(sender, e)
+         Catch ex As Exception
+
+         End Try
       End If
    End Sub
 

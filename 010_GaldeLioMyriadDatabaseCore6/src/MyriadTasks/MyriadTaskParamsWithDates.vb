@@ -230,17 +230,18 @@ Namespace MyriadTasks
                 'Find the dates
                 If FirstHourUtcString > "" Then FirstHourUtc = GetFirstHourUtc()
                 If LastHourUtcString > "" Then LastHourUtc = GetLastHourUtc()
+                Dim nowUtc As DateTime = DateTime.UtcNow
 
                 ' A missing or unparseable first hour falls back to the start of the current UTC
                 ' hour.
                 If FirstHourUtc <= DateTime.MinValue Then
-                    FirstHourUtc = New DateTime(DateTime.UtcNow.Year, DateTime.UtcNow.Month, DateTime.UtcNow.Day, DateTime.UtcNow.Hour, 0, 0, DateTimeKind.Utc)
+                    FirstHourUtc = New DateTime(nowUtc.Year, nowUtc.Month, nowUtc.Day, nowUtc.Hour, 0, 0, DateTimeKind.Utc)
                 End If
 
                 ' A missing or unparseable last hour falls back to the end of the current UTC
                 ' hour, 59:59.
                 If LastHourUtc <= DateTime.MinValue Then
-                    LastHourUtc = New DateTime(DateTime.UtcNow.Year, DateTime.UtcNow.Month, DateTime.UtcNow.Day, DateTime.UtcNow.Hour, 59, 59, DateTimeKind.Utc)
+                    LastHourUtc = New DateTime(nowUtc.Year, nowUtc.Month, nowUtc.Day, nowUtc.Hour, 59, 59, DateTimeKind.Utc)
                 End If
 
             End If
