@@ -58,7 +58,9 @@ Namespace MyriadTasks
 
         Protected Overrides Sub Dispose(disposing As Boolean)
             ' Setting a WithEvents field to Nothing also detaches its Exited and data handlers.
+            Dim process = _Process
             _Process = Nothing
+            If disposing Then process?.Dispose()
             MyBase.Dispose(disposing)
         End Sub
 
