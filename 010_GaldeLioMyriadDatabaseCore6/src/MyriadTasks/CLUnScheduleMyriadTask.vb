@@ -63,6 +63,7 @@ Namespace MyriadTasks
     End Sub
 
     Protected Overrides Sub Dispose(disposing As Boolean)
+      If disposing Then _Process?.Dispose()
       _Process = Nothing
       MyBase.Dispose(disposing)
     End Sub
