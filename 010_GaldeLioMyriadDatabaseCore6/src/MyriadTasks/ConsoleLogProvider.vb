@@ -15,9 +15,16 @@ Namespace MyriadTasks
                        End If
 
                        If level >= minLevel AndAlso func IsNot Nothing Then
-                           ' The whole line, prefix included, is used as the format string for the
-                           ' parameters.
-                           Console.WriteLine("[" & Date.Now.ToLongTimeString() & "] [" & level.ToString() & "] " & func(), parameters)
+                           ' Only the message is formatted with the parameters; it is written as
+                           ' it stands when there are none or it is not a valid format string.
+                           Dim message As String = func()
+                           If parameters IsNot Nothing AndAlso parameters.Length > 0 Then
+                               Try
+                                   message = String.Format(message, parameters)
+                               Catch ex As FormatException
+                               End Try
+                           End If
+                           Console.WriteLine("[" & Date.Now.ToLongTimeString() & "] [" & level.ToString() & "] " & message)
                        End If
                        ' Returning True reports every level as enabled, whatever the minimum.
                        Return True
