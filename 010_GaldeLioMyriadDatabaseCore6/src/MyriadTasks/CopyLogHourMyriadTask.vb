@@ -136,10 +136,18 @@ Namespace MyriadTasks
 				If Not String.IsNullOrWhiteSpace(LogHourStartUtcString) OrElse Not String.IsNullOrWhiteSpace(DestHourStartUtcString) Then
 					If Not (LogHourStartUtc > Date.MinValue Or DestHourStartUtc > Date.MinValue) Then
 						If LogHourStartUtcString > "" Then LogHourStartUtc = GetFirstHourUtc()
-						If DestHourStartUtcString > "" Then DestHourStartUtc = GetLastHourUtc()
+						If DestHourStartUtcString > "" Then DestHourStartUtc = GetDestFirstHourUtc()
 					End If
 				End If
 			End Sub
+
+			Private Function GetDestFirstHourUtc() As Date
+				Dim DateValue As Date = ParseDate(DestHourStartUtcString)
+				If DateValue <= Date.MinValue Then Return Date.MinValue
+				If DateValue.Kind = DateTimeKind.Unspecified Then DateValue = DateTime.SpecifyKind(DateValue, DateTimeKind.Local)
+				DateValue = DateValue.Date.AddHours(DateValue.Hour)
+				Return DateValue.ToUniversalTime()
+			End Function
 
 			Public Sub New()
 
@@ -230,8 +238,9 @@ Namespace MyriadTasks
 			ResetAdvertBreaks = _params.ResetAdvertBreaks
 
 			' Refused because with overwrite on, the destination hour would be deleted before the
-			' source items are read from that same hour. Only the first hour pair is compared.
-			If _params.SourceStationId = _params.DestStationId AndAlso IsSameHour(SourceHourUtc, DestHourUtc) = True Then
+			' source items are read from that same hour. A destination start inside the source
+			' range is refused too, since later source hours would be replaced before being read.
+			If _params.SourceStationId = _params.DestStationId AndAlso (IsSameHour(SourceHourUtc, DestHourUtc) = True OrElse (DestHourUtc > SourceHourUtc AndAlso DestHourUtc < SourceHourUtc.AddHours(_params.CopyHourCount))) Then
 				TaskResult = New BooleanResult(False, String.Format(My.Resources.SchedulingResources.CannotCopySameHourOnTopItself0Text, SourceHourUtc.ToString()))
 				Return TaskResult
 			End If
