@@ -82,7 +82,7 @@ Namespace MyriadTasks
                 Dim useMonthExport As Boolean = If(localparams.LogFilesLocation.FilenameFormat, "").IndexOf("h", StringComparison.InvariantCultureIgnoreCase) >= 0
 
                 '-- Loop thorugh days
-                While currentDateTimeLocal < endDateTimeLocal
+                While currentDateTimeLocal < endDateTimeLocal OrElse (Not useMonthExport AndAlso currentDateTimeLocal.Date = endDateTimeLocal.Date)
                     '-- Select play logs for this hour
                     Dim logsForExport As List(Of MyriadMediaEngineCore6.PlayHistory.PlayLogItemViewModel) = playLogs.Where(
                         Function(pl)
