@@ -283,15 +283,15 @@ Namespace MyriadTasks
         Private _HasMyriadDatabaseEventHandler As Boolean
 
         ''' <summary>
-        ''' Uses DirectoryDatabase without a null check, so WriteEventsToDirectory needs a directory
-        ''' passed to the constructor. Creator details overwrite whatever the database put on the
+        ''' Events are silently skipped when no directory was passed to the constructor. Creator
+        ''' details overwrite whatever the database put on the
         ''' event.
         ''' </summary>
         Private Sub MyriadDatabaseLogActionEventHandler(database As MyriadDatabase, logItem As EventItem)
 
             logItem.ContactLoginName = CreatorLoginName
             logItem.ContactReference = CreatorContactReference
-            DirectoryDatabase.AddEventAsync(logItem)
+            DirectoryDatabase?.AddEventAsync(logItem)
 
         End Sub
 
