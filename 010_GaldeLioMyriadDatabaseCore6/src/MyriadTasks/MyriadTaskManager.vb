@@ -209,7 +209,7 @@ Namespace MyriadTasks
 
                 RaiseEvent TasksRemoved(Me, New MyriadTaskEventArgs(removedTasks.Value))
             End If
-            Return True
+            Return removedTasks.IsValueCreated
         End Function
 
         ''' <summary>
@@ -323,7 +323,7 @@ Namespace MyriadTasks
                     Next
                 ElseIf runningTaskCount = 1 Then
                     ' Note there is a race condition here, if it finishes after we check the count we might be in trouble, but what is going to happen if it does.. whatever runs last?
-                    floatingTask = _Tasks.First()
+                    floatingTask = If(_Tasks.FirstOrDefault(Function(t) {MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Preparing, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Cancelling}.Contains(t.Status)), _Tasks.First())
                 End If
             End SyncLock
             ' The check throws before the timers are stopped, so a refused shutdown leaves the
@@ -349,6 +349,8 @@ Namespace MyriadTasks
         ''' in the Memory Cache for a while.
         ''' </summary>
         Public Sub SweepUp() Implements IMyriadTaskManager.SweepUp
+            Dim expiredTasks As New List(Of MyriadTaskBase)
+            SyncLock _TasksLockObject
             ' A nonzero Count converts to True, so an empty list skips the sweep.
             If _Tasks.Count Then
                 ' Sweep up expired tasks
@@ -384,14 +386,19 @@ Namespace MyriadTasks
                     ' within a minute or so.
                     If tsk.CreatedDateTimeUtc + TimeSpan.FromHours(_CleanupFreqHours) < DateTime.UtcNow Then
                         BRDebug.Append2(DebugMode.Info, $"Removing task ({tsk.SubTitle}, {tsk.Summary}) as it was created more than {_CleanupFreqHours} hours ago")
-                        tsk.Dispose()
                         _Tasks.RemoveAt(index)
-                        ' One TasksRemoved event is raised for each expired task, unlike
-                        ' RemoveAllFinishedTasks, which raises a single event for the batch.
-                        RaiseEvent TasksRemoved(Me, New MyriadTaskEventArgs(New MyriadTaskBase() {tsk}))
+                        expiredTasks.Add(tsk)
                     End If
                 Next index
             End If
+            End SyncLock
+            ' Disposal and the events run outside the lock, as in RemoveAllFinishedTasks.
+            For Each tsk In expiredTasks
+                tsk.Dispose()
+                ' One TasksRemoved event is raised for each expired task, unlike
+                ' RemoveAllFinishedTasks, which raises a single event for the batch.
+                RaiseEvent TasksRemoved(Me, New MyriadTaskEventArgs(New MyriadTaskBase() {tsk}))
+            Next tsk
         End Sub
 
         ''' <summary>
@@ -416,8 +423,13 @@ Namespace MyriadTasks
             ' With AutoReset False the timer fires once per Start. This handler runs on a
             ' thread-pool thread.
             _NonDispatcherTimer.Stop()
-            SweepUp()
-            _NonDispatcherTimer.Start()
+            Try
+                SweepUp()
+            Catch ex As Exception
+                BRDebug.ReportError("sweeping up the Myriad Tasks", ex, True)
+            Finally
+                _NonDispatcherTimer.Start()
+            End Try
         End Sub
 
 #Region "Azure Queue Methods"
