@@ -238,7 +238,7 @@ Public Class MyriadTaskStorage
             ret = Replace(ret, "<LOGSTARTTIME>", SanitiseFilename(startTime.ToLocalTime.ToLongTimeString, sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
             ret = Replace(ret, "<LOGSTARTDATETIME>", SanitiseFilename(startTime.ToLocalTime.ToString("G"), sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
             ret = Replace(ret, "<LOGSTARTDATETIMEXML>", SanitiseFilename(XmlConvert.ToString(startTime.ToLocalTime, XmlDateTimeSerializationMode.Local), sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
-            ret = Replace(ret, "<LOGSTARTUTCDATEXML>", SanitiseFilename(XmlConvert.ToString(startTime.ToUniversalTime, "yyyy-MM-dd"), sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
+            ret = Replace(ret, "<LOGSTARTUTCDATEXML>", SanitiseFilename(XmlConvert.ToString(startTime, "yyyy-MM-dd"), sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
             ret = Replace(ret, "<LOGSTARTUTCDATETIME>", SanitiseFilename(startTime.ToString("G"), sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
             ret = Replace(ret, "<LOGSTARTUTCDATETIMEXML>", SanitiseFilename(XmlConvert.ToString(startTime, XmlDateTimeSerializationMode.Utc), sanitiseStringsForFiles), Compare:=CompareMethod.Text) & ""
         Else
