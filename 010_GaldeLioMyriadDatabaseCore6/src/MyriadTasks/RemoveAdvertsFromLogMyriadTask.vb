@@ -154,7 +154,7 @@ Public Class RemoveAdvertsFromLogMyriadTask
                 Return New BooleanResult(False)
             End If
         Catch ex As Exception
-            TaskResult = New ObjectResult(Of Scheduling.UnScheduleResult)(ex)
+            TaskResult = New ObjectResult(Of MyriadLog.RemoveAdvertsResult)(ex)
             SetStatusWithException(TaskStatusEnum.Faulted, ex)
             Return New BooleanResult(ex)
         End Try
