@@ -114,11 +114,10 @@ Namespace MyriadTasks
 
                 Me.SetProgress(0)
 
-                ' Process.Start(String, String) uses shell execute on .NET Framework, so Path may
-                ' be a script or document opened by its associated program. A Nothing Arguments
-                ' value is passed as "". Disposing only releases the Process handle; it does not
-                ' stop the process.
-                Using runningProcess As Process = Process.Start(_params.Path, If(_params.Arguments, ""))
+                ' Shell execute is turned on explicitly, so Path may be a script or document
+                ' opened by its associated program. A Nothing Arguments value is passed as "".
+                ' Disposing only releases the Process handle; it does not stop the process.
+                Using runningProcess As Process = Process.Start(New ProcessStartInfo(_params.Path, If(_params.Arguments, "")) With {.UseShellExecute = True})
                     If Me._params.WaitForCompletion Then
                         Await runningProcess.WaitForExitAsync(Me.CancellationToken)
 
