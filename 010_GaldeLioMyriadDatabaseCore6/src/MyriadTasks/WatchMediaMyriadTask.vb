@@ -202,6 +202,7 @@ Public Class WatchMediaMyriadTask
             ' still yields an empty list.
             If Not mediaIdRanges.Any Then
                 TaskResult = New BooleanResult(False, My.Resources.DatabaseResources.NoMediaIdsSpecifiedText)
+                SetStatus(TaskStatusEnum.Faulted)
                 Exit Try
             End If
 
@@ -243,6 +244,16 @@ Public Class WatchMediaMyriadTask
             For Each idRange In mediaIdOnlyRanges
                 'Read the range
                 Dim readRangeResult = Await MyriadDatabase.Media.ReadItemsModifiedByRangeAsync(idRange.MediaIdStart, idRange.MediaIdEnd)
+                If Not String.IsNullOrWhiteSpace(readRangeResult.FailOrExceptionMessage) Then
+                    Const DebugLevel As DebugMode = DebugMode.Error
+                    Dim errorMessage = $"Failed to read Media Last Modified dates: {readRangeResult.FailOrExceptionMessage}"
+
+                    Append(errorMessage, DebugLevel)
+
+                    TaskResult = New BooleanResult(False, readRangeResult.FailOrExceptionMessage)
+                    SetStatus(TaskStatusEnum.Faulted)
+                    Exit Try
+                End If
                 ' When Result is Nothing, the range adds neither results nor absent ids.
                 If readRangeResult.Result IsNot Nothing Then
                     results.AddRange(readRangeResult.Result)
