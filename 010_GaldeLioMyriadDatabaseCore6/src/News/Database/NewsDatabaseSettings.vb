@@ -787,7 +787,7 @@ Public Class NewsDatabaseSettings
         For Each word In HighlightWords
             ' Only a leading word boundary is required, so a match need only start a word. For
             ' example, "fire" also marks the first four letters of "firework".
-            Dim pattern As String = "(?" & "i)" & "\b" & word
+            Dim pattern As String = "(?" & "i)" & "\b" & Regex.Escape(word)
             ' Matching ignores case, but the wrapped text is m.Value, so the story's own casing is
             ' kept. With the word "police", "POLICE" stays upper case inside the span.
             text = Regex.Replace(text, pattern, Function(m As Match) As String
@@ -797,10 +797,9 @@ Public Class NewsDatabaseSettings
         ' This is tested before the placeholders become tags. After that swap, the result could
         ' only be found by searching for span markup the story may already contain.
         Dim retBool As Boolean = text.IndexOf(SPAN_START_GUID, StringComparison.InvariantCultureIgnoreCase) >= 0
-        ' X6 writes the value as upper-case hex padded to at least six digits: 255 becomes
-        ' "0000FF" and 16711680 becomes "FF0000". A value that needs more digits is written in
-        ' full.
-        text = text.Replace(SPAN_START_GUID, String.Format(SPAN_START_TAG, HelperWpf.ToArgb(color)))
+        ' The alpha byte is masked off, so X6 writes the RGB value as six upper-case hex digits:
+        ' 255 becomes "0000FF" and 16711680 becomes "FF0000".
+        text = text.Replace(SPAN_START_GUID, String.Format(SPAN_START_TAG, HelperWpf.ToArgb(color) And &HFFFFFF))
         text = text.Replace(SPAN_END_GUID, SPAN_END_TAG)
         Return retBool
 
