@@ -140,8 +140,20 @@ Public MustInherit Class NewsItemBase
     ''' and receive an IsEdited notification first.
     ''' </summary>
     Protected Friend Sub NotifyEditedPropertyChanged(ByVal propName As String)
-        IsEdited = True
+        If Not _Deserializing Then IsEdited = True
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+    End Sub
+
+    Private _Deserializing As Boolean
+
+    <OnDeserializing>
+    Private Sub OnNewsItemBaseDeserializing(ByVal context As StreamingContext)
+        _Deserializing = True
+    End Sub
+
+    <OnDeserialized>
+    Private Sub OnNewsItemBaseDeserialized(ByVal context As StreamingContext)
+        _Deserializing = False
     End Sub
 
     Public Sub New()
