@@ -50,6 +50,7 @@ Namespace News.SendTo
 
                 ' Create a List of CMSCategory objects based on the values in the INI file
                 .PublishCategories = New List(Of Database.Category)
+                If iniCategorySection IsNot Nothing Then
                 For Each categoryProperty As IniFile.Property In iniCategorySection
                     ' The key name becomes the description. Val reads only the leading number, so
                     ' "12 news" gives 12 and plain text gives 0.
@@ -59,6 +60,7 @@ Namespace News.SendTo
                     }
                     .PublishCategories.Add(cat)
                 Next
+                End If
 
                 ' Get field mappings from the ini
                 .TitleField = ini("FieldMappings")?("TitleField")
@@ -71,14 +73,16 @@ Namespace News.SendTo
                 With .DefaultValues
 
                     ' Configure default start date settings
-                    .UseStartDate = CBool(GetINISetting(ini, "Defaults", "StartDateEnabled"))
+                    Dim startDateEnabled As String = GetINISetting(ini, "Defaults", "StartDateEnabled")
+                    If startDateEnabled > "" Then .UseStartDate = CBool(startDateEnabled)
                     ' Offsets are in days and may be fractional, so 0.5 gives 12 hours. A missing
                     ' key reads as 0.
                     Dim startOffsetDays As Double = Val(GetINISetting(ini, "Defaults", "StartDateOffset"))
                     .StartDateOffset = TimeSpan.FromDays(startOffsetDays)
 
                     ' Configure default end date settings
-                    .UseEndDate = CBool(GetINISetting(ini, "Defaults", "EndDateEnabled"))
+                    Dim endDateEnabled As String = GetINISetting(ini, "Defaults", "EndDateEnabled")
+                    If endDateEnabled > "" Then .UseEndDate = CBool(endDateEnabled)
                     Dim endOffsetDays As Double = Val(GetINISetting(ini, "Defaults", "EndDateOffset"))
                     .EndDateOffset = TimeSpan.FromDays(endOffsetDays)
 
