@@ -430,21 +430,21 @@ Namespace Notifications
             Select Case notificationClass
                 Case NotificationClassEnum.AutoImporter
                     ' The upper bound is inclusive, matching the END constants.
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.AUTOIMPORTER_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.AUTOIMPORTER_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.AUTOIMPORTER_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.AUTOIMPORTER_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.Database
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.DATABASE_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.DATABASE_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.DATABASE_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.DATABASE_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.LocalSync
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.LOCALSYNC_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.LOCALSYNC_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.LOCALSYNC_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.LOCALSYNC_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.MachineLocal
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.MACHINELOCAL_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.MACHINELOCAL_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.MACHINELOCAL_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.MACHINELOCAL_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.PlayoutBackup
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.PLAYOUTBACKUP_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.PLAYOUTBACKUP_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.PLAYOUTBACKUP_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.PLAYOUTBACKUP_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.News
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.NEWS_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.NEWS_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.NEWS_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.NEWS_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.Station
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.STATION_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.STATION_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.STATION_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.STATION_NOTIFICATIONTYPE_END)
                 Case NotificationClassEnum.MyriadTask
-                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x > Constants.MYRIADTASK_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.MYRIADTASK_NOTIFICATIONTYPE_END)
+                    result.AddRange(From x As NotificationTypeEnum In [Enum].GetValues(GetType(NotificationTypeEnum)) Where x >= Constants.MYRIADTASK_NOTIFICATIONTYPE_BASE AndAlso x <= Constants.MYRIADTASK_NOTIFICATIONTYPE_END)
             End Select
 
             Return result
