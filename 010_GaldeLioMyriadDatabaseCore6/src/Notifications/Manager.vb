@@ -116,6 +116,9 @@ Namespace Notifications
       Dim params As NotificationParams
       Try
         params = JsonConvert.DeserializeObject(Of NotificationParams)(If(paramsJson, ""))
+        If params Is Nothing Then
+          Throw New JsonSerializationException("No notification parameters could be read.")
+        End If
       Catch ex As Exception
         params = New NotificationParams
 
@@ -147,7 +150,7 @@ Namespace Notifications
         Return New ObjectResult(Of List(Of ChannelBase.SendSimpleNotificationResult))(Nothing, My.Resources.DatabaseResources.NoParametersWereSuppliedText)
       End If
 
-      If Storage.MyriadDatabase Is Nothing Then
+      If Storage?.MyriadDatabase Is Nothing Then
         Return New ObjectResult(Of List(Of ChannelBase.SendSimpleNotificationResult))(Nothing, My.Resources.DatabaseResources.NoActiveDatabaseObjectText)
       End If
 
