@@ -44,6 +44,7 @@ Public Class PushoverChannel
     End Property
     Private ReadOnly HandlerLockObject As New Object
     Private Handler As PushoverClient
+    Private HandlerKey As String
 
     ''' <summary>
     ''' Returns Nothing when the channel is disabled or params is missing, and an empty result when
@@ -66,12 +67,14 @@ Public Class PushoverChannel
             Return result
         End If
 
-        ' One client, built from the application API key, is reused for all later sends.
-        If Handler Is Nothing Then
-            SyncLock HandlerLockObject
-                Handler = New PushoverClient(Settings.ApplicationAPIKey)
-            End SyncLock
-        End If
+        ' One client, built from the application API key, is reused until the key changes.
+        SyncLock HandlerLockObject
+            Dim CurrentKey As String = Settings.ApplicationAPIKey
+            If Handler Is Nothing OrElse HandlerKey <> CurrentKey Then
+                Handler = New PushoverClient(CurrentKey)
+                HandlerKey = CurrentKey
+            End If
+        End SyncLock
 
         Dim TaskList As New List(Of Task)
         ' Only addresses starting with "pushover:", in any letter case, are sent. Other addresses
@@ -86,7 +89,7 @@ Public Class PushoverChannel
                         Dim MyMessage As String = params.SimpleText
                         If MyMessage > "" Then
                             MyMessage = Replace(MyMessage, "<br/>", vbCrLf)
-                            MyMessage = Replace(MyMessage, vbLf, "")
+                            MyMessage = Replace(MyMessage, vbCr, "")
                         End If
 
                         ' Removes the prefix, so "pushover:abc:2" becomes "abc:2".
