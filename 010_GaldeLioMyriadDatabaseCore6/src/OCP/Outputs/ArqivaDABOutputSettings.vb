@@ -125,7 +125,7 @@ Public Class ArqivaDABOutputSettings
         'all gateways must have addresses
         For Each g In Gateways
             If String.IsNullOrWhiteSpace(g.Address) OrElse String.IsNullOrWhiteSpace(g.DataSourceId) Then Throw New ArgumentException(OCPResources.YouMustEnterIpAddressDataSourceIdForEachArqivaDataServicesGatewayText)
-            If Not IsInRange(g.Port, 0, 65535) Then Throw New ArgumentOutOfRangeException(String.Format(OCPResources.YouMustEnterValidPortForEachGatewayFrom1To0Text, 65535))
+            If Not IsInRange(g.Port, 1, 65535) Then Throw New ArgumentOutOfRangeException(String.Format(OCPResources.YouMustEnterValidPortForEachGatewayFrom1To0Text, 65535))
         Next
         'need username
         If String.IsNullOrWhiteSpace(Username) Then Throw New ArgumentException(OCPResources.YouMustEnterIssuerAsSuppliedByArqivaText)
