@@ -9,7 +9,7 @@ Public Class ParseError
     ''' Joins the set parts with ", "; unset file, row or column are left out, and the description
     ''' always comes last.
     ''' </summary>
-    Public Function ToString() As String
+    Public Overrides Function ToString() As String
         Dim l As New List(Of String)
 
         If Me.ListFile IsNot Nothing Then l.Add($"{ListFile}")
