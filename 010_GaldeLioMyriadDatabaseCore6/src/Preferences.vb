@@ -146,7 +146,11 @@ Public Class Preferences
                     Try
                         ' A failed copy is reported, but loading continues with whatever was
                         ' copied.
-                        My.Computer.FileSystem.CopyDirectory(templatePath, userSettingsDirectory, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs)
+                        If silentMode Then
+                            My.Computer.FileSystem.CopyDirectory(templatePath, userSettingsDirectory)
+                        Else
+                            My.Computer.FileSystem.CopyDirectory(templatePath, userSettingsDirectory, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs)
+                        End If
                     Catch ex As Exception
                         ReportError(String.Format(My.Resources.DatabaseResources.CopyingTemplateUserAccountFrom0To1Text, templatePath, userSettingsDirectory), ex, silentMode, False)
 
