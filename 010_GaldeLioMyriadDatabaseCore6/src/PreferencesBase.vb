@@ -2,6 +2,7 @@ Imports GaldeLio.Common6.Metrics
 Imports System.ComponentModel
 Imports System.Xml.Serialization
 Imports System.Xml.Linq
+Imports System.Globalization
 
 ''' <summary>
 ''' Base for each preference group. It raises PropertyChanged and keeps custom name/value pairs
@@ -104,12 +105,12 @@ Public MustInherit Class PreferencesBase
         Get
             ' With nothing stored, the default's own text is parsed back. Val returns 0 for
             ' text with no leading number, not the default.
-            Return CSng(Val(CustomPreference(preferenceName, defaultValue.ToString)))
+            Return CSng(Val(CustomPreference(preferenceName, defaultValue.ToString(CultureInfo.InvariantCulture))))
         End Get
         Set(ByVal value As Single)
             ' The value's text is compared with the default's text, so writing the default
             ' value removes the entry.
-            CustomPreference(preferenceName, defaultValue.ToString) = value.ToString
+            CustomPreference(preferenceName, defaultValue.ToString(CultureInfo.InvariantCulture)) = value.ToString(CultureInfo.InvariantCulture)
         End Set
     End Property
 
@@ -122,10 +123,10 @@ Public MustInherit Class PreferencesBase
     <XmlIgnore()>
     Public Property CustomPreference(preferenceName As String, defaultValue As Double) As Double
         Get
-            Return Val(CustomPreference(preferenceName, defaultValue.ToString))
+            Return Val(CustomPreference(preferenceName, defaultValue.ToString(CultureInfo.InvariantCulture)))
         End Get
         Set(ByVal value As Double)
-            CustomPreference(preferenceName, defaultValue.ToString) = value.ToString
+            CustomPreference(preferenceName, defaultValue.ToString(CultureInfo.InvariantCulture)) = value.ToString(CultureInfo.InvariantCulture)
         End Set
     End Property
 

@@ -74,6 +74,20 @@ Namespace MyriadDatabaseCore6
         End Sub
 
         <Fact>
+        Public Sub FractionalCustomPreferenceReadsBackUnderACommaCulture()
+            Dim previous = Threading.Thread.CurrentThread.CurrentCulture
+            Try
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                Dim prefs As New Preferences
+                prefs.Players.CustomPreference("Gain", 0.0) = 1.5
+
+                Assert.Equal(1.5, prefs.Players.CustomPreference("Gain", 0.0))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = previous
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub PreferencesWithoutAFolderAreNotSaved()
             Assert.False(New Preferences().SavePreferences(True))
         End Sub
