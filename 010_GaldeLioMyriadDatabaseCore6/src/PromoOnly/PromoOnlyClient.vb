@@ -79,7 +79,7 @@ Namespace PromoOnly
 		End Sub
 
 		Public Function GetTrackPreviewUrl(track As TrackListing) As String
-			If track Is Nothing OrElse Not track.TrackId.HasValue Then Return Nothing
+			If track Is Nothing OrElse Not track.TrackId.HasValue OrElse Not track.TitleId.HasValue Then Return Nothing
 			Return GetTrackPreviewUrl(track.TitleId.Value)
 		End Function
 
