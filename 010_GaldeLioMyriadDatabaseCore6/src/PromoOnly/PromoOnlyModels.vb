@@ -128,7 +128,7 @@ Namespace PromoOnly
         Public ReadOnly Property DateValue As Date?
             Get
                 If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture)
+                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
                 Else
                     Return Nothing
                 End If
@@ -195,7 +195,7 @@ Namespace PromoOnly
         Public ReadOnly Property DateValue As Date?
             Get
                 If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture)
+                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
                 Else
                     Return Nothing
                 End If
@@ -273,7 +273,7 @@ Namespace PromoOnly
         Public ReadOnly Property DateValue As Date?
             Get
                 If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture)
+                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
                 Else
                     Return Nothing
                 End If
@@ -296,7 +296,7 @@ Namespace PromoOnly
         Public ReadOnly Property DateValue As Date?
             Get
                 If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture)
+                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
                 Else
                     Return Nothing
                 End If
@@ -321,7 +321,7 @@ Namespace PromoOnly
         Public ReadOnly Property DateValue As Date?
             Get
                 If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture)
+                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
                 Else
                     Return Nothing
                 End If
