@@ -193,7 +193,10 @@ Public Class PublishLogHourToMixcloudTask
                 Throw New InvalidOperationException(uploadPrepResult.FailOrExceptionMessage())
             End If
 
-            uploadTask.StartTask()
+            Dim uploadStartResult = uploadTask.StartTask()
+            If Not uploadStartResult.Result Then
+                Throw New InvalidOperationException(uploadStartResult.FailOrExceptionMessage())
+            End If
             Do Until {TaskStatusEnum.Faulted, TaskStatusEnum.Finished, TaskStatusEnum.Cancelled}.Contains(uploadTask.Status)
                 Await Task.Delay(100)
             Loop
@@ -216,6 +219,7 @@ Public Class PublishLogHourToMixcloudTask
             ' Errors during cleanup are swallowed so they cannot hide the task's own result. This
             ' covers a path that was never assigned.
             Try : IO.File.Delete(sTempLogHourMediaFile) : Catch : End Try
+            Try : IO.File.Delete(IO.Path.ChangeExtension(sTempLogHourMediaFile, ".cue")) : Catch : End Try
             Try : IO.File.Delete(sTempResizedImage) : Catch : End Try
         End Try
 
