@@ -250,9 +250,9 @@ Public Class Adverts
             Return result
         Else
 
-            ' Whole days truncated, e.g. 1st 00:00 to 3rd 23:59:59 gives 2. This is used only as
+            ' Whole days counted, e.g. 1st 00:00 to 3rd 23:59:59 gives 3. This is used only as
             ' the progress divisor.
-            Dim totalDays = Int((endLocal - startLocal).TotalDays)
+            Dim totalDays = Int((endLocal - startLocal).TotalDays) + 1
 
             If progress IsNot Nothing Then
                 progress.CurrentActionCaption = My.Resources.DatabaseResources.ReadingAdvertInformationEllipsisText
