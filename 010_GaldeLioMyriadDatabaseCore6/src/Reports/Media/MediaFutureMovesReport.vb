@@ -180,6 +180,7 @@ Namespace Reports.Media
 
             Catch ex As Exception
 
+                ReportError("reading the media future moves", ex, SilentMode)
                 Return False
 
             End Try
