@@ -86,6 +86,16 @@ Public Class ScheduledHourSummaryReport
 			End Select
 		Next
 
+		If inBreak AndAlso breakItemsCount > 0 Then
+			If result.ContainsKey(breakLogItemSequence.SequenceBase) Then
+				result(breakLogItemSequence.SequenceBase).Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
+			Else
+				Dim l As New Dictionary(Of Date, Tuple(Of Integer, TimeSpan))
+				l.Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
+				result.Add(breakLogItemSequence.SequenceBase, l)
+			End If
+		End If
+
 		Return result
 	End Function
 
@@ -241,15 +251,15 @@ Public Class ScheduledHourSummaryReport
 			' Only Good items in a Normal chain can open a gap; any other status or chain type is
 			' skipped.
 			If li.ItemStatus = LogItemStatusEnum.Good AndAlso li.ChainType = LogItemChainTypeEnum.Normal Then
-				Dim itemSeqEnd = li.SequenceBaseDateTimeUtc + li.EffectiveMainLength
+				Dim itemSeqEnd = li.SequenceBaseDateTimeUtc
 				' Gap after an item = next item's estimated start − this item's estimated start −
 				' this item's main length. Example: an item starts 10:00:00 and runs 3:00, and the
 				' next starts 10:03:05, so the gap is 5 s, which is over the 2 s allowance and
 				' counts as a live stop.
 				Dim durationLength = allLogItems(i + 1).EstimatedStartDateTimeUtc - li.EstimatedStartDateTimeUtc - li.EffectiveMainLength
 				If durationLength > allowedSpace Then
-					' The per-hour key is the item's sequence base time plus its main length, not
-					' the time the gap itself starts.
+					' The per-hour key is the item's sequence base time, not the time the gap
+					' itself starts.
 					If Not result.LiveStopsPerHourDuration.ContainsKey(itemSeqEnd) Then
 						result.LiveStopsPerHourDuration.Add(itemSeqEnd, TimeSpan.Zero)
 					End If
@@ -459,7 +469,7 @@ GROUP BY SequenceBase"
 		results.Add(New ReportItem($"--- {DatabaseResources.SongsText} ".PadRight(SEP_WIDTH, "-"c), ""))
 		results.Add(New ReportItem(AnalysisResources.NumberSongsColonText, CStr(songsItems.Count)))
 		For Each kvp In categorisedSongsPlayed.Keys
-			results.Add(New ReportItem(String.Format(AnalysisResources.NumberOfAdvertsPlayedText, kvp), categorisedSongsPlayed(kvp)))
+			results.Add(New ReportItem(String.Format("Number of {0} songs:", kvp), categorisedSongsPlayed(kvp)))
 		Next
 
 		Dim uncat = GetUncategorisedItems(mylog.StationInfo.StationId, songsAttrib, songsItems.ToList, AnalysisResources.UncategorisedSongsColonText)
