@@ -361,12 +361,12 @@ Namespace Research
 
          'smartinfo
          If params.ReadSmartInfo Then
-            If params.SmartInfoSongFactsType.HasValue Then _SmartInfoEngine.SongfactsFactType = params.SmartInfoSongFactsType.Value
+            If params.SmartInfoSongFactsType.HasValue AndAlso _SmartInfoEngine IsNot Nothing Then _SmartInfoEngine.SongfactsFactType = params.SmartInfoSongFactsType.Value
             ' Smart info starts before the start delay, so it runs during the wait.
             smartInfoTask = _SmartInfoEngine?.DisplayMediaItemAsync(itemVM.MediaItem, Nothing, params.StartDelay = TimeSpan.Zero, True)
             ' When smart info is not in the wait list, reading Result below blocks until that task
             ' finishes.
-            If params.WaitForSmartInfo Then taskList.Add(smartInfoTask)
+            If params.WaitForSmartInfo AndAlso smartInfoTask IsNot Nothing Then taskList.Add(smartInfoTask)
          End If
 
          Try
@@ -441,7 +441,7 @@ Namespace Research
             Exit Function
          End If
 
-         If _BrStationInformation Is Nothing Then
+         If _BrStationInformation Is Nothing AndAlso _ReadingBrStationInformation.IsSet Then
             research.VoteInfoLevel = ResearchInformationLevelEnum.Disabled
             Exit Function
          End If
@@ -485,6 +485,11 @@ Namespace Research
             research.VoteInfoLevel = ResearchInformationLevelEnum.Results
             Exit Function
          End Try
+
+         If _BrStationInformation Is Nothing Then
+            research.VoteInfoLevel = ResearchInformationLevelEnum.Disabled
+            Exit Function
+         End If
 
          Dim voteModId As Integer = _BrStationInformation.ID
          Dim voteApiKey As String = _StationInfo?.Model?.BRApiKey
@@ -580,6 +585,7 @@ Namespace Research
 
          Dim sharedLog As MyriadLog = _MyriadDatabase.GetSharedPlayoutLog(GetStationId, True)
          If sharedLog Is Nothing Then
+            research.NumberPlaysInfoLevel = ResearchInformationLevelEnum.NoResults
             Exit Function
          End If
 
@@ -598,7 +604,7 @@ Namespace Research
          Dim Ok As Boolean = Await research.MediaItemInfoViewModel.ReadScheduledLogHistoryAsync(_MyriadDatabase, GetStationId, fromDate, toDate, playedItem.MediaId, Nothing, True, ct, True)
          If Ok AndAlso research.MediaItemInfoViewModel?.ScheduledLogHistory.HasItems Then
 
-            Dim numberPlaysTotal As NumberPlaysPeriod = If(params.ReadTotalVotes, GetNewNumberPlaysTotal, Nothing)
+            Dim numberPlaysTotal As NumberPlaysPeriod = If(params.ReadTotalPlays, GetNewNumberPlaysTotal, Nothing)
             Dim numberPlaysLast3Months As NumberPlaysPeriod = GetNewNumberPlaysLast3Months()
             Dim numberPlaysLast30Days As NumberPlaysPeriod = GetNewNumberPlaysLast30Days()
             Dim numberPlaysLast24 As NumberPlaysPeriod = GetNewNumberPlaysLast24Hours()
@@ -607,7 +613,7 @@ Namespace Research
             numberPlaysPeriods.Add(numberPlaysLast24)
             numberPlaysPeriods.Add(numberPlaysLast30Days)
             numberPlaysPeriods.Add(numberPlaysLast3Months)
-            If params.ReadTotalVotes Then numberPlaysPeriods.Add(numberPlaysTotal)
+            If params.ReadTotalPlays Then numberPlaysPeriods.Add(numberPlaysTotal)
 
             'expand the number plays periods for each interval:
             For Each playsPeriod In numberPlaysPeriods

@@ -311,7 +311,7 @@ Public Class MediaItemResearchView
             _IsRefreshingNumberPlaysData = True
             RefreshNumberPlaysDataCommand.RaiseCanExecuteChanged()
 
-            Await engine.ReadTotalPlaysDataAsync(engine.Research, New ResearchItemParams With {.ReadTotalVotes = IsTotalVotesVisible, .ReadNumberPlays = IsTotalPlaysVisible})
+            Await engine.ReadTotalPlaysDataAsync(engine.Research, New ResearchItemParams With {.ReadTotalVotes = IsTotalVotesVisible, .ReadTotalPlays = IsTotalPlaysVisible})
 
         Catch ex As Exception
 
