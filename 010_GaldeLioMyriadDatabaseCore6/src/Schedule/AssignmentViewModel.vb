@@ -389,7 +389,7 @@ Namespace Schedule
 
 			Dim result1 As Task(Of Boolean) = ReadAvailableClocksFromDatabaseAsync(silentMode)
 
-			Dim setName As String = If(Me.SetReference < 0, Me.ClockAssignmentSet?.SetName, Nothing)
+			Dim setName As String = Me.ClockAssignmentSet?.SetName
 			' A negative SetReference skips the storage read, leaving the in-memory set in use.
 			Dim result2 As Task(Of ClockAssignmentSet) = If(Me.SetReference < 0, Task.FromResult(Of ClockAssignmentSet)(Nothing),
 															_MyriadDatabase.ScheduleStorage.ReadClockAssignmentSetAsync(Me.SetReference, Me.Station.FamilyStationId, silentMode))
