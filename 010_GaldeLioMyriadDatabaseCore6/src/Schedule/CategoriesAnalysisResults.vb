@@ -145,8 +145,11 @@ Public Class CategoryAnalysisSummary
     End Property
 
     Public Sub UpdateAverageCategoryPlaysPerHour()
-        ' With no plays or no hours, the stored average is left as it was, not reset to 0.
-        If TotalPlaysCountPerWeek <= 0 OrElse UsedInHoursPerWeekCount = 0 Then Exit Sub
+        ' With no plays or no hours, the stored average is reset to 0.
+        If TotalPlaysCountPerWeek <= 0 OrElse UsedInHoursPerWeekCount = 0 Then
+            AverageCategoryPlaysPerHour = 0
+            Exit Sub
+        End If
         ' 120 plays over 40 hours gives 3 plays per hour, rounded to 2 decimal places.
         AverageCategoryPlaysPerHour = Math.Round(TotalPlaysCountPerWeek / UsedInHoursPerWeekCount, 2)
 
