@@ -548,7 +548,7 @@ Namespace Schedule.Rules
                     retVal = RuleAreaEnum.SongRules
                 Case LINK_RULES_BASE To 30099
                     retVal = RuleAreaEnum.LinkRules
-                Case ADVERT_RULES_BASE To 40099
+                Case ADVERT_RULES_BASE To ADVERT_ADVERTISER_RULES_BASE - 1
                     retVal = RuleAreaEnum.AdvertRules
                 Case SONG_TITLE_RULES_BASE To 70299
                     retVal = RuleAreaEnum.SongTitleRules
@@ -821,12 +821,12 @@ Namespace Schedule.Rules
                 ' Single-window rules share the plain time range caption.
                 Case RuleNumberEnum.LinkSeparation, RuleNumberEnum.LinkHourProtection, RuleNumberEnum.SongSeparation, RuleNumberEnum.SongHourProtection,
                     RuleNumberEnum.SongTitleSeparation, RuleNumberEnum.SongTitleHourProtection,
-                    RuleNumberEnum.SongArtistSeparation, RuleNumberEnum.SongArtistGroupSeparation, RuleNumberEnum.SongAlbumSeparation, RuleNumberEnum.SongAlbumHourProtection
+                    RuleNumberEnum.SongArtistSeparation, RuleNumberEnum.SongArtistHourProtection, RuleNumberEnum.SongArtistGroupSeparation, RuleNumberEnum.SongArtistGroupHourProtection, RuleNumberEnum.SongAlbumSeparation, RuleNumberEnum.SongAlbumHourProtection
                     retVal = My.Resources.RuleResources.TimeRangeText
 
                 ' Adjacent-day rules get a caption for a time range on earlier or later days. The
                 ' day count itself is captioned by GetSecondarySettingCaption.
-                Case RuleNumberEnum.LinkAdjacentDaySeparation, RuleNumberEnum.SongAdjacentDaySeparation, RuleNumberEnum.SongAdjacentDayHourProtection,
+                Case RuleNumberEnum.LinkAdjacentDaySeparation, RuleNumberEnum.LinkAdjacentDayHourProtection, RuleNumberEnum.SongAdjacentDaySeparation, RuleNumberEnum.SongAdjacentDayHourProtection,
                     RuleNumberEnum.SongTitleAdjacentDaySeparation, RuleNumberEnum.SongTitleAdjacentDayHourProtection,
                     RuleNumberEnum.SongArtistAdjacentDaySeparation, RuleNumberEnum.SongArtistAdjacentDayHourProtection,
                     RuleNumberEnum.SongArtistGroupAdjacentDaySeparation, RuleNumberEnum.SongArtistGroupAdjacentDayHourProtection,
@@ -847,7 +847,7 @@ Namespace Schedule.Rules
                     RuleNumberEnum.SongAlbumLastNextWeekdaySeparation, RuleNumberEnum.SongAlbumLastNextWeekdayHourProtection
                     retVal = My.Resources.RuleResources.TimeRangeDuringPreviousNextWeekdayText
 
-                Case RuleNumberEnum.LinkLastNextWeekendHourProtection, RuleNumberEnum.SongLastNextWeekendSeparation, RuleNumberEnum.SongLastNextWeekendHourProtection,
+                Case RuleNumberEnum.LinkLastNextWeekendSeparation, RuleNumberEnum.LinkLastNextWeekendHourProtection, RuleNumberEnum.SongLastNextWeekendSeparation, RuleNumberEnum.SongLastNextWeekendHourProtection,
                     RuleNumberEnum.SongTitleLastNextWeekendSeparation, RuleNumberEnum.SongTitleLastNextWeekendHourProtection,
                     RuleNumberEnum.SongArtistLastNextWeekendSeparation, RuleNumberEnum.SongArtistLastNextWeekendHourProtection,
                     RuleNumberEnum.SongArtistGroupLastNextWeekendSeparation, RuleNumberEnum.SongArtistGroupLastNextWeekendHourProtection,
