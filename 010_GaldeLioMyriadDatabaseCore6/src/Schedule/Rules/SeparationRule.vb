@@ -41,7 +41,7 @@ Namespace Schedule.Rules
                 ' the 1 hour used for plain artist separation.
                 Case RuleNumberEnum.SongLastNextWeekdaySeparation, RuleNumberEnum.SongLastNextWeekendSeparation, RuleNumberEnum.SongTitleLastNextWeekdaySeparation, RuleNumberEnum.SongTitleLastNextWeekendSeparation, RuleNumberEnum.SongArtistLastNextWeekdaySeparation, RuleNumberEnum.SongArtistLastNextWeekendSeparation, RuleNumberEnum.SongArtistGroupLastNextWeekdaySeparation, RuleNumberEnum.SongArtistGroupLastNextWeekendSeparation, RuleNumberEnum.SongAlbumLastNextWeekdaySeparation, RuleNumberEnum.SongAlbumLastNextWeekendSeparation
                     Settings.Separation = New TimeSpan(0, 2, 0, 0)
-                Case RuleNumberEnum.SongNearestPlaySeparation, RuleNumberEnum.SongTitleNearestPlaySeparation, RuleNumberEnum.SongArtistNearestPlaySeparation, RuleNumberEnum.SongAlbumNearestPlaySeparation
+                Case RuleNumberEnum.SongNearestPlaySeparation, RuleNumberEnum.SongTitleNearestPlaySeparation, RuleNumberEnum.SongArtistNearestPlaySeparation, RuleNumberEnum.SongArtistGroupNearestPlaySeparation, RuleNumberEnum.SongAlbumNearestPlaySeparation
                     Settings.Separation = New TimeSpan(0, 2, 0, 0)
                     Settings.NearestPlayCount = 1
                 Case RuleNumberEnum.SongArtistSeparation, RuleNumberEnum.SongArtistGroupSeparation
@@ -101,8 +101,8 @@ Namespace Schedule.Rules
                         Else
                             Return String.Format(Global.GaldeLio.MyriadDatabaseCore6.My.Resources.GeneralResources.Value01To2DaysEitherSideText, Settings.Separation.ToString, Settings.StartNumberOfDays, Settings.EndNumberOfDays)
                         End If
-                    ' SongArtistGroupNearestPlaySeparation is not given a count in the
-                    ' constructor, so its count starts at 0 until set.
+                    ' Each of these variants is given a count of 1 in the constructor until
+                    ' set.
                     Case RuleNumberEnum.SongNearestPlaySeparation, RuleNumberEnum.SongTitleNearestPlaySeparation, RuleNumberEnum.SongArtistNearestPlaySeparation, RuleNumberEnum.SongArtistGroupNearestPlaySeparation, RuleNumberEnum.SongAlbumNearestPlaySeparation
                         Return String.Format(My.Resources.DatabaseResources.Value1LastPlaysText, Settings.Separation.ToString, Settings.NearestPlayCount)
                     Case Else
