@@ -44,7 +44,7 @@ Public Class StationRulesSettings
             ' Dictionary does not override Equals, so this compares references. Assigning a new
             ' dictionary with the same contents still raises the event, and reassigning the same
             ' instance does not.
-            If Not _SongCategoryCriteria.Equals(value) Then
+            If _SongCategoryCriteria Is Nothing OrElse Not _SongCategoryCriteria.Equals(value) Then
                 _SongCategoryCriteria = value
                 NotifyPropertyChanged("SongCategoryCriteria")
             End If
@@ -112,7 +112,7 @@ Public Class StationRulesSettings
             Return _SongTypeCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongTypeCriteria.Equals(value) Then
+            If _SongTypeCriteria Is Nothing OrElse Not _SongTypeCriteria.Equals(value) Then
                 _SongTypeCriteria = value
                 NotifyPropertyChanged("SongTypeCriteria")
             End If
@@ -138,7 +138,7 @@ Public Class StationRulesSettings
             Return _SongGenderCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongGenderCriteria.Equals(value) Then
+            If _SongGenderCriteria Is Nothing OrElse Not _SongGenderCriteria.Equals(value) Then
                 _SongGenderCriteria = value
                 NotifyPropertyChanged("SongGenderCriteria")
             End If
@@ -164,7 +164,7 @@ Public Class StationRulesSettings
             Return _SongEraCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongEraCriteria.Equals(value) Then
+            If _SongEraCriteria Is Nothing OrElse Not _SongEraCriteria.Equals(value) Then
                 _SongEraCriteria = value
                 NotifyPropertyChanged("SongEraCriteria")
             End If
@@ -251,7 +251,7 @@ Public Class StationRulesSettings
             Return _SongEnergyCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongEnergyCriteria.Equals(value) Then
+            If _SongEnergyCriteria Is Nothing OrElse Not _SongEnergyCriteria.Equals(value) Then
                 _SongEnergyCriteria = value
                 NotifyPropertyChanged("SongEnergyCriteria")
             End If
@@ -277,7 +277,7 @@ Public Class StationRulesSettings
             Return _SongTempoCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongTempoCriteria.Equals(value) Then
+            If _SongTempoCriteria Is Nothing OrElse Not _SongTempoCriteria.Equals(value) Then
                 _SongTempoCriteria = value
                 NotifyPropertyChanged("SongTempoCriteria")
             End If
@@ -303,7 +303,7 @@ Public Class StationRulesSettings
             Return _SongTextureCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongTextureCriteria.Equals(value) Then
+            If _SongTextureCriteria Is Nothing OrElse Not _SongTextureCriteria.Equals(value) Then
                 _SongTextureCriteria = value
                 NotifyPropertyChanged("SongTextureCriteria")
             End If
@@ -329,7 +329,7 @@ Public Class StationRulesSettings
             Return _SongMoodCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongMoodCriteria.Equals(value) Then
+            If _SongMoodCriteria Is Nothing OrElse Not _SongMoodCriteria.Equals(value) Then
                 _SongMoodCriteria = value
                 NotifyPropertyChanged("SongMoodCriteria")
             End If
@@ -355,7 +355,7 @@ Public Class StationRulesSettings
             Return _SongBurnoutCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongBurnoutCriteria.Equals(value) Then
+            If _SongBurnoutCriteria Is Nothing OrElse Not _SongBurnoutCriteria.Equals(value) Then
                 _SongBurnoutCriteria = value
                 NotifyPropertyChanged("SongBurnoutCriteria")
             End If
@@ -381,7 +381,7 @@ Public Class StationRulesSettings
             Return _SongTagCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _SongTagCriteria.Equals(value) Then
+            If _SongTagCriteria Is Nothing OrElse Not _SongTagCriteria.Equals(value) Then
                 _SongTagCriteria = value
                 NotifyPropertyChanged("SongTagCriteria")
             End If
@@ -410,7 +410,7 @@ Public Class StationRulesSettings
             Return _LinkCategoryCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkCategoryCriteria.Equals(value) Then
+            If _LinkCategoryCriteria Is Nothing OrElse Not _LinkCategoryCriteria.Equals(value) Then
                 _LinkCategoryCriteria = value
                 NotifyPropertyChanged("LinkCategoryCriteria")
             End If
@@ -438,7 +438,7 @@ Public Class StationRulesSettings
             Return _LinkTypeCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkTypeCriteria.Equals(value) Then
+            If _LinkTypeCriteria Is Nothing OrElse Not _LinkTypeCriteria.Equals(value) Then
                 _LinkTypeCriteria = value
                 NotifyPropertyChanged("LinkTypeCriteria")
             End If
@@ -464,7 +464,7 @@ Public Class StationRulesSettings
             Return _LinkGenderCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkGenderCriteria.Equals(value) Then
+            If _LinkGenderCriteria Is Nothing OrElse Not _LinkGenderCriteria.Equals(value) Then
                 _LinkGenderCriteria = value
                 NotifyPropertyChanged("LinkGenderCriteria")
             End If
@@ -490,7 +490,7 @@ Public Class StationRulesSettings
             Return _LinkEraCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkEraCriteria.Equals(value) Then
+            If _LinkEraCriteria Is Nothing OrElse Not _LinkEraCriteria.Equals(value) Then
                 _LinkEraCriteria = value
                 NotifyPropertyChanged("LinkEraCriteria")
             End If
@@ -516,7 +516,7 @@ Public Class StationRulesSettings
             Return _LinkEnergyCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkEnergyCriteria.Equals(value) Then
+            If _LinkEnergyCriteria Is Nothing OrElse Not _LinkEnergyCriteria.Equals(value) Then
                 _LinkEnergyCriteria = value
                 NotifyPropertyChanged("LinkEnergyCriteria")
             End If
@@ -542,7 +542,7 @@ Public Class StationRulesSettings
             Return _LinkTempoCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkTempoCriteria.Equals(value) Then
+            If _LinkTempoCriteria Is Nothing OrElse Not _LinkTempoCriteria.Equals(value) Then
                 _LinkTempoCriteria = value
                 NotifyPropertyChanged("LinkTempoCriteria")
             End If
@@ -568,7 +568,7 @@ Public Class StationRulesSettings
             Return _LinkTextureCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkTextureCriteria.Equals(value) Then
+            If _LinkTextureCriteria Is Nothing OrElse Not _LinkTextureCriteria.Equals(value) Then
                 _LinkTextureCriteria = value
                 NotifyPropertyChanged("LinkTextureCriteria")
             End If
@@ -594,7 +594,7 @@ Public Class StationRulesSettings
             Return _LinkMoodCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkMoodCriteria.Equals(value) Then
+            If _LinkMoodCriteria Is Nothing OrElse Not _LinkMoodCriteria.Equals(value) Then
                 _LinkMoodCriteria = value
                 NotifyPropertyChanged("LinkMoodCriteria")
             End If
@@ -620,7 +620,7 @@ Public Class StationRulesSettings
             Return _LinkBurnoutCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkBurnoutCriteria.Equals(value) Then
+            If _LinkBurnoutCriteria Is Nothing OrElse Not _LinkBurnoutCriteria.Equals(value) Then
                 _LinkBurnoutCriteria = value
                 NotifyPropertyChanged("LinkBurnoutCriteria")
             End If
@@ -646,7 +646,7 @@ Public Class StationRulesSettings
             Return _LinkTagCriteria
         End Get
         Set(value As Dictionary(Of Integer, PerAttributeCriteria))
-            If Not _LinkTagCriteria.Equals(value) Then
+            If _LinkTagCriteria Is Nothing OrElse Not _LinkTagCriteria.Equals(value) Then
                 _LinkTagCriteria = value
                 NotifyPropertyChanged("LinkTagCriteria")
             End If
