@@ -254,6 +254,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
                 Return False
             End If
             _ArtistGroups = result.Result
+            _ArtistGroupMembership.Clear()
             ' Each artist id maps to every group that lists it, so an artist in two groups gets
             ' both entries.
             For Each artistGrp In _ArtistGroups
