@@ -175,12 +175,12 @@ Partial Public Class Scheduler
                             chooseItemParams.GetArtistPlaysFromRelatedSchedulingHours(previousSequenceBase, nextSequenceBase, itemType, artistId)
 
                         If Not artistPlays Is Nothing AndAlso artistPlays.Count <> 0 Then
-                            ' Seconds are signed, so a play 600 seconds before testDate1 gives
-                            ' -600 and sorts ahead of later plays: the first item is the earliest
-                            ' play in the window.
+                            ' Seconds are absolute, so a play 600 seconds before testDate1 gives
+                            ' 600 and the first item is the play nearest testDate1 on either
+                            ' side.
                             Dim nearestPlay =
                                 (From item In artistPlays
-                                 Let itemSeparationSeconds = (item.EstimatedStartDateTimeUtc - testDate1).TotalSeconds
+                                 Let itemSeparationSeconds = Math.Abs((item.EstimatedStartDateTimeUtc - testDate1).TotalSeconds)
                                  Order By itemSeparationSeconds
                                  Select item, itemSeparationSeconds).
                                 FirstOrDefault
@@ -219,7 +219,7 @@ Partial Public Class Scheduler
 
                             Dim nearestPlay =
                                 (From item In artistPlays
-                                 Let itemSeparationSeconds = (item.EstimatedStartDateTimeUtc - testDate2).TotalSeconds
+                                 Let itemSeparationSeconds = Math.Abs((item.EstimatedStartDateTimeUtc - testDate2).TotalSeconds)
                                  Order By itemSeparationSeconds
                                  Select item, itemSeparationSeconds).
                                 FirstOrDefault
@@ -266,11 +266,8 @@ Partial Public Class Scheduler
 
                         For Each itemPlay In previousPlays
                             Dim relativeSeparationSeconds As Integer = GetNearestPlaySeparationSeconds(itemPlay.EstimatedStartDateTimeUtc, schedulingTestTime)
-                            ' Keeps the smallest relative separation across the plays; any update
-                            ' marks the previous side satisfied.
+                            ' Keeps the smallest relative separation across the plays.
                             If Not artistHistory.PreviousPlayRelativeSeparationSeconds.HasValue OrElse relativeSeparationSeconds < artistHistory.PreviousPlayRelativeSeparationSeconds.Value Then
-
-                                artistSeparationSatisfied = True
 
                                 artistHistory.HistoryLastCheckedDateUtc = schedulingTestTimeUtc
                                 artistHistory.HistorySource = HistorySourceEnum.FromSchedulingHours
@@ -297,11 +294,8 @@ Partial Public Class Scheduler
 
                         For Each itemPlay In nextPlays
                             Dim relativeSeparationSeconds As Integer = GetNearestPlaySeparationSeconds(itemPlay.EstimatedStartDateTimeUtc, schedulingTestTime)
-                            ' Same rule for the next side: the smallest relative separation wins
-                            ' and any update marks it satisfied.
+                            ' Same rule for the next side: the smallest relative separation wins.
                             If Not artistHistory.NextPlayRelativeSeparationSeconds.HasValue OrElse relativeSeparationSeconds < artistHistory.NextPlayRelativeSeparationSeconds.Value Then
-
-                                artistTargetSatisfied = True
 
                                 artistHistory.HistoryLastCheckedDateUtc = schedulingTestTimeUtc
                                 artistHistory.HistorySource = HistorySourceEnum.FromSchedulingHours
