@@ -191,7 +191,7 @@ Partial Public Class Scheduler
                             End If
                             ' The member's next play is taken when the group has none or only one
                             ' before the test time, or when the member's is earlier.
-                            If (artistHistory.NextPlayUtc > Nothing AndAlso (artistGroupHistory.NextPlayUtc = Nothing OrElse artistGroupHistory.NextPlayUtc < schedulingTestTimeUtc)) OrElse (artistHistory.NextPlayUtc < artistGroupHistory.NextPlayUtc) Then
+                            If artistHistory.NextPlayUtc > Nothing AndAlso (artistGroupHistory.NextPlayUtc = Nothing OrElse artistGroupHistory.NextPlayUtc < schedulingTestTimeUtc OrElse artistHistory.NextPlayUtc < artistGroupHistory.NextPlayUtc) Then
                                 artistGroupHistory.NextPlayUtc = artistHistory.NextPlayUtc
                             End If
                         Next
