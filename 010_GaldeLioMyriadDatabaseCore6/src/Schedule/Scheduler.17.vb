@@ -415,7 +415,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
 
 						' Bound items are added only for saved Good items, in front or behind, and
 						' their length is added to the projected time.
-						If clockItem.SaveNeeded AndAlso clockItem.ItemStatus And LogItemStatusEnum.Good Then
+						If clockItem.SaveNeeded AndAlso (clockItem.ItemStatus And LogItemStatusEnum.Good) = LogItemStatusEnum.Good Then
 
 							Debug.Assert(clockItem.MediaItem IsNot Nothing) ' Link + Category = -1 
 							If clockItem.MediaItem?.HasBoundItem Then
