@@ -107,7 +107,8 @@ Namespace Schedule
 
         ' Starting at position of Item to Schedule, gets Next Song, skipping non-Myriad Items
         For Each aSearchItem In adjacentItems.Skip(itemToScheduleLogPosition + 1)
-          If aSearchItem Is Nothing AndAlso MediaEngCoreShared.IsMyriadTypeMediaItem(aSearchItem.ItemType, True) Then
+          If aSearchItem Is Nothing Then Continue For
+          If pNextLink Is Nothing AndAlso MediaEngCoreShared.IsMyriadTypeMediaItem(aSearchItem.ItemType, True) Then
             pNextLink = aSearchItem
           End If
           Select Case aSearchItem.ItemType
@@ -354,7 +355,7 @@ Pass:
                                                   mediaItemInfo.MediaId,
                                                   RuleBase.RuleNumberEnum.PacketIsEmpty,
                                                   passNumber)
-            aRejectedItem.LogReference = item.Reference
+            If item IsNot Nothing Then aRejectedItem.LogReference = item.Reference
             AddToRejectedItems(pRejectedItemsList, aRejectedItem)
 
             If ___BRDebug.DebugMode >= Common6.DebugMode.All Then
@@ -379,10 +380,10 @@ Pass:
             mediaItemInfo = catItem.MediaPacket.Items(packetItemIndex)
           End If
 
-          ' These clock checks run only on the first pass and only when a log item is given. Year
+          ' These clock checks run on every pass, and only when a log item is given. Year
           ' and ending failures set the hard-reject flag, so later passes keep skipping those
-          ' items. Other failures here are not rechecked on later passes.
-          If item IsNot Nothing AndAlso passNumber = 1 Then
+          ' items. Other failures here are checked again on each pass.
+          If item IsNot Nothing Then
 
             If itemType = MyriadItemTypes.Link Then
               If mediaItemInfo?.MediaItemRestrictions?.ItemFollowedByAttributes.HasItems = True Then
@@ -774,8 +775,8 @@ Pass:
               ___BRDebug.Append2(Common6.DebugMode.All, $"Success for {catItem.ToString}")
             End If
 
-            ' If the media item cannot be read, the log item is left unfilled, but the scheduling
-            ' steps below still run.
+            ' If the media item cannot be read, a given log item is left unfilled, but the scheduling
+            ' steps below still run. Without a log item, the candidate is passed over.
             Dim schedulingItem As MediaItem = GetOrReadMediaItemFromCache(mediaItemInfo.MediaId, pChooseItemParams.AttributesStationId, pChooseItemParams.SilentMode)
 
             If Not schedulingItem Is Nothing Then
@@ -789,6 +790,8 @@ Pass:
                 If Not item Is Nothing Then item.RejectedItems = pRejectedItemsList
               End If
             End If
+
+            If item Is Nothing Then Continue For
 
             'Have to check if the category got filled in by picked item against section in clock.
             With item
@@ -857,7 +860,7 @@ Pass:
 
               Dim pThrowDepth As Integer = 100
 
-              Dim throwAtt = mediaItemInfo.ItemAttributes.FirstOrDefault(Function(iA) iA.AttributeType = categoryNumber)
+              Dim throwAtt = mediaItemInfo.ItemAttributes.FirstOrDefault(Function(iA) iA.AttributeType = AttributeTypeInfo.AttributesTypeEnum.GeneralCategory AndAlso iA.AttributeNumber = categoryNumber)
               If Not throwAtt Is Nothing Then
                 If throwAtt.ThrowDepth > 0 Then
                   pThrowDepth = throwAtt.ThrowDepth
@@ -874,6 +877,7 @@ Pass:
               ' items with a throw depth of 50 gives 20 * 0.5 = 10, so index 9. The default depth
               ' of 100 gives index 19, the end of the list.
               Dim positionsForItemInCategory As Long = (itemsInCat.Count * (pThrowDepth / 100) \ 1) - 1
+              If positionsForItemInCategory < 0 Then positionsForItemInCategory = 0
 
               If Not catItem.MediaDeckItem Is Nothing AndAlso positionsForItemInCategory < itemsInCat.Count Then
                 Dim nearestLessy As CategoryItem = itemsInCat(CInt(positionsForItemInCategory))
