@@ -236,6 +236,8 @@ Partial Public Class Scheduler
                 ' If we can still repeat this category, do it.
                 If criteria IsNot Nothing AndAlso prevAttr.Count < criteria.MaxInRow Then
                     Return choice
+                Else
+                    slotsList.RemoveAll(Function(element As Short) element = choice)
                 End If
             ElseIf IsSchedulePlusEnabled AndAlso categoryCriteria IsNot Nothing Then
                 Dim slotSeparation As PerAttributeCriteria = Nothing
