@@ -99,8 +99,8 @@ Namespace Schedule
                         End If
                         referenceDatesForSelectedItem.Clear()
                         referenceDatesForSchedulePlus.Clear()
-                        referenceDatesForSelectedItem.Add(schedulingTestTimeUtc.GetPreviousWeekday)
-                        referenceDatesForSchedulePlus.Add(schedulingTestTimeUtc.GetNextWeekday)
+                        referenceDatesForSelectedItem.Add(referenceLocalDateTime.GetPreviousWeekday.ToUniversalTime)
+                        referenceDatesForSchedulePlus.Add(referenceLocalDateTime.GetNextWeekday.ToUniversalTime)
                     Else
                         Return bSuccess
                     End If
@@ -112,8 +112,8 @@ Namespace Schedule
                         End If
                         referenceDatesForSelectedItem.Clear()
                         referenceDatesForSchedulePlus.Clear()
-                        referenceDatesForSelectedItem.Add(schedulingTestTimeUtc.GetPreviousWeekendDay)
-                        referenceDatesForSchedulePlus.Add(schedulingTestTimeUtc.GetNextWeekendDay)
+                        referenceDatesForSelectedItem.Add(referenceLocalDateTime.GetPreviousWeekendDay.ToUniversalTime)
+                        referenceDatesForSchedulePlus.Add(referenceLocalDateTime.GetNextWeekendDay.ToUniversalTime)
                     Else
                         Return bSuccess
                     End If
