@@ -149,7 +149,8 @@ Sched AS
             CAST(ms.NumericIntValue7 AS varchar(20)), '|',
             CAST(ms.NumericValue      AS varchar(50)), '|',
             ms.StringValue
-        ) AS HourRestrictions
+        ) AS HourRestrictions,
+        ROW_NUMBER() OVER (PARTITION BY ms.MediaId ORDER BY (SELECT NULL)) AS rn
     FROM dbo.MediaScheduling ms
     INNER JOIN DeckMedia dm ON dm.MediaId = ms.MediaId
     WHERE ms.StationId = @attributesStationId
@@ -188,7 +189,7 @@ FROM Deck d
 LEFT JOIN dbo.Media m       ON m.MediaId = d.MediaId
 LEFT JOIN ArtistsAgg aa     ON aa.MediaId = d.MediaId
 LEFT JOIN AttrsAgg at       ON at.MediaId = d.MediaId
-LEFT JOIN Sched s           ON s.MediaId = d.MediaId;
+LEFT JOIN Sched s           ON s.MediaId = d.MediaId AND s.rn = 1;
 "
 
                 Dim commandToUse As String
