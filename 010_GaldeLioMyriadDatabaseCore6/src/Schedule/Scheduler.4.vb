@@ -49,8 +49,7 @@ Partial Public Class Scheduler
         End Select
 
         ' Every Return inside this loop leaves the whole function. A later attribute type is
-        ' reached only when a pass falls through to the bottom, which needs prevInfo and no
-        ' earlier decision.
+        ' reached when a pass falls through to the bottom or moves on with Continue For.
         For Each attributeTypeToCheck In attributeTypeGoalsToCheck
             'All attributes (except attributes themselves and kill restrictions are based on the goals of the information)
             'For attributes put in the recent attributes list as well
@@ -66,7 +65,7 @@ Partial Public Class Scheduler
                     ' no further goal is checked for it.
                     If Not item Is Nothing AndAlso item.SchedulerSettings.GetFirstScheduledAttribute(attributeTypeToCheck) > 0 Then
                         'One of this attribute type has already been added--we don't check one again until all attributes in the categories got one
-                        Return Nothing
+                        Continue For
                     End If
                 Case AttributeTypeInfo.AttributesTypeEnum.Tags
                     'Tags are checked per tag below
@@ -82,7 +81,7 @@ Partial Public Class Scheduler
             Dim cachedAttributes = selectedCatItemMediaInfo.ItemAttributes.Where(Function(a) a.AttributeType = attributeTypeToCheck).Select(Function(a) DirectCast(a, SimpleItemAttribute).AttributeNumber).ToList
             If cachedAttributes Is Nothing OrElse cachedAttributes.Count = 0 Then
                 'No attributes in this category of this type...move on to the next one
-                Return Nothing
+                Continue For
             End If
 
             ' A missing rule set or missing settings also yields Nothing here, which means no
@@ -91,7 +90,7 @@ Partial Public Class Scheduler
             If attributeCriteria Is Nothing Then
                 'this is normal...just don't have any rules for this type/attribute...such as kill restrictions
                 'NOTE: THIS MENAS IF NO ATTRIBUTE CRITERIA THERE AREN'T ANY RESTRICTIONS ON THIS ATTRIBUTE
-                Return Nothing
+                Continue For
             End If
 
             'Lets put together the goals we will be checking against and put them in a dictionary (priority in category #. goal)
@@ -142,7 +141,7 @@ Partial Public Class Scheduler
             End If
 
             'Get the goals not marked as milestone by category
-            Dim goalNotMarkedAsMileStone = goalsToCheck.FirstOrDefault(Function(c) c.Value.MaxInRow = 0 Or c.Value.Weighting = 0)
+            Dim goalNotMarkedAsMileStone = goalsToCheck.FirstOrDefault(Function(c) c.Value.Weighting = 0)
             If goalNotMarkedAsMileStone.Key > 0 Then
                 'We found an attribtue without that has no weight (only max in a row) (Nothing should happen, as we have to fill it eventually)
                 'this category is now hard rejected if not breakable
