@@ -74,11 +74,11 @@ Namespace Schedule
 					Case AttributeTypeInfo.AttributesTypeEnum.ArtistGroupNonFU, AttributeTypeInfo.AttributesTypeEnum.ArtistNonFU,
 					  AttributeTypeInfo.AttributesTypeEnum.AlbumNonFU, AttributeTypeInfo.AttributesTypeEnum.ItemTitleNonFU, AttributeTypeInfo.AttributesTypeEnum.MediaItemNonFU
 
-						' Return leaves the whole check, so later attribute types in a
-						' multi-attribute rule are not tested either.
+						' This type is skipped; later attribute types in a multi-attribute rule
+						' are still tested.
 						If Not item Is Nothing AndAlso item.SchedulerSettings.GetFirstScheduledAttribute(attributeTypeToCheck) > 0 Then
 							'Single rule and the information was already selected in the Log Item --> Ignore (This is the scenario in regular mode (non Schedule Plus) where the information has been selected once for the current category, preventing to select it twice)
-							Return Nothing
+							Continue For
 						End If
 
 					Case AttributeTypeInfo.AttributesTypeEnum.Undefined
@@ -102,9 +102,8 @@ Namespace Schedule
 
 				Dim attributeCriteria = currentRules?.Settings?.GetAttributeTypeCriteria(itemType, attributeTypeToCheck)
 
-				' No criteria for this attribute type ends the whole check rather than moving to
-				' the next type.
-				If attributeCriteria Is Nothing Then Return Nothing
+				' No criteria for this attribute type moves on to the next type.
+				If attributeCriteria Is Nothing Then Continue For
 
 				'Keep only rejected categories relevant to this item
 				Dim attributeCriteriaToAvoid = New Dictionary(Of Integer, PerAttributeCriteria)
