@@ -287,12 +287,10 @@ Partial Public Class Scheduler
                     Next
 
                     If itemType = MyriadItemTypes.Song Then
-                        ' This is overwritten each time a new clock is counted, so it holds the
-                        ' largest rule count per category for the most recently counted clock, not
-                        ' the largest across all clocks.
-                        _SongsMaxNumberRulesPerCategory = maxNumberRules
+                        ' This holds the largest rule count per category across all counted clocks.
+                        _SongsMaxNumberRulesPerCategory = Math.Max(_SongsMaxNumberRulesPerCategory, maxNumberRules)
                     Else
-                        _LinksMaxNumberRulesPerCategory = maxNumberRules
+                        _LinksMaxNumberRulesPerCategory = Math.Max(_LinksMaxNumberRulesPerCategory, maxNumberRules)
                     End If
                 Next
             End If
