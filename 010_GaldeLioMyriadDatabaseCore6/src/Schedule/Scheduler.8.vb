@@ -357,12 +357,13 @@ Namespace Schedule
 
                         itemHistory = Nothing
 
-                    Case Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation,
+                    Case Rules.RuleBase.RuleNumberEnum.LinkNearestPlaySeparation,
+                        Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation,
                         Rules.RuleBase.RuleNumberEnum.SongTitleNearestPlaySeparation,
                         Rules.RuleBase.RuleNumberEnum.SongAlbumNearestPlaySeparation
 
                         Select Case sepRule.RuleNumber
-                            Case Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation
+                            Case Rules.RuleBase.RuleNumberEnum.LinkNearestPlaySeparation, Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation
                                 readNearestParams.HistoryType = HistoryTypeEnum.MediaItemNearestPlayHistory
                                 readNearestParams.MediaId = selectedItemHistoryId
                                 relatedItemFinder = Function(itemPlay) itemPlay.MediaId = selectedItemHistoryId AndAlso itemPlay.ItemType = itemType
@@ -488,7 +489,6 @@ Namespace Schedule
                                 Dim seconds As Integer = GetNearestPlaySeparationSeconds(itemPlay.EstimatedStartDateTimeUtc, checkDateUtc)
                                 If itemHistory.PreviousPlayRelativeSeparationSeconds Is Nothing OrElse
                                             seconds < itemHistory.PreviousPlayRelativeSeparationSeconds Then
-                                    hasHistorySeparationCheckFromSchedulingHours = True
                                     itemHistory.HistoryLastCheckedDateUtc = schedulingTestTimeUtc
                                     itemHistory.HistorySource = HistorySourceEnum.FromSchedulingHours
                                     itemHistory.PreviousPlayUtc = itemPlay.EstimatedStartDateTimeUtc
@@ -513,7 +513,6 @@ Namespace Schedule
                                 Dim seconds As Integer = GetNearestPlaySeparationSeconds(itemPlay.EstimatedStartDateTimeUtc, checkDateUtc)
                                 If itemHistory.NextPlayRelativeSeparationSeconds Is Nothing OrElse
                                             seconds < itemHistory.NextPlayRelativeSeparationSeconds Then
-                                    hasNextHistorySeparationCheckFromSchedulingHours = True
                                     itemHistory.HistoryLastCheckedDateUtc = schedulingTestTimeUtc
                                     itemHistory.HistorySource = HistorySourceEnum.FromSchedulingHours
                                     itemHistory.NextPlayUtc = itemPlay.EstimatedStartDateTimeUtc
@@ -712,7 +711,8 @@ Namespace Schedule
             ' call therefore adds at most one RejectedItem.
             If itemHistory.PreviousPlayUtc > Nothing Then
                 Select Case sepRule.RuleNumber
-                    Case Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation,
+                    Case Rules.RuleBase.RuleNumberEnum.LinkNearestPlaySeparation,
+                    Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation,
                     Rules.RuleBase.RuleNumberEnum.SongTitleNearestPlaySeparation,
                     Rules.RuleBase.RuleNumberEnum.SongAlbumNearestPlaySeparation
                         ' Nearest-play rules compare the relative separation seconds with a strict
@@ -767,7 +767,8 @@ Namespace Schedule
 
             If itemHistory.NextPlayUtc > Nothing Then
                 Select Case sepRule.RuleNumber
-                    Case Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation,
+                    Case Rules.RuleBase.RuleNumberEnum.LinkNearestPlaySeparation,
+                    Rules.RuleBase.RuleNumberEnum.SongNearestPlaySeparation,
                     Rules.RuleBase.RuleNumberEnum.SongTitleNearestPlaySeparation,
                     Rules.RuleBase.RuleNumberEnum.SongAlbumNearestPlaySeparation
                         If itemHistory.NextPlayRelativeSeparationSeconds IsNot Nothing AndAlso
