@@ -368,8 +368,9 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
             'We need to add the union command here to form a continuos statement.
             If (index > 0) Then
-                ' The UNION separator goes before every member except the first.
-                resultSql = resultSql & vbCrLf & " UNION " & vbCrLf
+                ' The UNION separator goes before every member except the first. Each member sits in
+                ' its own derived table so that its TOP and ORDER BY stay together.
+                resultSql = resultSql & $" ) as u{index - 1}" & vbCrLf & " UNION " & vbCrLf & "SELECT * FROM ( "
             End If
 
             ' Artist and album plays are matched through a join, while every other history type
@@ -422,7 +423,7 @@ $"WHERE {If(params.ItemType.HasValue, " [Log].ItemType=@itemType AND ", "")} [Lo
         Next
 
         'Wrap the UNION statements in a select with a alias so that we can properly reorder them.
-        resultSql = $"SELECT * FROM  ( {resultSql} ) as t ORDER BY SepMins ASC"
+        resultSql = $"SELECT * FROM  ( SELECT * FROM ( {resultSql} ) as ulast ) as t ORDER BY SepMins ASC"
 
         Return resultSql
     End Function
