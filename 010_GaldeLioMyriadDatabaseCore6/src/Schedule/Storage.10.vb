@@ -96,7 +96,7 @@ ORDER BY
 
                                     Dim attributeNumber As Integer = SafeItem(Of Integer)(oReader, "secondaryAttributeNumber", 0)
                                     Dim mediaItemMediaCount As Integer = SafeItem(Of Integer)(oReader, "MediaCount", 0)
-                                    Dim attributeStructure As StationAttribute = attributeList.FirstOrDefault(Function(x) x.AttributeNumber = attributeNumber)
+                                    Dim attributeStructure As StationAttribute = attributeList.FirstOrDefault(Function(x) x.AttributeNumber = attributeNumber AndAlso x.AttributeType = params.GroupByAttributeType AndAlso x.ItemType = params.ItemType)
 
                                     If attributeStructure Is Nothing Then
                                         If attributeNumber = 0 Then
