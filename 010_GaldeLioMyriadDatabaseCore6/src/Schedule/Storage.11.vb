@@ -67,9 +67,10 @@ Partial Public Class Storage
                             End Using
 
                         Catch ex As Exception
-                            ' A failure while reading is reported but not rethrown, so the list
-                            ' returned below may hold only the rows read before the failure.
+                            ' A failure while reading is reported and Nothing is returned, so a
+                            ' partial list is never passed back as a complete one.
                             ReportError(DatabaseResources.ReadingClockInfosFromDatabaseText, ex, silentMode, False)
+                            Return Nothing
                         End Try
                     End Using
                     ' An empty list means no matching clocks, while Nothing means the command or
