@@ -313,7 +313,7 @@ Partial Public Class Storage
                                     End If
                                     If placeholderSettings.MediaIdMode = VtPlaceholderMediaIdModeEnum.SpecificMediaId Then
                                         ' Negative ids name a packet, read by its positive id.
-                                        If placeholderSettings.MediaId < -2 Then
+                                        If placeholderSettings.MediaId <= -2 Then
                                             'Read actual length from media engine
                                             Dim packetAverageLength As TimeSpanResult = myrDatabase.Media.ReadMediaPacketAverageLength(placeholderSettings.MediaId * -1)
                                             If Not String.IsNullOrWhiteSpace(packetAverageLength.FailOrExceptionMessage) Then
