@@ -142,15 +142,17 @@ Partial Public Class Storage
 
                                                 command.Parameters("@HourDateTimeUtc").Value = item.HourDateTimeUtc
                                                 command.Parameters("@ClockReference").Value = item.ClockReference
-                                                ' An item that fails to insert is only reported. The
-                                                ' loop carries on and the transaction still
-                                                ' completes without that item.
+                                                ' An item that fails to insert is reported and the
+                                                ' method returns before Complete, so the whole
+                                                ' transaction rolls back.
                                                 Try
                                                     If Await DatabaseMethods.ExecuteNonQueryRetryAsync(command, 5, 250) Then
 
                                                     End If
                                                 Catch ex As Exception
-                                                    BRDebug.ReportError($"adding Assignment for {item.HourDateTimeUtc} to '{setInfo.SetName}'", ex, True, False)
+                                                    Dim failMessage = BRDebug.ReportError($"adding Assignment for {item.HourDateTimeUtc} to '{setInfo.SetName}'", ex, True, False)
+                                                    BRDebug.ExitMethod(DebugMode.Function, "Failed to write (with exception)")
+                                                    Return New BooleanResult(ex) With {.FailMessage = failMessage}
                                                 End Try
                                             End If
                                         Next
