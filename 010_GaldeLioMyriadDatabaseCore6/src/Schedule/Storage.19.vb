@@ -169,7 +169,8 @@ WHERE StationId=@StationId"
                         cmdText = "UPDATE [StationRules] SET RulesName=RulesName+' (Deleted '+ convert(varchar, getdate(), 126)+')', ItemStatus=@ItemStatus,LastModifiedDateUtc=GETUTCDATE()  WHERE RulesReference=@RulesReference"
                     Else
                         ' This needs to also delete ScheduleRules when done
-                        cmdText = "DELETE FROM  [StationRules] WHERE [RulesReference]=@RulesReference"
+                        ' Clock references are cleared first in the same batch; only the DELETE row count is returned
+                        cmdText = "SET NOCOUNT ON; UPDATE Clocks SET StationRulesReference=0 WHERE StationRulesReference=@RulesReference; SET NOCOUNT OFF; DELETE FROM  [StationRules] WHERE [RulesReference]=@RulesReference"
                     End If
 
                     Using commandDeleteRulesReference As New SqlCommand(cmdText, connection)
