@@ -113,7 +113,7 @@ Namespace Schedule
                                                 Artists ON MediaArtists.ArtistId = Artists.ArtistId 
                                         WHERE MediaId = MediaDeck.MediaId 
                                         ORDER BY ArtistIndex 
-                                        FOR XML PATH('')),2,10000) AS ItemSubTitle, 
+                                        FOR XML PATH('')),3,10000) AS ItemSubTitle, 
                 Media.ExtroStart,
                 MediaPackets.PacketName,
                 (SELECT COUNT(MediaPacketItems.Reference) FROM MediaPacketItems WHERE MediaPacketItems.PacketReference=-MediaDeck.MediaId) as ItemCount                
