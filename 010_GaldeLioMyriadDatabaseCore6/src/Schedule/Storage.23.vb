@@ -115,14 +115,15 @@ Namespace Schedule
                     sqlString = "DELETE MediaDeck" & vbCrLf &
                                 "FROM            MediaPackets INNER JOIN" & vbCrLf &
                                 "                         MediaPacketItems ON MediaPackets.PacketReference = MediaPacketItems.PacketReference INNER JOIN" & vbCrLf &
-                                "                         MediaDeck ON MediaPackets.StationId = MediaDeck.StationId AND MediaPackets.ItemType = MediaDeck.ItemType AND MediaPackets.CategoryNumber = MediaDeck.CategoryNumber AND " & vbCrLf &
+                                "                         MediaDeck ON MediaPackets.StationId = @AttributesStationid AND MediaPackets.ItemType = MediaDeck.ItemType AND MediaPackets.CategoryNumber = MediaDeck.CategoryNumber AND " & vbCrLf &
                                 "                         MediaPacketItems.MediaId = MediaDeck.MediaId" & vbCrLf & vbCrLf &
-                                "WHERE MediaDeck.MediaId>0 AND MediaDeck.StationId=@AttributesStationid AND MediaDeck.ItemType=@itemType "
+                                "WHERE MediaDeck.MediaId>0 AND MediaDeck.StationId=@StationId AND MediaDeck.ItemType=@itemType "
                     ' Removes media rows that share a category number and item type with a packet
                     ' containing that media. This keeps the item from sitting in the category
                     ' alone as well as through the packet row.
                     sqlCommand = New SqlCommand(sqlString, sqlConnection)
                     Try
+                        sqlCommand.Parameters.AddWithValue("@StationId", stationId)
                         sqlCommand.Parameters.AddWithValue("@AttributesStationid", attributesStationId)
                         sqlCommand.Parameters.AddWithValue("@itemType", CInt(itemType))
 
@@ -240,12 +241,12 @@ Namespace Schedule
                     sqlString = vbCrLf &
                                 "UPDATE ma" & vbCrLf &
                                 "SET ma.InPacket = CASE " & vbCrLf &
-                                "                    WHEN mp.PacketReference IS NULL THEN 0" & vbCrLf &
+                                "                    WHEN NOT EXISTS (SELECT 1 FROM MediaPacketItems mpi" & vbCrLf &
+                                "                        INNER JOIN MediaPackets mp ON mp.StationId = ma.StationId AND mp.PacketReference = mpi.PacketReference" & vbCrLf &
+                                "                        WHERE mpi.MediaId = ma.MediaId) THEN 0" & vbCrLf &
                                 "                    ELSE 1" & vbCrLf &
                                 "                  END" & vbCrLf &
                                 "FROM MediaAttributes ma" & vbCrLf &
-                                "    LEFT JOIN MediaPacketItems mpi ON mpi.MediaId = ma.MediaId" & vbCrLf &
-                                "    LEFT JOIN MediaPackets mp      ON mp.StationId = ma.StationId  AND mp.PacketReference = mpi.PacketReference" & vbCrLf &
                                 "WHERE ma.StationId = @AttributesStationid AND ma.AttributeType = 1;"
 
                     sqlCommand = New SqlCommand(sqlString, sqlConnection)
