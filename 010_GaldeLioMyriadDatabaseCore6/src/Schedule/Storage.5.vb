@@ -23,7 +23,7 @@ Partial Public Class Storage
 
     ''' <summary>
     ''' Returns the highest deck position for a station, item type and media-type category, or -1
-    ''' when the database is missing or cannot be opened.
+    ''' when the database is missing, cannot be opened or cannot be read.
     ''' </summary>
     Public Async Function ReadLastDeckPositionAsync(stationId As Integer, itemType As MediaItemTypes, categoryNumber As Integer, silentMode As Boolean) As Task(Of Integer)
 
@@ -43,9 +43,9 @@ ORDER BY Position DESC"
                         Dim maxPositionNo = Await myCommand.ExecuteScalarRetryAsync(5, 250)
                         Return CInt(maxPositionNo)
                     Catch ex As Exception
-                        ' A query or conversion failure returns 0, whereas -1 is kept for a
-                        ' missing database or a failed connection.
-                        Return 0
+                        ' A query or conversion failure is passed to the outer handler, which
+                        ' reports it and returns -1; 0 is kept for an empty deck.
+                        Throw
                     End Try
                 End Using
             End Using
