@@ -210,7 +210,7 @@ Namespace Schedule
         End If
 
         'Now create SecondVersion of GeneralHourAdvanced with News
-        Dim existingClock = Await ReadClockAsync(generalHourAdvanced.ClockReference, Nothing, 0, False, True)
+        Dim existingClock = If(generalHourAdvanced IsNot Nothing AndAlso newsSequence IsNot Nothing, Await ReadClockAsync(generalHourAdvanced.ClockReference, Nothing, 0, False, True), Nothing)
         If existingClock IsNot Nothing Then
           With existingClock
             ' A zero reference makes this read copy save as a separate clock, leaving the advanced
@@ -263,8 +263,8 @@ Namespace Schedule
               Next
             Next
 
-            ' Unlike the other writes, last-modified updating is not inhibited here.
-            Dim writeSetResult = Await WriteClockAssignmentSetAsync(clockAssignmentSet, WriteFlags.None)
+            ' As with the other writes, last-modified updating is inhibited here.
+            Dim writeSetResult = Await WriteClockAssignmentSetAsync(clockAssignmentSet, WriteFlags.InhibitAutoUpdateLastModified)
             If writeSetResult?.Result = False Then
               If silentMode = False Then
                 ' The box is shown only when there is a message to show.
