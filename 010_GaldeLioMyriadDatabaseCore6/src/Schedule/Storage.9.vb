@@ -62,6 +62,11 @@ Namespace Schedule
 
         End Class
 
+        Private Shared Function CombineAverageLength(currentAverage As TimeSpan, currentCount As Integer, addedAverage As TimeSpan, addedCount As Integer) As TimeSpan
+            If currentCount + addedCount = 0 Then Return currentAverage
+            Return TimeSpan.FromTicks((currentAverage.Ticks * currentCount + addedAverage.Ticks * addedCount) \ (currentCount + addedCount))
+        End Function
+
 
         ''' <summary>
         ''' Returns one entry per station attribute, in order of item type, attribute type and
@@ -172,11 +177,11 @@ ORDER BY ItemType,AttributeType,AttributeNumber"
                                         ' The 0 or 1 column is used as a Boolean, so 1 selects the
                                         ' non-schedulable side.
                                         If SafeItem(resultReader, "NotSchedulable", 0) Then
-                                            .NonSchedulableAverageLength = averageAudioDuration
-                                            .NonSchedulableItemCount = recordCount
+                                            .NonSchedulableAverageLength = CombineAverageLength(.NonSchedulableAverageLength, .NonSchedulableItemCount, averageAudioDuration, recordCount)
+                                            .NonSchedulableItemCount += recordCount
                                         Else
-                                            .SchedulableAverageLength = averageAudioDuration
-                                            .SchedulableItemCount = recordCount
+                                            .SchedulableAverageLength = CombineAverageLength(.SchedulableAverageLength, .SchedulableItemCount, averageAudioDuration, recordCount)
+                                            .SchedulableItemCount += recordCount
 
                                         End If
 
@@ -229,20 +234,18 @@ ORDER BY
 
                                             If itemCount > 0 Then
 
-                                                ' Matches on item type only, so the count goes to
-                                                ' the first entry of that type. Because of the
-                                                ' seeded order, that is the lowest attribute type
-                                                ' and number.
-                                                Dim existing As ItemCountByAttributeStructure = toReturn.FirstOrDefault(Function(i) i.ItemType = currentItemType)
+                                                ' Matches the held attribute entry (type 1,
+                                                ' number 0) of that item type.
+                                                Dim existing As ItemCountByAttributeStructure = toReturn.FirstOrDefault(Function(i) i.ItemType = currentItemType AndAlso i.AttributeType = 1 AndAlso i.AttributeNumber = 0)
 
                                                 If existing IsNot Nothing Then
+                                                    ' The average is set to zero only when nothing was
+                                                    ' counted before, because this query reads no lengths.
+                                                    If existing.NonSchedulableItemCount = 0 Then existing.NonSchedulableAverageLength = TimeSpan.Zero
                                                     existing.NonSchedulableItemCount += itemCount
-                                                    ' The average is set to zero because this query
-                                                    ' reads no lengths.
-                                                    existing.NonSchedulableAverageLength = TimeSpan.Zero
                                                 Else
                                                     ' Added as the held attribute (type 1, number 0)
-                                                    ' when no entry exists for the item type.
+                                                    ' when no held entry exists for the item type.
                                                     Dim newAttribute As New ItemCountByAttributeStructure With {.ItemType = currentItemType, .AttributeInfo = MediaEngCoreShared.GetHeldAttribute(stationId, currentItemType), .AttributeType = 1, .AttributeNumber = 0, .SchedulableItemCount = 0, .NonSchedulableItemCount = itemCount, .SchedulableAverageLength = TimeSpan.Zero, .NonSchedulableAverageLength = TimeSpan.Zero}
 
                                                     toReturn.Add(newAttribute)
