@@ -101,7 +101,8 @@ Namespace Schedule
         ''' whatever was read up to that point.
         ''' </summary>
         Public Function ReadStationsItemCounts(stationId As Integer, silentMode As Boolean) As Boolean
-            Dim sourceList As List(Of ItemCountStructure)
+            Dim sourceList As New List(Of ItemCountStructure)
+            Dim storedList As List(Of ItemCountStructure)
             SyncLock AllStationsItemCountPerCategory
                 ' The existing list is cleared and reused rather than replaced, so the dictionary
                 ' entry keeps the same list object.
@@ -110,7 +111,7 @@ Namespace Schedule
                 Else
                     AllStationsItemCountPerCategory.Add(stationId, New List(Of ItemCountStructure))
                 End If
-                sourceList = AllStationsItemCountPerCategory(stationId)
+                storedList = AllStationsItemCountPerCategory(stationId)
             End SyncLock
             ' The station's list is already cleared here, so without a database the station ends
             ' up with no entries.
@@ -231,6 +232,10 @@ ORDER BY ItemType,CategoryNumber"
                         ReportError(DatabaseResources.ReadingBasicDatabaseMediaitemCountsText, ex, silentMode, False)
                     End Try
                 End Using
+                SyncLock AllStationsItemCountPerCategory
+                    storedList.Clear()
+                    storedList.AddRange(sourceList)
+                End SyncLock
                 Return True
             Catch ex As Exception
                 ' Connection or attribute-read failures end here with False. The station's list
