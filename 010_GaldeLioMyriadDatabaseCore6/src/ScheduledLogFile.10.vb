@@ -431,6 +431,10 @@ Partial Public Class ScheduledLogFile
                                             End If
                                     End Select
 
+                                    If .ItemType = MyriadItemTypes.Empty Then
+                                        Continue Do
+                                    End If
+
                                     newItems.Add(newBreakPseudoItem)
 
                                 Catch ex As Exception
