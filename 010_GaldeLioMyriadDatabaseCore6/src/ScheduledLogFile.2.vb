@@ -119,8 +119,8 @@ Partial Public Class ScheduledLogFile
                         End If
                     End With
 
-                    ' With zero items the line is not turned into an auto-hook, yet True is
-                    ' still returned.
+                    ' With zero items the line is not turned into an auto-hook, and False is
+                    ' returned.
                     If autoHookParams.NumberItems > 0 Then
                         .ItemType = MyriadItemTypes.AutoHook
                         .ItemStatus = LogItemStatusEnum.Good
@@ -129,7 +129,7 @@ Partial Public Class ScheduledLogFile
                         .MediaId = 0
                     End If
 
-                    continueProcessing = True
+                    continueProcessing = autoHookParams.NumberItems > 0
                 Case "$P"
                     .ItemType = MyriadItemTypes.Mark
                     Dim newItemtitle As String = ParseLine(remainingLogFileLine, InStr(remainingLogFileLine, " "), " ", iTemp, True, True)
@@ -205,7 +205,7 @@ Partial Public Class ScheduledLogFile
                         Dim newItemEvery As String = Mid$(remainingLogFileLine, iTemp + 3, 10)
                         If Not String.IsNullOrWhiteSpace(newItemEvery) Then
                             Try
-                                .Information(1) = Convert.ToSingle(newItemEvery)
+                                .Information(1) = Convert.ToSingle(newItemEvery, System.Globalization.CultureInfo.InvariantCulture)
                             Catch ex As Exception
                             End Try
                         End If
