@@ -102,7 +102,7 @@ Partial Public Class ScheduledLogFile
                     durStr = TimeSpan.Parse(timeStr)
                     returnHour = returnHour.AddHours(durStr.Hours)
                 Catch ex As Exception
-                    ReportError(String.Format(My.Resources.DatabaseResources.ProcessingTimeInMusicLogValueText, returnValue), ex, silentMode, False)
+                    ReportError(String.Format(My.Resources.DatabaseResources.ProcessingTimeInMusicLogValueText, timeStr), ex, silentMode, False)
                     Return False
                 End Try
             End If
@@ -151,7 +151,7 @@ Partial Public Class ScheduledLogFile
         Do While Not sr.EndOfStream And Not Left(logFileLine, 6).Equals("Clock:", StringComparison.InvariantCultureIgnoreCase)
             logFileLine = sr.ReadLine()
         Loop
-        If sr.EndOfStream Then Return False
+        If Not Left(logFileLine, 6).Equals("Clock:", StringComparison.InvariantCultureIgnoreCase) Then Return False
         returnClockName = Trim(Mid(logFileLine, 7))
 
         Return True
@@ -199,7 +199,13 @@ Partial Public Class ScheduledLogFile
                                     Case "length", "scheduledlength", "referencelength"
                                         Try
                                             ' If parsing fails, duration stays zero.
-                                            duration = TimeSpan.Parse(CStr(Val(fields(idx).Replace("""", ""))))
+                                            Dim lengthStr As String = fields(idx).Replace("""", "").Trim()
+                                            Dim lengthSeconds As Double
+                                            If Double.TryParse(lengthStr, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, lengthSeconds) Then
+                                                duration = TimeSpan.FromSeconds(lengthSeconds)
+                                            Else
+                                                duration = TimeSpan.Parse(lengthStr)
+                                            End If
                                         Catch ex As Exception
                                         End Try
                                         If cartNo <> 0 Then Exit For 'If you have both the cart number and duration we are done (assuming it will be after cart number in the CSV file)
@@ -214,10 +220,11 @@ Partial Public Class ScheduledLogFile
                 parser.Close()
             End Using
         Catch ex As Exception
-
+            ReportError(ex.Message, ex, silentMode)
+            Return False
         End Try
-        ' Every exception in the block above is caught and dropped, so this function always
-        ' returns True.
+        ' Every exception in the block above is reported, and this function then returns
+        ' False.
         Return True
     End Function
 
