@@ -116,7 +116,7 @@ Partial Public Class ScheduledLogFile
         ' Any non-empty failure message counts as failure, even if text was produced.
         If Result Is Nothing OrElse Result.FailOrExceptionMessage > "" Then
             If Not silentMode Then
-                MessageBox.Show(Result.FailOrExceptionMessage, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                MessageBox.Show(If(Result?.FailOrExceptionMessage, ""), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
             End If
 
             Return False
