@@ -75,9 +75,11 @@ Partial Public Class ScheduledLogFile
                 Call TimeSpan.TryParse(vals(2), time)
                 Item.ReferenceTime = time
                 Dim length As TimeSpan
-                ' The length is minutes and seconds, so "01:00" becomes "00:01:00", one minute. A
-                ' failed parse leaves zero.
-                Call TimeSpan.TryParse("00:" & vals(4), length)
+                ' A length of minutes and seconds gains an hours part, so "01:00" becomes
+                ' "00:01:00", one minute. A failed parse leaves zero.
+                Dim lengthText As String = vals(4).Trim()
+                If lengthText.Split(":"c).Length = 2 Then lengthText = "00:" & lengthText
+                Call TimeSpan.TryParse(lengthText, length)
                 Item.ReferenceLength = length
                 If vals(3) > "" Then
                     Dim extRef As String = vals(3)

@@ -38,6 +38,13 @@ Namespace MyriadDatabaseCore6
             Assert.True(advert.IsReferenceTimeCumulative)
         End Function
 
+        <Fact>
+        Public Async Function PipeLayoutWithSpacedFullLengthIsRead() As Task
+            Dim advert = Await ScheduledLogFile.Adverts.GetLogFileItemAsync("| 1 | 00:26:02 | 000536 | 00:01:00 | | GT ADTS x6 .|", Nothing, False)
+            Assert.Equal({"00:26:02", "536", "00:01:00"},
+                         {advert.ReferenceTime.ToString, advert.MediaId.ToString, advert.ReferenceLength.ToString})
+        End Function
+
     End Class
 
 End Namespace
