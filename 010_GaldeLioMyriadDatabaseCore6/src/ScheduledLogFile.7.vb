@@ -27,7 +27,7 @@ Partial Public Class ScheduledLogFile
         Select Case logFileType
             Case LogFileTypeEnum.MyBroadcasterLogCsv, LogFileTypeEnum.MyriadCsv
                 If LoadCSV(fileName, silentMode) Then
-                    _LogFileType = LogFileTypeEnum.MyBroadcasterLogCsv
+                    _LogFileType = logFileType
                     Return True
                 Else
                     _LogFileType = LogFileTypeEnum.Unknown
