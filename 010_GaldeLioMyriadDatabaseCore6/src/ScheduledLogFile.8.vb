@@ -290,18 +290,16 @@ Partial Public Class ScheduledLogFile
                                 ' accepts the line.
                                 If MusicLogProcessBreakNote(timeStamp.TimeOfDay, thisLine, newLogItem, QaeMode, False) = True Then newCollection.Add(newLogItem)
 
-                                ' Automation reported by the break note is held only in the flag.
-                                ' The mode goes back to LiveAssist, which is what the hour start
-                                ' item records when the hour is closed.
+                                ' Automation reported by the break note is kept and also noted in
+                                ' the flag. The mode is what the hour start item records when the
+                                ' hour is closed.
                                 If QaeMode = DbCoreShared.QaeModeEnum.Automation Then
-
-                                    QaeMode = DbCoreShared.QaeModeEnum.LiveAssist
 
                                     isHourFrequentItemsScheduled = True
 
                                 End If
 
-                            Case "@", "#", "A", "C", "S", "L", "W"
+                            Case "@", "#", "A", "C", "S", "L", "W", "N", "U", "B"
 
                                 Dim firstComment = ""
                                 Dim secondComment = ""
@@ -344,9 +342,6 @@ Partial Public Class ScheduledLogFile
                                     Integer.TryParse(_itemName, _mediaId)
 
                                 End If
-
-                                ' An unknown id still produces an item, marked PendingMedia.
-                                If _MyriadDatabase.IsMediaIdValid(_mediaId) = False Then itemStatus = itemStatus Or LogItemStatusEnum.PendingMedia
 
                                 Dim _itemType As MyriadItemTypes = Nothing
 
@@ -400,6 +395,9 @@ Partial Public Class ScheduledLogFile
                                 ' cache lookup, so the cache is keyed by the final id.
                                 If _mediaId > 0 And _MainLogAllItemsMediaOffset <> 0 Then _mediaId += _MainLogAllItemsMediaOffset
 
+                                ' An unknown id still produces an item, marked PendingMedia.
+                                If _MyriadDatabase.IsMediaIdValid(_mediaId) = False Then itemStatus = itemStatus Or LogItemStatusEnum.PendingMedia
+
                                 Dim newMyriadItem As LogItem = Nothing
 
                                 If _MyriadDatabase IsNot Nothing Then
@@ -427,8 +425,8 @@ Partial Public Class ScheduledLogFile
                                     End If
 
                                     ' The chain type stored with the media replaces the one set
-                                    ' from the line letter, including the Sweep chosen for "W".
-                                    If newMyriadItem IsNot Nothing Then _chainType = newMyriadItem.ChainType
+                                    ' from the line letter, except the Sweep chosen for "W".
+                                    If newMyriadItem IsNot Nothing AndAlso _chainType <> LogItemChainTypeEnum.Sweep Then _chainType = newMyriadItem.ChainType
 
                                 End If
 
