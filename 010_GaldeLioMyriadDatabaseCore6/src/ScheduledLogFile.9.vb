@@ -69,7 +69,7 @@ Partial Public Class ScheduledLogFile
         Dim lastHourIncludedFlags As DbCoreShared.QaeModeEnum = DbCoreShared.QaeModeEnum.AutoFade
 
         'Get current log structure containing the library IDs, so we don't have to retrieve the structure for each song
-        Dim myLog = _MyriadDatabase.GetSharedPlayoutLog(_StationId, silentMode)
+        Dim myLog = _MyriadDatabase?.GetSharedPlayoutLog(_StationId, silentMode)
 
         Try
             ' Reassigned at every hour line. Lines before the first hour line are dropped, so the
@@ -593,7 +593,7 @@ Partial Public Class ScheduledLogFile
                                                         eventType = HardwareLineStateEnum.pulse
                                                 End Select
                                                 Dim numberValue As Integer = 0
-                                                Integer.TryParse(Mid(csvItem.Information1, 4), numberValue)
+                                                Integer.TryParse(Mid(csvItem.Information1, 4).Split(" "c)(0), numberValue)
                                                 .Information(1) = numberValue
                                                 .Information(2) = ToInvariantString(eventType)
                                                 ' The title is the text after the first space.
@@ -739,7 +739,7 @@ Partial Public Class ScheduledLogFile
                                                 Dim pauseParts() As String = referenceString.Split({" "c})
                                                 ' $S text is "mm:ss seconds", so "$S10:00 2.5" gives
                                                 ' the time "10:00" and 2.5 in Information(1).
-                                                ' Convert.ToSingle uses the current culture for the
+                                                ' Convert.ToSingle uses the invariant culture for the
                                                 ' decimal separator. A value that does not convert,
                                                 ' including an empty part from a double space,
                                                 ' leaves Information(1) unset.
@@ -749,7 +749,7 @@ Partial Public Class ScheduledLogFile
                                                     referenceString = pauseParts(0)
 
                                                     Try
-                                                        Dim dblSeconds As Single = Convert.ToSingle(pauseParts(1))
+                                                        Dim dblSeconds As Single = Convert.ToSingle(pauseParts(1), CultureInfo.InvariantCulture)
                                                         .Information(1) = dblSeconds
 
                                                     Catch ex As Exception
