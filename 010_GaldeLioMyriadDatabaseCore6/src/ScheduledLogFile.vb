@@ -268,7 +268,8 @@ Partial Public Class ScheduledLogFile
                     ' Takes the default namespace in scope on the first element. Only the
                     ' urn:ScheduleSchema.xml namespace marks a ScheduleSchema file, and any
                     ' other Schedule root falls through to ErrorOrUnknown.
-                    Dim xNamespace As String = xNav.GetNamespacesInScope(XmlNamespaceScope.All)("")
+                    Dim xNamespace As String = Nothing
+                    xNav.GetNamespacesInScope(XmlNamespaceScope.All).TryGetValue("", xNamespace)
 
                     If xNamespace IsNot Nothing AndAlso xNamespace.Equals("urn:ScheduleSchema.xml", StringComparison.InvariantCultureIgnoreCase) Then
                         xDoc = doc
