@@ -63,7 +63,7 @@ Namespace Scheduling
                     Dim logItemsClause = $" {Me.PlayoutLog.TableName}.[{NameOf(LogItem.ItemType)}] IN ({Join(Array.ConvertAll({MyriadItemTypes.Song, MyriadItemTypes.Spot, MyriadItemTypes.Promo, MyriadItemTypes.Jingle, MyriadItemTypes.Voicetrack, MyriadItemTypes.Image}, Function(v) v.ToInvariantString), ",")}) AND {Me.PlayoutLog.TableName}.[PlayedDateUtc] IS NULL"
 
                     Dim currentDateUtc As Date = params.FirstHourUtc
-                    Dim durationHours As Double = (params.LastHourUtc - params.FirstHourUtc).TotalHours
+                    Dim durationHours As Double = Math.Max(1, (params.LastHourUtc - params.FirstHourUtc).TotalHours)
                     Dim hourCount As Integer = -1
 
                     ' The cache is created only when first needed and lives for the whole run, so
@@ -175,18 +175,9 @@ Namespace Scheduling
                             End If
                             If Not refreshArtists Then
                                 'Currently, MediaEngine replaces the entire list on any artist change.
-                                For Each existingArtist In logItem.Artists
-                                    For Each newArtist In itemInfo.Artists
-                                        If Not (existingArtist.ArtistId = newArtist.ArtistId AndAlso existingArtist.ArtistName = newArtist.ArtistName) Then
-                                            refreshArtists = True
-                                        End If
-
-                                        If refreshArtists Then
-                                            Exit For
-                                        End If
-                                    Next
-
-                                    If refreshArtists Then
+                                For i As Integer = 0 To logItem.Artists.Count - 1
+                                    If Not (logItem.Artists(i).ArtistId = itemInfo.Artists(i).ArtistId AndAlso logItem.Artists(i).ArtistName = itemInfo.Artists(i).ArtistName) Then
+                                        refreshArtists = True
                                         Exit For
                                     End If
                                 Next
@@ -385,7 +376,7 @@ Namespace Scheduling
                         [structure].WriteTimingChanges = True
                         [structure].RecalculateEntireHourDuration = True
 
-                        If Not Me.PlayoutLog.UpdateHourStartTimes([structure], True) Then
+                        If Me.PlayoutLog.UpdateHourStartTimes([structure], True) Then
                             hoursRefreshedCount += 1
                         Else
                             ___BRDebug.Append2(DebugMode.Database, $"Failed to update hour start times for Station {Me.StationId}: Unknown reason")
