@@ -58,9 +58,9 @@ Namespace Scheduling
       End Get
       Set(value As Date)
         'No minutes or seconds
-        If value.Minute <> 0 OrElse value.Second <> 0 Then
+        If value.Minute <> 0 OrElse value.Second <> 0 OrElse value.Kind = DateTimeKind.Local Then
           ' Rounds down to the start of the hour in UTC, for example 10:25:30 becomes 10:00:00
-          ' Utc. A value already on the hour skips this and keeps its Kind.
+          ' Utc. A non-local value already on the hour skips this and keeps its Kind.
           value = value.ToUniversalTime
           value = Date.SpecifyKind(value.Date.AddHours(value.Hour), DateTimeKind.Utc)
         End If
@@ -89,9 +89,9 @@ Namespace Scheduling
       End Get
       Set(value As Date)
         'End of hour
-        If value.Minute <> 59 OrElse value.Second <> 59 Then
+        If value.Minute <> 59 OrElse value.Second <> 59 OrElse value.Kind = DateTimeKind.Local Then
           ' Snaps to the last second of the hour in UTC, for example 14:20:10 becomes 14:59:59. A
-          ' value already ending in :59:59 is kept as is.
+          ' non-local value already ending in :59:59 is kept as is.
           value = value.ToUniversalTime
           value = value.Date.AddHours(value.Hour + 1).AddSeconds(-1)
           value = Date.SpecifyKind(value, DateTimeKind.Utc)
