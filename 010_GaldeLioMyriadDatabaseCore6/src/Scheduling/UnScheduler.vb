@@ -51,7 +51,7 @@ Public Class UnScheduler
 
                     While hourCandidate <= .LastHourUtc
 
-                        Dim hourPercentComplete As Double = (100 * (hourCandidate.Ticks - .FirstHourUtc.Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks))
+                        Dim hourPercentComplete As Double = If(.LastHourUtc = .FirstHourUtc, 0.0, (100 * (hourCandidate.Ticks - .FirstHourUtc.Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks)))
                         Dim hourMinutePercentComplete As Double = (100 * (TimeSpan.FromMinutes(59).Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks))
 
                         If params.IsHourRestricted(hourCandidate) Then
@@ -89,7 +89,7 @@ Public Class UnScheduler
                             firstHour = .FirstHourUtc
                             Do While firstHour <= .LastHourUtc
 
-                                percentComplete = (100 * (firstHour.Ticks - .FirstHourUtc.Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks))
+                                percentComplete = If(.LastHourUtc = .FirstHourUtc, 0.0, (100 * (firstHour.Ticks - .FirstHourUtc.Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks)))
                                 spanPercentComplete = (100 * (TimeSpan.FromMinutes(59).Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks))
 
                                 If params.IsHourRestricted(firstHour) Then
