@@ -226,6 +226,7 @@ Public Class SharedSettings
                             Dim mediaBase As New FileLocationsClass.AdditionalMediaLocation(1, .AdditionalMediaLocations.First.StartMediaId - 1, MediaLocation)
                             .AdditionalMediaLocations.Insert(0, mediaBase)
                         End If
+                        Me.MediaEditing.EnableHindenburgFeatures = ReadSettingFromXml(Of Boolean)(settingsDoc, "./mediaEditing/enableHindenburgFeatures", False)
                         Me.SaveProfile()
                     End If
                 End With
@@ -587,7 +588,7 @@ Public Class SharedSettings
                     If waitForSqlServer Then
                         System.Threading.Thread.Sleep(2000)
                     Else
-                        If silentMode And reportMissingLocations Then
+                        If reportMissingLocations Then
                             MessageBox.Show(String.Format(My.Resources.DatabaseResources.MyriadCouldNotConnectToSQLServerValueText, .SqlConnectionSettings.Description), GetApplicationTitle(), Windows.MessageBoxButton.OK, Windows.MessageBoxImage.Information)
                         End If
                         ReportError("checking the settings, and the SQL Server Connection is not set", Nothing, True)
