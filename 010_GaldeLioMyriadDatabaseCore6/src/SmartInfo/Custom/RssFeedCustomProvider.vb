@@ -85,7 +85,7 @@ Public Class RssFeedCustomProvider
                 ' Date.TryParse uses the current culture. If parsing fails, ParseExact throws a
                 ' FormatException and the whole feed load fails.
                 If Not Date.TryParse(s, dt) Then
-                    If Not Date.TryParse(s, dt) Then
+                    If Not Date.TryParse(s, CultureInfo.InvariantCulture, DateTimeStyles.None, dt) Then
                         dt = Date.ParseExact(s, CustomUtcDateTimeFormat, CultureInfo.InvariantCulture)
                     End If
                 End If
@@ -116,7 +116,7 @@ Public Class RssFeedCustomProvider
                 If Feed.LastUpdatedTime.DateTime > Date.MinValue Then
                     rv.LastUpdatedUtc = Feed.LastUpdatedTime.DateTime
                 Else
-                    rv.LastUpdatedUtc = Date.Now
+                    rv.LastUpdatedUtc = Date.UtcNow
                 End If
 
                 For Each Item In Feed.Items
@@ -126,7 +126,7 @@ Public Class RssFeedCustomProvider
 
                     'RSS item dates must be UTC as if UTC+1 during a day in daylight saving time the date time created when changing/adding an hour to 23:59:59 creates a time which does not exist
                     If Item.PublishDate > DateTimeOffset.MinValue Then
-                        lItem.LastUpdatedUtc = Item.PublishDate.DateTime.ToUniversalTime
+                        lItem.LastUpdatedUtc = Item.PublishDate.UtcDateTime
                     Else
                         ' An item with no pubDate takes the feed's update time.
                         lItem.LastUpdatedUtc = rv.LastUpdatedUtc
