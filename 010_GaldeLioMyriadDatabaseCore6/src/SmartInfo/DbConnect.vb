@@ -121,20 +121,21 @@ Namespace SmartInfo.Weather
                 ' For example, "IDN10031.txt" becomes "/anon/gen/fwo/IDN10031.txt".
                 remoteFile = $"/anon/gen/fwo/{remoteFile}"
                 Dim result As New List(Of FluentFTP.FtpListItem)
-                Dim client As New FluentFTP.AsyncFtpClient(FTP_HOST)
-                Await client.Connect()
+                Using client As New FluentFTP.AsyncFtpClient(FTP_HOST)
+                    Await client.Connect()
 
-                Try
-                    ' download a file
-                    Dim asyncResult As FluentFTP.FtpStatus = Await client.DownloadFile(destinationFile, remoteFile)
-                    ' A failed download returns Nothing rather than an error report; the Finally
-                    ' block still deletes the temp file.
-                    If asyncResult <> FluentFTP.FtpStatus.Success Then Return Nothing
-                Catch ex As Exception
-                    Return Nothing
-                End Try
+                    Try
+                        ' download a file
+                        Dim asyncResult As FluentFTP.FtpStatus = Await client.DownloadFile(destinationFile, remoteFile)
+                        ' A failed download returns Nothing rather than an error report; the Finally
+                        ' block still deletes the temp file.
+                        If asyncResult <> FluentFTP.FtpStatus.Success Then Return Nothing
+                    Catch ex As Exception
+                        Return Nothing
+                    End Try
 
-                Await client.Disconnect()
+                    Await client.Disconnect()
+                End Using
 
                 Dim strFullContent As String = IO.File.ReadAllText(destinationFile)
                 If String.IsNullOrWhiteSpace(strFullContent) Then
