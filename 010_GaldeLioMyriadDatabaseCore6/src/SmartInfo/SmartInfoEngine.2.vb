@@ -39,6 +39,7 @@ Partial Public Class SmartInfoEngine
         Else
             _ReadingCustomTab1InProgress = True
         End If
+        Try
 
 
         ' The wait state shows only when nothing is displayed yet, so a refresh keeps the current
@@ -62,6 +63,7 @@ Partial Public Class SmartInfoEngine
 
         If newReport Is Nothing Then
             Await System.Windows.Application.Current.Dispatcher.InvokeAsync(AddressOf Custom1CannotRead) 'Set the appropriate junk in our UI
+            Return False
         Else
 
             ' With no items the timestamp stays Date.MinValue.
@@ -88,8 +90,10 @@ Partial Public Class SmartInfoEngine
             End If
         End If
 
-        _ReadingCustomTab1InProgress = False
         Return True
+        Finally
+            _ReadingCustomTab1InProgress = False
+        End Try
 
     End Function
 
@@ -110,9 +114,10 @@ Partial Public Class SmartInfoEngine
                 ' their results stop loading.
                 _DisplayCancellationSource?.Cancel()
                 _DisplayCancellationSource = New Threading.CancellationTokenSource
+                Dim displayToken As Threading.CancellationToken = _DisplayCancellationSource.Token
 
                 Try
-                    Await FillBasicDatabaseInfoAsync(SmartInfo, _DisplayCancellationSource.Token)
+                    Await FillBasicDatabaseInfoAsync(SmartInfo, displayToken)
                 Catch ex As Exception
                     ' If the database step fails or is cancelled, the online lookup is skipped.
                     Exit Sub
@@ -123,7 +128,7 @@ Partial Public Class SmartInfoEngine
                     rp.SongfactsType = GaldeLio.MyriadDatabaseCore6.Songfacts.FactsTypeEnum.Artistfacts
                     rp.ArtistIndex = artistIndex
 
-                    Await ReadInfoFromInternetAsync(SmartInfo, rp, _DisplayCancellationSource.Token, True)
+                    Await ReadInfoFromInternetAsync(SmartInfo, rp, displayToken, True)
                 Catch ex As Exception
 
                 End Try
