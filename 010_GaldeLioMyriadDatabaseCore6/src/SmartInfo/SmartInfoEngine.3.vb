@@ -98,7 +98,10 @@ Partial Public Class SmartInfoEngine : Implements INotifyPropertyChanged, IDispo
 
 		' Cancellation raised inside the queries is caught with the other errors, so it only
 		' surfaces at these checks.
-		If ct.IsCancellationRequested Then ct.ThrowIfCancellationRequested()
+		If ct.IsCancellationRequested Then
+			conn?.Dispose()
+			ct.ThrowIfCancellationRequested()
+		End If
 
 		'====================  ARTIST EXTERNAL INFO ====================
 
@@ -146,7 +149,10 @@ Partial Public Class SmartInfoEngine : Implements INotifyPropertyChanged, IDispo
 				End Try
 			End If
 
-			If ct.IsCancellationRequested Then ct.ThrowIfCancellationRequested()
+			If ct.IsCancellationRequested Then
+				conn?.Dispose()
+				ct.ThrowIfCancellationRequested()
+			End If
 		End If
 
 		' One connection serves all three lookups and is closed once here.
