@@ -23,6 +23,10 @@ Namespace SmartInfo
                 ' It is not restarted once the internet services settings are gone.
                 _TrafficTimer?.Start()
             Catch ex As Exception
+                Try
+                    If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices IsNot Nothing Then _TrafficTimer?.Start()
+                Catch
+                End Try
             End Try
         End Sub
 
@@ -46,6 +50,7 @@ Namespace SmartInfo
             If Application.Current?.Dispatcher Is Nothing Then Return False
             If _ReadingTrafficInProgress Then Return False
             _ReadingTrafficInProgress = True
+            Try
 
             ' The loading state is shown only when there is no report yet, so an existing report
             ' stays on screen during a refresh.
@@ -110,7 +115,9 @@ Namespace SmartInfo
 
             End If
 
-            _ReadingTrafficInProgress = False
+            Finally
+                _ReadingTrafficInProgress = False
+            End Try
 
             Return True
         End Function

@@ -167,6 +167,7 @@ Namespace SmartInfo
                 ' As for traffic, the timer is restarted only after the read completes.
                 _CustomTab1Timer?.Start()
             Catch ex As Exception
+                If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices IsNot Nothing Then _CustomTab1Timer?.Start()
             End Try
         End Sub
 
