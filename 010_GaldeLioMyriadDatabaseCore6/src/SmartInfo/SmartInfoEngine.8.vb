@@ -121,11 +121,11 @@ Partial Public Class SmartInfoEngine
                                 ImageURL = (From i In TargetRelease.Images Where i.Url.EndsWith("bmp", StringComparison.CurrentCultureIgnoreCase) Select i.Url).FirstOrDefault
                         End Select
                         'If result is still blank then just take the first one.
-                        If ImageURL Is Nothing Then
-                            ' Reached only when a preferred extension found no match. Falls back
+                        If String.IsNullOrEmpty(ImageURL) Then
+                            ' Reached when no preferred extension found a match. Falls back
                             ' to the first URL with no extension at all and flags its content type
-                            ' for checking. For an unlisted default extension ImageURL stays ""
-                            ' rather than Nothing, so this is skipped and no image is downloaded.
+                            ' for checking. An unlisted default extension leaves ImageURL blank,
+                            ' so it falls back here too.
                             ImageURL = (From i In TargetRelease.Images Where (Path.GetExtension(i.Url) = "") Select i.Url).FirstOrDefault
                             ImageExtensionOverride = True
                         End If
@@ -143,6 +143,7 @@ Partial Public Class SmartInfoEngine
                                     BRDebug.Append(String.Format("Requesting image file '{0}'", ImageURL), DebugMode.Download, DebugIndent.None)
 
                                     WebClient.DownloadFile(OneMusicApi.Api.GetImageRequestUri(ImageURL), DownloadedFilePath)
+                                    Try
                                     Dim OK As Boolean = True
                                     ' If reading the response Content-Type throws, the image is
                                     ' not imported.
@@ -151,6 +152,8 @@ Partial Public Class SmartInfoEngine
                                             Dim ResponseImageType As String = WebClient.ResponseHeaders("Content-Type")
                                             If MimeMapping.GetMimeMapping(DownloadedFilePath).Equals(ResponseImageType, StringComparison.CurrentCultureIgnoreCase) Then
                                                 OK = True
+                                            Else
+                                                OK = False
                                             End If
                                         Catch ex As Exception
                                             OK = False
@@ -172,11 +175,13 @@ Partial Public Class SmartInfoEngine
                                             End If
                                         End If
                                     End If
+                                    Finally
                                     'Delete file
                                     Try
                                         GeneralEx.DFSDelete(DownloadedFilePath)
                                     Catch ex As Exception
                                         'Do nothing - no big deal
+                                    End Try
                                     End Try
                                 Catch ex As Exception
                                 End Try
