@@ -186,6 +186,7 @@ Partial Public Class SmartInfoEngine
 
 			Return True
 		Catch ex As Exception
+			Return False
 		Finally
 			' The semaphore is released on every exit from the Try, including the early return
 			' when there is no provider.
