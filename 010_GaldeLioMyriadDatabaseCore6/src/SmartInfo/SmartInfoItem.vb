@@ -422,6 +422,7 @@ Namespace SmartInfo
                 End If
                 If Not _SelectedImageLocationIndex.Equals(value) Then
                     _SelectedImageLocationIndex = value
+                    _SelectedImage = Nothing
                     NotifyPropertyChanged("SelectedImageLocationIndex")
                     NotifyPropertyChanged("SelectedImageLocation")
                     NotifyPropertyChanged("SelectedImage")
@@ -893,7 +894,7 @@ Namespace SmartInfo
             If item?.MediaItem?.Artists IsNot Nothing AndAlso item.MediaItem.Artists.Count > 0 Then
                 itemArtists = item.MediaItem.Artists.ToList
             End If
-            If itemArtists IsNot Nothing AndAlso item.Artists.Any() Then
+            If itemArtists IsNot Nothing AndAlso itemArtists.Any() Then
                 Dim newArtists As New List(Of ArtistInfo)
                 For Each innerartist As ArtistInfo In itemArtists
                     ' Artists with an empty or Nothing name are dropped while copying.
