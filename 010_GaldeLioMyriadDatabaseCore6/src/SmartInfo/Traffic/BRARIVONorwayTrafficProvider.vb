@@ -45,6 +45,7 @@ Public Class BRARIVONorwayTrafficProvider
     Public Settings As StationSettings.TrafficSettings.BRARIVONorwaySettingsClass
     Private _lastReadUtc As DateTime
     Private _currentReport As TrafficReport
+    Private Shared _messageContainerSerializer As XmlSerializer
 
     ''' <summary>
     ''' Compares against the local calendar day from DateTime.Today, so callers must pass local
@@ -81,7 +82,7 @@ Public Class BRARIVONorwayTrafficProvider
         If days > 0 Then parts.Add($"{days} " & If(days = 1, "day", "days"))
 
         If hours > 0 Then
-            If timeSpan.Minutes >= 29 Then hours += 1
+            If timeSpan.Minutes >= 30 Then hours += 1
             parts.Add($"{hours} " & If(hours = 1, "hour", "hours"))
         End If
 
@@ -264,7 +265,7 @@ Public Class BRARIVONorwayTrafficProvider
 
                 ' Only the listed severities set Priority. Any other value, such as unknown,
                 ' leaves the TrafficIncident default.
-                Select Case newestSituationRecord.severity.Value
+                Select Case newestSituationRecord.severity?.Value
                     Case BRARIVONorwayService.SeverityEnum.lowest, BRARIVONorwayService.SeverityEnum.none
                         traffInc.Priority = TrafficIncident.PriorityEnum.Information
                     Case BRARIVONorwayService.SeverityEnum.low
@@ -288,14 +289,13 @@ Public Class BRARIVONorwayTrafficProvider
 
                     Dim situationRecordType As Type = sitRec.GetType
 
-                    ' This switch reads the newest record's severity, not sitRec's. For high or
-                    ' highest it therefore adds the same Severity line once for every record in
-                    ' the situation.
-                    Select Case newestSituationRecord.severity.Value
+                    ' This switch reads sitRec's own severity. For high or highest it adds a
+                    ' Severity line for that record.
+                    Select Case sitRec.severity?.Value
                         Case BRARIVONorwayService.SeverityEnum.none, BRARIVONorwayService.SeverityEnum.unknown
                             ' Skip showing info about messages without a severity
                         Case BRARIVONorwayService.SeverityEnum.highest, BRARIVONorwayService.SeverityEnum.high
-                            sbMain.AppendLine($"Severity: {GetEnumValueUpperCaseString(newestSituationRecord.severity.Value)}")
+                            sbMain.AppendLine($"Severity: {GetEnumValueUpperCaseString(sitRec.severity.Value)}")
                     End Select
 
                     If situationRecordType.Equals(GetType(BRARIVONorwayService.AbnormalTraffic)) Then
@@ -587,16 +587,15 @@ Public Class BRARIVONorwayTrafficProvider
                     Dim temporalLimit As DateTime = datumPoint.AddDays(Settings.NumberOfDays)
 
                     ' Date window. A record is listed only if it starts no later than NumberOfDays
-                    ' after today's UTC midnight and has an end time on or after that midnight.
+                    ' after today's UTC midnight and has no end time or an end time on or after
+                    ' that midnight.
                     ' When validity is missing, startDate stays DateTime.MinValue and so passes
                     ' the start check. With NumberOfDays = 3, anything starting before midnight
                     ' three days ahead qualifies.
                     If startDate <= temporalLimit Then
-                        ' Records without an end time skip the whole block below: no places,
-                        ' delays, times or separator. The type-specific lines already appended for
-                        ' them still stay in the text.
-                        If tval.HasValue Then
-                            If tval >= datumPoint Then
+                        ' Records without an end time are treated as ongoing and go through the
+                        ' block below.
+                        If Not tval.HasValue OrElse tval.Value >= datumPoint Then
 
                                 Dim notesDic As New Dictionary(Of String, List(Of String))
 
@@ -684,7 +683,6 @@ Public Class BRARIVONorwayTrafficProvider
                                     sbMain.AppendLine(StrDup(10, "•")).AppendLine()
                                 End If
 
-                            End If
                         End If
                     End If
 
@@ -694,11 +692,11 @@ Public Class BRARIVONorwayTrafficProvider
 
                 ' Nothing & vbLf yields vbLf, so a missing comment still gives a single line feed
                 ' rather than Nothing.
-                traffInc.AdditionalInformation = newestSituationRecord.generalPublicComment.FirstOrDefault?.comment?.values?.FirstOrDefault?.Value & vbLf
+                traffInc.AdditionalInformation = newestSituationRecord.generalPublicComment?.FirstOrDefault?.comment?.values?.FirstOrDefault?.Value & vbLf
 
                 traffInc.ID = situation.id
 
-                traffInc.FirstIssuedDateUtc = (From item In situation.situationRecord Order By item.situationRecordCreationTime.ToUniversalTime Descending Select item.situationRecordCreationTime).FirstOrDefault
+                traffInc.FirstIssuedDateUtc = (From item In situation.situationRecord Order By item.situationRecordCreationTime.ToUniversalTime Select item.situationRecordCreationTime).FirstOrDefault
                 traffInc.LastUpdatedUtc = (From item In situation.situationRecord Order By item.situationRecordVersionTime.ToUniversalTime Descending Select item.situationRecordVersionTime).FirstOrDefault()
                 _currentReport.Incidents.Add(traffInc)
 
@@ -737,7 +735,8 @@ Public Class BRARIVONorwayTrafficProvider
                 xmlDocOrGeneratorType.ElementName = RootNode
                 xmlDocOrGeneratorType.IsNullable = False
                 xmlDocOrGeneratorType.Namespace = Namespace1
-                Dim mySerializer As New XmlSerializer(GetType(BRARIVONorwayService.MessageContainer), xmlDocOrGeneratorType)
+                If _messageContainerSerializer Is Nothing Then _messageContainerSerializer = New XmlSerializer(GetType(BRARIVONorwayService.MessageContainer), xmlDocOrGeneratorType)
+                Dim mySerializer As XmlSerializer = _messageContainerSerializer
                 Using strReader As New System.IO.StringReader(messageContainer)
                     Using xmlReader As Xml.XmlReader = Xml.XmlReader.Create(strReader)
                         Dim deserializedPayload As BRARIVONorwayService.MessageContainer = mySerializer.Deserialize(xmlReader)
