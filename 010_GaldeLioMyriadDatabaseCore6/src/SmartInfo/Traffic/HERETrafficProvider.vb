@@ -297,13 +297,13 @@ Namespace SmartInfo.Traffic
                                     ' rules. A time that fails to parse leaves EffectiveStart at
                                     ' its default.
                                     If Date.TryParse(PeriodElement.Value.Replace(" GMT", ""), EnUSCulture, Globalization.DateTimeStyles.AllowWhiteSpaces, EffectiveStart) Then
-                                        Date.SpecifyKind(EffectiveStart, DateTimeKind.Local)
+                                        EffectiveStart = Date.SpecifyKind(EffectiveStart, DateTimeKind.Local)
                                     End If
                                 End If
                                 PeriodElement = trafficItem.Descendants(XName.Get("END_TIME", ""))
                                 If PeriodElement IsNot Nothing Then
                                     If Date.TryParse(PeriodElement.Value.Replace(" GMT", ""), EnUSCulture, Globalization.DateTimeStyles.AllowWhiteSpaces, EffectiveEnd) Then
-                                        Date.SpecifyKind(EffectiveEnd, DateTimeKind.Local)
+                                        EffectiveEnd = Date.SpecifyKind(EffectiveEnd, DateTimeKind.Local)
                                     End If
                                 End If
 
@@ -329,12 +329,12 @@ Namespace SmartInfo.Traffic
                                 If PeriodElement IsNot Nothing Then
                                     Dim entime As Date
                                     ' ENTRY_TIME also has " BST" removed. If it still fails to
-                                    ' parse, the current local time is used instead.
+                                    ' parse, the current UTC time is used instead.
                                     If Date.TryParse(PeriodElement.Value.Replace(" GMT", "").Replace(" BST", ""), EnUSCulture, Globalization.DateTimeStyles.AllowWhiteSpaces, entime) Then
-                                        Date.SpecifyKind(entime, DateTimeKind.Local)
-                                        ti.LastUpdatedUtc = entime
+                                        entime = Date.SpecifyKind(entime, DateTimeKind.Local)
+                                        ti.LastUpdatedUtc = entime.ToUniversalTime()
                                     Else
-                                        ti.LastUpdatedUtc = Now()
+                                        ti.LastUpdatedUtc = Date.UtcNow
                                     End If
                                 End If
                                 TIList.Add(ti)

@@ -314,12 +314,12 @@ Public Class HERETrafficProvider
                         Dim endTime As DateTime
                         Dim pTime As IEnumerable(Of XElement) = el...<START_TIME>
                         If pTime IsNot Nothing AndAlso DateTime.TryParse(pTime.Value.Replace(" GMT", ""), provider, Globalization.DateTimeStyles.AllowWhiteSpaces, startTime) Then
-                            DateTime.SpecifyKind(startTime, DateTimeKind.Local)
+                            startTime = DateTime.SpecifyKind(startTime, DateTimeKind.Local)
                         End If
 
                         pTime = el...<END_TIME>
                         If pTime IsNot Nothing AndAlso DateTime.TryParse(pTime.Value.Replace(" GMT", ""), provider, Globalization.DateTimeStyles.AllowWhiteSpaces, endTime) Then
-                            DateTime.SpecifyKind(endTime, DateTimeKind.Local)
+                            endTime = DateTime.SpecifyKind(endTime, DateTimeKind.Local)
                         End If
 
                         ' A time that did not parse stays at DateTime.MinValue and is left out.
@@ -350,13 +350,13 @@ Public Class HERETrafficProvider
                         If pTime IsNot Nothing Then
                             Dim entryTime As DateTime
                             ' The entry time also drops a BST suffix, which start and end times do
-                            ' not. If parsing fails, the current local time is used.
+                            ' not. If parsing fails, the current UTC time is used.
                             If DateTime.TryParse(pTime.Value.Replace(" GMT", "").Replace(" BST", ""), provider, Globalization.DateTimeStyles.AllowWhiteSpaces, entryTime) Then
-                                DateTime.SpecifyKind(entryTime, DateTimeKind.Local)
-                                newIncident.LastUpdatedUtc = entryTime
+                                entryTime = DateTime.SpecifyKind(entryTime, DateTimeKind.Local)
+                                newIncident.LastUpdatedUtc = entryTime.ToUniversalTime()
                             Else
-                                ' parsing the cultures has failed, default to local scoped date
-                                newIncident.LastUpdatedUtc = Now
+                                ' parsing the cultures has failed, default to the current UTC date
+                                newIncident.LastUpdatedUtc = DateTime.UtcNow
                             End If
                         End If
 
