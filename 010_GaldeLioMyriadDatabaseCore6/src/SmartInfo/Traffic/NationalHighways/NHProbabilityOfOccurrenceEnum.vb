@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Runtime.Serialization
 Imports Newtonsoft.Json
 
 Namespace SmartInfo.Traffic.NationalHighways
@@ -9,18 +10,22 @@ Namespace SmartInfo.Traffic.NationalHighways
     Public Enum NHProbabilityOfOccurrenceEnum
         <Description("Certain")>
         <JsonProperty("certain")>
+        <EnumMember(Value:="certain")>
         Certain
 
         <Description("Probable")>
         <JsonProperty("probable")>
+        <EnumMember(Value:="probable")>
         Probable
 
         <Description("Risk of occurring")>
         <JsonProperty("riskOf")>
+        <EnumMember(Value:="riskOf")>
         RiskOf
 
         <Description("Extended probability")>
         <JsonProperty("extendedG")>
+        <EnumMember(Value:="extendedG")>
         ExtendedG
 
     End Enum
