@@ -47,9 +47,9 @@ Namespace SmartInfo.Traffic
             ' Task.WhenAll in the caller from faulting and lets a broken feed show up in the
             ' merged bulletin. Download and processing failures get separate headlines.
             Try
-                Dim xmlReader As XmlReader = XmlReader.Create(url)
-                feed = SyndicationFeed.Load(xmlReader)
-                xmlReader.Close()
+                Using xmlReader As XmlReader = XmlReader.Create(url)
+                    feed = SyndicationFeed.Load(xmlReader)
+                End Using
             Catch ex As Exception
                 Dim errorText As String = ReportError(Nothing, $"downloading the latest travel information from the Traffic feed '{url}'", ex, True, False)
                 Dim report As New TrafficReport() With {.LastUpdatedUtc = Date.UtcNow}
@@ -207,9 +207,9 @@ Namespace SmartInfo.Traffic
             If String.IsNullOrWhiteSpace(Me.Settings.Urls) Then Return Nothing
 
             Dim tasks As New List(Of Task(Of TrafficReport))
-            ' Segments are neither trimmed nor filtered, so every piece, blank ones included, is
-            ' passed to ReadIncidents as given.
-            Dim urls As String() = Me.Settings.Urls.Split(";"c)
+            ' Segments are trimmed and blank ones are dropped, so only non-empty pieces are
+            ' passed to ReadIncidents.
+            Dim urls As String() = Me.Settings.Urls.Split(";"c).Select(Function(u) u.Trim()).Where(Function(u) u.Length > 0).ToArray()
             For Each url As String In urls
                 ' Each loop iteration has its own url variable, so each lambda reads its own feed.
                 tasks.Add(Task.Run(Function() ReadIncidents(url, silentMode)))
