@@ -93,7 +93,7 @@ Public Class TrafficWalesProvider
                     ThisIncident.ID = .Id
 
                     If .PublishDate > DateTimeOffset.MinValue Then
-                        ThisIncident.LastUpdatedUtc = .PublishDate.DateTime
+                        ThisIncident.LastUpdatedUtc = .PublishDate.UtcDateTime
                     Else
                         ' Items with no publish date inherit the feed's update time.
                         ThisIncident.LastUpdatedUtc = TR.LastUpdatedUtc
@@ -118,8 +118,9 @@ Public Class TrafficWalesProvider
                         If M.Success Then
                             ' Parsing uses the current culture, so day and month order follows the
                             ' machine's settings.
-                            If Date.TryParse(M.Value, ThisIncident.LastUpdatedUtc) Then
-                                Date.SpecifyKind(ThisIncident.LastUpdatedUtc, DateTimeKind.Local)
+                            Dim parsedDate As Date
+                            If Date.TryParse(M.Value, parsedDate) Then
+                                ThisIncident.LastUpdatedUtc = Date.SpecifyKind(parsedDate, DateTimeKind.Local)
                                 ThisIncident.LastUpdatedUtc = ThisIncident.LastUpdatedUtc.ToUniversalTime
                             End If
                         End If
