@@ -240,14 +240,15 @@ Namespace SmartInfo.Weather
                                 ' to 8, which is 28.8 and rounds to 29 km/h. In British mode that
                                 ' becomes CInt(29 * 5 / 8) = 18.
                                 Dim gusts As Double = Math.Round(Convert.ToDouble(item_WindGusts_Data.@value))
+                                Dim gustsAsReceived As Double = gusts
                                 Dim windGustsKmph As Double = Math.Round(If(isMetersPerScond, gusts * 3600.0 / 1000, 0))
                                 If settings.Weather.OpenWeatherMapSettings.Units = StationSettings.WeatherUnitsEnum.British Then
                                     gusts = CInt(windGustsKmph * 5 / 8)
                                     isMetersPerScond = False
                                 End If
                                 ' A gust is spoken only when it is at least 2 above the rounded
-                                ' steady speed, using the units gusts holds at this point.
-                                If gusts >= windSpeed + 2 Then
+                                ' steady speed, both in the units of the response.
+                                If gustsAsReceived >= windSpeed + 2 Then
 
                                     ' In metric mode the threshold above compares m/s values, but
                                     ' the spoken gust figure is in km/h.
@@ -393,13 +394,14 @@ Namespace SmartInfo.Weather
                                 Dim isMetersPerSecond As Boolean = item_Wind_Node.@unit.ToLower = "m/s"
                                 Dim gustUnit As String = item_Wind_Node.@unit
                                 Dim gusts As Double = Math.Round(Convert.ToDouble(item_Wind_Node.@gust))
+                                Dim gustsAsReceived As Double = gusts
                                 Dim windGustsKmph As Double = Math.Round(If(isMetersPerSecond, gusts * 3600.0 / 1000, 0))
                                 If settings.Weather.OpenWeatherMapSettings.Units = StationSettings.WeatherUnitsEnum.British Then
                                     gusts = CInt(windGustsKmph * 5 / 8)
                                     isMetersPerSecond = False
                                     gustUnit = "miles per hour"
                                 End If
-                                If gusts >= windSpeed + 2 Then
+                                If gustsAsReceived >= windSpeed + 2 Then
 
                                     ' When there is no direction text, the gust has to stand as
                                     ' the whole wind sentence.
@@ -441,9 +443,9 @@ Namespace SmartInfo.Weather
                         End If
 
 
-                        ' TimeStamp was parsed in UTC mode and is not converted to local time. The
+                        ' TimeStamp was parsed in UTC mode and is converted to local time here. The
                         ' time text follows the current culture.
-                        WeatherParagraph.Title = String.Format("{0} {1}", TimeStamp.DayOfWeek.ToString, TimeStamp.ToShortTimeString)
+                        WeatherParagraph.Title = String.Format("{0} {1}", TimeStamp.ToLocalTime.DayOfWeek.ToString, TimeStamp.ToLocalTime.ToShortTimeString)
                         WeatherParagraph.Value = Join(WeatherComponents.ToArray, "." & vbLf)
                         WeatherParagraphCollection.Add(WeatherParagraph)
                         ' The headline comes only from the first forecast slot.
