@@ -60,8 +60,8 @@ Namespace StationExports.GenericText
                 Return _GenericTextType
             End Get
             Set(ByVal value As GenericTextTypeEnum)
-                NotifyPropertyChanged("GenericTextType")
                 _GenericTextType = value
+                NotifyPropertyChanged("GenericTextType")
             End Set
         End Property
 
