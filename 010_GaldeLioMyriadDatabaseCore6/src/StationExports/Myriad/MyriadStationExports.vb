@@ -59,7 +59,7 @@ Namespace StationExports.Myriad
                 Return _DestinationStationId
             End Get
             Set(value As Integer)
-                If Not _DestinationStationId.Equals(value) Then _DestinationStationId = value : NotifyPropertyChanged("StationId") : NotifyPropertyChanged("Summary")
+                If Not _DestinationStationId.Equals(value) Then _DestinationStationId = value : NotifyPropertyChanged("DestinationStationId") : NotifyPropertyChanged("Summary")
             End Set
         End Property
 
