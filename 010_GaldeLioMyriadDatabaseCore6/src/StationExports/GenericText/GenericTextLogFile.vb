@@ -81,9 +81,9 @@ Namespace StationExports.GenericText
                 If _ExportAsUtc Then
                     ' Only the time of day is written, e.g. "14:05:30". The date is not part of a
                     ' record.
-                    columns.ScheduledTime = logItem.EstimatedStartDateTimeUtc.ToUniversalTime.ToString("HH:mm:ss")
+                    columns.ScheduledTime = logItem.EstimatedStartDateTimeUtc.ToUniversalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
                 Else
-                    columns.ScheduledTime = logItem.EstimatedStartDateTimeUtc.ToLocalTime.ToString("HH:mm:ss")
+                    columns.ScheduledTime = logItem.EstimatedStartDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
                 End If
                 columns.Title = logItem.ItemTitle
                 columns.Artist = logItem.ItemSubTitle

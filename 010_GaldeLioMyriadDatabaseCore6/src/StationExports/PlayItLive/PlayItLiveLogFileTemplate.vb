@@ -92,8 +92,8 @@ Namespace StationExports.PlayItLive
             ' Times are written in local time, which matches ExportAsUtc returning False.
             Dim startTime As Date = item.EstimatedStartDateTimeUtc.ToLocalTime
 
-            ' The ':' in this format is the current culture's time separator, not a fixed colon.
-            line &= startTime.ToString("HH:mm:ss") & vbTab     ' Start time + tab
+            ' The invariant culture makes the ':' in this format a fixed colon.
+            line &= startTime.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & vbTab     ' Start time + tab
             line &= GetMediaIdColumn(item) & vbTab                      ' media id + tab
             line &= GetSpecialColumn(item) & vbTab                      ' special + tab
             ' In VB, Nothing compares equal to "", so a missing or empty external scheduler
@@ -108,7 +108,7 @@ Namespace StationExports.PlayItLive
 
             Dim startTime As Date = item.EstimatedStartDateTimeUtc.ToLocalTime
 
-            line &= startTime.ToString("HH:mm:ss") & vbTab      ' Start time + tab
+            line &= startTime.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & vbTab      ' Start time + tab
             line &= "" & vbTab                                  ' media id + tab
             line &= "Merge End" & vbTab                         ' special + tab
             line &= "" & vbTab                                  ' reference (ext or Int) + tab
@@ -163,10 +163,10 @@ Namespace StationExports.PlayItLive
 
             Select Case item.EffectiveItemType
                 Case MyriadItemTypes.FixedTimeItem
-                    Return $"Fixed Time Marker: Type=Hard; TargetTime={GetFormattedDuration(item.ReferenceDateTimeUtc.ToLocalTime.TimeOfDay)}"
+                    Return $"Fixed Time Marker: Type=Hard; TargetTime={GetFormattedTimePastTheHour(item.ReferenceDateTimeUtc)}"
 
                 Case MyriadItemTypes.SoftFixedTimeItem
-                    Return $"Fixed Time Marker: Type=Soft; TargetTime={GetFormattedDuration(item.ReferenceDateTimeUtc.ToLocalTime.TimeOfDay)}"
+                    Return $"Fixed Time Marker: Type=Soft; TargetTime={GetFormattedTimePastTheHour(item.ReferenceDateTimeUtc)}"
 
                 Case MyriadItemTypes.DelayBreak
                     Return $"Break Note: Duration={GetFormattedDuration(item.ReferenceLength)}; Notes="""""
@@ -188,7 +188,7 @@ Namespace StationExports.PlayItLive
                             End Try
 
                         End If
-                        Return $"Merge Start: StartTime={GetFormattedDuration(item.ReferenceDateTimeUtc.ToLocalTime.TimeOfDay)}; Duration={GetFormattedDuration(breakLength)}"
+                        Return $"Merge Start: StartTime={GetFormattedTimePastTheHour(item.ReferenceDateTimeUtc)}; Duration={GetFormattedDuration(breakLength)}"
                     Else
                         Return ""
                     End If
@@ -224,11 +224,17 @@ Namespace StationExports.PlayItLive
         End Function
 
         Private Function GetFormattedDuration(referenceLength As TimeSpan) As Object
-            ' Negative lengths are clamped to zero. The output uses the Minutes and Seconds
-            ' components, so 3 min 7 s gives "3m07s".
+            ' Negative lengths are clamped to zero. The output uses the whole total minutes and the
+            ' Seconds component, so 3 min 7 s gives "3m07s".
             If referenceLength < TimeSpan.Zero Then referenceLength = TimeSpan.Zero
 
-            Return $"{referenceLength.Minutes}m{referenceLength.Seconds:D2}s"
+            Return $"{referenceLength.Ticks \ TimeSpan.TicksPerMinute}m{referenceLength.Seconds:D2}s"
+        End Function
+
+        Private Function GetFormattedTimePastTheHour(utcTime As Date) As Object
+            ' The local time within its hour, so 10:03:20 gives "3m20s".
+            Dim localTime As Date = utcTime.ToLocalTime
+            Return $"{localTime.Minute}m{localTime.Second:D2}s"
         End Function
 
     End Class

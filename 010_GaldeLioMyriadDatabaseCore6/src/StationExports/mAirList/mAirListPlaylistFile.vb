@@ -57,12 +57,12 @@ Namespace StationExports.mAirList
               ' Hard and soft times use the reference time as a real clock time and replace the
               ' title. As D lines they carry no media reference.
               If (logItem.ItemType = MyriadItemTypes.HardTime) Then
-                .StartTime = logItem.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss")
+                .StartTime = logItem.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", CultureInfo.InvariantCulture)
                 .Timing = "H"
                 .LineType = "D"
                 .Title = "Hard Time"
               ElseIf (logItem.ItemType = MyriadItemTypes.SoftTime) Then
-                .StartTime = logItem.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss")
+                .StartTime = logItem.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", CultureInfo.InvariantCulture)
                 .Timing = "S"
                 .LineType = "D"
                 .Title = "Soft Time"
