@@ -117,6 +117,14 @@ Namespace MyriadDatabaseCore6
         End Function
 
         <Fact>
+        Public Async Function PlayoutOneTrafficKeepsATabInTheTitleInsideItsColumn() As Task
+            Dim text = Await ExportAsync(New PlayoutONE.PlayoutONETrafficStationExport(Nothing, New PlayoutONE.PlayoutONETrafficStationExportSettings, Nothing),
+                                         Item(MyriadItemTypes.ScheduledTrackableItem, 12, "Ad" & vbTab & "one"))
+
+            Assert.Equal({String.Join(vbTab, "10:00:00", "12", "-1", "", "", "200", "Ad one", "", "", "")}, Lines(text))
+        End Function
+
+        <Fact>
         Public Async Function EncoDadWritesGoodMediaItemsCommaSeparated() As Task
             Dim text = Await ExportAsync(New EncoDAD.EncoDADStationExport(Nothing, New EncoDAD.EncoDADStationExportSettings, Nothing),
                                          Item(MyriadItemTypes.Song, 1234, "Song, A"), Item(MyriadItemTypes.Command, 0, "Cmd"),

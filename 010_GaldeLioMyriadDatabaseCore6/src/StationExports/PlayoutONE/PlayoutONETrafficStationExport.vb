@@ -37,7 +37,7 @@ Public Class PlayoutONETrafficStationExport
 				' Times follow the same UTC-or-local choice as the filenames, so lines line up
 				' with the file they land in.
 				Dim referenceDateOverride = If(_ExportSettings.LogFilesLocation.UseUTCForFilenames, item.ReferenceDateTimeUtc, item.ReferenceDateTimeUtc.ToLocalTime)
-				Dim sTime As String = referenceDateOverride.ToString("HH:mm:ss")
+				Dim sTime As String = referenceDateOverride.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
 				Dim cartId As String = StationExportHelper.GetMediaIdString(item, _ExportSettings.LogFilesLocation.MediaFieldIsExternalReference)
 				If cartId Is Nothing Then cartId = ""
 				' The cart id is cut to its first 10 characters.
@@ -61,12 +61,12 @@ Public Class PlayoutONETrafficStationExport
 	End Function
 
 	''' <summary>
-	''' Commas and line breaks become spaces, so a title never splits a line. Null or empty input
+	''' Commas, tabs and line breaks become spaces, so a title never splits a line or column. Null or empty input
 	''' gives an empty string.
 	''' </summary>
 	Private Function Escape(input As String) As String
 		If String.IsNullOrEmpty(input) Then Return String.Empty
-		Return input.Replace(",", " ").Replace(vbCr, " ").Replace(vbLf, " ").Trim
+		Return input.Replace(",", " ").Replace(vbTab, " ").Replace(vbCr, " ").Replace(vbLf, " ").Trim
 	End Function
 
 	''' <summary>
