@@ -242,7 +242,7 @@ Public Class StationExporter
       Next
       If tasks.Count > 0 Then Await Task.WhenAll(tasks)
 
-      Dim countResult = New IntegerResult(params.Stations.Where(Function(task) IsSuccess(task.ExportResult)).Count)
+      Dim countResult = New IntegerResult(params.Stations.Where(Function(task) task.Exporter IsNot Nothing AndAlso IsSuccess(task.ExportResult)).Count)
       If params.SendLogProgress IsNot Nothing Then
         ' On overall failure the send bar is left at whatever the successful exports added. It is
         ' forced to 100 only when at least one export succeeded.
