@@ -168,7 +168,7 @@ Partial Public Class StationSettings
         If Me.Scheduling IsNot Nothing AndAlso Me.Scheduling.ScheduleAdverts Then Return True
         ' This is true either when adverts are scheduled or when advert log import is enabled and
         ' a file path is set.
-        If Me.AdvertLogs IsNot Nothing AndAlso Me.AdvertLogs.IsImportEnabled And Me.AdvertLogs.HasFilePath Then Return True
+        If Me.AdvertLogs IsNot Nothing AndAlso Me.AdvertLogs.IsImportEnabled AndAlso Me.AdvertLogs.HasFilePath Then Return True
         Return False
     End Function
 
@@ -182,7 +182,7 @@ Partial Public Class StationSettings
             ' raising an error. Callers should treat MinValue as "never uploaded".
             If String.IsNullOrWhiteSpace(setting) Then Return Nothing
             Dim parsedDate As DateTime
-            If DateTime.TryParse(setting, parsedDate) Then Return DateTime.SpecifyKind(parsedDate, DateTimeKind.Utc)
+            If DateTime.TryParse(setting, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal Or System.Globalization.DateTimeStyles.AssumeUniversal, parsedDate) Then Return DateTime.SpecifyKind(parsedDate, DateTimeKind.Utc)
             ' An unparsable stored string is handled the same way as an absent one.
             Return Nothing  ' Settings value could not be parsed into a datetime.
         End Get
