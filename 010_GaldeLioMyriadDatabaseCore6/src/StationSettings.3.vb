@@ -65,9 +65,8 @@ Partial Public Class StationSettings
             ' This runs after the dark colours are read and before the mirroring below. If the
             ' light colours differ from their defaults but the dark ones are still at theirs, the
             ' dark theme takes the light colours. When CustomLightColors is False the light
-            ' colours are not read in this method, so the test uses whatever the object already
-            ' held.
-            If Not .BackColorLight.Equals(.DefaultBackColorLight) Or Not .TextColorLight.Equals(.DefaultTextColorLight) Then
+            ' colours are not read in this method, so the test is skipped.
+            If .CustomLightColors AndAlso (Not .BackColorLight.Equals(.DefaultBackColorLight) Or Not .TextColorLight.Equals(.DefaultTextColorLight)) Then
                 If .BackColorDark.Equals(.DefaultBackColorDark) AndAlso .TextColorDark.Equals(.DefaultTextColorDark) Then
                     .BackColorDark = .BackColorLight
                     .TextColorDark = .TextColorLight
