@@ -75,10 +75,10 @@ Partial Public Class StationSettings
                 Return _DuckedVolumedB
             End Get
             Set(ByVal value As Double)
-                ' This setter updates the field but raises no PropertyChanged. Code that listens
-                ' for changes only sees the new value when it reads the property again.
+                ' This setter updates the field and raises PropertyChanged only on a real change.
                 If Not _DuckedVolumedB.Equals(value) Then
                     _DuckedVolumedB = value
+                    NotifyPropertyChanged("DuckedVolumedB")
                 End If
             End Set
         End Property
