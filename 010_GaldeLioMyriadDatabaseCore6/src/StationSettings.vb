@@ -1,5 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
+Imports System.Globalization
 Imports System.IO
 Imports System.Runtime.Serialization
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
@@ -66,7 +67,7 @@ Partial Public Class StationSettings
             Dim dt As Date
             ' TryParse uses the current culture. A failed parse also returns Date.MinValue rather
             ' than throwing.
-            If Date.TryParse(dtString, dt) Then
+            If Date.TryParse(dtString, CultureInfo.CurrentCulture, DateTimeStyles.RoundtripKind, dt) Then
                 ' SpecifyKind only relabels the parsed value as UTC and does not shift its clock
                 ' time. The value is written from DateTime.UtcNow.
                 Return Date.SpecifyKind(dt, DateTimeKind.Utc)
