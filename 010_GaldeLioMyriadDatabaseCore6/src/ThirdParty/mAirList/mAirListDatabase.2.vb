@@ -199,7 +199,7 @@ Namespace ThirdParty.mAirList
                                     ' than spliced into the SQL.
                                     Dim sql1 As String = "SELECT DISTINCT [value] FROM [item_attributes] WHERE [name] = @Name"
 
-                                    Dim cmd1 As New SQLite.SQLiteCommand(sql1, cnn)
+                                    Using cmd1 As New SQLite.SQLiteCommand(sql1, cnn)
 
                                     cmd1.Parameters.AddWithValue("@Name", maLAttr.Name)
 
@@ -218,6 +218,8 @@ Namespace ThirdParty.mAirList
                                             Throw New Exception(errMsg)
                                         End If
                                     End If
+
+                                    End Using
 
                                 End Using
 
@@ -354,7 +356,7 @@ Namespace ThirdParty.mAirList
 
                 Do While Await mediaDataReader.ReadAsync
 
-                    Dim rawValue As String = mediaDataReader.GetString(0)
+                    Dim rawValue As String = If(mediaDataReader.IsDBNull(0), Nothing, mediaDataReader.GetString(0))
 
                     ' Empty and whitespace-only values are skipped, so an attribute holding only
                     ' blanks always passes.
