@@ -119,7 +119,7 @@ Namespace ThirdParty.mAirList
             End If
           Else
             progress.CurrentActionProgress = CDbl(trackNum) / CDbl(Tracks.Count) * 100
-            Append2(DebugMode.Information, String.Format("Failed to import Track {0} - '{1}' because audio file '{2}' not found", track.Idx, track.Title, mediaAudio))
+            Append2(DebugMode.Information, String.Format("Failed to import Track {0} - '{1}' because audio file '{2}' not found", track.Idx, track.Title, track.Filename))
             Continue For
           End If
         End If
