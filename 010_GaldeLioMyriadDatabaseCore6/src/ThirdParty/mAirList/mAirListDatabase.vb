@@ -108,7 +108,7 @@ Namespace ThirdParty.mAirList
 
                     ' Destinations match only when the type agrees and both refer to the same
                     ' Attribute instance.
-                    Dim otherMappings = mappings.Mappings.Where(Function(s) s.Destination.DestinationType = m.Destination.DestinationType AndAlso s.Destination.Attribute Is m.Destination.Attribute).ToList
+                    Dim otherMappings = mappings.Mappings.Where(Function(s) s IsNot m AndAlso s.Destination.DestinationType = m.Destination.DestinationType AndAlso s.Destination.Attribute Is m.Destination.Attribute).ToList
 
                     For Each o In otherMappings
                         o.ValidationMessage = String.Format(My.Resources.DatabaseResources.Destination0IsAlreadySetToBeAssignedFromSource1Text, o.DestinationDisplayName, m.Source.Name)
