@@ -169,7 +169,7 @@ Public Class UkMetOfficeDataHubWeatherProvider
                     sb.Append($"Temperature feeling like {_TextCreator.ConvertTemperature(spot.feelsLikeTemp.Value, 0)}.")
                     weatherParagraph.Temperature = CInt(spot.feelsLikeTemp.Value)
                 End If
-                weatherParagraph.TemperatureUnits = If(_StationSettings.Weather.UkMetOfficeSettings.WeatherUnits = StationSettings.WeatherUnitsEnum.Imperial, TemperatureUnitEnum.Fahrenheit, TemperatureUnitEnum.Celsius)
+                weatherParagraph.TemperatureUnits = TemperatureUnitEnum.Celsius
 
                 sb.AppendLine()
                 sb.AppendLine()
@@ -277,9 +277,9 @@ Public Class UkMetOfficeDataHubWeatherProvider
                 weatherParagraph.StartTimeUtc = spotDateTime.ToUniversalTime()
 
                 'end time
-                weatherParagraph.EndTimeUtc = weatherParagraph.StartTimeUtc.AddHours(1)
+                weatherParagraph.EndTimeUtc = weatherParagraph.StartTimeUtc.AddDays(1)
 
-                weatherParagraph.TemperatureUnits = If(_StationSettings.Weather.UkMetOfficeSettings.WeatherUnits = StationSettings.WeatherUnitsEnum.Imperial, TemperatureUnitEnum.Fahrenheit, TemperatureUnitEnum.Celsius)
+                weatherParagraph.TemperatureUnits = TemperatureUnitEnum.Celsius
                 weatherParagraph.WindSpeedUnits = If(_StationSettings.Weather.UkMetOfficeSettings.WeatherUnits = StationSettings.WeatherUnitsEnum.Imperial, WindSpeedUnitEnum.MilesPerHour, WindSpeedUnitEnum.KilometersPerHour)
 
                 Dim sb As New StringBuilder
@@ -293,7 +293,7 @@ Public Class UkMetOfficeDataHubWeatherProvider
                 sb.AppendLine()
 
                 'description
-                Dim code As String = GetWeatherCodeDescription(CStr(spot.DaySignificantWeatherCode.Value))
+                Dim code As String = GetWeatherCodeDescription(If(spot.DaySignificantWeatherCode.HasValue, CStr(spot.DaySignificantWeatherCode.Value), "NA"))
                 If code IsNot Nothing Then sb.Append(code & ".  ")
 
                 'temperature
@@ -381,7 +381,7 @@ Public Class UkMetOfficeDataHubWeatherProvider
                 Dim nightMaxTemp As Single? = Nothing
                 Dim nightTemp As Single? = Nothing
                 'description
-                code = GetWeatherCodeDescription(CStr(spot.NightSignificantWeatherCode.Value))
+                code = GetWeatherCodeDescription(If(spot.NightSignificantWeatherCode.HasValue, CStr(spot.NightSignificantWeatherCode.Value), "NA"))
                 If code IsNot Nothing Then sb.Append(code & ".  ")
 
                 'temperature
