@@ -136,7 +136,11 @@ Public Class UpdateLogWithListenerRequestsMyriadTask
                 _MyriadLog = MyriadDatabase.GetSharedPlayoutLog(StationId, True)
 
                 If _MyriadLog Is Nothing Then
-                    Return New Common6.BooleanResult(False, My.Resources.TaskResources.CouldNotOpenLogText)
+                    retVal = New Common6.BooleanResult(False, My.Resources.TaskResources.CouldNotOpenLogText)
+                    SubTitle = Nothing
+                    TaskResult = retVal
+                    SetStatus(MyriadTasks.MyriadTaskBase.TaskStatusEnum.Faulted)
+                    Return retVal
                 End If
 
 
