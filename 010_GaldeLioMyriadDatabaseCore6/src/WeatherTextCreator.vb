@@ -121,8 +121,8 @@ Public Class WeatherTextCreator
                 windDescriptions(0) &= ".  "
             End If
         End If
-        If gustSpeed IsNot Nothing AndAlso speed Is Nothing Then
-            windDescriptions.Add($"Gusts from the {DirectionNameFromAngle(anglefromNorth)}.  ")
+        If gustSpeed IsNot Nothing Then
+            windDescriptions.Add($"Gusts of {ConvertWindSpeed(gustSpeed.Value, Nothing)}.  ")
         End If
         Return Join(windDescriptions.ToArray, SentenceSeparator)
     End Function

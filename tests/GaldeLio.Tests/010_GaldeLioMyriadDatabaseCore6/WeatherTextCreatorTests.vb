@@ -29,7 +29,7 @@ Namespace MyriadDatabaseCore6
 
             Assert.Equal("Temperature feeling like 10°C.  ", creator.GetTemperature(Nothing, Nothing, 50))
             Assert.Equal("Lows of 0°C.  | Highs of 10°C.  ", creator.GetTemperature(32, 50, Nothing))
-            Assert.Equal("Moderate breeze of 24kph, from the north.  ", creator.GetWind(350, 15, 30))
+            Assert.Equal("Moderate breeze of 24kph, from the north.  | Gusts of 48kph.  ", creator.GetWind(350, 15, 30))
             Assert.Equal("Visibility of 2 km.  ", creator.GetVisibility(2400))
         End Sub
 
