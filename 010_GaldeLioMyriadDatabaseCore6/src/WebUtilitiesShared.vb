@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.IO
 Imports System.Net.Http
 Imports System.Threading
@@ -27,7 +28,7 @@ Public Class WebUtilitiesShared
         ' Whatever the shell does with the URL, any failure to start it is reported as False
         ' rather than thrown.
         Try
-            Process.Start(url)
+            Process.Start(New ProcessStartInfo(url) With {.UseShellExecute = True})
             Return True
         Catch ex As Exception
             Return False
