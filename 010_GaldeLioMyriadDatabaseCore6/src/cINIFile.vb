@@ -159,7 +159,7 @@ Public Class cINIFile
         Dim sd(2 * BuffSize * Marshal.SizeOf(c)) As Byte
         ' The bytes are read back as UTF-16 and converted to ASCII. Any character outside ASCII
         ' becomes '?'.
-        sd = Encoding.Convert(Encoding.Unicode, Encoding.ASCII, Encoding.Default.GetBytes(str))
+        sd = Encoding.Convert(Encoding.Unicode, Encoding.ASCII, Encoding.GetEncoding(28591).GetBytes(str))
         ' Convert using default code page.
         str = Encoding.Default.GetString(sd)
         Marshal.FreeHGlobal(buf)
@@ -168,8 +168,8 @@ Public Class cINIFile
     Private Sub Flush()
         ' Called after every write. Its return value is ignored, so it never changes a write's
         ' result.
-        Dim s As String = CType(0, String)
-        NativeMethods.WritePrivateProfileString(s, s, s, "") ' Flush the ini file
+        Dim s As String = Nothing
+        NativeMethods.WritePrivateProfileString(s, s, s, _Filename) ' Flush the ini file
     End Sub
     Public Sub New(ByVal Filename As String)
         ' The file is not opened or checked here. A name without a directory is resolved by
