@@ -40,7 +40,7 @@ Public Class CLDatabaseMaintenanceMyriadTaskView
 
             ' A null task info gives a null string here, which Newtonsoft rejects. That
             ' failure is caught below like malformed JSON.
-            TaskParams = CType(JsonConvert.DeserializeObject(Of CLDatabaseMaintenanceMyriadTask.DatabaseMaintenanceParameters)(taskInfo?.ParamsString), CLDatabaseMaintenanceMyriadTask.DatabaseMaintenanceParameters)
+            TaskParams = If(JsonConvert.DeserializeObject(Of CLDatabaseMaintenanceMyriadTask.DatabaseMaintenanceParameters)(taskInfo?.ParamsString), New CLDatabaseMaintenanceMyriadTask.DatabaseMaintenanceParameters)
 
         Catch ex As Exception
 

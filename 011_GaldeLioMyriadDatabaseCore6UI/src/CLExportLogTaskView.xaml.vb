@@ -24,7 +24,7 @@ Public Class CLExportLogTaskView
         Try
             ' Any failure to read the saved settings falls back to default parameters, so the
             ' panel still opens.
-            TaskParams = JsonConvert.DeserializeObject(Of CLExportLogTaskParams)(taskInfo?.ParamsString)
+            TaskParams = If(JsonConvert.DeserializeObject(Of CLExportLogTaskParams)(taskInfo?.ParamsString), New CLExportLogTaskParams)
         Catch ex As Exception
             TaskParams = New CLExportLogTaskParams
         End Try

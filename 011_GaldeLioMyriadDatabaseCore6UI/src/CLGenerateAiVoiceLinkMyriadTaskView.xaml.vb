@@ -34,7 +34,7 @@ Public Class CLGenerateAiVoiceLinkMyriadTaskView
         ' Add any initialization after the InitializeComponent() call.
         Try
 
-            TaskParams = CType(JsonConvert.DeserializeObject(Of GenerateAiVoiceLinksMyriadTask.GenerateAiVoiceLinksTaskParams)(taskInfo?.ParamsString), GenerateAiVoiceLinksMyriadTask.GenerateAiVoiceLinksTaskParams)
+            TaskParams = If(JsonConvert.DeserializeObject(Of GenerateAiVoiceLinksMyriadTask.GenerateAiVoiceLinksTaskParams)(taskInfo?.ParamsString), New GenerateAiVoiceLinksMyriadTask.GenerateAiVoiceLinksTaskParams)
 
         Catch ex As Exception
 

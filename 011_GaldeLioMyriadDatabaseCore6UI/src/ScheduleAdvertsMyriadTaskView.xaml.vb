@@ -133,7 +133,7 @@ Partial Public Class ScheduleAdvertsMyriadTaskView
         Try
             ' A missing or unreadable params string falls back to a fresh default object, so
             ' construction doesn't fail.
-            TaskParams = Newtonsoft.Json.JsonConvert.DeserializeObject(Of ScheduleAdvertsMyriadTask.ScheduleAdvertsTaskParams)(taskInfo?.ParamsString)
+            TaskParams = If(Newtonsoft.Json.JsonConvert.DeserializeObject(Of ScheduleAdvertsMyriadTask.ScheduleAdvertsTaskParams)(taskInfo?.ParamsString), New ScheduleAdvertsTaskParams())
         Catch ex As Exception
             TaskParams = New ScheduleAdvertsTaskParams()
         End Try

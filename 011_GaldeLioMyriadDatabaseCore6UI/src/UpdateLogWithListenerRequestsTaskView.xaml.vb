@@ -24,7 +24,7 @@ Partial Public Class UpdateLogWithListenerRequestsTaskView
         Try
             ' Any deserialization failure falls back to a new params object with default values,
             ' so the view can still open.
-            TaskParams = Newtonsoft.Json.JsonConvert.DeserializeObject(Of UpdateLogWithListenerRequestsMyriadTask.UpdateLogWithListenerRequestsTaskParams)(taskInfo?.ParamsString)
+            TaskParams = If(Newtonsoft.Json.JsonConvert.DeserializeObject(Of UpdateLogWithListenerRequestsMyriadTask.UpdateLogWithListenerRequestsTaskParams)(taskInfo?.ParamsString), New UpdateLogWithListenerRequestsMyriadTask.UpdateLogWithListenerRequestsTaskParams)
         Catch ex As Exception
             TaskParams = New UpdateLogWithListenerRequestsMyriadTask.UpdateLogWithListenerRequestsTaskParams
         End Try

@@ -135,7 +135,7 @@ Partial Public Class WatchMediaMyriadTaskView
         Try
             ' A missing or unreadable params string falls back to a fresh default object, so
             ' construction doesn't fail.
-            Me.TaskParams = Newtonsoft.Json.JsonConvert.DeserializeObject(Of WatchMediaTaskParams)(taskInfo?.ParamsString)
+            Me.TaskParams = If(Newtonsoft.Json.JsonConvert.DeserializeObject(Of WatchMediaTaskParams)(taskInfo?.ParamsString), New WatchMediaTaskParams())
         Catch ex As Exception
             Me.TaskParams = New WatchMediaTaskParams()
         End Try
