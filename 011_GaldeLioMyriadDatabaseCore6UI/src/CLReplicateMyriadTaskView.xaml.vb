@@ -28,7 +28,8 @@ Public Class CLReplicateMyriadTaskView : Implements INotifyPropertyChanged, IMyr
         Try
             ' A missing or unreadable parameter string falls back to default parameters, so the
             ' view always starts with an object to edit.
-            TaskParams = JsonConvert.DeserializeObject(Of CLReplicateMyriadTask.ReplicationParameters)(taskInfo?.ParamsString)
+            TaskParams = If(JsonConvert.DeserializeObject(Of CLReplicateMyriadTask.ReplicationParameters)(taskInfo?.ParamsString),
+                            New CLReplicateMyriadTask.ReplicationParameters)
         Catch ex As Exception
             TaskParams = New CLReplicateMyriadTask.ReplicationParameters
         End Try
