@@ -102,6 +102,7 @@ Implements INotifyPropertyChanged.PropertyChanged
         Catch ex As Exception
             Me.TaskParams = New UnScheduleMyriadTask.UnScheduleTaskParams()
         End Try
+        If Me._taskParams Is Nothing Then Me.TaskParams = New UnScheduleMyriadTask.UnScheduleTaskParams()
         ' ValidateTaskParams writes into USParams, so it must exist before validation runs.
         If Me._taskParams.USParams Is Nothing Then Me._taskParams.USParams = New UnScheduleMyriadTask.TaskUnscheduledParams()
     End Sub
