@@ -86,7 +86,7 @@ Implements INotifyPropertyChanged.PropertyChanged
         InitializeComponent()
         Try
             ' A missing taskInfo or JSON that fails to deserialize falls back to default params.
-            Me.TaskParams = Newtonsoft.Json.JsonConvert.DeserializeObject(Of CopyLogHourTaskParams)(taskInfo?.ParamsString)
+            Me.TaskParams = If(Newtonsoft.Json.JsonConvert.DeserializeObject(Of CopyLogHourTaskParams)(taskInfo?.ParamsString), New CopyLogHourTaskParams())
         Catch ex As Exception
             Me.TaskParams = New CopyLogHourTaskParams()
         End Try
