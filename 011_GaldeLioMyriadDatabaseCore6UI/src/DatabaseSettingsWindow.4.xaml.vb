@@ -139,7 +139,7 @@ Partial Friend Class DatabaseSettingsWindow
             Exit Sub
           End If
           If AtPosition >= 1 Then
-            If Not ModGeneral.IsInRange(Recipient.IndexOf(".", 2, StringComparison.InvariantCultureIgnoreCase), 1, Recipient.Length - 2) Then
+            If Not ModGeneral.IsInRange(Recipient.IndexOf(".", AtPosition + 1, StringComparison.InvariantCultureIgnoreCase), AtPosition + 1, Recipient.Length - 2) Then
               MessageBox.Show(String.Format(My.Resources.InternetResources.NotificationsInvalidEmailAddressesFor0Text, EnumFunctions.EnumDescription(NotificationSubscription.NotificationType)), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
               Exit Sub
             End If

@@ -195,7 +195,7 @@ Public Class EditMyriadTaskWindow
                         MessageBox.Show(My.Resources.InternetResources.NotificationsTwitterRecipientsAreNoLongerSupportedText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                         Exit Sub
                     ElseIf atIndex >= 1 Then
-                        If Not ModGeneral.IsInRange(email.IndexOf(".", 2, StringComparison.InvariantCultureIgnoreCase), 1, email.Length - 2) Then
+                        If Not ModGeneral.IsInRange(email.IndexOf(".", atIndex + 1, StringComparison.InvariantCultureIgnoreCase), atIndex + 1, email.Length - 2) Then
                             MessageBox.Show(String.Format(My.Resources.InternetResources.NotificationsInvalidEmailAddressesForValueText, EnumFunctions.EnumDescription([sub].NotificationType)), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                             Exit Sub
                         End If
