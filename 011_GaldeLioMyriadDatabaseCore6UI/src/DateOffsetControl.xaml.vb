@@ -29,9 +29,9 @@ Public Class DateOffsetControl
 
 	Private Shared Sub OnExpressionChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
 		Dim wtfh As DateOffsetControl = CType(d, DateOffsetControl)
-		' With Object operands, Nothing and an empty string compare equal, so that switch does
-		' not reach the instance handler.
-		If e.NewValue <> e.OldValue Then
+		' Object.Equals tells Nothing from an empty string, so that switch also reaches the
+		' instance handler.
+		If Not Object.Equals(e.NewValue, e.OldValue) Then
 			wtfh.OnExpressionChanged(e.NewValue)
 		End If
 	End Sub
