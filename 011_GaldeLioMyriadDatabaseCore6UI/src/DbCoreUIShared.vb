@@ -213,7 +213,7 @@ Public Class DbCoreUIShared
 			.CheckFileExists = True
 			.Multiselect = allowMultiSelect
 			.DefaultExt = ""
-			.FileName = ""
+			If Not defaultFilename > "" Then .FileName = ""
 
 			' Cancel returns Nothing, not an empty list.
 			If w.ShowDialog <> True Then Return Nothing
@@ -626,7 +626,7 @@ Public Class DbCoreUIShared
 			For Each st In trace.GetFrames
 				Dim method As Reflection.MethodBase = st.GetMethod
 				Select Case method.DeclaringType
-					Case GetType(System.Web.UI.WebControls.Button), GetType(System.Windows.Controls.Primitives.ToggleButton)
+					Case GetType(System.Windows.Controls.Button), GetType(System.Windows.Controls.Primitives.ToggleButton)
 						Return DelegateCommandCallerTypeEnum.Button
 					Case GetType(Telerik.Windows.Controls.RadRibbonButton), GetType(Telerik.Windows.Controls.RadRibbonDropDownButton), GetType(Telerik.Windows.Controls.RadRibbonToggleButton)
 						Return DelegateCommandCallerTypeEnum.RibbonButton
@@ -634,7 +634,7 @@ Public Class DbCoreUIShared
 						Return DelegateCommandCallerTypeEnum.RadButton
 					Case GetType(Telerik.Windows.Controls.RadPanelBarItem), GetType(Telerik.Windows.Controls.RadTreeViewItem)
 						Return DelegateCommandCallerTypeEnum.PanelBarItem
-					Case GetType(System.Web.UI.WebControls.MenuItem)
+					Case GetType(System.Windows.Controls.MenuItem)
 						Return DelegateCommandCallerTypeEnum.MenuItem
 					Case GetType(Telerik.Windows.Controls.RadMenuItem)
 						Return DelegateCommandCallerTypeEnum.RadMenuItem
@@ -966,7 +966,7 @@ Public Class DbCoreUIShared
 			___BRDebug.ExitMethod2(DebugMode.Debug, "")
 			Return Nothing
 		End If
-		If Not connectionsResult?.Result?.HasItems Then
+		If Not If(connectionsResult?.Result?.HasItems, False) Then
 			___BRDebug.ExitMethod2(DebugMode.Debug, "Failed reading remote details")
 			Return Nothing
 		End If
