@@ -19,7 +19,7 @@ Public Class DeleteMediaItemMyriadTaskView
         ' Unparseable JSON, or a missing taskInfo (Newtonsoft rejects a null string), lands in the
         ' Catch and the view starts from default parameters.
         Try
-            Me.TaskParams = JsonConvert.DeserializeObject(Of DeleteMediaItemMyriadTaskParams)(taskInfo?.ParamsString)
+            Me.TaskParams = If(JsonConvert.DeserializeObject(Of DeleteMediaItemMyriadTaskParams)(taskInfo?.ParamsString), New DeleteMediaItemMyriadTaskParams())
         Catch ex As Exception
             Me.TaskParams = New DeleteMediaItemMyriadTaskParams()
         End Try
