@@ -354,7 +354,7 @@ Public Class EditAdvertBreakLogItemWindow
         ' A spin changes the value by 10 seconds or one minute depending on the section. Example:
         ' 2:55 spun up in the 10-second case becomes 3:05. Other sections keep the picker's own
         ' step.
-        If e.NewValue IsNot Nothing AndAlso e.SpinAction <> 0 Then
+        If e.NewValue IsNot Nothing AndAlso e.CurrentValue IsNot Nothing AndAlso e.SpinAction <> 0 Then
             ' Spin actions 1 and 3 add a step. Every other nonzero action subtracts one.
             Dim delta = If(e.SpinAction = 1 OrElse e.SpinAction = 3, 1, -1)
             Select Case e.SectionType
