@@ -656,6 +656,7 @@ Public Class EditAiVoiceLinkWindow
 
                 Return True
             Catch ex As Exception
+                IsBusy = False
                 ReportError("", ex)
             End Try
         End Using
@@ -916,7 +917,7 @@ Public Class EditAiVoiceLinkWindow
 
         Dim result As BooleanResult = Await _Log.MyriadDatabase.Media.DeleteItemAsync(AiVoiceLink.MediaId, Nothing, New MyriadDatabaseCore6.Media.DeleteItemParams(MyriadMedia.WriteMediaItemFlags.None))
         If result?.FailOrExceptionMessage > "" Then
-            MessageBox.Show(String.Format("{0}", result?.FailMessage), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
+            MessageBox.Show(String.Format("{0}", result?.FailOrExceptionMessage), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
         Else
             MediaItem = Nothing
             AiVoiceLink.MediaId = 0
@@ -1195,8 +1196,11 @@ Public Class EditAiVoiceLinkWindow
                         IsBusy = False
                         Return
                     Case MessageBoxResult.Yes
+                        Dim previousMediaItem As MyriadMediaEngineCore6.MediaItem = MediaItem
                         Await GenerateMediaAsync()
-                        AiVoiceLink.Status = AiVoiceLinkStatusEnum.ScriptMediaAudioValidated
+                        If MediaItem IsNot Nothing AndAlso MediaItem IsNot previousMediaItem Then
+                            AiVoiceLink.Status = AiVoiceLinkStatusEnum.ScriptMediaAudioValidated
+                        End If
                     Case MessageBoxResult.No
                     Case Else
                 End Select
@@ -1220,6 +1224,7 @@ Public Class EditAiVoiceLinkWindow
             End Try
             IsBusy = False
         Catch ex As Exception
+            IsBusy = False
             ReportError("", ex)
         End Try
     End Sub
