@@ -50,6 +50,7 @@ Public Class EditAutoHookWindow
     End Property
     Private _AttributesStationId As Integer
     Private _Log As MyriadLog
+    Private _StoredListLoadFailed As Boolean
     Private _LogItem As LogItem
     Public ReadOnly Property LogItem As LogItem
         Get
@@ -107,6 +108,7 @@ Public Class EditAutoHookWindow
 
     Public Async Function SetLogItemAsync(ByVal logItem As LogItem) As Task
         _LogItem = logItem
+        _StoredListLoadFailed = False
         Dim loadedParams As AutoHookParams = Nothing
         Try
             ' A missing or malformed JSON string falls back to the station's auto hook defaults,
@@ -154,12 +156,16 @@ Public Class EditAutoHookWindow
                     ' we have stored the list items directly in logItem.Settings, so no need to hook items up to the list. We just want their original hook values.
                     newMediaList.InhibitUpdateInternalVars = False
                     ' Internal vars stay inhibited while items are added and are recomputed once
-                    ' here. If the read fails, the list keeps InhibitUpdateInternalVars set.
+                    ' here. In every other case the flag is cleared after this block.
                     newMediaList.UpdateInternalVars()
+                Else
+                    _StoredListLoadFailed = True
                 End If
             Catch ex As Exception
+                _StoredListLoadFailed = True
             End Try
         End If
+        newMediaList.InhibitUpdateInternalVars = False
 
         Dim newMediaListViewModel As New MediaListViewModel(newMediaList)
         For Each item In newMediaListViewModel.Items
@@ -175,7 +181,9 @@ Public Class EditAutoHookWindow
 
     Public Cancelled As Boolean
     Private Sub ProcessOk()
-        If Params.LiveMode AndAlso MediaListViewModel?.MediaList?.Items IsNot Nothing Then
+        If Params.LiveMode AndAlso _StoredListLoadFailed AndAlso MediaListViewModel?.MediaList?.Items IsNot Nothing AndAlso MediaListViewModel.MediaList.Items.Count = 0 Then
+            ' The stored list could not be read, so Settings and NumberItems keep their stored values.
+        ElseIf Params.LiveMode AndAlso MediaListViewModel?.MediaList?.Items IsNot Nothing Then
             ' NumberItems is written only in live mode, before the list is saved.
             Params.NumberItems = MediaListViewModel.MediaList.FullCount + MediaListViewModel.MediaList.SectionCount
             Dim hookedItems As New List(Of AutoHookListItem)
@@ -345,10 +353,7 @@ Public Class EditAutoHookWindow
             Dim index As Integer = MediaListViewModel.Items.IndexOf(item)
             If IsInRange(index, 0, MediaListViewModel.MediaList.Items.Count - 1) Then
                 Dim listItem As MediaListItem = MediaListViewModel.MediaList.Items(index)
-                ' This is the default section, hook start to media end, the same span given to new
-                ' items in MediaListChangedEvent.
-                listItem.SectionTiming = New MediaTiming(listItem.MediaItem.Hook.Start, listItem.MediaItem.MediaLength.End)
-                ' After the section is set, the item's hook is restored from the database copy. If
+                ' Before the section is set, the item's hook is restored from the database copy. If
                 ' the read returns no item, the hook is left as it is.
                 Dim mediaItemResult As ObjectResult(Of MediaItem) = Await _MyriadDatabase.MediaBasic.ReadItemAsync(listItem.MediaItem.MediaId)
                 Dim databaseItem As MediaItem = mediaItemResult?.Result
@@ -356,6 +361,9 @@ Public Class EditAutoHookWindow
                     listItem.MediaItem.Hook.Start = databaseItem.Hook.Start
                     listItem.MediaItem.Hook.End = databaseItem.Hook.End
                 End If
+                ' This is the default section, hook start to media end, the same span given to new
+                ' items in MediaListChangedEvent.
+                listItem.SectionTiming = New MediaTiming(listItem.MediaItem.Hook.Start, listItem.MediaItem.MediaLength.End)
                 ' The player is recued only when it is not playing, so a reset does not cut off
                 ' the audio being heard.
                 If SimpleMediaPlayerView.TransportStatus <> Multimedia6.MediaTransportStatusEnum.Playing Then
