@@ -201,7 +201,7 @@ Public Class EditSoftTimeWindow
                 NotifyPropertyChanged("SelectedDateTime")
                 _SelectedTime = value
                 NotifyPropertyChanged("SelectedTime")
-                _SelectedHour = value.ToLocalTime.Hour
+                _SelectedHour = value.Hour
                 NotifyPropertyChanged("SelectedHour")
             End If
         End Set
@@ -261,7 +261,10 @@ Public Class EditSoftTimeWindow
     Private Sub TimeListSelectionChanged(sender As Object, e As SelectionChangedEventArgs)
         ' The picked list time replaces the whole time, milliseconds included, while the date
         ' stays the anchored one.
-        TimeControl.Value = SelectedDateTime.Date + CType(CType(sender, ListBox).SelectedItem, TimeItem).Time
+        Dim item As TimeItem = TryCast(CType(sender, ListBox).SelectedItem, TimeItem)
+        If item IsNot Nothing Then
+            TimeControl.Value = SelectedDateTime.Date + item.Time
+        End If
     End Sub
 
     Private Sub EditSoftTimeWindow_Unloaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Unloaded
