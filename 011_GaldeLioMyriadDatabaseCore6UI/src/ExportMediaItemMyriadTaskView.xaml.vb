@@ -20,7 +20,7 @@ Public Class ExportMediaItemMyriadTaskView
         InitializeComponent()
         Try
             ' Bad JSON, or no taskInfo at all, falls back to default parameters in the Catch.
-            Me.TaskParams = JsonConvert.DeserializeObject(Of ExportMediaItemTaskParams)(taskInfo?.ParamsString)
+            Me.TaskParams = If(JsonConvert.DeserializeObject(Of ExportMediaItemTaskParams)(taskInfo?.ParamsString), New ExportMediaItemTaskParams)
         Catch ex As Exception
             Me.TaskParams = New ExportMediaItemTaskParams
         End Try
@@ -155,9 +155,9 @@ Public Class ExportMediaItemMyriadTaskView
     End Property
 
     Public Sub ValidateTaskParams() Implements IMyriadTaskView.ValidateTaskParams
-        ' With no custom format nothing is checked. With one, the path must not be blank, and in
-        ' Folder mode its extension must map to the chosen format type.
-        If _taskParams.UseCustomAudioFormat Then
+        ' The path must not be blank. With a custom format, in Folder mode its extension must
+        ' also map to the chosen format type.
+        If _taskParams.UseCustomAudioFormat OrElse String.IsNullOrWhiteSpace(_taskParams.ExportFilePath) Then
             If String.IsNullOrWhiteSpace(_taskParams.ExportFilePath) Then
                 Throw New Exception(My.Resources.DatabaseResources.ExportFilenameCannotBeEmptyText)
             ElseIf _taskParams.UseCustomAudioFormat AndAlso _taskParams.ExportMode = ExportMediaItemMyriadTask.ExportModeEnum.Folder AndAlso
