@@ -395,7 +395,7 @@ Public Async Function LoadMediaItemFutureMovesAsync(ByVal futureMove As MediaIte
   ' trigger is written back. SelectedStation is set next, and its setter writes StationId into
   ' this move.
   Me.FutureMove = futureMove
-  SelectedStation = Stations.FirstOrDefault(Function(model) model.Model.StationId = Me.FutureMove.StationId)
+  SelectedStation = Stations?.FirstOrDefault(Function(model) model.Model.StationId = Me.FutureMove.StationId)
   _IsLoading = False
   Return True
 End Function
@@ -474,8 +474,8 @@ Private Async Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles
 
   Try
     Try
-      OkButton.IsEnabled = True
-      CancelButton.IsEnabled = True
+      OkButton.IsEnabled = False
+      CancelButton.IsEnabled = False
 
       Dim result As BooleanResult = Await MyriadDatabase.Media.WriteMediaItemFutureMoveAsync(FutureMove, True)
       ' When no result comes back, the window stays open and no message is shown.
@@ -498,7 +498,7 @@ Private Async Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles
 
       End Try
     Catch ex As Exception
-
+      MessageBox.Show(ex.Message, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
     End Try
   Finally
     OkButton.IsEnabled = True
