@@ -41,7 +41,7 @@ Partial Public Class HttpRequestMyriadTaskView
     Try
       ' Any parse failure falls back to default parameters instead of stopping the view from
       ' opening.
-      TaskParams = JsonConvert.DeserializeObject(Of HttpRequestMyriadTask.HttpRequestTaskParams)(taskInfo?.ParamsString)
+      TaskParams = If(JsonConvert.DeserializeObject(Of HttpRequestMyriadTask.HttpRequestTaskParams)(taskInfo?.ParamsString), New HttpRequestMyriadTask.HttpRequestTaskParams())
     Catch ex As Exception
       TaskParams = New HttpRequestMyriadTask.HttpRequestTaskParams()
     End Try
