@@ -44,25 +44,25 @@ Partial Public Class MyriadMedia
         ' Any other files are ignored.
         Dim existingFile = files.FirstOrDefault(Function(f) MultimediaApi.GetMediaTypeFromFileExtension(f))
 
+        'Try and find an xml file
+        Dim existingXmlFile As String = files.FirstOrDefault(Function(f) IO.Path.GetExtension(f).Equals(".xml", StringComparison.InvariantCultureIgnoreCase))
+        If String.IsNullOrWhiteSpace(existingFile) AndAlso String.IsNullOrWhiteSpace(existingXmlFile) Then
+            ___BRDebug.ExitMethod2(DebugMode.Exit, $"No files found in {previousPath}", NameOf(RestorePreviousVersionAsync))
+            Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ThereNoValidPreviousVersionMediaItemOrMetadataIn0Text, previousPath)}
+        End If
+
+        If res?.Result IsNot Nothing Then
+            ' Any existing destination item is deleted only once the recycle folder has been
+            ' checked. A failure after this point leaves the slot empty.
+            If Not Await DeleteItemAsync(destMediaId, progress, True) Then
+                ___BRDebug.ExitMethod2(DebugMode.Exit, $"Failed to remove existing media item {destMediaId}", NameOf(RestorePreviousVersionAsync))
+                Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ExistingItemIn0CouldNotBeDeletedText, destMediaId)}
+            End If
+        End If
+
         If String.IsNullOrWhiteSpace(existingFile) Then
 
             'No recycled media to re-encode - so we need to just restore the metadata
-            'Try and find an xml file
-            Dim existingXmlFile As String = files.FirstOrDefault(Function(f) IO.Path.GetExtension(f).Equals(".xml", StringComparison.InvariantCultureIgnoreCase))
-            If String.IsNullOrWhiteSpace(existingXmlFile) Then
-                ___BRDebug.ExitMethod2(DebugMode.Exit, $"No files found in {previousPath}", NameOf(RestorePreviousVersionAsync))
-                Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ThereNoValidPreviousVersionMediaItemOrMetadataIn0Text, previousPath)}
-            End If
-
-            If res?.Result IsNot Nothing Then
-                ' Any existing destination item is deleted only once the recycle folder has been
-                ' checked. A failure after this point leaves the slot empty.
-                If Not Await DeleteItemAsync(destMediaId, progress, True) Then
-                    ___BRDebug.ExitMethod2(DebugMode.Exit, $"Failed to remove existing media item {destMediaId}", NameOf(RestorePreviousVersionAsync))
-                    Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ExistingItemIn0CouldNotBeDeletedText, destMediaId)}
-                End If
-            End If
-
             Try
                 Dim item As New MediaItem(destMediaId)
                 Dim xItem As XElement = XDocument.Load(existingXmlFile).Elements("mediaItem").FirstOrDefault
@@ -81,15 +81,6 @@ Partial Public Class MyriadMedia
         If String.IsNullOrWhiteSpace(existingFile) Then
             ___BRDebug.ExitMethod2(DebugMode.Exit, $"No files found in {previousPath}", NameOf(RestorePreviousVersionAsync))
             Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ThereNoValidPreviousVersionMediaItemIn0Text, previousPath)}
-        End If
-
-        If res?.Result IsNot Nothing Then
-            ' Any existing destination item is deleted only once the recycle folder has been
-            ' checked. A failure after this point leaves the slot empty.
-            If Not Await DeleteItemAsync(destMediaId, progress, True) Then
-                ___BRDebug.ExitMethod2(DebugMode.Exit, $"Failed to remove existing media item {destMediaId}", NameOf(RestorePreviousVersionAsync))
-                Return New BooleanResult With {.FailMessage = String.Format(My.Resources.DatabaseResources.ExistingItemIn0CouldNotBeDeletedText, destMediaId)}
-            End If
         End If
 
         Dim params As New ImportMediaFileParams With {.ScanFileProgress = progressItem, .ImportFileProgress = progressItem, .CreatePeakFileProgress = progressItem, .GenerateRemotePreviewsProgress = progressItem, .PostImportActionsProgress = progressItem, .NormaliseModeOverride = ImportItemBase.NormaliseModeOverrideEnum.Disabled}

@@ -69,35 +69,29 @@ Public Class ScheduledHourSummaryReport
 				Case Else
 					If inBreak Then
 						' A break with no Good items is dropped entirely.
-						If breakItemsCount > 0 Then
-							If result.ContainsKey(breakLogItemSequence.SequenceBase) Then
-								' Uses Add, so two breaks with the same local start time in one
-								' hour would throw.
-								result(breakLogItemSequence.SequenceBase).Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
-							Else
-								Dim l As New Dictionary(Of Date, Tuple(Of Integer, TimeSpan))
-								l.Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
-								result.Add(breakLogItemSequence.SequenceBase, l)
-							End If
-						End If
+						If breakItemsCount > 0 Then AddAdvertBreak(result, breakLogItemSequence.SequenceBase, breakStartTime, breakItemsCount, breakDuration)
 
 						inBreak = False
 					End If
 			End Select
 		Next
 
-		If inBreak AndAlso breakItemsCount > 0 Then
-			If result.ContainsKey(breakLogItemSequence.SequenceBase) Then
-				result(breakLogItemSequence.SequenceBase).Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
-			Else
-				Dim l As New Dictionary(Of Date, Tuple(Of Integer, TimeSpan))
-				l.Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
-				result.Add(breakLogItemSequence.SequenceBase, l)
-			End If
-		End If
+		If inBreak AndAlso breakItemsCount > 0 Then AddAdvertBreak(result, breakLogItemSequence.SequenceBase, breakStartTime, breakItemsCount, breakDuration)
 
 		Return result
 	End Function
+
+	Private Shared Sub AddAdvertBreak(result As Dictionary(Of Integer, Dictionary(Of Date, Tuple(Of Integer, TimeSpan))), sequenceBase As Integer, breakStartTime As Date, breakItemsCount As Integer, breakDuration As TimeSpan)
+		If result.ContainsKey(sequenceBase) Then
+			' Uses Add, so two breaks with the same local start time in one
+			' hour would throw.
+			result(sequenceBase).Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
+		Else
+			Dim l As New Dictionary(Of Date, Tuple(Of Integer, TimeSpan))
+			l.Add(breakStartTime, New Tuple(Of Integer, TimeSpan)(breakItemsCount, breakDuration))
+			result.Add(sequenceBase, l)
+		End If
+	End Sub
 
 
 	''' <summary>
