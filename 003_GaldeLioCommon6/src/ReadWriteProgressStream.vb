@@ -146,9 +146,7 @@ Public Class ReadWriteProgressStream
   End Function
 
   Public Overloads Sub Dispose()
-    If _baseStream IsNot Nothing Then
-      _baseStream.Dispose()
-    End If
+    MyBase.Dispose()
 
     ' Raised on every call, after the base stream has been disposed.
     RaiseEvent Disposed(Me, EventArgs.Empty)

@@ -178,8 +178,6 @@ Partial Public Class DirectoryDatabase
                     ' first, disposing the scope leaves none of the changes committed.
                     t.Complete()
                 End Using
-            Catch ex As Exception
-                Throw
             Finally
                 ExitMethod2()
             End Try

@@ -56,11 +56,7 @@ Public Class AutoExtroCalculator
         Dim BlockTotal As Double
         Dim SampleChannel As SampleChannel
         Dim BytesPerSecond As Integer
-        If TypeOf _Reader Is OpusWaveReader Then
-            DirectCast(_Reader, OpusWaveReader).Dispose()
-        Else
-            _Reader?.Dispose()
-        End If
+        _Reader?.Dispose()
         If _Filename.ToLower.EndsWith(".opus") Then
             _Reader = New OpusWaveReader(_Filename)
             Duration = TimeSpan.FromSeconds(_Reader.Length / 48000 / _Reader.WaveFormat.Channels)
@@ -139,11 +135,7 @@ Finished:
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not disposedValue Then
             If disposing Then
-                If TypeOf _Reader Is OpusWaveReader Then
-                    DirectCast(_Reader, OpusWaveReader).Dispose()
-                Else
-                    _Reader?.Dispose()
-                End If
+                _Reader?.Dispose()
             End If
 
             disposedValue = True

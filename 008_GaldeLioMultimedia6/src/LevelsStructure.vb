@@ -1,8 +1,8 @@
 Imports System.Runtime.Serialization
 
 ''' <summary>
-''' Only the two raw levels are DataMembers. The cached log and decibel values start unset after
-''' deserialization and are worked out again on first read.
+''' Only the two raw levels are DataMembers. The log and decibel values are worked out from them
+''' on each read.
 ''' </summary>
 <DataContract()>
 Public Structure LevelsStructure
@@ -10,56 +10,21 @@ Public Structure LevelsStructure
     ''' With EmitDefaultValue False a zero level is left out of the serialized data and reads back
     ''' as 0.
     ''' </summary>
-    Private _LeftLevel As Double
     <DataMember(EmitDefaultValue:=False)>
     Public Property LeftLevel As Double
-        Get
-            Return _LeftLevel
-        End Get
-        Set(value As Double)
-            _LeftLevel = value
-            _LeftLevelLogSet = False
-            _LeftLeveldBSet = False
-        End Set
-    End Property
 
-    Private _RightLevel As Double
     <DataMember(EmitDefaultValue:=False)>
     Public Property RightLevel As Double
-        Get
-            Return _RightLevel
-        End Get
-        Set(value As Double)
-            _RightLevel = value
-            _RightLevelLogSet = False
-            _RightLeveldBSet = False
-        End Set
-    End Property
 
-    ''' <summary>
-    ''' Worked out on first read and kept in this copy of the structure until the level changes.
-    ''' </summary>
-    Private _LeftLevelLog As Double, _LeftLevelLogSet As Boolean
     Public ReadOnly Property LeftLevelLog As Double
         Get
-            If Not _LeftLevelLogSet Then
-                _LeftLevelLog = ConvertToLog(LeftLevel)
-                _LeftLevelLogSet = True
-            End If
-
-            Return _LeftLevelLog
+            Return ConvertToLog(LeftLevel)
         End Get
     End Property
 
-    Private _RightLevelLog As Double, _RightLevelLogSet As Boolean
     Public ReadOnly Property RightLevelLog As Double
         Get
-            If Not _RightLevelLogSet Then
-                _RightLevelLog = ConvertToLog(RightLevel)
-                _RightLevelLogSet = True
-            End If
-
-            Return _RightLevelLog
+            Return ConvertToLog(RightLevel)
         End Get
     End Property
 
@@ -87,27 +52,15 @@ Public Structure LevelsStructure
         Return Math.Exp(logValue / 100 * Math.Log(100))
     End Function
 
-    Private _LeftLeveldB As Double, _LeftLeveldBSet As Boolean
     Public ReadOnly Property LeftLeveldB As Double
         Get
-            If Not _LeftLeveldBSet Then
-                _LeftLeveldB = MultimediaApi.ConvertPercentageToDecibels(LeftLevel)
-                _LeftLeveldBSet = True
-            End If
-
-            Return _LeftLeveldB
+            Return MultimediaApi.ConvertPercentageToDecibels(LeftLevel)
         End Get
     End Property
 
-    Private _RightLeveldB As Double, _RightLeveldBSet As Boolean
     Public ReadOnly Property RightLeveldB As Double
         Get
-            If Not _RightLeveldBSet Then
-                _RightLeveldB = MultimediaApi.ConvertPercentageToDecibels(RightLevel)
-                _RightLeveldBSet = True
-            End If
-
-            Return _RightLeveldB
+            Return MultimediaApi.ConvertPercentageToDecibels(RightLevel)
         End Get
     End Property
 
@@ -122,8 +75,7 @@ Public Structure LevelsStructure
     End Sub
 
     ''' <summary>
-    ''' Compares only LeftLevel and RightLevel with Double.Equals, so two NaN levels count as equal
-    ''' and the cached fields play no part.
+    ''' Compares LeftLevel and RightLevel with Double.Equals, so two NaN levels count as equal.
     ''' </summary>
     Public Overrides Function Equals(obj As Object) As Boolean
         If TypeOf obj Is LevelsStructure AndAlso DirectCast(obj, LevelsStructure).LeftLevel.Equals(LeftLevel) AndAlso DirectCast(obj, LevelsStructure).RightLevel.Equals(RightLevel) Then

@@ -9,7 +9,6 @@ Imports NVorbis
 ''' </summary>
 Public Class OggWaveReader
     Inherits WaveStream
-    Implements IDisposable
 
     Private _reader As VorbisReader
 
@@ -83,12 +82,5 @@ Public Class OggWaveReader
         End If
         Me.disposedValue = True
         MyBase.Dispose(disposing)
-    End Sub
-
-    ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Overloads Sub Dispose() Implements IDisposable.Dispose
-        ' Do not change this code. Put cleanup code in Dispose(disposing As Boolean) above.
-        Dispose(True)
-        GC.SuppressFinalize(Me)
     End Sub
 End Class

@@ -10,7 +10,6 @@ Imports NAudio.Wave
 Public Class OpusFileWriter
     Inherits Stream
 
-    Implements IDisposable
     Public Sub New(file As String)
         Me._filename = file
     End Sub
@@ -198,12 +197,6 @@ Public Class OpusFileWriter
             End If
             Me.disposedValue = True
         End If
-    End Sub
-
-    ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Overloads Sub Dispose() Implements IDisposable.Dispose
-        ' Do not change this code. Put cleanup code in Dispose(disposing As Boolean) above.
-        Dispose(True)
     End Sub
 
     ''' <summary>

@@ -435,8 +435,6 @@ Partial Public Class AutoSchedule
                                 End If
 
                                 showClock = userClock
-                            Catch ex As Exception
-                                Throw
                             Finally
                                 If .WaitCursor IsNot Nothing Then
                                     .WaitCursor.DisableCursorOverride = False

@@ -225,16 +225,14 @@ ORDER BY indexstats.avg_fragmentation_in_percent desc"
             noIndexNeedsDoing = $"{rebuildDone} indexes were rebuilt"
         End If
 
+        ' `> ""` is true for any non-empty text, so the separator only goes in after an
+        ' earlier part.
+        If noIndexNeedsDoing > "" Then noIndexNeedsDoing &= ", "
         If reorganiseTally = 0 Then
-            ' `> ""` is true for any non-empty text, so the separator only goes in after an
-            ' earlier part.
-            If noIndexNeedsDoing > "" Then noIndexNeedsDoing &= ", "
             noIndexNeedsDoing &= $"No indexes needed to be reorganised"
         ElseIf reorganiseDone > 0 Then
-            If noIndexNeedsDoing > "" Then noIndexNeedsDoing &= ", "
             noIndexNeedsDoing &= $"{reorganiseDone} indexes were reorganised"
         Else
-            If noIndexNeedsDoing > "" Then noIndexNeedsDoing &= ", "
             noIndexNeedsDoing &= reorganiseErrors
         End If
 

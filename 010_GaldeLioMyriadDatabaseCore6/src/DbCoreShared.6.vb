@@ -43,34 +43,30 @@ Partial Public Class DbCoreShared
     Public Shared Async Function CheckBasicDirectorySecurityAsync(db As GaldeLio.Directory6.DirectoryDatabase, silentMode As Boolean) As Task(Of Boolean)
         Dim directoryDb = db
         Try
-            ' Any exception from this contact check is passed to the outer catch, which reports
-            ' it, and nothing is written.
-            Try
-                Dim supervisors = Await (directoryDb.ReadContactsWithLoginNameAsync(silentMode))
-                If supervisors IsNot Nothing Then
-                    '20211020 - don't check guest account!
-                    supervisors.RemoveAll(Function(c) String.Equals(c.LoginName, "GUEST", StringComparison.InvariantCultureIgnoreCase))
-                    ' GUEST is removed first, ignoring case, so it never counts here. With two
-                    ' or more other logins, nothing is written and False is returned.
-                    If supervisors.Count > 1 Then
-                        'we're more interested in users than supervisors
-                        Return False
-                    Else
-                        ' This loop runs for at most one contact, and is skipped when there
-                        ' are none. If that contact's group has any stored permission item,
-                        ' the method returns False without writing.
-                        For Each supervisorContact As Contact In supervisors
-                            Dim permissions = Await (directoryDb.ReadSecurityGroupPermissionsAsync(supervisorContact.SecurityGroup, silentMode))
-                            'for the main directory admin, we can't tell at present whether they are supervisor or user
-                            If permissions IsNot Nothing AndAlso permissions.Items.Count > 0 Then
-                                Return False
-                            End If
-                        Next
-                    End If
+            ' Any exception from this contact check goes to the catch below, which reports it,
+            ' and nothing is written.
+            Dim supervisors = Await (directoryDb.ReadContactsWithLoginNameAsync(silentMode))
+            If supervisors IsNot Nothing Then
+                '20211020 - don't check guest account!
+                supervisors.RemoveAll(Function(c) String.Equals(c.LoginName, "GUEST", StringComparison.InvariantCultureIgnoreCase))
+                ' GUEST is removed first, ignoring case, so it never counts here. With two
+                ' or more other logins, nothing is written and False is returned.
+                If supervisors.Count > 1 Then
+                    'we're more interested in users than supervisors
+                    Return False
+                Else
+                    ' This loop runs for at most one contact, and is skipped when there
+                    ' are none. If that contact's group has any stored permission item,
+                    ' the method returns False without writing.
+                    For Each supervisorContact As Contact In supervisors
+                        Dim permissions = Await (directoryDb.ReadSecurityGroupPermissionsAsync(supervisorContact.SecurityGroup, silentMode))
+                        'for the main directory admin, we can't tell at present whether they are supervisor or user
+                        If permissions IsNot Nothing AndAlso permissions.Items.Count > 0 Then
+                            Return False
+                        End If
+                    Next
                 End If
-            Catch ex As Exception
-                Throw
-            End Try
+            End If
 
             'the supervisor account will have default admin rights (duh)
             Dim permissionsList = Await (directoryDb.ReadSecurityGroupPermissionsAsync(1, silentMode))

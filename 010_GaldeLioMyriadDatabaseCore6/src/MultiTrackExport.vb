@@ -473,15 +473,15 @@ Public Class MultiTrackExport
             ' The fade would end past the audio, so the end point moves onto the media end, with
             ' the volume the linear ramp still has there. For example, running 1 s past the end of
             ' a 4 s fade at 100 leaves 25.
-            If pt.Position >= mi.MediaLength.End - mi.MediaLength.Start Then
+            If pt.Position >= mi.MediaLength.Length Then
                 'The normal point could be the one at the end of the volume layout
                 track.VolumeInstructionPoints.Remove(normalPoint)
-                pt.Volume = CSng((pt.Position - (mi.MediaLength.End - mi.MediaLength.Start)).TotalSeconds / _NormalFadeDuration.TotalSeconds * _SessionVolume * 100)
-                pt.Position = mi.MediaLength.End - mi.MediaLength.Start
+                pt.Volume = CSng((pt.Position - mi.MediaLength.Length).TotalSeconds / _NormalFadeDuration.TotalSeconds * _SessionVolume * 100)
+                pt.Position = mi.MediaLength.Length
                 pt.Reference = MediaVolumePoint.ReferenceEnum.MediaEnd
             Else
                 If IsNothing(normalPoint) Then
-                    track.VolumeInstructionPoints.Add(New MediaVolumePoint(MediaVolumePoint.ReferenceEnum.MediaEnd, mi.MediaLength.End - mi.MediaLength.Start, 0, MediaVolumePoint.PointTypeEnum.PostFade, False))
+                    track.VolumeInstructionPoints.Add(New MediaVolumePoint(MediaVolumePoint.ReferenceEnum.MediaEnd, mi.MediaLength.Length, 0, MediaVolumePoint.PointTypeEnum.PostFade, False))
                 End If
             End If
 

@@ -368,7 +368,7 @@ Public Class ReaperExport
         PEAKCOL 16576
         BEAT -1
         AUTOMODE 0
-        VOLPAN {gain.ToString(Globalization.CultureInfo.InvariantCulture)} 0 -1 -1 1
+        VOLPAN {gain.ToInvariantString()} 0 -1 -1 1
         MUTESOLO 0 0 0
         IPHASE 0
         ISBUS 0 0
@@ -396,7 +396,7 @@ Public Class ReaperExport
                     For Each vol In item.VolumeInstructionPoints
                         ' Envelope points are written in session seconds, with volume divided
                         ' by 100.
-                        data &= $"      PT {(item.SessionOffset + vol.Position).TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)} {(vol.Volume / 100).ToString(Globalization.CultureInfo.InvariantCulture)} 0" & Environment.NewLine
+                        data &= $"      PT {(item.SessionOffset + vol.Position).TotalSeconds.ToInvariantString()} {(vol.Volume / 100).ToInvariantString()} 0" & Environment.NewLine
                     Next
 
                     ' Closes the VOLENV2 block opened above.
@@ -418,9 +418,9 @@ Public Class ReaperExport
                     ' length, and SOFFS is where playback starts within the file. IID counts
                     ' from 1 within each track.
                     data &= $"    <ITEM
-          POSITION {item.SessionOffset.TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)}
+          POSITION {item.SessionOffset.TotalSeconds.ToInvariantString()}
           SNAPOFFS 0
-          LENGTH {item.AudioOffset.Length.TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)}
+          LENGTH {item.AudioOffset.Length.TotalSeconds.ToInvariantString()}
           LOOP 1
           ALLTAKES 0
           FADEIN 1 0.01 0 1 0 0
@@ -431,7 +431,7 @@ Public Class ReaperExport
           IID {index + 1}
           NAME ""{item.Title}""
           VOLPAN 1 0 1 -1
-          SOFFS {item.AudioOffset.Start.TotalSeconds.ToString(Globalization.CultureInfo.InvariantCulture)}
+          SOFFS {item.AudioOffset.Start.TotalSeconds.ToInvariantString()}
           PLAYRATE 1 1 0 -1 0 0.0025
           CHANMODE 0
           GUID {{{Guid.NewGuid().ToString().ToUpper}}}

@@ -63,22 +63,20 @@ Partial Public Class MyriadMedia
                 Return New IntegerResult(TotalChanged) With {.FailMessage = itemsResult?.FailMessage}
             End If
 
-            If itemsResult?.Result IsNot Nothing Then
-                For Each item In itemsResult.Result
-                    item.ItemTitle = destinationItemTitleInfo.ItemTitle
-                    item.ItemTitleId = destinationItemTitleInfo.ItemTitleId
-                    ' The first failed write stops the merge. Titles already handled stay merged
-                    ' and deleted, and this source title is kept.
-                    If Not WriteItem(item, MediaItemAdditionalInfoEnum.None, WriteMediaItemFlags.WriteMetadataToFile) Then
-                        Return New IntegerResult(TotalChanged) With {.FailMessage = String.Format(My.Resources.DatabaseResources.ChangeItemtitleCouldNotBeWrittenTo0Text, item.ToString())}
+            For Each item In itemsResult.Result
+                item.ItemTitle = destinationItemTitleInfo.ItemTitle
+                item.ItemTitleId = destinationItemTitleInfo.ItemTitleId
+                ' The first failed write stops the merge. Titles already handled stay merged
+                ' and deleted, and this source title is kept.
+                If Not WriteItem(item, MediaItemAdditionalInfoEnum.None, WriteMediaItemFlags.WriteMetadataToFile) Then
+                    Return New IntegerResult(TotalChanged) With {.FailMessage = String.Format(My.Resources.DatabaseResources.ChangeItemtitleCouldNotBeWrittenTo0Text, item.ToString())}
 
-                        ' DATABASE ERROR
-                    Else
-                        ' Counts items moved, not titles. Two titles with 3 and 4 items give 7.
-                        TotalChanged += 1
-                    End If
-                Next
-            End If
+                    ' DATABASE ERROR
+                Else
+                    ' Counts items moved, not titles. Two titles with 3 and 4 items give 7.
+                    TotalChanged += 1
+                End If
+            Next
             ' Reached only after every item of this title was written, so its items are moved
             ' before the title is removed.
             Dim deleteResult = Await DeleteItemTitleAsync(itemTitleInfo.ItemTitleId)

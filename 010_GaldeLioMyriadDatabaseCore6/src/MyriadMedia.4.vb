@@ -717,9 +717,7 @@ Partial Public Class MyriadMedia
 
                                     Dim vInfo = New MediaItemInfo(MediaItemInfo.InfoTypeEnum.MediaItemId, vIndex, .MediaId)
 
-                                    If mediaItem.ContentType = MediaContentTypesEnum.StationBreak Then
-                                        vInfo.StationId = mediaItem.RelatedMediaItems.Item(vIndex).RelatedMediaItemStationId
-                                    ElseIf vIndex = mediaItem.SelectedRelatedMediaItemIndex Then
+                                    If vIndex = mediaItem.SelectedRelatedMediaItemIndex Then
                                         vInfo.InfoState = MediaItemInfo.BitMapEnum.Selected
                                     End If
 
@@ -1203,8 +1201,7 @@ VALUES
                     'lets write our Copyright
                     If (additionalInfo And MediaItemAdditionalInfoEnum.MediaCopyright) And (vMediaItem.Copyright IsNot Nothing) Then
 
-                        If (Not vMediaItem.Copyright.HasContent) Then
-                            If (Not NoItemsMode) Then
+                        If (Not vMediaItem.Copyright.HasContent) AndAlso (Not NoItemsMode) Then
 
                             'Delete pre-existing copyright for this target MediaItem if existing
                             Dim vSqlString2 As String = "DELETE FROM [MediaCopyright] WHERE MediaId=@MediaId" 'template to delete
@@ -1219,8 +1216,7 @@ VALUES
                                     Return False
                                 End Try
                             End Using
-                            End If
-                        Else
+                        ElseIf vMediaItem.Copyright.HasContent Then
 
                             ' now update or insert copyright for this item
                             Dim _sqlString2 = New XElement(XName.Get("sql", ""),

@@ -134,13 +134,13 @@ Public Class MyriadTaskManager
         RaiseEvent TaskProgress(sender, e)
     End Sub
 
+    ' Cancelling counts as running here, so shutdown is refused until a cancel
+    ' completes.
+    Private Shared ReadOnly _RunningStatuses As MyriadTaskBase.TaskStatusEnum() = {MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Preparing, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Cancelling}
+
     Public Function GetRunningTasksCount() As Integer Implements IMyriadTaskManager.GetRunningTasksCount
         SyncLock _TasksLockObject
-            Dim runningStates As New List(Of MyriadTaskBase.TaskStatusEnum)
-            ' Cancelling counts as running here, so shutdown is refused until a cancel
-            ' completes.
-            runningStates.AddRange({MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Preparing, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Cancelling})
-            Return (From t In _Tasks Where runningStates.Contains(t.Status)).Count
+            Return (From t In _Tasks Where _RunningStatuses.Contains(t.Status)).Count
         End SyncLock
     End Function
 
@@ -162,7 +162,7 @@ Public Class MyriadTaskManager
                 Next
             ElseIf runningTasks = 1 Then
                 ' One task is running
-                runningTask = _Tasks.First(Function(t) t.Status = MyriadTaskBase.TaskStatusEnum.Starting OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Running OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Preparing OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Prepared OrElse t.Status = MyriadTaskBase.TaskStatusEnum.Cancelling)
+                runningTask = _Tasks.First(Function(t) _RunningStatuses.Contains(t.Status))
             End If
         End SyncLock
         If runningTasks > 1 Then

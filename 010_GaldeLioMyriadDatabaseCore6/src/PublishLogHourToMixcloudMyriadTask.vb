@@ -290,7 +290,7 @@ Public Class PublishLogHourToMixcloudMyriadTask
 
             ' The end time is the last second of the published span, e.g. start 14:00 with 2
             ' hours gives 15:59:59.
-            Dim endUtc As Date = mixCloudParams.LogHourStartUtc.AddHours(mixCloudParams.PublishHourCount.ToRange(1, 3)).AddSeconds(-1)
+            Dim endUtc As Date = mixCloudParams.LogHourStartUtc.AddHours(audioParams.NumberOfHours).AddSeconds(-1)
             mixCloudParams.PublishItem.Name = MyriadTaskStorage.ProcessTaskString(mixCloudParams.PublishItem.Name, mixCloudParams.LogHourStartUtc, endUtc, Nothing, publishItem.AudioFile, False)
             mixCloudParams.PublishItem.Description = MyriadTaskStorage.ProcessTaskString(mixCloudParams.PublishItem.Description, mixCloudParams.LogHourStartUtc, endUtc, Nothing, publishItem.AudioFile, False)
 

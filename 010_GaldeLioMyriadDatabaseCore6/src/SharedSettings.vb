@@ -210,6 +210,9 @@ Public Class SharedSettings
                         End With
                     End If
                 End If
+                ' Read by path from the document root, before the save below writes it. A missing
+                ' element gives False, so the editor integration below is skipped.
+                Me.MediaEditing.EnableHindenburgFeatures = ReadSettingFromXml(Of Boolean)(settingsDoc, "./mediaEditing/enableHindenburgFeatures", False)
                 With FileLocations
                     ' A mediaBase value from the file is moved into AdditionalMediaLocations.
                     ' SaveProfile never writes mediaBase, so the save below replaces it in the
@@ -226,17 +229,11 @@ Public Class SharedSettings
                             Dim mediaBase As New FileLocationsClass.AdditionalMediaLocation(1, .AdditionalMediaLocations.First.StartMediaId - 1, MediaLocation)
                             .AdditionalMediaLocations.Insert(0, mediaBase)
                         End If
-                        Me.MediaEditing.EnableHindenburgFeatures = ReadSettingFromXml(Of Boolean)(settingsDoc, "./mediaEditing/enableHindenburgFeatures", False)
                         Me.SaveProfile()
                     End If
                 End With
 
                 With Me.MediaEditing
-                    ' Read by path from the document root. A missing element gives False, so the
-                    ' editor integration below is skipped.
-                    .EnableHindenburgFeatures = ReadSettingFromXml(Of Boolean)(settingsDoc, "./mediaEditing/enableHindenburgFeatures", False)
-
-
                     ' The media editor's registry values are rewritten on every load while the
                     ' feature is enabled and Media is non-empty. A failure to create the Sessions
                     ' folder is ignored and the registry is still written.

@@ -100,7 +100,6 @@ Implements INotifyPropertyChanged.PropertyChanged
             ' instead of failing construction.
             Me.TaskParams = Newtonsoft.Json.JsonConvert.DeserializeObject(Of UnScheduleMyriadTask.UnScheduleTaskParams)(taskInfo?.ParamsString)
         Catch ex As Exception
-            Me.TaskParams = New UnScheduleMyriadTask.UnScheduleTaskParams()
         End Try
         If Me._taskParams Is Nothing Then Me.TaskParams = New UnScheduleMyriadTask.UnScheduleTaskParams()
         ' ValidateTaskParams writes into USParams, so it must exist before validation runs.

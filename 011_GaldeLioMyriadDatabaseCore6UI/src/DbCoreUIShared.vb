@@ -213,7 +213,6 @@ Public Class DbCoreUIShared
 			.CheckFileExists = True
 			.Multiselect = allowMultiSelect
 			.DefaultExt = ""
-			If Not defaultFilename > "" Then .FileName = ""
 
 			' Cancel returns Nothing, not an empty list.
 			If w.ShowDialog <> True Then Return Nothing

@@ -157,13 +157,11 @@ Public Class ExportMediaItemMyriadTaskView
     Public Sub ValidateTaskParams() Implements IMyriadTaskView.ValidateTaskParams
         ' The path must not be blank. With a custom format, in Folder mode its extension must
         ' also map to the chosen format type.
-        If _taskParams.UseCustomAudioFormat OrElse String.IsNullOrWhiteSpace(_taskParams.ExportFilePath) Then
-            If String.IsNullOrWhiteSpace(_taskParams.ExportFilePath) Then
-                Throw New Exception(My.Resources.DatabaseResources.ExportFilenameCannotBeEmptyText)
-            ElseIf _taskParams.UseCustomAudioFormat AndAlso _taskParams.ExportMode = ExportMediaItemMyriadTask.ExportModeEnum.Folder AndAlso
-                Not Multimedia6.MultimediaMethods.GetAudioFormatTypeFromFileExtension(_taskParams.ExportFilePath) = _taskParams.AudioFormat.FormatType Then
-                Throw New Exception(My.Resources.DatabaseResources.ExportFilenameHasDifferentFileExtensionToAudioFormatText)
-            End If
+        If String.IsNullOrWhiteSpace(_taskParams.ExportFilePath) Then
+            Throw New Exception(My.Resources.DatabaseResources.ExportFilenameCannotBeEmptyText)
+        ElseIf _taskParams.UseCustomAudioFormat AndAlso _taskParams.ExportMode = ExportMediaItemMyriadTask.ExportModeEnum.Folder AndAlso
+            Not Multimedia6.MultimediaMethods.GetAudioFormatTypeFromFileExtension(_taskParams.ExportFilePath) = _taskParams.AudioFormat.FormatType Then
+            Throw New Exception(My.Resources.DatabaseResources.ExportFilenameHasDifferentFileExtensionToAudioFormatText)
         End If
     End Sub
 

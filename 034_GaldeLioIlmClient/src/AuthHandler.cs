@@ -61,11 +61,7 @@ namespace GaldeLio.IlmClient
                     // Renew only if no other request has already replaced the token sent.
                     if (request.Headers.Authorization?.Parameter == _accessToken)
                     {
-                        var refreshed = await TryRefreshAsync(cancellationToken).ConfigureAwait(false);
-                        if (!refreshed)
-                        {
-                            await AcquirePasswordTokenAsync(cancellationToken).ConfigureAwait(false);
-                        }
+                        await RenewTokenAsync(cancellationToken).ConfigureAwait(false);
                     }
                 }
                 finally
@@ -94,19 +90,21 @@ namespace GaldeLio.IlmClient
                 // Re-check inside lock
                 if (string.IsNullOrEmpty(_accessToken) || DateTimeOffset.UtcNow >= _accessTokenExpiresAt)
                 {
-                    if (!string.IsNullOrEmpty(_refreshToken))
-                    {
-                        var refreshed = await TryRefreshAsync(ct).ConfigureAwait(false);
-                        // A successful refresh skips the password grant; a failed one falls
-                        // through to it.
-                        if (refreshed) return;
-                    }
-                    await AcquirePasswordTokenAsync(ct).ConfigureAwait(false);
+                    await RenewTokenAsync(ct).ConfigureAwait(false);
                 }
             }
             finally
             {
                 _gate.Release();
+            }
+        }
+
+        private async Task RenewTokenAsync(CancellationToken ct)
+        {
+            // A successful refresh skips the password grant; a failed one falls through to it.
+            if (!await TryRefreshAsync(ct).ConfigureAwait(false))
+            {
+                await AcquirePasswordTokenAsync(ct).ConfigureAwait(false);
             }
         }
 

@@ -385,11 +385,10 @@ Friend Class TCPListenerHost
 
 
    Async Function SendMessageToAll(message As String) As Task
-      Dim aliveClients As List(Of TcpClient)
+      Dim broadcast As List(Of TcpClient)
       SyncLock _ClientConnections
-         aliveClients = _ClientConnections.ToList
+         broadcast = _ClientConnections.ToList
       End SyncLock
-      Dim broadcast = aliveClients.ToList
       Dim deadClients As New ConcurrentQueue(Of TcpClient)
 
       Await Task.WhenAll(broadcast.Select(

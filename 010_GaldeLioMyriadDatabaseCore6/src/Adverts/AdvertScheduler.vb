@@ -1414,8 +1414,8 @@ SkipPass3:
 
                     If rangeHours.Any Then
                         'Now calculate the current day's required plays, adjusting for days already fully scheduled
-                        Dim singleHourStuffCount As Object = Choose(range, rangeRequiredPlays(0), rangeRequiredPlays(1), rangeRequiredPlays(2), rangeRequiredPlays(3), rangeRequiredPlays(4), rangeRequiredPlays(5))
-                        ' Choose picks the range total by range's value, counting from 1.
+                        Dim singleHourStuffCount As Object = rangeRequiredPlays(range - 1)
+                        ' rangeRequiredPlays holds A to F in order, and range counts from 1.
                         Dim tmp As New Dictionary(Of Integer, Integer)
                         Dim fakeDate As Double = testDateTimeUtc.ToOADate()
                         'NB Amend line below to ensure non zero reference only scrambles the rand seed i.e. in units of ~1e6

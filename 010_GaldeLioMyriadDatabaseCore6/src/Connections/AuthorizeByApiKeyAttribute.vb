@@ -80,8 +80,7 @@ Public Class AuthorizeByApiKeyAttribute
             Return
         End If
         'keys accepted from the configured lists are checked per permission level on each call, so only database-validated keys are cached.
-        Dim configuredApiKeys As List(Of String) = If(NeedsWritePermission, WriteAuthorizationApiKeys, ReadAuthorizationApiKeys)
-        If configuredApiKeys.Count > 0 AndAlso Not configuredApiKeys.Contains(testApiKey) Then
+        If Not IsAcceptedByConfiguredKeys(testApiKey) Then
             AuthorizedOpenApiConnections.CacheValidatedApiKey(testApiKey, validatedUser)
         End If
 
@@ -97,9 +96,12 @@ Validated:
         context.Principal = New ClaimsPrincipal(identity)
 
     End Function
-    Private Async Function ValidateApiKeyAsync(apiKey As String) As Task(Of ObjectResult(Of UserValidatedByToken))
+    Private Function IsAcceptedByConfiguredKeys(apiKey As String) As Boolean
         Dim authorizeByApiKeys As List(Of String) = If(Me.NeedsWritePermission, WriteAuthorizationApiKeys, ReadAuthorizationApiKeys)
-        If authorizeByApiKeys.Count = 0 OrElse authorizeByApiKeys.Contains(apiKey) Then
+        Return authorizeByApiKeys.Count = 0 OrElse authorizeByApiKeys.Contains(apiKey)
+    End Function
+    Private Async Function ValidateApiKeyAsync(apiKey As String) As Task(Of ObjectResult(Of UserValidatedByToken))
+        If IsAcceptedByConfiguredKeys(apiKey) Then
             'if the system settings call for specifying specific APIKeys
             ' as authorized keys in the web.config, set up transient security
             ' to allow the use of those keys.  Other than that, only the 

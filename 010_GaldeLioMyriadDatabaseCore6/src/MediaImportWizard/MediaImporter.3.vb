@@ -50,8 +50,6 @@ Namespace MediaImportWizard
                 ' The delete-original flag is set on both parameter sets because either the
                 ' package or the media path may run for a given item.
                 If isExternalPlayout = False AndAlso Me.PostImportAction = PostImportActionEnum.Delete Then importTransportFileParams.Flags = importTransportFileParams.Flags Or MyriadMedia.ImportTransportFileParams.ImportFlags.DeleteOriginal
-                ' Without SetSchedulingInhibited the forced value is left untouched.
-                If Me.SetSchedulingInhibited Then importTransportFileParams.Settings.ForceSchedulingInhibited = Me.SchedulingInhibited
 
                 ' Normalisation and auto top/extro apply only outside external playout. Otherwise
                 ' importParams keeps its defaults.
@@ -68,7 +66,6 @@ Namespace MediaImportWizard
 
                 importParams.Flags = importParams.Flags Or MyriadMedia.ImportMediaFileParams.ImportFlags.SetFileAttrTemporary
                 If isExternalPlayout = False AndAlso Me.PostImportAction = PostImportActionEnum.Delete Then importParams.Flags = importParams.Flags Or MyriadMedia.ImportMediaFileParams.ImportFlags.DeleteOriginal
-                If Me.SetSchedulingInhibited Then importParams.Settings.ForceSchedulingInhibited = Me.SchedulingInhibited
                 importParams.IsRemoteMode = Me.IsRemoteMode
                 importParams.ForceOverrideExistingItem = (Me.OverwriteMode = OverwriteModeEnum.OverwriteAll)
 

@@ -118,7 +118,7 @@ Partial Public Class MediaImporter
 			MyriadDatabase.Media.ReadMediaRanges()
 		End If
 
-		Dim itemMediaId As Integer?, updatedCount As Integer, noDestIdCount As Integer, badCount As Integer,
+		Dim itemMediaId As Integer?, updatedCount As Integer, badCount As Integer,
 			willOverwriteCount As Integer, mediaIdsInUse As List(Of Integer) = Nothing, mediaIdsWillUse As HashSet(Of Integer) = Nothing
 
 		If MediaAllocationType = MediaIdAllocationEnum.UseFilename Then
@@ -173,13 +173,9 @@ Partial Public Class MediaImporter
 						Dim availableIds = Await MyriadDatabase.Media.ReadAvailableMediaIdsByItemTypeAsync(itemSettings.ForceItemType.Value, Nothing, maxItems - itemIndex)
 						If availableIds Is Nothing Then
 							status = MediaImportItem.StatusEnum.NoDestMediaId
-							noDestIdCount += 1
-							badCount += 1
 							Exit Select
 						ElseIf Not ModGeneral.HasItems(availableIds.Result) Then
 							status = MediaImportItem.StatusEnum.NoDestMediaId
-							noDestIdCount += 1
-							badCount += 1
 							Exit Select
 						Else
 							' Later items of the same type draw from this set and do not query
@@ -190,14 +186,10 @@ Partial Public Class MediaImporter
 					End If
 					If Not ModGeneral.HasItems(availableMediaIdsByItemType.Value(itemType)) Then
 						status = MediaImportItem.StatusEnum.NoDestMediaId
-						noDestIdCount += 1
-						badCount += 1
 					Else
 						itemMediaId = availableMediaIdsByItemType.Value(itemType).FirstOrDefault()
 						If Not itemMediaId > 0 Then
 							status = MediaImportItem.StatusEnum.NoDestMediaId
-							noDestIdCount += 1
-							badCount += 1
 						Else
 							' When the set runs empty, the next items of this type get
 							' NoDestMediaId.
@@ -228,8 +220,6 @@ Partial Public Class MediaImporter
 									status = MediaImportItem.StatusEnum.MediaIdOutOfRange
 								Else
 									status = MediaImportItem.StatusEnum.NoDestMediaId
-									noDestIdCount += 1
-									badCount += 1
 								End If
 							End If
 					End Select
@@ -260,8 +250,6 @@ Partial Public Class MediaImporter
 
 					If itemMediaId = 0 Then
 						status = MediaImportItem.StatusEnum.NoDestMediaId
-						noDestIdCount += 1
-						badCount += 1
 
 					ElseIf Not MyriadDatabase.Media.IsMediaIdValid(itemMediaId.Value) Then
 						status = MediaImportItem.StatusEnum.MediaIdOutOfRange
@@ -294,8 +282,6 @@ Partial Public Class MediaImporter
 					End If
 					If Not itemMediaId > 0 Then
 						status = MediaImportItem.StatusEnum.NoDestMediaId
-						noDestIdCount += 1
-						badCount += 1
 					ElseIf Not MyriadDatabase.Media.IsMediaIdValid(itemMediaId.Value) Then
 						status = MediaImportItem.StatusEnum.MediaIdOutOfRange
 					Else
@@ -363,7 +349,7 @@ Partial Public Class MediaImporter
 
 		' These totals replace any set by the summary pass.
 		GoodItemCount = updatedCount
-		BadItemCount = badCount - noDestIdCount
+		BadItemCount = badCount
 		WillOverwriteItemCount = willOverwriteCount
 	End Function
 

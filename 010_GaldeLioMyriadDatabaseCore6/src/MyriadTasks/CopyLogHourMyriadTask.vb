@@ -103,7 +103,11 @@ Namespace MyriadTasks
 			End Property
 
 			Public Function GetFirstHourUtc() As Date
-				Dim DateValue As Date = ParseDate(LogHourStartUtcString)
+				Return GetHourStartUtc(LogHourStartUtcString)
+			End Function
+
+			Private Shared Function GetHourStartUtc(dateText As String) As Date
+				Dim DateValue As Date = ParseDate(dateText)
 				' MinValue is treated as having no usable date and is passed through unchanged.
 				If DateValue <= Date.MinValue Then Return Date.MinValue
 				' Makes explicit the local-time assumption that ToUniversalTime already applies to
@@ -136,18 +140,10 @@ Namespace MyriadTasks
 				If Not String.IsNullOrWhiteSpace(LogHourStartUtcString) OrElse Not String.IsNullOrWhiteSpace(DestHourStartUtcString) Then
 					If Not (LogHourStartUtc > Date.MinValue Or DestHourStartUtc > Date.MinValue) Then
 						If LogHourStartUtcString > "" Then LogHourStartUtc = GetFirstHourUtc()
-						If DestHourStartUtcString > "" Then DestHourStartUtc = GetDestFirstHourUtc()
+						If DestHourStartUtcString > "" Then DestHourStartUtc = GetHourStartUtc(DestHourStartUtcString)
 					End If
 				End If
 			End Sub
-
-			Private Function GetDestFirstHourUtc() As Date
-				Dim DateValue As Date = ParseDate(DestHourStartUtcString)
-				If DateValue <= Date.MinValue Then Return Date.MinValue
-				If DateValue.Kind = DateTimeKind.Unspecified Then DateValue = DateTime.SpecifyKind(DateValue, DateTimeKind.Local)
-				DateValue = DateValue.Date.AddHours(DateValue.Hour)
-				Return DateValue.ToUniversalTime()
-			End Function
 
 			Public Sub New()
 

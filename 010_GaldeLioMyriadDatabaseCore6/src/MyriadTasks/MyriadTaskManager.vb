@@ -296,12 +296,12 @@ Namespace MyriadTasks
             RaiseEvent TaskProgress(sender, e)
         End Sub
 
+        ' Created, Finished, Cancelled and Faulted do not count as running.
+        Private Shared ReadOnly _RunningStatuses As MyriadTaskBase.TaskStatusEnum() = {MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Preparing, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Cancelling}
+
         Public Function GetRunningTasksCount() As Integer Implements IMyriadTaskManager.GetRunningTasksCount
             SyncLock _TasksLockObject
-                Dim allowedStatuses = New List(Of MyriadTaskBase.TaskStatusEnum)
-                ' Created, Finished, Cancelled and Faulted do not count as running.
-                allowedStatuses.AddRange({MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Preparing, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Cancelling})
-                Return _Tasks.Where(Function(t) allowedStatuses.Contains(t.Status)).Count()
+                Return _Tasks.Where(Function(t) _RunningStatuses.Contains(t.Status)).Count()
             End SyncLock
         End Function
 
@@ -323,7 +323,7 @@ Namespace MyriadTasks
                     Next
                 ElseIf runningTaskCount = 1 Then
                     ' Note there is a race condition here, if it finishes after we check the count we might be in trouble, but what is going to happen if it does.. whatever runs last?
-                    floatingTask = If(_Tasks.FirstOrDefault(Function(t) {MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Preparing, MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Cancelling}.Contains(t.Status)), _Tasks.First())
+                    floatingTask = If(_Tasks.FirstOrDefault(Function(t) _RunningStatuses.Contains(t.Status)), _Tasks.First())
                 End If
             End SyncLock
             ' The check throws before the timers are stopped, so a refused shutdown leaves the

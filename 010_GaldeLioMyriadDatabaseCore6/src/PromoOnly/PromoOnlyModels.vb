@@ -122,13 +122,13 @@ Namespace PromoOnly
         Public Property DateString As String
 
         ''' <summary>
-        ''' A null, empty or unreadable date string gives Nothing instead of throwing. The returned
-        ''' value comes from the Date.Parse call, not from the TryParse check.
+        ''' A null, empty or unreadable date string gives Nothing instead of throwing.
         ''' </summary>
         Public ReadOnly Property DateValue As Date?
             Get
-                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
+                Dim d As Date
+                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, d) Then
+                    Return d
                 Else
                     Return Nothing
                 End If
@@ -194,8 +194,9 @@ Namespace PromoOnly
 
         Public ReadOnly Property DateValue As Date?
             Get
-                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
+                Dim d As Date
+                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, d) Then
+                    Return d
                 Else
                     Return Nothing
                 End If
@@ -272,8 +273,9 @@ Namespace PromoOnly
 
         Public ReadOnly Property DateValue As Date?
             Get
-                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
+                Dim d As Date
+                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, d) Then
+                    Return d
                 Else
                     Return Nothing
                 End If
@@ -295,8 +297,9 @@ Namespace PromoOnly
 
         Public ReadOnly Property DateValue As Date?
             Get
-                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
+                Dim d As Date
+                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, d) Then
+                    Return d
                 Else
                     Return Nothing
                 End If
@@ -320,8 +323,9 @@ Namespace PromoOnly
 
         Public ReadOnly Property DateValue As Date?
             Get
-                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, Nothing) Then
-                    Return Date.Parse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
+                Dim d As Date
+                If Date.TryParse(DateString, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, d) Then
+                    Return d
                 Else
                     Return Nothing
                 End If

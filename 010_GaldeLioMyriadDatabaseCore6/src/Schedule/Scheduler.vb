@@ -368,10 +368,11 @@ WHERE Media.ItemType=@itemType AND (MediaAttributes.StationId=@AttributesStation
 
             'We need to add the union command here to form a continuos statement.
             If (index > 0) Then
-                ' The UNION separator goes before every member except the first. Each member sits in
-                ' its own derived table so that its TOP and ORDER BY stay together.
-                resultSql = resultSql & $" ) as u{index - 1}" & vbCrLf & " UNION " & vbCrLf & "SELECT * FROM ( "
+                ' The UNION separator goes before every member except the first.
+                resultSql = resultSql & vbCrLf & " UNION " & vbCrLf
             End If
+            ' Each member sits in its own derived table so that its TOP and ORDER BY stay together.
+            resultSql = resultSql & "SELECT * FROM ( "
 
             ' Artist and album plays are matched through a join, while every other history type
             ' compares a [Log] column directly.
@@ -409,6 +410,7 @@ $"WHERE {If(params.ItemType.HasValue, " [Log].ItemType=@itemType AND ", "")} [Lo
                $"    AND [Log].ItemStatus=@itemStatus {ignoreRefSql}{Constants.vbCrLf}" +
                $"ORDER BY SepMins ASC "
             End If
+            resultSql = resultSql & $" ) as u{index}"
 
             ' Parameter names carry the loop index so each UNION member gets its own values. The
             ' window is the test date plus and minus Separation, and both ends are inclusive. With
@@ -423,7 +425,7 @@ $"WHERE {If(params.ItemType.HasValue, " [Log].ItemType=@itemType AND ", "")} [Lo
         Next
 
         'Wrap the UNION statements in a select with a alias so that we can properly reorder them.
-        resultSql = $"SELECT * FROM  ( SELECT * FROM ( {resultSql} ) as ulast ) as t ORDER BY SepMins ASC"
+        resultSql = $"SELECT * FROM  ( {resultSql} ) as t ORDER BY SepMins ASC"
 
         Return resultSql
     End Function

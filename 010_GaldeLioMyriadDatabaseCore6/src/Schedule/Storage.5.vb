@@ -39,14 +39,8 @@ ORDER BY Position DESC"
                     myCommand.Parameters.AddWithValue("@itemType", CInt(itemType))
                     myCommand.Parameters.AddWithValue("@attributeType", AttributeTypeInfo.AttributesTypeEnum.MediaType)
                     myCommand.Parameters.AddWithValue("@categoryNumber", categoryNumber)
-                    Try
-                        Dim maxPositionNo = Await myCommand.ExecuteScalarRetryAsync(5, 250)
-                        Return CInt(maxPositionNo)
-                    Catch ex As Exception
-                        ' A query or conversion failure is passed to the outer handler, which
-                        ' reports it and returns -1; 0 is kept for an empty deck.
-                        Throw
-                    End Try
+                    Dim maxPositionNo = Await myCommand.ExecuteScalarRetryAsync(5, 250)
+                    Return CInt(maxPositionNo)
                 End Using
             End Using
 

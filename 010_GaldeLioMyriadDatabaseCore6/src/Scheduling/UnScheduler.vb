@@ -37,6 +37,9 @@ Public Class UnScheduler
         Dim itemsRemoved As Boolean = False
 
         With params
+            ' Progress is the share of the ticks from FirstHourUtc to LastHourUtc. A single hour
+            ' gives a span of 0, so 1 is used and progress stays 0.
+            Dim spanTicks As Long = Math.Max(1, .LastHourUtc.Ticks - .FirstHourUtc.Ticks)
             If .RemoveAllItems Then
 
                 Dim progress As ProgressClass = .Progress
@@ -51,8 +54,7 @@ Public Class UnScheduler
 
                     While hourCandidate <= .LastHourUtc
 
-                        Dim hourPercentComplete As Double = If(.LastHourUtc = .FirstHourUtc, 0.0, (100 * (hourCandidate.Ticks - .FirstHourUtc.Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks)))
-                        Dim hourMinutePercentComplete As Double = (100 * (TimeSpan.FromMinutes(59).Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks))
+                        Dim hourPercentComplete As Double = (100 * (hourCandidate.Ticks - .FirstHourUtc.Ticks) / spanTicks)
 
                         If params.IsHourRestricted(hourCandidate) Then
                             DebugMode.Append($"Skipping {hourCandidate.ToLocalTime} due to DayHourRestrictions")
@@ -82,15 +84,14 @@ Public Class UnScheduler
             Else
                 Try
                     Dim firstHour As DateTime
-                    Dim percentComplete, spanPercentComplete As Double
+                    Dim percentComplete As Double
 
                     If (.SongCategoriesToUnSchedule IsNot Nothing AndAlso .SongCategoriesToUnSchedule.Count > 0) OrElse (.LinkCategoriesToUnSchedule IsNot Nothing AndAlso .LinkCategoriesToUnSchedule.Count > 0) Then
                         Using connection As Data.SqlClient.SqlConnection = Await MyriadDatabase.GetNewDbConnectionAsync(False)
                             firstHour = .FirstHourUtc
                             Do While firstHour <= .LastHourUtc
 
-                                percentComplete = If(.LastHourUtc = .FirstHourUtc, 0.0, (100 * (firstHour.Ticks - .FirstHourUtc.Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks)))
-                                spanPercentComplete = (100 * (TimeSpan.FromMinutes(59).Ticks) / (.LastHourUtc.Ticks - .FirstHourUtc.Ticks))
+                                percentComplete = (100 * (firstHour.Ticks - .FirstHourUtc.Ticks) / spanTicks)
 
                                 If params.IsHourRestricted(firstHour) Then
                                     DebugMode.Append($"Skipping {firstHour.ToLocalTime} due to DayHourRestrictions")

@@ -16,17 +16,14 @@ Namespace SmartInfo
         Private Async Sub _TrafficTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles _TrafficTimer.Elapsed
             Try
                 Await ReadLatestTrafficAsync(True)
-
-                If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices Is Nothing Then Exit Sub
-
-                ' The timer is restarted only after the read completes, so reads do not overlap.
-                ' It is not restarted once the internet services settings are gone.
-                _TrafficTimer?.Start()
             Catch ex As Exception
-                Try
-                    If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices IsNot Nothing Then _TrafficTimer?.Start()
-                Catch
-                End Try
+            End Try
+            Try
+                ' The timer is restarted only after the read completes, so reads do not overlap,
+                ' and also after a failed read. It is not restarted once the internet services
+                ' settings are gone.
+                If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices IsNot Nothing Then _TrafficTimer?.Start()
+            Catch
             End Try
         End Sub
 

@@ -161,13 +161,12 @@ Namespace SmartInfo
         Private Async Sub _CustomTab1Timer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles _CustomTab1Timer.Elapsed
             Try
                 Await ReadLatestCustomTab1Async(True)
-
-                If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices Is Nothing Then Exit Sub
-
-                ' As for traffic, the timer is restarted only after the read completes.
-                _CustomTab1Timer?.Start()
             Catch ex As Exception
+            End Try
+            Try
+                ' As for traffic, the timer is restarted only after the read completes, failed or not.
                 If MyriadDatabaseBasic?.DatabaseSettings?.InternetServices IsNot Nothing Then _CustomTab1Timer?.Start()
+            Catch
             End Try
         End Sub
 

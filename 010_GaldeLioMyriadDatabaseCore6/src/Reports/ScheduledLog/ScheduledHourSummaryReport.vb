@@ -245,7 +245,7 @@ Public Class ScheduledHourSummaryReport
 			' Only Good items in a Normal chain can open a gap; any other status or chain type is
 			' skipped.
 			If li.ItemStatus = LogItemStatusEnum.Good AndAlso li.ChainType = LogItemChainTypeEnum.Normal Then
-				Dim itemSeqEnd = li.SequenceBaseDateTimeUtc
+				Dim itemSeqBase = li.SequenceBaseDateTimeUtc
 				' Gap after an item = next item's estimated start − this item's estimated start −
 				' this item's main length. Example: an item starts 10:00:00 and runs 3:00, and the
 				' next starts 10:03:05, so the gap is 5 s, which is over the 2 s allowance and
@@ -254,15 +254,15 @@ Public Class ScheduledHourSummaryReport
 				If durationLength > allowedSpace Then
 					' The per-hour key is the item's sequence base time, not the time the gap
 					' itself starts.
-					If Not result.LiveStopsPerHourDuration.ContainsKey(itemSeqEnd) Then
-						result.LiveStopsPerHourDuration.Add(itemSeqEnd, TimeSpan.Zero)
+					If Not result.LiveStopsPerHourDuration.ContainsKey(itemSeqBase) Then
+						result.LiveStopsPerHourDuration.Add(itemSeqBase, TimeSpan.Zero)
 					End If
-					If Not result.LiveStopsPerHour.ContainsKey(itemSeqEnd) Then
-						result.LiveStopsPerHour.Add(itemSeqEnd, 0)
+					If Not result.LiveStopsPerHour.ContainsKey(itemSeqBase) Then
+						result.LiveStopsPerHour.Add(itemSeqBase, 0)
 					End If
 
-					result.LiveStopsPerHour(itemSeqEnd) += 1
-					result.LiveStopsPerHourDuration(itemSeqEnd) += durationLength
+					result.LiveStopsPerHour(itemSeqBase) += 1
+					result.LiveStopsPerHourDuration(itemSeqBase) += durationLength
 					result.TotalLiveStopsDuration += durationLength
 					result.TotalLiveStops += 1
 				End If
