@@ -113,9 +113,11 @@ Public Class SearchILikeMusicWindow
                                          ' selecting the same track again takes the branch below
                                          ' with no new request.
                                          value.PreviewUrl = result.Result.PreviewUrl
-                                         SelectedTrackPreviewUrl = value.PreviewUrl
                                          value.Artwork = result.Result.Artwork
-                                         SelectedTrackArtworkUrl = value.Artwork
+                                         If value Is _SelectedTrack Then
+                                             SelectedTrackPreviewUrl = value.PreviewUrl
+                                             SelectedTrackArtworkUrl = value.Artwork
+                                         End If
                                      Else
                                          ' we failed so don't try again
                                          value.PreviewUrl = ""
@@ -148,7 +150,8 @@ Public Class SearchILikeMusicWindow
                 ' playback, because startPlaying defaults to False; an empty or Nothing URL
                 ' unloads the player.
                 If _SelectedTrackPreviewUrl > "" Then
-                    PreviewItemAsync(_SelectedTrack)
+                    Dim previewTask As Task = PreviewItemAsync(_SelectedTrack)
+                    previewTask.ContinueWith(Sub(t) t.Exception.Handle(Function(ex) True), TaskContinuationOptions.OnlyOnFaulted)
                 Else
                     Task.Run(Async Function() As Task
                                  Try
