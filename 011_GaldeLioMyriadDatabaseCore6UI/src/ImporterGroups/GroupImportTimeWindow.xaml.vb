@@ -56,6 +56,7 @@ Public Class GroupImportTimeWindow
     ''' Runs once the window handle exists, before the window is first shown.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then
             Call BackgroundColourManager.HookWindowForBackground(Me)
         End If

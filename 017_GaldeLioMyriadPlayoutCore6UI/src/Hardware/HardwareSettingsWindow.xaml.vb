@@ -91,6 +91,7 @@ Public Class HardwareSettingsWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then
             GaldeLio.Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         End If
