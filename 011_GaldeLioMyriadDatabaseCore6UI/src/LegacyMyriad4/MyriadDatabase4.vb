@@ -10,7 +10,6 @@ Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.MyriadCore6.UI
 Imports GaldeLio.Common6.Constants
 Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
-Imports GaldeLio.MyriadDatabaseCore6.UI.My.Resources
 Imports System.Data.SqlClient
 Imports System.Windows.Media
 
