@@ -225,7 +225,9 @@ Public Class MediaBrowserDialog
     Public Shadows Async Sub Show()
 
         MyBase.Show()
-        Await MediaBrowserControl.ViewModel.BrowseToIdAsync(MediaBrowserControl.ViewModel.SelectedMediaId)
+        If MediaBrowserControl.ViewModel IsNot Nothing Then
+            Await MediaBrowserControl.ViewModel.BrowseToIdAsync(MediaBrowserControl.ViewModel.SelectedMediaId)
+        End If
 
     End Sub
 
