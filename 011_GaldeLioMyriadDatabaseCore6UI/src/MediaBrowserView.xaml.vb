@@ -59,7 +59,7 @@ Partial Public Class MediaBrowserView
         Set(ByVal Value As MyriadDatabaseBase)
             If _MyriadDatabaseBasic Is Nothing OrElse Not _MyriadDatabaseBasic.Equals(Value) Then
                 _MyriadDatabaseBasic = Value
-                NotifyPropertyChanged("MyriadDatabase")
+                NotifyPropertyChanged("MyriadDatabaseBasic")
                 If _MyriadDatabaseBasic Is Nothing Then
                     ViewModel = Nothing
                 Else
