@@ -155,20 +155,23 @@ Public Class MediaBrowserViewModel
     End Property
 
     Private Function CanExecuteScrollItemDown() As Boolean
-        If _MyriadDatabaseBasic Is Nothing Then
+        If _AllViewModelItems Is Nothing Then
             Return False
-        ElseIf _AllViewModelItems Is Nothing Then
+        ElseIf _MediaItems IsNot Nothing Then
+            Return _MediaItems.Count > 0 AndAlso _AllViewModelItems.SelectedMediaId <> _MediaItems.LastOrDefault.MediaId
+        ElseIf _MyriadDatabaseBasic Is Nothing Then
             Return False
         Else
             Return _AllViewModelItems.SelectedMediaId < _MyriadDatabaseBasic.MaxMediaId
         End If
     End Function
 
-    Private Sub ExecuteScrollItemDown()
+    Private Async Sub ExecuteScrollItemDown()
         If _AllViewModelItems.SelectedIndex < _AllViewModelItems.Count - 1 Then
             _AllViewModelItems.SelectedIndex += 1
-        Else
-            ExecuteBrowseToId(_BaseId + 1)
+        ElseIf Await BrowseToIdAsync(_BaseId + 1) Then
+            ' The page has moved by one, so the next item is now on the last row.
+            _AllViewModelItems.SelectedIndex = _AllViewModelItems.Count - 1
         End If
     End Sub
 
@@ -206,7 +209,9 @@ Public Class MediaBrowserViewModel
 
 
     Private Function CanExecuteScrollPageDown() As Boolean
-        If _MyriadDatabaseBasic Is Nothing Then
+        If _MediaItems IsNot Nothing Then
+            Return _AllViewModelItems.SelectedIndex < _AllViewModelItems.Count - 1 Or _MediaItems.ItemById(_BaseId + _NumberRows) IsNot Nothing
+        ElseIf _MyriadDatabaseBasic Is Nothing Then
             Return False
         Else
             Dim ret As Boolean
@@ -402,9 +407,12 @@ Public Class MediaBrowserViewModel
                     item.MediaItem = Nothing
                 Next
             Else
-                _BaseId = id
                 Dim index As Integer
                 index = _MediaItems.IndexOf(id)
+                If index < 0 Then
+                    Return False
+                End If
+                _BaseId = id
                 Dim i As Integer
                 ' After an early Exit For, i is the number of rows filled. After a full loop it
                 ' equals NumberRows, so the clearing loop below does not run.
