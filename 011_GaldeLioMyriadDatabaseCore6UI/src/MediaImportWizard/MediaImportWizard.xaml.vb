@@ -106,6 +106,7 @@ Namespace MediaImportWizard
             If Not _ImportComplete AndAlso ViewModel.Importer.ImportItems.Any Then
                 If MessageBox.Show(My.Resources.DatabaseResources.AreYouSureYouWantToCancelThisImportQuestionText, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then
                     e.Cancel = True
+                    Return
                 End If
             End If
 
@@ -165,8 +166,8 @@ Namespace MediaImportWizard
                 Try
                     Await ViewModel.Importer.AddFilesAsync(filesList.Cast(Of String)(), False, _LoadingListCts.Token)
 
-                Catch
-
+                Catch ex As Exception
+                    ReportError(ex.Message, ex, False)
                 Finally
                     ' The flags are reset and the token source is released whether adding
                     ' succeeded, failed or was cancelled.
