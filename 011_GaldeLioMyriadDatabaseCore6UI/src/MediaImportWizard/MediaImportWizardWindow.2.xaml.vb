@@ -52,7 +52,7 @@ Namespace MediaImportWizard
 
             'media file types
             Dim extensionCount = Function(y As IEnumerable(Of MediaImportItemViewModel), ext As String) y _
-                .Where(Function(i) Path.GetExtension(i.MediaFilePath) = ext) _
+                .Where(Function(i) String.Equals(Path.GetExtension(i.MediaFilePath), ext, System.StringComparison.OrdinalIgnoreCase)) _
                 .Count
 
             Dim xcount As Integer
