@@ -256,7 +256,8 @@ Partial Public Class MediaImportWizardWindow
 
                         result = Await ViewModel.Importer.AddFilesAsync(fileDialog.FileNames, False, cancellationSource.Token)
 
-                    Catch
+                    Catch ex As Exception
+                        ___BRDebug.ReportError(String.Format(My.Resources.DatabaseResources.ReadingFilesFromValueErrorText, Path.GetDirectoryName(fileDialog.FileName)), ex, False)
                     Finally
                         IsBusy = False
                         IsLoadingList = False
