@@ -800,6 +800,8 @@ Partial Public Class UpdateMediaInfoWizardWindow
 						Try
 							Await DoImportAsync()
 						Catch ex As Exception
+							IsBusy = False
+							ReportError(DatabaseResources.UpdatingMediaItemsText, ex, False)
 						End Try
 
 						' When the user stopped the update, CancelImporting has already moved to
@@ -972,6 +974,7 @@ Partial Public Class UpdateMediaInfoWizardWindow
 		' update has not completed.
 		If Not _ImportComplete AndAlso ViewModel.Importer.ImportItems.Any AndAlso MessageBox.Show(DatabaseResources.AreYouSureYouWantToCancelThisUpdateQuestionText, GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then
 			e.Cancel = True
+			Exit Sub
 		End If
 
 		If Not e.Cancel Then
@@ -1251,6 +1254,7 @@ Partial Public Class UpdateMediaInfoWizardWindow
 		Try
 			Await ViewModel.Importer.AddFilesAsync(fileNames.Cast(Of String), False, TokenSource.Token)
 		Catch ex As Exception
+			ReportError(String.Format(DatabaseResources.LoadingListFromValueErrorText, String.Join(", ", fileNames.Cast(Of String))), ex, False)
 		Finally
 			IsBusy = False
 			IsLoadingList = False
