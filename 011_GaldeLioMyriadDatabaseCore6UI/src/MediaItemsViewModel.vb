@@ -195,7 +195,7 @@ Public Class MediaItemsViewModel
 					If TypeOf dropInfo.DragInfo.Data Is PerStationMediaItemViewModel Then
 						Dim p1 As PerStationMediaItemViewModel = TryCast(dropInfo.DragInfo.Data, PerStationMediaItemViewModel)
 						Dim p2 As PerStationMediaItemViewModel = TryCast(dropInfo.TargetItem, PerStationMediaItemViewModel)
-						If p1 IsNot Nothing AndAlso p2 IsNot Nothing Then
+						If p1 IsNot Nothing AndAlso p2 IsNot Nothing AndAlso p1 IsNot p2 Then
 							' A drag between station slots moves the media: the target takes
 							' it and the source slot is left empty.
 							p2.MediaItem = p1.MediaItem
@@ -204,9 +204,9 @@ Public Class MediaItemsViewModel
 						End If
 					Else
 						Try
-							If dropInfo.InsertPosition = RelativeInsertPosition.AfterTargetItem Then
+							If Items.IndexOf(CType(dropInfo.DragInfo.Data, MediaItemViewModel)) < .InsertIndex Then
 								' Move removes the item before reinserting it, so an index
-								' after the target drops by one. For example, item 0 dropped
+								' past the source drops by one. For example, item 0 dropped
 								' after item 2 gives InsertIndex 3 and Move(0, 2), which
 								' leaves it just after that item.
 								Move(Items.IndexOf(CType(dropInfo.DragInfo.Data, MediaItemViewModel)), .InsertIndex - 1)
