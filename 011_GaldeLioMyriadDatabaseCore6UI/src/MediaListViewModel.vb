@@ -150,6 +150,12 @@ Public Class MediaListViewModel
         Set(value As MediaList)
             If _MediaList Is Nothing OrElse Not _MediaList.Equals(value) Then
                 _MediaList = value
+                Items.Clear()
+                If value IsNot Nothing Then
+                    For Each listItem As MediaListItem In value.Items
+                        Items.Add(New MediaItemViewModel(listItem.MediaItem, True))
+                    Next
+                End If
                 NotifyPropertyChanged("MediaList")
             End If
         End Set
@@ -200,7 +206,7 @@ Public Class MediaListViewModel
     ''' ListChangedEvent.
     ''' </summary>
     Public Sub New(mediaList As MediaList)
-        Me.MediaList = mediaList
+        _MediaList = mediaList
         For Each listItem As MediaListItem In Me.MediaList.Items
             Items.Add(New MediaItemViewModel(listItem.MediaItem, True))
         Next
