@@ -52,8 +52,8 @@ Public Class MediaPlayerView
             With MediaPlayer
                 ' Only loaded media that has not reached its end is toggled.
                 If .State.HasContent AndAlso .State.MediaEndReached = False Then
-                    Await .PlayPauseAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.User)
                     e.Handled = True
+                    Await .PlayPauseAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.User)
                 End If
             End With
         End If
