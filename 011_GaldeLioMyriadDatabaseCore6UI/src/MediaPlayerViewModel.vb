@@ -784,6 +784,11 @@ Public Class MediaPlayerViewModel
         End If
         ' The same checks as in DragOver are repeated here, because the drop can differ from
         ' the last drag-over.
+        If ProtectFromDragDropReplace AndAlso _MediaPlayer.State.IsPlaying Then
+            ' Already playing, not allowed to change
+            dropInfo.Effects = DragDropEffects.None
+            Return
+        End If
         If dragItem.EffectiveContentType <> _MediaPlayer.DeviceContentType Then
             ' The media is of a different format to the player
             dropInfo.Effects = DragDropEffects.None
