@@ -48,6 +48,7 @@ Public Class EditEmailChannelSettingsWindow
    End Property
 
    Protected Overrides Sub OnSourceInitialized(ByVal e As EventArgs)
+      MyBase.OnSourceInitialized(e)
       If TelerikMethods.Current.IsDarkTheme = True Then BackgroundColourManager.HookWindowForBackground(Me)
    End Sub
   
