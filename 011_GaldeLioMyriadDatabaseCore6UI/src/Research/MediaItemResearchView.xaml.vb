@@ -224,6 +224,8 @@ Public Class MediaItemResearchView
 
         Catch ex As Exception
 
+            MessageBox.Show(ex.Message)
+
         Finally
 
             ' Runs on success and on failure, so the command is always re-enabled.
@@ -314,6 +316,8 @@ Public Class MediaItemResearchView
             Await engine.ReadTotalPlaysDataAsync(engine.Research, New ResearchItemParams With {.ReadTotalVotes = IsTotalVotesVisible, .ReadTotalPlays = IsTotalPlaysVisible})
 
         Catch ex As Exception
+
+            MessageBox.Show(ex.Message)
 
         Finally
 
