@@ -300,6 +300,7 @@ Namespace Schedule
         End Function
 
         Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+            MyBase.OnSourceInitialized(e)
             ' The background hook is applied only for the dark theme.
             If TelerikMethods.Current.IsDarkTheme Then
                 BackgroundColourManager.HookWindowForBackground(Me)
@@ -340,7 +341,7 @@ Namespace Schedule
                                         ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK,
                                         MessageBoxImage.Exclamation)
                     End If
-                    If result?.Result = False Then Exit Sub
+                    If result?.Result = False Then OkButton.IsEnabled = True : Exit Sub
                     ' Cleared so the Closing handler does not ask about discarding changes that
                     ' were just saved.
                     IsEdited = False
