@@ -95,9 +95,11 @@ Namespace Schedule.Rules
       Set
         ' List(Of T) compares by reference, so assigning a different list with the same entries
         ' still replaces it and notifies.
-        If Not _CanBeFollowedBy.Equals(Value) Then
+        If _CanBeFollowedBy Is Nothing OrElse Not _CanBeFollowedBy.Equals(Value) Then
           _CanBeFollowedBy = Value
           NotifyPropertyChanged("CanBeFollowedBy")
+          NotifyPropertyChanged("NeedsRuleFollowSeparator")
+          NotifyPropertyChanged("HasFollowRules")
         End If
       End Set
     End Property
