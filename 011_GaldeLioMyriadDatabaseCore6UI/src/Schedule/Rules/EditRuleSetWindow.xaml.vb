@@ -284,6 +284,7 @@ Namespace Schedule.Rules
         ''' Enables detection of light/dark mode. 
         ''' </summary>
         Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+            MyBase.OnSourceInitialized(e)
             ' By SourceInitialized the window handle exists, which the background hook can then
             ' use. In the light theme, the window is not hooked.
             If GaldeLio.Common6.UI.TelerikMethods.Current.IsDarkTheme Then
