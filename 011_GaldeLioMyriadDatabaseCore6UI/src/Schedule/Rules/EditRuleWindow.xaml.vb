@@ -136,6 +136,8 @@ Public Class EditRuleWindow
                                 Me.HasNearestPlays = False
                         End Select
                     Case Else
+                        SeparationRule = Nothing
+                        HourProtectionRule = Nothing
                         IsSeparationRule = False
                         IsHourProtectionRule = False
                 End Select
@@ -545,9 +547,9 @@ Public Class EditRuleWindow
                  CType(70427, RuleNumberEnum) To CType(70429, RuleNumberEnum),
                  CType(70627, RuleNumberEnum) To CType(70629, RuleNumberEnum)
 
-                ' This counts ranges in the rule's stored settings, not the slider's thumbs. The
+                ' This counts the slider's thumbs, not the ranges in the rule's stored settings. The
                 ' settings are rewritten from the thumbs only in OkButton_Click.
-                If HourProtectionRule.Settings.GetPrimaryHoursInRanges().Count >= 2 Then
+                If Me.PrimaryHourProtectionSlider.Thumbs.Count >= 2 Then
                     MessageBox.Show(RuleResources.YouMustHaveExactly2SeparateHourRangesSpecifiedToUseDriveTimeHourProtectionRuleText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Return
                 End If
@@ -619,9 +621,9 @@ Public Class EditRuleWindow
                  CType(70427, RuleNumberEnum) To CType(70429, RuleNumberEnum),
                  CType(70627, RuleNumberEnum) To CType(70629, RuleNumberEnum)
 
-                ' Drive-time rules refuse a third secondary range, based on the count stored in
-                ' the settings.
-                If HourProtectionRule.Settings.GetSecondaryHoursInRanges().Count >= 2 Then
+                ' Drive-time rules refuse a third secondary range, based on the number of thumbs
+                ' on the slider.
+                If Me.SecondaryHourProtectionSlider.Thumbs.Count >= 2 Then
                     MessageBox.Show(RuleResources.YouMustHaveExactly2SeparateHourRangesSpecifiedToUseDriveTimeHourProtectionRuleText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Return
                 End If
