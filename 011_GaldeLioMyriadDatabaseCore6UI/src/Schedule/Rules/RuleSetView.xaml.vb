@@ -204,12 +204,14 @@ Namespace Schedule.Rules
                 RuleSet.Rules.AddRange((From r In _RulesClipboard
                                         Where RuleSet.RuleAllowed(r)
                                         Select r.GetCopy))
+                RuleSet.SortRules()
+                StationRulesShared.CheckStationRulesListForConflicts(RuleSet.Rules.ToList)
             End If
         End Sub
 
         Public ReadOnly Property ResetRulesCommand As New DelegateCommand(AddressOf ResetRules, AddressOf CanResetRules)
         Private Function CanResetRules() As Boolean
-            Return True
+            Return RuleSet IsNot Nothing
         End Function
         Private Sub ResetRules()
             ' The resource text takes a line break (vbLf) as its format argument.
