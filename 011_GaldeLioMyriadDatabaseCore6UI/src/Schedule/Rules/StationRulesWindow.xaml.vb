@@ -174,11 +174,11 @@ Namespace Schedule.Rules
                 ' Attribute1.RuleSet is a property passed ByRef, so VB copies it in and writes it
                 ' back after the call. A missing key writes Nothing, which the next line replaces.
                 If Not rules.TryGetValue(stationAttribute.AttributeNumber, Attribute1.RuleSet) Then
-                  ' The new RuleSet is held only by this AttributeDetails and is not added to the
-                  ' rules dictionary. The save-time checks walk that dictionary and so do not
-                  ' visit it.
+                  ' The new RuleSet is also added to the rules dictionary, so the save-time checks
+                  ' and the save itself include it.
                   Attribute1.RuleSet = New RuleSet(itemType, RuleSet.SetTypeEnum.Attribute, 0, stationAttribute.AttributeNumber)
                   Attribute1.RuleSet.EnsureHasAllRules(_SchedulePlusFeaturesEnabled)
+                  rules(stationAttribute.AttributeNumber) = Attribute1.RuleSet
                 End If
               End If
             End If
@@ -225,10 +225,11 @@ Namespace Schedule.Rules
           If HasItems(selectedCategories) Then
             Dim tmpList = New List(Of StationAttribute)
             ' Each saved entry is matched to a current song station attribute by type and number.
-            ' An entry with no match becomes Nothing in the list rather than being dropped.
+            ' An entry with no match is dropped from the list.
             tmpList.AddRange(From attribute In selectedCategories Select stationAttributes.Where(Function(a) a.ItemType = MyriadCore6.MediaItemTypes.Song AndAlso
                                                                                                  a.AttributeType = attribute.AttributeType AndAlso
                                                                                                  a.AttributeNumber = attribute.AttributeNumber).FirstOrDefault())
+            tmpList.RemoveAll(Function(a) a Is Nothing)
             ' This replaces the window's collection as a side effect, but only when saved
             ' categories exist. Otherwise the collection already in place is kept.
             VirtualSongCategorySelectedCategories = New ObjectModel.ObservableCollection(Of StationAttribute)(tmpList)
@@ -239,6 +240,7 @@ Namespace Schedule.Rules
             tmpList.AddRange(From attribute In selectedAttributes Select stationAttributes.Where(Function(a) a.ItemType = MyriadCore6.MediaItemTypes.Song AndAlso
                                                                                                  a.AttributeType = attribute.AttributeType AndAlso
                                                                                                  a.AttributeNumber = attribute.AttributeNumber).FirstOrDefault())
+            tmpList.RemoveAll(Function(a) a Is Nothing)
 
             ' One AttributesGroup per attribute type, the same shape
             ' AddVirtualCategoryAttributeButton_Click builds, so loaded and newly added attributes
