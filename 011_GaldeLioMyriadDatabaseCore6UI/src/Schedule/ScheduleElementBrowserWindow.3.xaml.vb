@@ -77,6 +77,8 @@ Partial Public Class ScheduleElementBrowserWindow
                 End If
                 ' A missing result counts as a failure.
                 If _CancelResult Is Nothing OrElse _CancelResult.Result = False Then
+                    _WaitCursor.Dispose()
+                    _WaitCursor = Nothing
                     ___BRDebug.ExitMethod2(DebugMode.Normal, "failed")
                     Exit Try
                 End If
