@@ -96,6 +96,9 @@ Partial Public Class ScheduleElementBrowserWindow
 			End If
 			' The item is changed in memory before the write, and the list is refreshed only when
 			' the write succeeds.
+			Dim RenamedSet As ClockAssignmentSetInfo = CType(SelectedItem, ClockAssignmentSetInfo)
+			Dim OldSetName As String = RenamedSet.SetName
+			Dim OldLastModifiedDateTimeUtc = RenamedSet.LastModifiedDateTimeUtc
 			With CType(SelectedItem, ClockAssignmentSetInfo)
 				.SetName = theSetName
 				.LastModifiedDateTimeUtc = Date.UtcNow
@@ -104,6 +107,8 @@ Partial Public Class ScheduleElementBrowserWindow
 			' VB string comparison treats Nothing as empty. So a Nothing result, or one with an
 			' empty message, counts as success and refreshes the list.
 			If A?.FailOrExceptionMessage > "" Then
+				RenamedSet.SetName = OldSetName
+				RenamedSet.LastModifiedDateTimeUtc = OldLastModifiedDateTimeUtc
 				MessageBox.Show(String.Format("{0}", A.ToString()),
 								GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
 			Else
@@ -130,7 +135,7 @@ Partial Public Class ScheduleElementBrowserWindow
 
 		' A start still at the default Date value means no range has been set, so a full week is
 		' proposed instead. It begins seven days after StartOfWeek of today.
-		If NewStartDateTimeLocal = Nothing Then
+		If IScheduleElementDateLimited.StartDateTimeUtc = Nothing Then
 			NewStartDateTimeLocal = StartOfWeek(Date.Now).AddDays(7)
 			' The end is one second before the next week begins, so the range is inclusive. For
 			' example, a start of S 00:00:00 gives an end of S + 6 days 23:59:59.
