@@ -216,6 +216,7 @@ Partial Public Class ScheduleElementBrowserWindow
                 EditItemCommand.RaiseCanExecuteChanged()
                 RenameItemCommand.RaiseCanExecuteChanged()
                 SetDatesCommand.RaiseCanExecuteChanged()
+                ResetDatesCommand.RaiseCanExecuteChanged()
                 DeleteItemCommand.RaiseCanExecuteChanged()
                 RestoreItemCommand.RaiseCanExecuteChanged()
                 CopyItemCommand.RaiseCanExecuteChanged()
