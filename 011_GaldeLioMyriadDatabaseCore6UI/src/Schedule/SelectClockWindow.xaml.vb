@@ -122,7 +122,7 @@ Partial Public Class SelectClockWindow
 
    ''' <summary>
    ''' Fills AvailableClocks and preselects a clock for _StationId. Any exception while reading is
-   ''' swallowed, and both properties then keep their earlier values because they are only assigned
+   ''' shown to the user, and both properties then keep their earlier values because they are only assigned
    ''' after the whole read completes.
    ''' </summary>
    Public Sub LoadClocks(recommendedClockReference As Integer)
@@ -152,6 +152,7 @@ Partial Public Class SelectClockWindow
                ' station has no clocks.
                SelectedClock = If(recommendedClock, clocks.FirstOrDefault)
             Catch ex As Exception
+               System.Windows.MessageBox.Show(ex.Message, GetApplicationTitle, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Exclamation)
             End Try
          End Using
       End Using
@@ -171,6 +172,7 @@ Partial Public Class SelectClockWindow
    End Sub
 
    Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+      MyBase.OnSourceInitialized(e)
       If TelerikMethods.Current.IsDarkTheme Then
          BackgroundColourManager.HookWindowForBackground(Me)
       End If
