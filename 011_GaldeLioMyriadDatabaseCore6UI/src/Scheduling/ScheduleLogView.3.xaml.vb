@@ -115,7 +115,7 @@ Partial Public Class ScheduleLogView
     Private Function CanDeletePreset(ByVal item As SchedulingPreset) As Boolean
         ' The preset argument is not used. The answer depends only on the current user's
         ' CanMassEditLog permission.
-        If (CurrentUser?.MyriadPermissions?.Log?.CanMassEditLog <> True) Then Return False
+        If (Not If(CurrentUser?.MyriadPermissions?.Log?.CanMassEditLog, False)) Then Return False
         Return True
     End Function
 
@@ -126,7 +126,7 @@ Partial Public Class ScheduleLogView
             ' The list is reloaded only on success. A failure message is shown instead.
             If (result?.FailOrExceptionMessage() > "") Then
                 MessageBox.Show(result.FailOrExceptionMessage(), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
-            ElseIf (result.IsSuccess()) Then
+            ElseIf (result?.IsSuccess() = True) Then
                 Me.Presets = MyriadDatabase.ScheduleStorage.ReadSchedulingPresets(StationId)?.Result
             End If
         End If
