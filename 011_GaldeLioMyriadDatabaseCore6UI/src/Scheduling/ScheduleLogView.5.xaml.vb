@@ -37,6 +37,10 @@ Namespace Scheduling
       ' are needed only when log import is off or import takes all hours from clock assignments.
       ' With no assignments, nothing can be scheduled.
       If (StationInfo Is Nothing OrElse Not StationInfo.ParentStationId.HasValue) AndAlso (Not _Log.StationSettings.MainLogs.IsImportEnabled OrElse _Log.StationSettings.LogImport.Priority = StationSettings.LogImportPriorityEnum.AllHoursFromClockAssignments) Then
+        If StationInfo Is Nothing Then
+          ___BRDebug.ExitMethod("Cannot Schedule/Import hours, no Station Info object")
+          Return
+        End If
         Dim CA = Await MyriadDatabase.ScheduleStorage.ReadClockAssignmentSetAsync(0, StationInfo.FamilyStationId, False)
         If CA Is Nothing OrElse CA.ClockAssignmentItems.Count = 0 Then
           MessageBox.Show(String.Format(DatabaseResources.YouEitherNeedToAssignSomeClocksIntoClockAssignmentWindowOrEnableLogImportInDatabaseSettingsBeforeCanScheduleText, vbCrLf), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
@@ -154,6 +158,8 @@ Namespace Scheduling
                 End If
               End If
             Catch ex As Exception
+              WaitCursor.DisableCursorOverride = True
+              ___BRDebug.ReportError(ex.Message, ex, False)
             Finally
               UpdateDateDisplay(True)
               RaiseEvent ProcessFinished(Me, EventArgs.Empty)
@@ -245,17 +251,14 @@ Namespace Scheduling
 
               Dim Result = Await UnScheduler.UnScheduleAsync(UnScheduleParams)
 
-              If Result.UnSchedulingResult Then
-                UpdateDateDisplay(True)
-                RaiseEvent ProcessFinished(Me, EventArgs.Empty)
-              End If
-
               UpdateDateDisplay(True)
               RaiseEvent ProcessFinished(Me, EventArgs.Empty)
-              ' The cursor override is turned off before each message box so the dialog is not
-              ' shown under the wait cursor.
-              WaitCursor.DisableCursorOverride = True
-              MessageBox.Show(DatabaseResources.YourHoursHaveBeenUnscheduledUsingSelectedOptionsText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+              If Result.UnSchedulingResult Then
+                ' The cursor override is turned off before each message box so the dialog is not
+                ' shown under the wait cursor.
+                WaitCursor.DisableCursorOverride = True
+                MessageBox.Show(DatabaseResources.YourHoursHaveBeenUnscheduledUsingSelectedOptionsText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+              End If
             Catch ex As Exception
               WaitCursor.DisableCursorOverride = True
               ___BRDebug.ReportError(SchedulingResources.UnschedulingItemsFromScheduledLogErrorText, ex, False)
@@ -279,6 +282,7 @@ Namespace Scheduling
           End If
 
           Using WaitCursor As New WaitCursor(Me)
+            Dim ProgressClass As ProgressClass = Nothing
             Try
 
               _ScheduleAdvertsInProgress = True
@@ -286,7 +290,7 @@ Namespace Scheduling
               NotifyPropertyChanged(NameOf(IsBusy))
 
               ' The docked progress bar exists only when the app callback supplies one.
-              Dim ProgressClass = AppCallback?.RequestDockedProgressBar(Me, IAppCallback.RequestProgressBarStyleEnum.Standard)
+              ProgressClass = AppCallback?.RequestDockedProgressBar(Me, IAppCallback.RequestProgressBarStyleEnum.Standard)
               If ProgressClass IsNot Nothing Then
                 ProgressClass.MultiLineCaption = If(_Log.StationSettings.Scheduling.ScheduleAdverts, ItemTypeResources.SchedulingAdvertsText, SchedulingResources.ImportingAdvertLogsText)
                 ProgressClass.ShowSuccess = True
@@ -294,7 +298,7 @@ Namespace Scheduling
                 AppCallback.DisplayDockedProgressBar(Me, ProgressClass)
               End If
 
-              p.ScheduleAdvertsTask.Progress = ProgressClass.Actions.First
+              p.ScheduleAdvertsTask.Progress = If(ProgressClass?.Actions.First, New ProgressItem(DatabaseResources.InitialisingEllipsisText))
 
               Dim AdvertsMerged = False
               If _Log.StationSettings.Scheduling.ScheduleAdverts Then
@@ -341,7 +345,6 @@ Namespace Scheduling
                 End If
               End If
 
-              If ProgressClass IsNot Nothing Then AppCallback.ReleaseDockedProgressBar(Me, ProgressClass)
               UpdateDateDisplay(True)
               RaiseEvent ProcessFinished(Me, EventArgs.Empty)
 
@@ -349,6 +352,7 @@ Namespace Scheduling
               WaitCursor.DisableCursorOverride = True
               ___BRDebug.ReportError(SchedulingResources.GeneratingAdvertLogsErrorText, ex, False)
             Finally
+              If ProgressClass IsNot Nothing Then AppCallback.ReleaseDockedProgressBar(Me, ProgressClass)
               _ScheduleAdvertsInProgress = False
               StartProcessCommand.RaiseCanExecuteChanged()
               NotifyPropertyChanged(NameOf(IsBusy))
@@ -429,6 +433,7 @@ Namespace Scheduling
 
             _SendToPlayoutInProgress = True
             StartProcessCommand.RaiseCanExecuteChanged()
+            NotifyPropertyChanged(NameOf(IsBusy))
 
             Using WaitCursor As New WaitCursor(Me)
 
@@ -490,10 +495,12 @@ Namespace Scheduling
             End Using
 
           Catch ex As Exception
+            ___BRDebug.ReportError(ex.Message, ex, False)
           Finally
             _Cts = Nothing
             _SendToPlayoutInProgress = False
             StartProcessCommand.RaiseCanExecuteChanged()
+            NotifyPropertyChanged(NameOf(IsBusy))
           End Try
       End Select
 
