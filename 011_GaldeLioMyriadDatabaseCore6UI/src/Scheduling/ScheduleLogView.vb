@@ -38,7 +38,7 @@ Namespace Scheduling
 
 #Region " Core interface "
 
-        Private Async Sub SelectSettingsAsync(ByVal schSettings As ScheduleLogSettings)
+        Private Async Function SelectSettingsAsync(ByVal schSettings As ScheduleLogSettings) As Task
             With Params
                 If schSettings Is Nothing Then
                     ' With no saved settings, every option takes the value of a freshly
@@ -167,7 +167,7 @@ Namespace Scheduling
                     .StationExportsTask.IsVisible = False
                 End If
             End With
-        End Sub
+        End Function
 
 #End Region
 
@@ -222,22 +222,21 @@ Namespace Scheduling
                         Catch ex As Exception
 
                         End Try
-                        ' This call is not awaited, so it returns at its first Await and
+                        ' This call is awaited, so the category and export lists are filled before
                         ' UpdateDateDisplay, the wait cursor's disposal and the CanExecute refresh
-                        ' run before the category and export lists are filled. Exceptions it
-                        ' raises after that point are not caught by the Try blocks here.
-                        SelectSettingsAsync(defaultSchedulerSettings)
+                        ' run, and exceptions it raises are caught by the Try blocks here.
+                        Await SelectSettingsAsync(defaultSchedulerSettings)
 
                         UpdateDateDisplay(True)
                     End Using
 
                     HelperWpf.RaiseAllDelegateCommandCanExecutes(Me)
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Error)
                 End Try
             Finally
                 ' Setting the event in Finally releases anything waiting on startup even when
-                ' loading throws, because the inner Catch swallows every error.
+                ' loading throws, because the inner Catch handles every error.
                 StartedResetEvent.Set()
             End Try
         End Sub
