@@ -122,6 +122,8 @@ Partial Public Class ScheduleLogView
                 Return True
             ElseIf _RefreshLogInProgress Then
                 Return True
+            ElseIf _SendToPlayoutInProgress Then
+                Return True
             Else
                 Return False
             End If
