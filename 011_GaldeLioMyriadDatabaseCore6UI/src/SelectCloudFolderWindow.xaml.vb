@@ -288,7 +288,7 @@ Public Class SelectCloudFolderWindow
                     Dim folder = item.AsFolder
                     ' Skips an entry whose path equals the folder being listed, so a folder is
                     ' never added as its own child.
-                    If folder.PathLower = folderPath Then Continue For
+                    If String.Equals(folder.PathLower, folderPath, StringComparison.InvariantCultureIgnoreCase) Then Continue For
                     Dim newItem As New FolderInfo With {.Path = folder.PathDisplay, .Name = folder.Name, .Level = parent.Level + 1}
                     newItem.Icon = DropboxHelper.GetImageSourceForFolderMetadata(Me, folder, newItem.Tooltip)
                     ' The placeholder child makes the tree show an expander before the children
@@ -348,6 +348,7 @@ Public Class SelectCloudFolderWindow
                 Await GetFoldersAsync(folder, False, Nothing)
 
             Catch ex As Exception
+                ReportError(String.Format(My.Resources.GeneralResources.ReadingValueText, EnumDescription(_sourceType)), ex, False)
 
             Finally
                 _OneDriveExpansionSemaphore.Release()
