@@ -61,6 +61,7 @@ Public Class SimpleHtmlWindow
                     WebControl.NavigateToString(FullHtmlText)
                 Else
                     FullHtmlText = text
+                    WebControl.NavigateToString(FullHtmlText)
                 End If
                 ' Reached only after a successful read, so a failure keeps the old title.
                 FileTitle = IO.Path.GetFileNameWithoutExtension(filename)
