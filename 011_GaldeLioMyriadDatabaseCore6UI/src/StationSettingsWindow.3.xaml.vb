@@ -45,6 +45,9 @@ Partial Friend Class StationSettingsWindow
                 MessageBox.Show($"{ResultOfLoadingVoices.FailOrExceptionMessage()}", GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                 Return
             End If
+            If ResultOfLoadingVoices?.Result Is Nothing Then
+                Return
+            End If
             Me.AllLocalVoicesByLocale = ResultOfLoadingVoices.Result
 
         End Using
@@ -174,6 +177,9 @@ Partial Friend Class StationSettingsWindow
                 Return
             End If
 
+            If ResultOfLoadingVoices?.Result Is Nothing Then
+                Return
+            End If
             Me.AllGoogleVoicesByLocale = ResultOfLoadingVoices.Result
         End Using
 
