@@ -59,7 +59,11 @@ Partial Class StationSettingsWindow
                 ' Clearing the watcher also ends the polling loop in
                 ' WaitForGeoCoordinateWatcherAsync, which then returns False, so no poller
                 ' outlives this call.
+                Dim finishedWatcher As GeoCoordinateWatcher = _Locationwatcher
                 _Locationwatcher = Nothing
+                Await waitingForLocation
+                finishedWatcher?.Stop()
+                finishedWatcher?.Dispose()
                 LocationStatus = Nothing
                 LocationSearchRunning = False
 
@@ -158,7 +162,9 @@ Partial Class StationSettingsWindow
         ' Checks the status every 50 ms. The loop stops only when the status is Ready or Disabled,
         ' or when the caller sets the watcher to Nothing.
         While _Locationwatcher IsNot Nothing
-            Dim status As GeoPositionStatus = _Locationwatcher.Status
+            Dim watcher As GeoCoordinateWatcher = _Locationwatcher
+            If watcher Is Nothing Then Exit While
+            Dim status As GeoPositionStatus = watcher.Status
             If status = GeoPositionStatus.Ready OrElse status = GeoPositionStatus.Disabled Then
                 Return True
             Else
