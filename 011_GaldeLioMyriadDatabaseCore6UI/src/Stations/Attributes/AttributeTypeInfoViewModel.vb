@@ -62,7 +62,7 @@ Public Class AttributeTypeInfoViewModel
         Set(value As AttributeTypeInfo)
             If _Info Is Nothing OrElse Not _Info.Equals(value) Then
                 _Info = value
-                NotifyPropertyChanged("AttributeTypeInfoViewModel")
+                NotifyPropertyChanged("Info")
 
                 ' These flags are computed from Info, so they are re-announced whenever Info
                 ' changes. A new Info-based property needs its name added here.
