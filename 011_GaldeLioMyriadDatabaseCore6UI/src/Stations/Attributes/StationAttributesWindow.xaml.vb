@@ -205,7 +205,11 @@ Partial Public Class StationAttributesWindow
                   ' updated. Target numbers are not changed; only station, aliases, colour and
                   ' description come from the source.
                   Do While i > thisAttributes.Attributes.Count
+                    Dim countBefore = thisAttributes.Attributes.Count
                     Call AddAttribute(attrTypeInfo)
+                    If thisAttributes.Attributes.Count = countBefore Then
+                      Exit For
+                    End If
                   Loop
 
                   Dim thisAttribute = thisAttributes.Attributes.FirstOrDefault(Function(a)
@@ -446,14 +450,18 @@ Partial Public Class StationAttributesWindow
       Me.SelectedStationPerItemTypeAttributes = result
 
       Dim storage = _MyriadDatabase.ScheduleStorage
+      Dim stationId = _SelectedStationId
+      Dim readCounts = Not _StationItemCountsRead.ContainsKey(stationId)
+      If readCounts Then
+        _StationItemCountsRead.Add(stationId, True)
+      End If
       ' Item counts are gathered off the UI thread. Each station is read from storage only once
       ' per load, as tracked by _StationItemCountsRead. Only Category attributes get a count here;
       ' other ItemCount values are left as they are.
       Call Task.Run(Sub()
                       ' Spin off a new thread to gather the item counts
-                      If Not _StationItemCountsRead.ContainsKey(_SelectedStationId) Then
-                        _StationItemCountsRead.Add(_SelectedStationId, True)
-                        Call storage.ReadStationsItemCounts(_SelectedStationId, True)
+                      If readCounts Then
+                        Call storage.ReadStationsItemCounts(stationId, True)
                       End If
 
                       For Each itemTypeAttribute In result
@@ -461,7 +469,7 @@ Partial Public Class StationAttributesWindow
                                                                                  Return t.Info.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category
                                                                                End Function)
                           For Each attributeDetails In attrTypeInfo.Attributes
-                            attributeDetails.ItemCount = storage.GetItemCountInCategory(_SelectedStationId, itemTypeAttribute.ItemType, attributeDetails.Attribute.AttributeNumber)
+                            attributeDetails.ItemCount = storage.GetItemCountInCategory(stationId, itemTypeAttribute.ItemType, attributeDetails.Attribute.AttributeNumber)
                           Next
                         Next
                       Next
@@ -658,7 +666,9 @@ Partial Public Class StationAttributesWindow
                             newAttr.BackColor = MyriadDatabase.GetAttributeDefaultColor(newAttr.ItemType, newAttr.AttributeType, newAttr.AttributeNumber)
                             Dim ad = New AttributeDetails(newAttr)
                             Call AddNewAttribute(attrTypeInfo, ad, True)
-                            addedCount += 1
+                            If attrTypeInfo.Attributes.LastOrDefault Is ad Then
+                              addedCount += 1
+                            End If
                           End If
                         End If
                       Loop
@@ -744,6 +754,7 @@ Partial Public Class StationAttributesWindow
 
                   If allSheetNames.Count = 0 Then
                     MessageBox.Show(GeneralResources.ThereAreNoWorksheetsInThisFileSoNothingCanBeImportedText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                    reader.Dispose()
                     Return
 
                   ElseIf allSheetNames.Count = 1 Then
@@ -760,6 +771,7 @@ Partial Public Class StationAttributesWindow
                       .Parameters = ssp
                     }
                     If Not ssWin.ShowDialog Then
+                      reader.Dispose()
                       Return
                     End If
 
@@ -807,7 +819,9 @@ Partial Public Class StationAttributesWindow
                         newAttr.BackColor = MyriadDatabase.GetAttributeDefaultColor(newAttr.ItemType, newAttr.AttributeType, newAttr.AttributeNumber)
                         Dim ad = New AttributeDetails(newAttr)
                         Call AddNewAttribute(SelectedItemTypeAttribute.SelectedAttributeViewModel, ad, True)
-                        addedCount += 1
+                        If attributes.LastOrDefault Is ad Then
+                          addedCount += 1
+                        End If
                       End If
                     End If
 
@@ -1340,6 +1354,7 @@ Partial Public Class StationAttributesWindow
 
       Catch ex As Exception
         ReportError(My.Resources.DatabaseResources.GettingConnectionToDatabaseToUpdateStationAttributesText, ex, False)
+        Return
       Finally
         OkButton.IsEnabled = True
         CancelButton.IsEnabled = True
