@@ -19,6 +19,7 @@ Public Class SettingsWindow
     Private _Settings As SettingsBase
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then BackgroundColourManager.HookWindowForBackground(Me)
     End Sub
     Private Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
