@@ -61,6 +61,7 @@ Public Class WebBrowserWindow
 	''' The window handle exists from this point, so the background hook can attach here.
 	''' </summary>
 	Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+		MyBase.OnSourceInitialized(e)
 		If TelerikMethods.Current.IsDarkTheme = True Then
 			BackgroundColourManager.HookWindowForBackground(Me)
 		End If
