@@ -280,6 +280,7 @@ Public Class SocialMediaMessageWindow
       Me.SocialTextBox.SelectedText = arg.StringToAdd
       ' Moves the selection start to just after the inserted token.
       Me.SocialTextBox.SelectionStart += arg.StringToAdd.Length
+      Me.SocialTextBox.SelectionLength = 0
     End If
   End Sub
 #End Region
