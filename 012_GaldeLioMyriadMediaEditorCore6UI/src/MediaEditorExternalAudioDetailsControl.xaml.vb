@@ -60,12 +60,12 @@ Public Class MediaEditorExternalAudioDetailsControl
 
     Public ReadOnly Property BrowseForFileCommand As DelegateCommand = New DelegateCommand(AddressOf BrowseForFile)
     Private Sub BrowseForFile()
-        Dim files = DbCoreUIShared.PromptForMediaToImport(ViewModel?.CurrentUser, False, True, ViewModel.MediaItem.MediaLocation)
+        Dim files = DbCoreUIShared.PromptForMediaToImport(ViewModel?.CurrentUser, False, True, ViewModel?.MediaItem?.MediaLocation)
         Dim file = files?.FirstOrDefault
 
         ' A cancelled or empty selection, or the file already assigned, leaves the media item
         ' untouched.
-        If String.IsNullOrWhiteSpace(file) OrElse ViewModel Is Nothing OrElse String.Equals(ViewModel.MediaItem.MediaLocation, file) Then
+        If String.IsNullOrWhiteSpace(file) OrElse ViewModel Is Nothing OrElse String.Equals(ViewModel.MediaItem?.MediaLocation, file) Then
             Return
         End If
 
