@@ -59,6 +59,7 @@ Public Class MediaTimingEditor
     ''' Back-timed items keep points outside the length.
     ''' </summary>
     Private Sub _OverallMediaLength_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles _OverallMediaLength.PropertyChanged
+        If _Timing Is Nothing Then Exit Sub
         Select Case _TimingType
             Case MyriadCore6.MediaItemTimingPointsEnum.BackTiming
 
