@@ -211,7 +211,7 @@ Public Class MediaTimingEditorControl
                     Case Else
                         editor.Timing.Start = value
                 End Select
-                NotifyPropertyChanged("value")
+                NotifyPropertyChanged("Value")
             End If
         End Set
     End Property

@@ -174,7 +174,7 @@ Partial Public Class MediaTimingEditorControl
                         Case Else
                             .Timing.Start = Value
                     End Select
-                    NotifyPropertyChanged("value")
+                    NotifyPropertyChanged("Value")
                 End With
             End If
         End Set
