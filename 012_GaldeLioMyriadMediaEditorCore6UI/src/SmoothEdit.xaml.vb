@@ -169,7 +169,7 @@ Partial Public Class SmoothEditWindow
                 If SelectedItem.MediaId.Equals(_MediaItem.MediaId) Then
                     MessageBox.Show(PlayoutStringResources.CannotAddThisMediaItemToItselfText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                 Else
-                    If _RelatedMediaItemsViewModel.Count > 0 AndAlso SelectedItem.EffectiveContentType <> _RelatedMediaItemsViewModel.First.MediaItem.EffectiveContentType Then
+                    If _RelatedMediaItemsViewModel.Count > 0 AndAlso _RelatedMediaItemsViewModel.First.MediaItem IsNot Nothing AndAlso SelectedItem.EffectiveContentType <> _RelatedMediaItemsViewModel.First.MediaItem.EffectiveContentType Then
                         MessageBox.Show(PlayoutStringResources.CantMixAndMatchDifferentContentTypesText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Else
                         Dim AddedMediaItemViewModel As New MediaItemViewModel(SelectedItem, False)
@@ -194,7 +194,7 @@ Partial Public Class SmoothEditWindow
     Private Sub InstallWebView2Runtime()
         ' A failure to open the browser is only logged, and the user sees no message.
         Try
-            Process.Start("https://go.microsoft.com/fwlink/p/?LinkId=2124703")
+            Process.Start(New ProcessStartInfo("https://go.microsoft.com/fwlink/p/?LinkId=2124703") With {.UseShellExecute = True})
         Catch ex As Exception
             ___BRDebug.AppendException2(ex)
         End Try
