@@ -135,7 +135,7 @@ Partial Public Class SmoothEditWindow
         ' pick another item instead. An id of zero or less, or an item the user cannot edit, ends
         ' the restore.
         Dim mediaId As Integer = _MediaItem.MediaId
-        Dim answer As MessageBoxResult = System.Windows.MessageBox.Show(String.Format(MyriadPlayoutCore6.My.Resources.PlayoutStringResources.DoYouWantToRestorePreviousVersionThatWasDeletedSelectNoYouWantToImportIntoDifferentMediaItemText, previousVersion.DeletionDateUtc.ToLongDateString()), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNoCancel, MessageBoxImage.Question)
+        Dim answer As MessageBoxResult = System.Windows.MessageBox.Show(String.Format(MyriadPlayoutCore6.My.Resources.PlayoutStringResources.DoYouWantToRestorePreviousVersionThatWasDeletedSelectNoYouWantToImportIntoDifferentMediaItemText, previousVersion.DeletionDateUtc.ToLocalTime().ToLongDateString()), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNoCancel, MessageBoxImage.Question)
         If answer = MessageBoxResult.Cancel Then Return
         If answer = MessageBoxResult.No Then
             mediaId = DbCoreUIShared.BrowseForMediaId(_MyriadDatabase, _StationId, _CurrentUser, Me, mediaId, MediaContentTypesEnum.Audio)
@@ -183,6 +183,7 @@ Partial Public Class SmoothEditWindow
                     Await OpenMediaAsync(_MediaItem.MediaId, MediaItemIdsList, editorMode, False)
                 End If
             Catch ex As Exception
+                System.Windows.MessageBox.Show(ex.Message, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
             End Try
         Finally
             IsWorking = False
