@@ -37,7 +37,7 @@ Partial Public Class SmoothEditWindow
 		' Let's not worry about this being non-concurrent
 		Dim lockTaken = _DoingJogShuffleSemaphore.Wait(0)
 
-		If lockTaken Then
+		If Not lockTaken Then
 			Return
 		End If
 
@@ -90,7 +90,7 @@ Partial Public Class SmoothEditWindow
 	''' </summary>
 	Public Async Sub DoShuttleChanged(shuttleAmount As Integer) Implements IJogable.DoShuttleChanged
 		' Let's not worry about this being non-concurrent
-		If TransportStatus = SmoothEditTransportStatusEnum.Playing OrElse _DoingJogShuffleSemaphore.Wait(0) Then
+		If TransportStatus = SmoothEditTransportStatusEnum.Playing OrElse Not _DoingJogShuffleSemaphore.Wait(0) Then
 			Return
 		End If
 
@@ -192,7 +192,7 @@ Partial Public Class SmoothEditWindow
 			End If
 
 			' Convert any replay items to music items if the database is set to say replay items are to play out as music
-			If mi.ContentType = MediaContentTypesEnum.ReplayAudio OrElse
+			If mi.ContentType = MediaContentTypesEnum.ReplayAudio AndAlso
 				MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabasePlayoutModeEnum.OneContent Then
 				openAudio = EditMediaTypeEnum.Audio
 			End If
