@@ -463,7 +463,7 @@ Partial Public Class SmoothEditWindow
                 Dim DeleteSilenceReleasems As Integer = 25
                 If _CurrentUser IsNot Nothing Then
                     With _CurrentUser.Preferences.SmoothEdit
-                        DeleteSilenceThresholddB = .CustomPreference("DeleteSilenceThresholddB", 20).ToRange(-92, 0)
+                        DeleteSilenceThresholddB = .CustomPreference("DeleteSilenceThresholddB", CInt(DeleteSilenceThresholddB)).ToRange(-92, 0)
                         DeleteSilenceAttackms = .CustomPreference("DeleteSilenceAttackms", 100).ToRange(0, 1048576)
                         DeleteSilenceReleasems = .CustomPreference("DeleteSilenceReleasems", 25).ToRange(0, 1048576)
                     End With
@@ -502,7 +502,7 @@ Partial Public Class SmoothEditWindow
                     TimeStretchRatio = CSng(SelectedLength.TotalSeconds / NewTimeSpan.TotalSeconds)
                     If _CurrentUser IsNot Nothing Then
                         With _CurrentUser.Preferences.SmoothEdit
-                            .CustomPreference("TimeStretchRatio", 1) = CInt(TimeStretchRatio)
+                            .CustomPreference("TimeStretchRatio", 1.0F) = CSng(NewTimeSpan.TotalSeconds / SelectedLength.TotalSeconds)
                             .CustomPreference("TimeStretchPreservePitch", False) = TimeStretchPreservePitch
                         End With
                     End If
@@ -638,7 +638,7 @@ Partial Public Class SmoothEditWindow
                     End If
 
                     _AxEditor.Editor.Transform.SmoothEnabled = True
-                    _AxEditor.SetSelection(StartSelectionTimeSpan, EndSelectionTimeSpan)
+                    _AxEditor.SetSelection(StartSelectionTimeSpan, EndSelectionTimeSpan - StartSelectionTimeSpan)
                     _AxEditor.Editor.EndOperations()
 
                     ClearEditorDoingAction()
@@ -710,7 +710,7 @@ SkipRMSSaveExplain:
                             Dim sf As New ScanFileForLevels
                             Dim sfResult As Common6.BooleanResult
                             sfResult = sf.ScanFile(TempFileName, ConvertPercentageToDecibels(0.5), Progress.Actions?.FirstOrDefault(), Nothing)
-                            If sfResult?.Result = False OrElse sf.Levels Is Nothing Then Exit Sub
+                            If sfResult?.Result = False OrElse sf.Levels Is Nothing Then Throw New InvalidOperationException()
                             If _MediaItem.Levels Is Nothing Then _MediaItem.Levels = New MediaItemLevels
                             ' Level summaries are stored to one decimal place, matching the
                             ' rounding used for the gain.
@@ -718,7 +718,7 @@ SkipRMSSaveExplain:
                             ' The gain is rounded to 0.1 dB, and a rounded value of zero turns
                             ' custom play gain off. For example 0.04 becomes 0.0 and is off, while
                             ' 3.46 becomes 3.5. Positive values are capped at MaxCustomPlayGain.
-                            Dim customGain As Double? = MyriadMedia.GetCustomGainForLevels(_mediaRange.Settings.Normalisation, _MediaItem?.Levels?.LevelsSummary)
+                            Dim customGain As Double? = If(_mediaRange Is Nothing, CType(Nothing, Double?), MyriadMedia.GetCustomGainForLevels(_mediaRange.Settings.Normalisation, _MediaItem?.Levels?.LevelsSummary))
                             If customGain.HasValue Then
                                 customGain = Math.Round(customGain.Value, 1)
                                 ViewModel.UseCustomPlayGain = customGain.Value <> 0
@@ -743,18 +743,23 @@ SkipRMSSaveExplain:
                             Try
                                 My.Computer.FileSystem.RenameFile(TempFileName, Path.GetFileName(_MediaItem.MediaLocation))
                                 ' Success is already True here, so the item is saved whenever the
-                                ' rename succeeds. A rename failure is swallowed without a
-                                ' message.
+                                ' rename succeeds. A rename failure is reported.
                                 If Success Then SaveMediaItem()
                             Catch ex As Exception
+                                ReportError(PlayoutStringResources.NormalisingTheAudioErrorText, ex, False, False)
                             End Try
                         Catch ex As Exception
                             ReportError(String.Format(PlayoutStringResources.DeletingOldFileValueErrorText, _MediaItem.MediaLocation), ex, False, False)
                         End Try
+                    Else
+                        _CopyAudioFile.Dispose()
+                        _CopyAudioFile = Nothing
+                        GeneralEx.DFSDelete(TempFileName)
                     End If
                 Catch ex As Exception
                     _CopyAudioFile?.Dispose()
                     _CopyAudioFile = Nothing
+                    GeneralEx.DFSDelete(TempFileName)
                     ReportError(PlayoutStringResources.NormalisingTheAudioErrorText, ex, False, False)
                 End Try
 
