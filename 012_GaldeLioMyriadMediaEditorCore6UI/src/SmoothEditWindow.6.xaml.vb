@@ -195,6 +195,7 @@ Partial Public Class SmoothEditWindow
                 End If
                 filename = dlgSave.FileName
             Catch ex As Exception
+                ReportError(String.Format(PlayoutStringResources.ExportingSectionOfMediaItemToFileValueErrorText, dlgSave.FileName), ex, False, False)
                 HideProgressBar()
                 Return False
             End Try
@@ -390,8 +391,8 @@ Partial Public Class SmoothEditWindow
             Dim ted As New SmoothEditTransformWindow With {
                     .Owner = Me
                 }
-            ' A cancelled level dialog skips the mix, but the file title and progress handling
-            ' below still run.
+            ' A cancelled level dialog skips the mix, hides the progress bar and leaves the
+            ' title untouched.
             If ted.MixPaste(MixPasteOriginaldB, MixPasteNewAudiodB) Then
 
                 If _CurrentUser IsNot Nothing Then
@@ -418,10 +419,11 @@ Partial Public Class SmoothEditWindow
                                 If copier.CopyAudioFile(filename, tooriginal, copyParams, False) = CopyResultEnum.Succeeded Then filemix = tooriginal
                             End Using
                         End If
-                        ' Errors from conversion or mixing are swallowed, so the busy flag is
+                        ' Errors from conversion or mixing are reported, and the busy flag is
                         ' still cleared below.
                         _AxEditor.Editor.MixFromFile(MultimediaApi.ConvertDecibelsToPercentage(MixPasteOriginaldB), filemix, MultimediaApi.ConvertDecibelsToPercentage(MixPasteNewAudiodB))
                     Catch ex As Exception
+                        ReportError(PlayoutStringResources.InsertFileText, ex, False, False)
                     End Try
 
                     Try
@@ -433,6 +435,9 @@ Partial Public Class SmoothEditWindow
 
                     ClearEditorDoingAction()
                 End Using
+            Else
+                HideProgressBar()
+                Exit Sub
             End If
         Else
             Using New WaitCursor
@@ -454,9 +459,13 @@ Partial Public Class SmoothEditWindow
                     End If
 
                     _AxEditor.Editor.BeginOperations()
-                    _AxEditor.Editor.PasteFromFile(filepaste)
-                    _AxEditor.Editor.EndOperations()
+                    Try
+                        _AxEditor.Editor.PasteFromFile(filepaste)
+                    Finally
+                        _AxEditor.Editor.EndOperations()
+                    End Try
                 Catch ex As Exception
+                    ReportError(PlayoutStringResources.InsertFileText, ex, False, False)
                 End Try
 
                 Try
