@@ -256,15 +256,15 @@ Partial Public Class SmoothEditWindow
 
     Private Sub _AdditionalArtists_CollectionChanged(sender As Object, e As NotifyCollectionChangedEventArgs) Handles _AdditionalArtists.CollectionChanged
         ' Item property changes also arrive through CollectionChanged. They are skipped here
-        ' because ItemPropertyChangedEvent handles them by only flagging the edit; only adds,
-        ' removes and moves rebuild Artists.
+        ' because ItemPropertyChangedEvent handles them by rebuilding Artists itself; here only
+        ' adds, removes and moves rebuild Artists.
         If TypeOf e Is TrulyObservableCollection(Of ArtistInfo).NotifyCollectionItemPropertyChangedEventArgs Then Exit Sub
         Me.UpdateMediaItemAdditionalArtists()
         Me.NotifyPropertyChanged("HasAdditionalArtists")
     End Sub
 
     Private Sub _AdditionalArtists_ItemPropertyChangedEvent(sender As Object, e As PropertyChangedEventArgs) Handles _AdditionalArtists.ItemPropertyChangedEvent
-        Me.IsEdited = True
+        Me.UpdateMediaItemAdditionalArtists()
     End Sub
 
     Public Property AddArtistCommand As DelegateCommand
