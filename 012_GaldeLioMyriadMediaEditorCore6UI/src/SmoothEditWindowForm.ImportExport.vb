@@ -154,6 +154,8 @@ Partial Public Class SmoothEditWindow
             IsWorking = False
             Return True
         Catch ex As Exception
+            IsWorking = False
+            HideProgressBar()
             Return False
         End Try
     End Function
@@ -208,6 +210,8 @@ Partial Public Class SmoothEditWindow
 
                     End Try
                 End If
+            Else
+                HideProgressBar()
             End If
         End If
     End Sub
