@@ -446,9 +446,9 @@ Public Class AppLog
 
         Dim logDate As Date = Date.MinValue
         Dim logName As String = Path.GetFileName(logfile)
-        ' The date is taken from the name only when something follows "yyyy-MM-dd-". A plain
-        ' yyyy-MM-dd.log leaves logDate at Date.MinValue.
-        If (logName > "" AndAlso logName Like "####[-]##[-]##-*") Then
+        ' The date is taken from the name when it starts with "yyyy-MM-dd". Other names leave
+        ' logDate at Date.MinValue.
+        If (logName > "" AndAlso logName Like "####[-]##[-]##*") Then
             Date.TryParse(logName.Substring(0, 10), logDate)
         End If
 
@@ -468,7 +468,7 @@ Public Class AppLog
                         Dim item = ParseLine(line, 0, "|", p, True, True)
                         ' The first field counts as a time only when it looks like 14:05:09.
                         ' Otherwise it is read as the source type.
-                        If item.Length = 8 And item.Substring(2, 1) = ":" Then
+                        If item.Length = 8 AndAlso item.Substring(2, 1) = ":" Then
                             Try
                                 newItem.ItemDateTime = logDate + TimeSpan.Parse(item)
 
