@@ -141,7 +141,7 @@ Namespace Global.GaldeLio
 			Try
 				' Process.Start hands the URL to the shell, which opens it with the default
 				' handler for its scheme.
-				Process.Start(url)
+				Process.Start(New ProcessStartInfo(url) With {.UseShellExecute = True})
 			Catch ex As Exception
 				'ignore, anything blowing up here is hardly the end of the world.
 			End Try
@@ -160,7 +160,7 @@ Namespace Global.GaldeLio
 				'metrics should never fail - but it may be able to during design time of it's something like Appinsights. We certainly don't want to prevent the help file opening though!
 			End Try
 			Try
-				Process.Start(HelpUrl)
+				Process.Start(New ProcessStartInfo(HelpUrl) With {.UseShellExecute = True})
 			Catch ex As Exception
 				'ignore, anything blowing up here is hardly the end of the world.
 			End Try
@@ -293,7 +293,7 @@ Namespace Global.GaldeLio
 				As Object Implements IValueConverter.ConvertBack
 			' Only a True value writes back the parameter, unchanged in its original type.
 			' Anything else writes 0.
-			If Not value.Equals(True) Then Return 0
+			If value Is Nothing OrElse Not value.Equals(True) Then Return 0
 			Return parameter
 		End Function
 
@@ -529,7 +529,7 @@ Namespace Global.GaldeLio
 		Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) _
 				As Object Implements IValueConverter.Convert
 			Try
-				Return If(CBool(value), System.Convert.ToDouble(parameter), 0.0R)
+				Return If(CBool(value), System.Convert.ToDouble(parameter, CultureInfo.InvariantCulture), 0.0R)
 			Catch ex As Exception
 				Return _
 					DependencyProperty.UnsetValue
@@ -611,7 +611,7 @@ Namespace Global.GaldeLio
 			End If
 			Dim v As String = value.ToString
 			Dim l As Integer
-			If Not Integer.TryParse(parameter.ToString, l) Then
+			If parameter Is Nothing OrElse Not Integer.TryParse(parameter.ToString, l) Then
 				Return v 'if the parameter cannot be parsed as an int, just return the whole string.
 			End If
 			' The parameter is the maximum length: "Breakfast" with 5 gives "Break". Strings no
