@@ -92,6 +92,11 @@ Namespace Connections.GrpcConnections
         Private _LastSentCurrentVolume As Date?
 
         ''' <summary>
+        ''' Guards _LastSentCurrentVolume and the volume timer, which are used from the player's thread and the timer's thread.
+        ''' </summary>
+        Private ReadOnly _CurrentVolumeLock As New Object
+
+        ''' <summary>
         ''' If this has been set then wait for the next SendCurrentPlayerVolume (only if we've already sent something recently)
         ''' </summary>
         ''' <remarks>This limits the number of time we send out a CurrentPlayerVolume update</remarks>
@@ -226,8 +231,10 @@ Namespace Connections.GrpcConnections
         ''' Cancels any pending deferred send, and makes the next volume change go out immediately.
         ''' </summary>
         Private Sub ClearLastCurrentVolumeSent()
-            _LastSentCurrentVolume = Nothing
-            _SendCurrentVolumeTimer.Stop()
+            SyncLock _CurrentVolumeLock
+                _LastSentCurrentVolume = Nothing
+                _SendCurrentVolumeTimer.Stop()
+            End SyncLock
         End Sub
 
         Private Sub _MediaPlayer_VolumeScaleFactorChangedEvent(sender As MediaPlayerBase, newScaleFactor As Double)
@@ -256,23 +263,25 @@ Namespace Connections.GrpcConnections
 
             Try
                 'Check if we should not send the message immediately
-                '1. If the timer is already set then return (notification will be called by the timer)
-                If _SendCurrentVolumeTimer.Enabled Then
-                    DoNotSendImmediate = True
+                SyncLock _CurrentVolumeLock
+                    '1. If the timer is already set then return (notification will be called by the timer)
+                    If _SendCurrentVolumeTimer.Enabled Then
+                        DoNotSendImmediate = True
 
-                    '2. If we haven't recently sent anything then send immediately
-                ElseIf Not _LastSentCurrentVolume.HasValue Then
-                    DoNotSendImmediate = False
+                        '2. If we haven't recently sent anything then send immediately
+                    ElseIf Not _LastSentCurrentVolume.HasValue Then
+                        DoNotSendImmediate = False
 
-                    '3. If we've not send recently then send immediately
-                ElseIf Date.UtcNow > _LastSentCurrentVolume.Value.AddMilliseconds(CURRENTVOLUME_SEND_INTERVAL_MS) Then
-                    DoNotSendImmediate = False
+                        '3. If we've not send recently then send immediately
+                    ElseIf Date.UtcNow > _LastSentCurrentVolume.Value.AddMilliseconds(CURRENTVOLUME_SEND_INTERVAL_MS) Then
+                        DoNotSendImmediate = False
 
-                    '4. We last sent recently - so send it the next time the timer triggers
-                Else
-                    _SendCurrentVolumeTimer.Start()
+                        '4. We last sent recently - so send it the next time the timer triggers
+                    Else
+                        _SendCurrentVolumeTimer.Start()
 
-                End If
+                    End If
+                End SyncLock
 
                 'If we are fading - then we will send lots of updates
                 If DoNotSendImmediate And Not _RapidPositionUpdates Then Return
@@ -287,7 +296,9 @@ Namespace Connections.GrpcConnections
 
                 ' This is reached even when the inner send failed, because its exception is caught
                 ' above.
-                _LastSentCurrentVolume = Date.UtcNow
+                SyncLock _CurrentVolumeLock
+                    _LastSentCurrentVolume = Date.UtcNow
+                End SyncLock
 
             Catch ex As Exception
             End Try
@@ -310,7 +321,9 @@ Namespace Connections.GrpcConnections
             Finally
                 ' The time is stamped even when the send failed, so a failing client is still
                 ' throttled.
-                _LastSentCurrentVolume = Date.UtcNow
+                SyncLock _CurrentVolumeLock
+                    _LastSentCurrentVolume = Date.UtcNow
+                End SyncLock
 
             End Try
         End Sub
@@ -352,6 +365,7 @@ Namespace Connections.GrpcConnections
         Private Sub _MediaPlayer_PositionChangedEvent(sender As MediaPlayerBase, senderState As MediaPlayerState)
             'Skip an update if we are already sending an update still
             If Not _SendingPositionChanged.Wait(0) Then Return
+            Try
             With senderState
                 Dim playedTime = .PlayedTimeActual
                 Dim remainingTime = .RemainingTimeActual
@@ -380,7 +394,6 @@ Namespace Connections.GrpcConnections
 
                 'If we are not sending rapid updates then quit now
                 If Not SendUpdateNow And Not _RapidPositionUpdates Then
-                    _SendingPositionChanged.Release()
                     Return
                 End If
 
@@ -395,7 +408,9 @@ Namespace Connections.GrpcConnections
                 End Try
 
             End With
-            _SendingPositionChanged.Release()
+            Finally
+                _SendingPositionChanged.Release()
+            End Try
         End Sub
 
         Private Sub _MediaPlayer_PositionNotificationEvent(sender As MediaPlayerBase, e As AudioPlayer.PositionNotifyEventArgs)
