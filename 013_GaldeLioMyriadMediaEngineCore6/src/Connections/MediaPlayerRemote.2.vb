@@ -20,7 +20,7 @@ Namespace Connections
             ' acquired. Add, remove and play share this lock, so one send runs at a time.
             Await _SendInProgressSlim.WaitAsync
             ' The message is built before Try so both catch blocks can report it.
-            Dim msg As String = String.Format(My.Resources.MediaEngineResources.CallingRemotePlayerEngine0ToAddPositionNotificationColonText, _Reference, position.ToString)
+            Dim msg As String = String.Format(My.Resources.MediaEngineResources.CallingRemotePlayerEngine0ToAddPositionNotificationColonText, _Reference, position?.ToString)
 
             Try
                 ' The hub connection wins when both channels are set. With neither set, the call
@@ -144,11 +144,10 @@ Namespace Connections
                     End If
                 ElseIf _GrpcClient IsNot Nothing Then
 
-                    ' Optional params are left as a null field when absent rather than serialized.
                     Dim data As New PlayerItemRequest With {
                             .PlayerReference = Reference,
                             .MediaItemJson = Newtonsoft.Json.JsonConvert.SerializeObject(newMediaItem),
-                            .ItemParamsJson = If(params Is Nothing, Nothing, Newtonsoft.Json.JsonConvert.SerializeObject(params))
+                            .ItemParamsJson = Newtonsoft.Json.JsonConvert.SerializeObject(params)
                         }
 
                     Dim result = Await _GrpcClient.PlayItemAsync(data, GetDefaultCallOptions)
