@@ -64,7 +64,7 @@ Namespace Connections
                         {
                             .PlayerReference = Reference,
                             .MediaItemJson = JsonConvert.SerializeObject(newMediaItem),
-                            .ItemParamsJson = If(params Is Nothing, Nothing, JsonConvert.SerializeObject(params))
+                            .ItemParamsJson = JsonConvert.SerializeObject(params)
                         }
 
                     Dim result As GBooleanResult = Await _GrpcClient.CueItemAsync(request, GetDefaultCallOptions)
