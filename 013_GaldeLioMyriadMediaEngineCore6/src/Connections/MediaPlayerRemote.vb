@@ -295,7 +295,9 @@ Partial Public Class MediaPlayerRemote : Inherits MediaPlayerBase
             Try
                 If _HubProxy IsNot Nothing Then
                     _HubProxy.Invoke(Of BooleanResult)("SetPreviewModeAsync",
-                                                       {Reference, value})
+                                                       {Reference, value}).ContinueWith(
+                        Sub(t) ___BRDebug.ReportError(msg, t.Exception, True, False),
+                        TaskContinuationOptions.OnlyOnFaulted)
                 ElseIf _GrpcClient IsNot Nothing Then
                     Dim request = New SetPreviewModeRequest With {.PlayerReference = Reference, .PreviewMode = value}
                     ' The gRPC call blocks for up to the deadline from GetDefaultCallOptions. The
