@@ -150,10 +150,14 @@ Namespace Connections.SignalR
 
         Private Const CURRENTVOLUME_SEND_INTERVAL_MS As Integer = 250
         Private _LastSentCurrentVolume As DateTime? = Nothing
+        ' Guards _LastSentCurrentVolume and the volume timer, which are used from the player's thread and the timer's thread.
+        Private ReadOnly _CurrentVolumeLock As New Object
 
         Private Sub ClearLastCurrentVolumeSent()
-            _LastSentCurrentVolume = Nothing
-            _SendCurrentVolumeTimer.Stop()
+            SyncLock _CurrentVolumeLock
+                _LastSentCurrentVolume = Nothing
+                _SendCurrentVolumeTimer.Stop()
+            End SyncLock
         End Sub
 
         Private Sub _MediaPlayer_CurrentVolumeChangedEvent(sender As MediaPlayerBase, newVolume As Single)
@@ -167,15 +171,17 @@ Namespace Connections.SignalR
                 ' ms; this change goes with True, then about 350 ms the timer sends the player's
                 ' CurrentVolume with False. While the timer is armed, further changes keep True.
                 ' The first change, or one more than 250 ms after the last send, goes with False.
-                If _SendCurrentVolumeTimer.Enabled Then
-                    keepFresh = True
-                ElseIf Not _LastSentCurrentVolume.HasValue Then
-                    keepFresh = False
-                ElseIf DateTime.UtcNow > _LastSentCurrentVolume.Value.AddMilliseconds(CURRENTVOLUME_SEND_INTERVAL_MS) Then
-                    keepFresh = False
-                Else
-                    _SendCurrentVolumeTimer.Start()
-                End If
+                SyncLock _CurrentVolumeLock
+                    If _SendCurrentVolumeTimer.Enabled Then
+                        keepFresh = True
+                    ElseIf Not _LastSentCurrentVolume.HasValue Then
+                        keepFresh = False
+                    ElseIf DateTime.UtcNow > _LastSentCurrentVolume.Value.AddMilliseconds(CURRENTVOLUME_SEND_INTERVAL_MS) Then
+                        keepFresh = False
+                    Else
+                        _SendCurrentVolumeTimer.Start()
+                    End If
+                End SyncLock
 
                 Dim refNumber As Integer = sender.Reference
                 Dim smxHubContext As IHubContext(Of IRemoteMediaPlayerCallback) = GlobalHost.ConnectionManager.GetHubContext(Of T, IRemoteMediaPlayerCallback)()
@@ -185,7 +191,9 @@ Namespace Connections.SignalR
 
                 ' Every send, throttled or not, moves the window forward, so a steady burst keeps
                 ' using True until the timer's repeat.
-                _LastSentCurrentVolume = DateTime.UtcNow
+                SyncLock _CurrentVolumeLock
+                    _LastSentCurrentVolume = DateTime.UtcNow
+                End SyncLock
             Catch ex As Exception
             End Try
         End Sub
@@ -205,7 +213,9 @@ Namespace Connections.SignalR
                 Catch ex As Exception
                 Finally
                     ' Set in Finally so that a failed repeat still restarts the 250 ms window.
-                    _LastSentCurrentVolume = DateTime.UtcNow
+                    SyncLock _CurrentVolumeLock
+                        _LastSentCurrentVolume = DateTime.UtcNow
+                    End SyncLock
                 End Try
             End If
         End Sub
@@ -250,6 +260,7 @@ Namespace Connections.SignalR
             ' dropped, not queued.
             If _SendingPositionChanged.Wait(0) Then
 
+                Try
                 With senderState
                     Dim played = .PlayedTimeActual
                     Dim remain = .RemainingTimeActual
@@ -285,8 +296,10 @@ Namespace Connections.SignalR
                     Catch ex As Exception
                     End Try
 
-                    _SendingPositionChanged.Release()
                 End With
+                Finally
+                    _SendingPositionChanged.Release()
+                End Try
 
             End If
         End Sub
