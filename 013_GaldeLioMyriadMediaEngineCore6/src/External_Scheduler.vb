@@ -338,7 +338,7 @@ Public Class ArtistGroupInfo
         End If
         ' Names are matched ignoring case with the invariant culture, so "ABBA" and "abba" count
         ' as the same artist. The new entry always gets id 0.
-        If Me.Artists.Any(Function(info) info.ArtistName.Equals(artistName, StringComparison.InvariantCultureIgnoreCase)) Then Return False
+        If Me.Artists.Any(Function(info) String.Equals(info.ArtistName, artistName, StringComparison.InvariantCultureIgnoreCase)) Then Return False
 
         Me.Artists.Add(New ArtistInfo(0, artistName))
         Return True
@@ -368,7 +368,7 @@ Public Class ArtistGroupInfo
     ''' <summary> Used to remove any deleted status </summary>
     Public Sub UnDelete()
         'Remove the deleted from the name if found
-        If Me.ArtistGroupName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
+        If Me.ArtistGroupName IsNot Nothing AndAlso Me.ArtistGroupName.IndexOf("(Deleted", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
             ' This runs only when the name contains "(Deleted" in any letter case; otherwise the
             ' name is left unchanged.
             Me.ArtistGroupName = ParseLine(Me.ArtistGroupName, 0, "(Deleted", 0, True, True)
