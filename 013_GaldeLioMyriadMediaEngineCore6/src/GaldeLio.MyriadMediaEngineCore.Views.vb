@@ -52,6 +52,7 @@ Public Class MediaNowPlayingItemViewModel
                     Artists = ""
                 End If
                 NotifyPropertyChanged("Model")
+                NotifyPropertyChanged("ItemTitle")
             End If
         End Set
     End Property
@@ -60,6 +61,7 @@ Public Class MediaNowPlayingItemViewModel
         ' Re-raised with a "Model." prefix, e.g. "Model.ItemTitle", so it is not mistaken for
         ' this view model's own ItemTitle.
         NotifyPropertyChanged("Model." & e.PropertyName)
+        If e.PropertyName = "ItemTitle" Then NotifyPropertyChanged("ItemTitle")
     End Sub
 
 #End Region
@@ -221,7 +223,8 @@ Public Class MyriadItemTypeEnumerationExtension
     Private _enumType As Type
 
     Public Overrides Function ProvideValue(ByVal serviceProvider As IServiceProvider) As Object
-        Dim enumValues = [Enum].GetValues(EnumType).Cast(Of Object)()
+        Dim actualEnumType As Type = If(Nullable.GetUnderlyingType(EnumType), EnumType)
+        Dim enumValues = [Enum].GetValues(actualEnumType).Cast(Of Object)()
 
         ' Boxed enum values compare by their underlying numeric value, so members are listed
         ' in numeric order, not declaration order.
