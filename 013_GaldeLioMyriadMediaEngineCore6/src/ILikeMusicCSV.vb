@@ -38,6 +38,7 @@ Public Class ILikeMusicCSV
     Public Property Duration As DateTime
     <Name("Product Artist")>
     Public Property ProductArtist As String
+    <Name("Track No"), NameIndex(1)>
     Public Property TrackNoB As Integer
     <Name("Work Title")>
     Public Property WorkTitle As String

@@ -36,7 +36,7 @@ Public Class MediaCsvTests
 
     <Fact>
     Public Sub ILikeMusicCsvReadsTheSuppliersColumns()
-        Dim csvText = "Album ID|Track No|Song Title|Artist Name|Composer(s)|Publisher(s)|Label|ISRC|PRS TuneCode|ISWC Number|Album Title|Duration|Product Artist|TrackNoB|Work Title|Track Release Year|Product Release Year" & vbCrLf &
+        Dim csvText = "Album ID|Track No|Song Title|Artist Name|Composer(s)|Publisher(s)|Label|ISRC|PRS TuneCode|ISWC Number|Album Title|Duration|Product Artist|Track No|Work Title|Track Release Year|Product Release Year" & vbCrLf &
                       "501|3|Night Drive|The Band|A. Writer|Pub Co|Label Co|GBAAA0000001|123456AB|T-000000001-0|Roads|00:03:30|The Band|3|Night Drive|2019|2020" & vbCrLf
         Dim config As New CsvConfiguration(CultureInfo.InvariantCulture) With {.Delimiter = "|"}
         Using csv As New CsvReader(New StringReader(csvText), config)
