@@ -230,6 +230,7 @@ Public Class ItemAttribute
     ''' </summary>
     Public Overloads Function Equals(other As ItemAttribute) As Boolean Implements IEquatable(Of ItemAttribute).Equals
         Dim anotherIA = other
+        If anotherIA Is Nothing Then Return False
         Return (Me.StationId = anotherIA.StationId AndAlso
                  Me.AttributeType = anotherIA.AttributeType AndAlso
                  Me.AttributeNumber = anotherIA.AttributeNumber AndAlso
