@@ -215,6 +215,11 @@ End Class
         End Set
     End Property
 
+    <OnDeserializing>
+    Private Sub OnDeserializingHours(context As StreamingContext)
+        SetDayHourRestrictionValue(0)
+    End Sub
+
     Public Sub New()
         Dim ar As New List(Of Integer)
         For ctr As Integer = 0 To 23
@@ -257,8 +262,7 @@ End Class
 #End Region
 
     Public Function CheckIsSetToDefaults() As Boolean
-        ' Nothing counts as default, which covers a disposed object and one read without the
-        ' mask.
+        ' Nothing counts as default, which covers a disposed object.
         If Me.HourRestrictions Is Nothing Then Return True
         If Me.HourRestrictions.Any(Function(v) v <> 0) Then Return False
 
@@ -360,7 +364,7 @@ Public Class MediaItemInfo
         Set(ByVal newValue As Integer)
             If _Value.Equals(newValue) Then Return
             _Value = newValue
-            Me.NotifyPropertyChanged("value")
+            Me.NotifyPropertyChanged("Value")
         End Set
     End Property
     Private _StringValue As String
