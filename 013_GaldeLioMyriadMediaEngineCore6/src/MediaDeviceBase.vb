@@ -257,17 +257,17 @@ Public Class MediaDevices
     ''' devices; Cued (32) would also count Closing, AutoClosing and Open ones.
     ''' </summary>
     Public Function GetAvailableDeviceCount(Optional minimumStatus As MediaDeviceBase.StatusBaseEnum = MediaDeviceBase.StatusBaseEnum.Closed) As Integer
-        Return (From s In _Devices.Values Where s.GetStatus <= minimumStatus Select s).Count
+        Return (From s In Devices.Values Where s.GetStatus <= minimumStatus Select s).Count
     End Function
 
 
     Public Function GetAvailableDeviceIndex(ByVal mediaContentType As MediaContentTypesEnum) As Integer
-        Return GetAvailableDeviceIndex(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, _Devices.Count, False)
+        Return GetAvailableDeviceIndex(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, Devices.Count, False)
     End Function
 
     Public Function GetAvailableDeviceIndex(ByVal mediaContentType As MediaContentTypesEnum,
                                    ByVal minimumStatus As MediaDeviceBase.StatusBaseEnum) As Integer
-        Return GetAvailableDeviceIndex(mediaContentType, minimumStatus, 1, _Devices.Count, False)
+        Return GetAvailableDeviceIndex(mediaContentType, minimumStatus, 1, Devices.Count, False)
     End Function
 
     Public Function GetAvailableDeviceIndex(ByVal mediaContentType As MediaContentTypesEnum,
@@ -281,7 +281,7 @@ Public Class MediaDevices
                                    ByVal startIndex As Integer, ByVal lastIndex As Integer, ByVal skipDevicesWithLogReference As Boolean) As Integer
         ' -1 means no device, both for an empty registry and when nothing in the range
         ' matches.
-        If _Devices.Count <= 0 Then
+        If Devices.Count <= 0 Then
             Return -1
         End If
 
@@ -305,7 +305,7 @@ Public Class MediaDevices
     End Function
 
     Public Function GetAvailableDevice(ByVal mediaContentType As MediaContentTypesEnum) As MediaDeviceBase
-        Return GetAvailableDevice(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, _Devices.Count)
+        Return GetAvailableDevice(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, Devices.Count)
     End Function
 
     Public Function GetAvailableDevice(ByVal mediaContentType As MediaContentTypesEnum,
@@ -335,13 +335,13 @@ Public Class MediaDevices
         ' Zero in mediaId or logReference is a wildcard. The default bound, Running, is the
         ' highest status, so every device passes the status test unless a lower bound is
         ' given. The key is narrowed to Int16, so keys must fit that range.
-        Return (From s In _Devices Where (mediaId = 0 OrElse mediaId = s.Value.MediaId) AndAlso (logReference.Equals(0) Or s.Value.LogReference.Equals(logReference)) AndAlso (s.Value.GetStatus <= maximumStatus) Select s.Key).FirstOrDefault
+        Return (From s In Devices Where (mediaId = 0 OrElse mediaId = s.Value.MediaId) AndAlso (logReference.Equals(0) Or s.Value.LogReference.Equals(logReference)) AndAlso (s.Value.GetStatus <= maximumStatus) Select s.Key).FirstOrDefault
     End Function
 
     Public Function GetDeviceByMediaId(ByVal mediaId As Integer, Optional ByVal logReference As Integer = 0, Optional maximumStatus As MediaDeviceBase.StatusBaseEnum = MediaDeviceBase.StatusBaseEnum.Running) As MediaDeviceBase
         ' A blank query returns Nothing instead of whichever device happens to be first.
         If mediaId = 0 And logReference.Equals(0) Then Return Nothing
-        Return (From s In _Devices.Values Where (mediaId = 0 OrElse mediaId = s.MediaId) AndAlso (logReference.Equals(0) Or s.LogReference.Equals(logReference)) AndAlso (s.GetStatus <= maximumStatus) Select s).FirstOrDefault
+        Return (From s In Devices.Values Where (mediaId = 0 OrElse mediaId = s.MediaId) AndAlso (logReference.Equals(0) Or s.LogReference.Equals(logReference)) AndAlso (s.GetStatus <= maximumStatus) Select s).FirstOrDefault
     End Function
 
 End Class
