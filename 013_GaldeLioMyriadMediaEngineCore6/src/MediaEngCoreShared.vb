@@ -136,9 +136,9 @@ Public Class MediaEngCoreShared
 
         With mediaItem
             If .EffectiveContentType = MediaItemContentTypes.ctNewsStory Then
-                Return MyriadItemTypes.Command
+                Return MyriadItemTypes.News
             ElseIf .EffectiveContentType = MediaItemContentTypes.ctSocial Then
-                Return MyriadItemTypes.SplitCartGroup
+                Return MyriadItemTypes.Social
             ElseIf .ItemType = MediaItemTypes.mtSoundTrack Then
                 Return MyriadItemTypes.VoiceTrack
             Else
@@ -268,7 +268,7 @@ Public Class MediaEngCoreShared
             Case "newsaud", "newsaudio", "news audio", "newsmed", "newsmedia", "news media" : Return MyriadItemTypes.NewsMedia
             Case "bul.", "bulletin", "news bulletin", "newsbulletin" : Return MyriadItemTypes.NewsBulletin
             Case "hdwr", "hardware" : Return MyriadItemTypes.Hardware
-            Case "rule", "rul", "showrule", "showrules", "show rules", "clockrule", "clockrules", "clock rule", "clock rules", "stationule", "station rule" : Return MyriadItemTypes.Rule
+            Case "rule", "rul", "showrule", "showrules", "show rules", "clockrule", "clockrules", "clock rule", "clock rules", "stationrules", "station rules", "station rule" : Return MyriadItemTypes.Rule
             Case "clock", "clk" : Return MyriadItemTypes.Clock
             Case "song", "music" : Return MyriadItemTypes.Song
             Case "script", "text" : Return MyriadItemTypes.Script
