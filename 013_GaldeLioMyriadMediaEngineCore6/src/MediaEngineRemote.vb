@@ -22,7 +22,7 @@ Partial Public Class MediaEngineRemote
     ''' </summary>
     Public Async Function ClearFallbackMediaListAsync() As Threading.Tasks.Task
 
-        ' Any failure here is dropped, and the caller gets no indication of it.
+        ' Any failure here is reported, and the caller gets no other indication of it.
         Try
             Select Case _EngineType
                 Case EngineTypeEnum.SignalR
@@ -31,6 +31,7 @@ Partial Public Class MediaEngineRemote
                     Await _GrpcClient.ClearFallbackMediaListAsync(New NoArgs)
             End Select
         Catch ex As Exception
+            ReportError("clearing the fallback list on the Media Engine Host", ex)
 
         End Try
 
@@ -132,6 +133,7 @@ Partial Public Class MediaEngineRemote
             End Select
 
         Catch ex As Exception
+            ReportError("retrieving the play logs from the Media Engine Host", ex, True)
 
         End Try
 
