@@ -71,7 +71,7 @@ Public Class MediaEngineSettings
     Me.New()
     If maximumPlayers < minimumPlayers Then
       ' The warning is only shown. Construction still goes ahead with the limits corrected below.
-      MessageBox.Show(String.Format(My.Resources.MediaResources.AttemptingToSetMaxPlayersLessThanMinPlayersText, CStr(maximumPlayers), CStr(MinPlayers)), My.Resources.MediaResources.AudioSettingsInitialisationText, MessageBoxButton.OK, MessageBoxImage.Error)
+      MessageBox.Show(String.Format(My.Resources.MediaResources.AttemptingToSetMaxPlayersLessThanMinPlayersText, CStr(maximumPlayers), CStr(minimumPlayers)), My.Resources.MediaResources.AudioSettingsInitialisationText, MessageBoxButton.OK, MessageBoxImage.Error)
     End If
     _MinPlayers = Math.Max(0, minimumPlayers)
     _MaxPlayers = Math.Max(_MinPlayers, maximumPlayers)
@@ -409,7 +409,7 @@ Public Class MediaEngineSettings
                         _Players(plindx).BackColorLight = temp.BackColorLight
                         _Players(plindx).TextColorLight = temp.TextColorLight
                         _Players(plindx).BackColorDark = ___BRGeneral.GetHalfColour(temp.BackColorLight)
-                        _Players(plindx).TextColorDark = ___BRGeneral.GetIdealTextColor(temp.BackColorDark)
+                        _Players(plindx).TextColorDark = ___BRGeneral.GetIdealTextColor(_Players(plindx).BackColorDark)
                       End If
                     End If
                     _Players(plindx).IsAlwaysVisible = temp.IsAlwaysVisible
@@ -671,7 +671,7 @@ Public Class MediaEngineSettings
       Dim playIdByUid As Integer
       ' Only a last-player id under 50 is a plain device number that can seed the edit defaults
       ' below. A packed id is replaced by 0.
-      If Players(NumberPlayers).DeviceId < 50 Then
+      If NumberPlayers > 0 AndAlso Players(NumberPlayers).DeviceId < 50 Then
         playIdByUid = Players(NumberPlayers).DeviceId
       Else
         playIdByUid = 0
@@ -687,7 +687,7 @@ Public Class MediaEngineSettings
         .EditAudioUid = SmoothStreamMethods.GetSMXRenderDeviceUidFromId(deviceId)
 
         Dim segEditPlaybackDeviceId As Integer
-        segEditPlaybackDeviceId = BRRegistry.ReadDWord(HiveConstants.HKEY_LOCAL_MACHINE, hklm & "\Players", "SegEditSoundDevice", playIdByUid)
+        segEditPlaybackDeviceId = BRRegistry.ReadDWord(HiveConstants.HKEY_LOCAL_MACHINE, hklm & "\Players", "SegEditSoundDevice", playIdByUid + 1)
         ' Values under 50 are taken as 1-based device numbers and packed like the edit device, so
         ' 2 becomes 1100. Values of 50 and above are taken as ids that are already packed and pass
         ' through unchanged.
@@ -1499,11 +1499,11 @@ Public Class MediaEngineSettings
       ' Given this a more unique term than simply Duo.
       If InStr(1, deviceName, "Duo-Capture", vbTextCompare) > 0 Then
         duoCaptureLine = 1
-        ' Players 1 to 4 all share the first matching device, whatever NumberPlayers is.
-        Do
+        ' Players 1 to 4, up to NumberPlayers, all share the first matching device.
+        Do While duoCaptureLine <= 4 AndAlso duoCaptureLine <= NumberPlayers
           _Players(duoCaptureLine).SetDevice(MediaDeviceTypeEnum.smtNone, 1000 + indx * 100)
           duoCaptureLine += 1S
-        Loop While duoCaptureLine <= 4
+        Loop
         Exit For
       End If
     Next indx
@@ -1656,7 +1656,7 @@ Public Class MediaEngineSettings
             Else
               ' Other ports of the family are numbered in the order they are found.
               echoCount += 1S
-              _Players(echoCount).SetDevice(MediaDeviceTypeEnum.smtNone, 1000 + indx * 100)
+              If echoCount <= NumberPlayers Then _Players(echoCount).SetDevice(MediaDeviceTypeEnum.smtNone, 1000 + indx * 100)
             End If
           End If
         End If
@@ -1746,7 +1746,7 @@ Public Class MediaEngineSettings
           Else
             If (InStr(1, deviceName, "Multi", vbTextCompare) = 0 And InStr(1, deviceName, "S/PDIF", vbTextCompare) = 0) Then
               deltaCount += 1S
-              _Players(deltaCount).SetDevice(MediaDeviceTypeEnum.smtNone, 1000 + indx * 100)
+              If deltaCount <= NumberPlayers Then _Players(deltaCount).SetDevice(MediaDeviceTypeEnum.smtNone, 1000 + indx * 100)
             End If
           End If
         End If
