@@ -48,7 +48,7 @@ Partial Public Class MediaItem
         ' Classification is preferred, with the category as the fallback.
         If String.IsNullOrWhiteSpace(IngestCategoryName) Then IngestCategoryName = XmlFn.StripUnicodeCharacters(If(cartChunk.Classification, "")).Trim
 
-        If String.IsNullOrWhiteSpace(IngestCategoryName) Then IngestCategoryName = cartChunk.Category & XmlFn.StripUnicodeCharacters("").Trim
+        If String.IsNullOrWhiteSpace(IngestCategoryName) Then IngestCategoryName = XmlFn.StripUnicodeCharacters(If(cartChunk.Category, "")).Trim
 
         Dim customText As String = If(XmlFn.StripUnicodeCharacters(cartChunk.URL), "").Trim
         ' Field 5 always ends up present, holding the URL text or an empty string.
