@@ -46,7 +46,7 @@ Partial Public Class MediaItem
                 AppendException2(ex)
             End Try
         End If
-        If Not xmlRead Then
+        If Not xmlRead AndAlso metadata IsNot Nothing Then
             ItemTitle = metadata.Title
             ItemDescription = metadata.Subtitle
             ' Only lists that have already been created are read, so an unread tag list is skipped
