@@ -403,7 +403,7 @@ Partial Public Class MediaItem
     If newArtist IsNot Nothing Then
       ' Duplicates are detected by case-sensitive name only. The same name with another id is not
       ' added, and different names with the same id both are.
-      If Not Artists.Where(Function(artist) artist.ArtistName.Equals(newArtist.ArtistName)).Select(Function(artist) artist).Any Then
+      If Not Artists.Where(Function(artist) artist.ArtistName IsNot Nothing AndAlso artist.ArtistName.Equals(newArtist.ArtistName)).Select(Function(artist) artist).Any Then
         Artists.Add(newArtist)
         NotifyPropertyChanged(NameOf(ItemSubTitle))
         NotifyPropertyChanged(NameOf(Summary))
