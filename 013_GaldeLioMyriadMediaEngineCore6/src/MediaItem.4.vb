@@ -67,11 +67,11 @@ Partial Public Class MediaItem
 				' The hook is clamped against the total length, not the media length like the
 				' other timings. Its end is only pulled inside the total length here when the
 				' start overran it.
-				If .Start > _TotalLength Then
+				If _TotalLength > TimeSpan.Zero AndAlso .Start > _TotalLength Then
 					.Start = _TotalLength
 					.End = ModGeneral.ToRange(.End, TimeSpan.Zero, _TotalLength)
 				End If
-				If .End > _TotalLength Then
+				If _TotalLength > TimeSpan.Zero AndAlso .End > _TotalLength Then
 					.End = _TotalLength
 				End If
 			End With
