@@ -89,7 +89,7 @@ Partial Public Class MediaItem
                                             Dim stypAt As Integer = forAt + 12
                                             Dim stypLength As Integer = BitConverter.ToInt32(data, stypAt)
                                             Dim step1 As Integer = stypAt + 4
-                                            Dim entriesString As String = Encoding.ASCII.GetString(data.Skip(step1).ToArray())
+                                            Dim entriesString As String = Encoding.ASCII.GetString(data.Skip(step1).Take(stypLength).ToArray())
                                             If String.IsNullOrWhiteSpace(entriesString) Then Exit Try
 
                                             ' Entries are fixed 13-character records of which the
@@ -102,7 +102,7 @@ Partial Public Class MediaItem
                                                 ' The entry cannot start with a null here, so sep is
                                                 ' never 0; cutting at the first null drops the
                                                 ' padding.
-                                                Dim sep As Integer = entry.IndexOf(vbNullChar, StringComparison.InvariantCultureIgnoreCase)
+                                                Dim sep As Integer = entry.IndexOf(vbNullChar, StringComparison.Ordinal)
                                                 If sep > 0 Then
                                                     entry = entry.Substring(0, sep)
                                                 End If
