@@ -5,6 +5,7 @@ Imports Newtonsoft.Json
 ''' <summary>
 ''' Extra scheduling constraints for an item. An empty or missing list means no constraint.
 ''' </summary>
+<DataContract>
 Public Class MediaItemSchedulingRestrictions
     Implements INotifyPropertyChanged
 
