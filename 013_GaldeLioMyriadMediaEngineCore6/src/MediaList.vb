@@ -113,6 +113,9 @@ Public Class MediaList
 
     Public Sub ClearItems()
         ' Silly wrapper to make this easier to call than from VBA
+        For Each m As Object In Me.Items
+            If m IsNot Nothing Then RemoveHandler CType(m, INotifyPropertyChanged).PropertyChanged, AddressOf _Items_ItemPropertyChangedEvent
+        Next
         Me.Items.Clear()
     End Sub
     Public Sub RemoveAllPauses()
@@ -396,7 +399,7 @@ Public Class MediaList
                         ' This fixed 0.25 s matches the default HookOverlap used in a mixdown.
                         ExtroLength = TimeSpan.FromSeconds(0.25)
                     ElseIf (itemLast.ListItemType And MediaListItem.ListItemTypeEnum.Full) Then
-                        ExtroLength = itemLast.MediaItem.Extro.Length
+                        ExtroLength = If(itemLast.MediaItem Is Nothing, TimeSpan.Zero, itemLast.MediaItem.Extro.Length)
                     Else
                         ExtroLength = TimeSpan.Zero
                     End If
