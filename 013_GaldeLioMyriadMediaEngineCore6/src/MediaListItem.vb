@@ -60,6 +60,8 @@ Public Class MediaListItem
                 _MediaItem = value
                 NotifyPropertyChanged("MediaItem")
                 NotifyPropertyChanged("IsValid")
+                NotifyPropertyChanged("ImpactLength")
+                NotifyPropertyChanged("ExtroLength")
             End If
         End Set
     End Property
@@ -134,11 +136,13 @@ Public Class MediaListItem
             Return _ListItemType
         End Get
         Set(value As ListItemTypeEnum)
-            ' ImpactLength and IsPause both derive from the type, so both are raised with it.
+            ' ImpactLength, ExtroLength, IsValid and IsPause all derive from the type, so all are raised with it.
             If Not _ListItemType.Equals(value) Then
                 _ListItemType = value
                 NotifyPropertyChanged("ListItemType")
                 NotifyPropertyChanged("ImpactLength")
+                NotifyPropertyChanged("ExtroLength")
+                NotifyPropertyChanged("IsValid")
                 NotifyPropertyChanged("IsPause")
             End If
         End Set
