@@ -969,8 +969,8 @@ Public Class MediaListPlayer
     ''' </summary>
     Friend Function StartEngineLoop() As Boolean
         ___BRDebug.Append("MediaListPlayer.StartEngineLoop", DebugMode.Medium)
-        _EngineLoopTask = New Task(
-        Async Sub()
+        Dim EngineLoopOuterTask = New Task(Of Task)(
+        Async Function()
             ___BRDebug.Append("MediaListPlayer.DoEngineLoop Start", DebugMode.Medium)
 
             _StopEngineLoop = False
@@ -1046,10 +1046,11 @@ Public Class MediaListPlayer
             _UpdateTimingRequested = False
             ___BRDebug.Append("MediaListPlayer.DoEngineLoop Finish", DebugMode.Medium)
 
-        End Sub)
+        End Function)
+        _EngineLoopTask = EngineLoopOuterTask.Unwrap()
 
         Try
-            _EngineLoopTask.Start()
+            EngineLoopOuterTask.Start()
 
             Return True
 
@@ -1234,14 +1235,18 @@ Public Class MediaListPlayer
                     If Not CueOK Then
                         ___BRDebug.ExitMethod("Failed to cuelist")
                         Return False
-                    ElseIf _NextMediaPlayer Is Nothing Then
+                    ElseIf _CurrentMediaPlayer Is Nothing Then
                         'no point in calling another engine loop
                         Await StopListAsync(CloseItemLevelEnum.CloseAll, MediaPlayerState.PlayerEventArgs.ActionSourceEnum.System)
-                        ___BRDebug.ExitMethod("No next media player, list stopped")
+                        ___BRDebug.ExitMethod("No current media player, list stopped")
                         Return False
                     Else
                         'start off the process
-                        RequestMoveNextItemToCurrent()
+                        If Not Await _CurrentMediaPlayer.PlayAsync(MediaPlayerState.PlayerEventArgs.ActionSourceEnum.System) Then
+                            ___BRDebug.ExitMethod("Failed to play current item")
+                            Return False
+                        End If
+                        Status = MediaPlayerState.StatusEnum.Playing
                         Args.Handled = True
                         RaiseEvent ActionEvent(Me, Args)
                         ___BRDebug.ExitMethod("Successfully PlayedNextItem ")
@@ -1311,7 +1316,7 @@ Public Class MediaListPlayer
                         ' the wait.
                         Do
                             'exit when task finished running
-                            If _EngineLoopTask Is Nothing OrElse _EngineLoopTask.Status <> TaskStatus.Running Then Exit Do
+                            If _EngineLoopTask Is Nothing OrElse _EngineLoopTask.IsCompleted Then Exit Do
                             If _MediaPlayers Is Nothing OrElse _MediaPlayers.GetAvailablePlayerCount(MediaPlayerState.StatusEnum.Closed) >= _MediaPlayers.NumberPlayers Then
                                 'all players have closed
                                 Exit Do
