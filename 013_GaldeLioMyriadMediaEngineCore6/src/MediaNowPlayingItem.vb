@@ -149,6 +149,7 @@ Public Class MediaNowPlayingItem
       If _End < _Start Then
         _Start = _End
         NotifyPropertyChanged("Start")
+        UpdateLength()
       Else
         'update the length
         UpdateLength()
