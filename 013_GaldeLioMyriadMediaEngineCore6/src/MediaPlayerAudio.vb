@@ -557,8 +557,10 @@ Friend Class MediaPlayerAudio
           Dim openResult As AudioPlayer.OpenAudioResult
           If .Levels IsNot Nothing AndAlso .Levels?.CustomGaindB IsNot Nothing Then
             ' The dB gain becomes a fraction, so 0 dB (100%) gives 1.0. When the item has no
-            ' custom gain, PlayGain keeps its previous value.
+            ' custom gain, PlayGain is reset to 1.0.
             _SmoothPlayer.PlayGain = ConvertDecibelsToPercentage(.Levels.CustomGaindB.Value) / 100
+          Else
+            _SmoothPlayer.PlayGain = 1
           End If
 
 
@@ -571,7 +573,7 @@ Friend Class MediaPlayerAudio
           Try
             openResult = Await _SmoothPlayer.OpenAudioAsync(cueParamsAudio)
           Catch ex As Exception
-            'Do nothing
+            openResult = New AudioPlayer.OpenAudioResult(AudioPlayer.OpenAudioResultEnum.GeneralFailure, ex.Message)
           Finally
             _SmoothPlayer.ReportErrors = suppressErrors
           End Try
