@@ -90,7 +90,7 @@ Public Class MediaPlayerLocal : Inherits MediaPlayerBase
     Public Overrides Property PlayerIsDucked As Boolean
         Get
             'Simple passthrough to the single player
-            If _SinglePlayer Is Nothing Then Return _DefaultVolume <> 0.0F
+            If _SinglePlayer Is Nothing Then Return False
             Return _SinglePlayer.PlayerIsDucked
         End Get
         Set(value As Boolean)
