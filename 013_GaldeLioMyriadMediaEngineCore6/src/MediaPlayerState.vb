@@ -82,8 +82,8 @@ Public Class MediaPlayerState
 	End Property
 	Public ReadOnly Property StretchPercentCaption As String
 		Get
-			' At normal speed this returns the text "False", not an empty string.
-			If Not HasPlayRate Then Return CStr(False)
+			' At normal speed this returns an empty string.
+			If Not HasPlayRate Then Return ""
 
 			Return MediaEngCoreShared.GetTimeStretchSummaryText(_PlayRate)
 		End Get
@@ -428,7 +428,7 @@ Public Class MediaPlayerState
 						newSection = CurrentSectionEnum.PostExtro
 						' After the extro point, the percentage runs from the offset point to the
 						' extro end. A zero-length extro reports 100.
-						If .Extro.Length = TimeSpan.Zero Then
+						If extroLength = TimeSpan.Zero Then
 							Me.SectionPercentPlayed = 100
 						Else
 							Me.SectionPercentPlayed = 100 * ((playedTs - actualInExtroTs).TotalSeconds / extroLength.TotalSeconds)
