@@ -77,7 +77,7 @@ Public Class MediaPlayers
     Public Function GetAvailablePlayerCount(Optional minimumStatus As MediaPlayerState.StatusEnum = MediaPlayerState.StatusEnum.Closed) As Integer
         ' This count checks status only. Content type and slow async actions are ignored, so it
         ' can exceed what GetAvailablePlayerIndex is able to find.
-        Dim query = From t As MediaPlayerBase In _Players.Values
+        Dim query = From t As MediaPlayerBase In Players.Values
                     Where t.State.Status <= minimumStatus
                     Select t
 
@@ -89,14 +89,14 @@ Public Class MediaPlayers
     ''' <returns>An Integer value indicating the cursor index of the resulting collection.</returns>
     Public Function GetAvailablePlayerIndex(ByVal mediaContentType As MediaContentTypesEnum) As Integer
         ' By default the whole collection is searched, 1 to Count, for Closed players.
-        Return GetAvailablePlayerIndex(mediaContentType, MediaPlayerState.StatusEnum.Closed, 1, _Players.Count, False)
+        Return GetAvailablePlayerIndex(mediaContentType, MediaPlayerState.StatusEnum.Closed, 1, Players.Count, False)
     End Function
 
     ''' <summary>Get the first available media player with a specific hardware content type. Returned cursor index is from 1 to n.</summary>
     ''' <param name="mediaContentType">Specific physical content device type (e.g. mediaSound, secondary...)</param>
     ''' <param name="minimumStatus">Optional enum value of the <see cref="MediaPlayerState.StatusEnum"/>. Default is <see cref="MediaPlayerState.StatusEnum.Closed"/>.</param>
     Public Function GetAvailablePlayerIndex(ByVal mediaContentType As MediaContentTypesEnum, minimumStatus As MediaPlayerState.StatusEnum) As Integer
-        Return GetAvailablePlayerIndex(mediaContentType, minimumStatus, 1, _Players.Count, False)
+        Return GetAvailablePlayerIndex(mediaContentType, minimumStatus, 1, Players.Count, False)
     End Function
 
     ''' <summary>Get the first available media player with a specific hardware content type. Returned cursor index is from 1 to n.</summary>
@@ -116,7 +116,7 @@ Public Class MediaPlayers
     ''' <returns>The cursor index of the player, or -1 if none is available.</returns>
     Public Function GetAvailablePlayerIndex(ByVal mediaContentType As MediaContentTypesEnum, minimumStatus As MediaPlayerState.StatusEnum, startIndex As Integer, lastIndex As Integer, skipPlayersWithLogReference As Boolean) As Integer
         ' An empty collection returns -1 before any range is built from a Count of zero.
-        If _Players.Count <= 0 Then Return -1
+        If Players.Count <= 0 Then Return -1
 
         ' Keys are used as cursor positions 1..Count through Item(i), so the keys must be exactly
         ' 1..n; a missing key throws. The step direction comes from the raw startIndex and
@@ -149,7 +149,7 @@ Public Class MediaPlayers
     ''' <summary>Get the first available media player with a specific hardware content type.</summary>
     ''' <param name="mediaContentType">Specific physical content device type (e.g. mediaSound, secondary...)</param>
     Public Function GetAvailablePlayer(ByVal mediaContentType As MediaContentTypesEnum) As MediaPlayerBase
-        Return GetAvailablePlayer(mediaContentType, MediaPlayerState.StatusEnum.Closed, 1, _Players.Count)
+        Return GetAvailablePlayer(mediaContentType, MediaPlayerState.StatusEnum.Closed, 1, Players.Count)
     End Function
 
     ''' <summary>Get the first available media player with a specific hardware content type.</summary>
@@ -194,7 +194,7 @@ Public Class MediaPlayers
         ' active. The key is returned as Short, so keys must stay within Short range.
         Dim query As IEnumerable(Of Integer) =
             From t As KeyValuePair(Of Integer, MediaPlayerBase)
-            In _Players
+            In Players
             Where (mediaId = 0 OrElse mediaId = t.Value.MediaId) AndAlso
                   (logReference.Equals(0) Or t.Value.LogReference.Equals(logReference)) AndAlso
                   (t.Value.State.Status <= maximumStatus)
@@ -218,7 +218,7 @@ Public Class MediaPlayers
 
         Dim query As IEnumerable(Of MediaPlayerBase) =
             From t As MediaPlayerBase
-            In _Players.Values
+            In Players.Values
             Where (mediaId = 0 OrElse mediaId = t.MediaId) AndAlso
                   (logReference.Equals(0) Or t.LogReference.Equals(logReference)) AndAlso
                   (t.State.Status <= maximumStatus)
@@ -245,7 +245,7 @@ Public Class MediaPlayers
         ' Here the range applies to each player's Reference, not to its dictionary key.
         Dim query As IEnumerable(Of MediaPlayerBase) =
             From t As MediaPlayerBase
-            In _Players.Values
+            In Players.Values
             Where IsInRange(t.Reference, firstPlayer, lastPlayer) AndAlso
                   (mediaId = 0 OrElse mediaId = t.MediaId) AndAlso
                   (logReference.Equals(0) Or t.LogReference.Equals(logReference)) AndAlso
@@ -265,7 +265,7 @@ Public Class MediaPlayers
         End If
 
         ' make sure we get the content from the dedicated playing listplayer object - not from any of the bank slots!
-        For Each t As MediaPlayerBase In _Players.Values
+        For Each t As MediaPlayerBase In Players.Values
             ' Only local players in list mode that hold content are searched. The match comes from
             ' the nested collection of the list player, so the inner player is returned, not the
             ' outer one.
