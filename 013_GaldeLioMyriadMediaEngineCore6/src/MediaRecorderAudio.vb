@@ -905,7 +905,7 @@ Public Class MediaRecorderAudio
                 _Initialised = True
             Case Else
         End Select
-        _Initialised = True
+        _Initialised = _SmoothRecorder IsNot Nothing
         ___BRDebug.ExitMethod()
     End Sub
 
