@@ -67,7 +67,8 @@ Public Class PlayLogItemViewModel
     <JsonProperty(PropertyName:="fslt", DefaultValueHandling:=DefaultValueHandling.Ignore)>
     Public ReadOnly Property FriendlyStartLocalTimeText As String
         Get
-            ' PlayLog must be set, because it is dereferenced without a Nothing check.
+            ' Nothing when no entry is held, so JSON omits it.
+            If Me._PlayLog Is Nothing Then Return Nothing
             Return GetFriendlyLocalTimeText(Me._PlayLog.StartDateTimeUtc, False)
         End Get
     End Property
@@ -121,7 +122,8 @@ Public Class PlayLogItemViewModel
     <JsonProperty(PropertyName:="felt", DefaultValueHandling:=DefaultValueHandling.Ignore)>
     Public ReadOnly Property FriendlyEndLocalTimeText As String
         Get
-            ' Like the start text, this requires PlayLog to be set.
+            ' Like the start text, this is Nothing when no entry is held.
+            If Me._PlayLog Is Nothing Then Return Nothing
             Return GetFriendlyLocalTimeText(Me._PlayLog.EndDateTimeUtc, False)
         End Get
     End Property
