@@ -77,6 +77,7 @@ Public Class StationAttribute
                 ' PluralTypeDescription is computed from AttributeType, so bindings to it are
                 ' told to refresh as well.
                 NotifyPropertyChanged(NameOf(PluralTypeDescription))
+                NotifyPropertyChanged(NameOf(ShortSummary))
             End If
         End Set
     End Property 'AttributeType
