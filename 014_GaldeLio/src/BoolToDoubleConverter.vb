@@ -13,7 +13,7 @@ Public Class BoolToDoubleConverter
         Try
             ' The ConverterParameter supplies the True result, so parameter "0.5" gives 0.5. False
             ' always gives 0.0. A non-Boolean value or non-numeric parameter gives UnsetValue.
-            Return If(CBool(value), System.Convert.ToDouble(parameter), 0.0)
+            Return If(CBool(value), System.Convert.ToDouble(parameter, CultureInfo.InvariantCulture), 0.0)
         Catch ex As Exception
             Return DependencyProperty.UnsetValue
         End Try

@@ -14,7 +14,7 @@ Public Class BoolToDoubleConverter
       ' The parameter is read only when the value is True. For example, True with "0.5" gives 0.5.
       ' A value or parameter that cannot be converted gives UnsetValue, so the binding uses its
       ' fallback.
-      Return If(CBool(value), System.Convert.ToDouble(parameter), 0.0)
+      Return If(CBool(value), System.Convert.ToDouble(parameter, CultureInfo.InvariantCulture), 0.0)
     Catch ex As Exception
       Return DependencyProperty.UnsetValue
     End Try
