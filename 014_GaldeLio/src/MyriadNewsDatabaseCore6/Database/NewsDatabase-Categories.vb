@@ -32,6 +32,8 @@ Partial Public Class NewsDatabase : Implements INotifyPropertyChanged, INewsData
 
         Catch ex As Exception
 
+            Throw
+
         Finally
 
             ' In Finally so the exit is logged on both the return path and the error path.
