@@ -76,6 +76,9 @@ Partial Public Class NewsDatabase
 						'Get attachments
 					End Using
 				End Using
+				If ReadStory Is Nothing Then
+					Return New ObjectResult(Of Story)(ReadStory)
+				End If
 				' Sorting by Position keeps the images in their stored order.
 				Using dbCmd As New SqlCommand("SELECT * FROM [StoryAttachments] WHERE [StoryReference] = @ID ORDER BY [Position]", dbConn)
 					dbCmd.Parameters.AddWithValue("@ID", ReadStory.Reference)
