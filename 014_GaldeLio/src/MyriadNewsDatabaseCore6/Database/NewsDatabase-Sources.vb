@@ -80,9 +80,10 @@ Partial Public Class NewsDatabase
             End Using
 
         Catch ex As Exception
-            ' Failures are logged, not rethrown, so the caller can't tell whether the save
+            ' Failures are logged and then rethrown, so the caller can tell whether the save
             ' succeeded.
             ___BRDebug.AppendException2(ex)
+            Throw
         Finally
             sqlBuilder = Nothing
         End Try
