@@ -56,6 +56,7 @@ Namespace MyriadNewsDatabaseCore6.Database
                 'move story media into archive directory
                 StoryResult.Result.Category = 900
                 Using Connection = Await GetNewDbConnectionAsync()
+                    Dim RollbackMoves As New List(Of Func(Of Task))
                     If StoryResult?.Result?.MediaAttachments IsNot Nothing AndAlso StoryResult.Result.MediaAttachments.Count > 0 Then
                         For Each Attachment In StoryResult.Result.MediaAttachments
 
@@ -71,6 +72,8 @@ Namespace MyriadNewsDatabaseCore6.Database
                                 ' The attachment is repointed only after a successful move, so the
                                 ' story never references an ID that holds nothing.
                                 If Result Then
+                                    Dim OldMediaId = Attachment.MediaId
+                                    RollbackMoves.Add(Function() _MyriadDatabase.Media.MoveItemAsync(NewMediaId, OldMediaId, Nothing, True))
                                     Attachment.MediaId = NewMediaId
                                 End If
                             Else
@@ -81,12 +84,20 @@ Namespace MyriadNewsDatabaseCore6.Database
                     End If
 
                     'write story to database (update)
-                    Dim ReferenceResult = Await WriteStoryAsync(StoryResult.Result, False)
+                    Dim ReferenceResult As IntegerResult
+                    Try
+                        ReferenceResult = Await WriteStoryAsync(StoryResult.Result, False)
+                    Catch ex As Exception
+                        ReferenceResult = New IntegerResult(0, ex)
+                    End Try
 
                     'write story archive to edit history
                     If ReferenceResult.Result = 0 Then
                         ' A zero reference means the write did not save. The history entry is then
-                        ' skipped, and media moved above stays at its new IDs.
+                        ' skipped, and media moved above is moved back to its original IDs.
+                        For Each Rollback In RollbackMoves
+                            Await Rollback()
+                        Next
                         ___BRDebug.ExitMethod("Failed to move story's audio")
                         Return New BooleanResult(ReferenceResult)
                     End If
