@@ -138,8 +138,9 @@ Partial Public Class NewsDatabase
                 Return (result IsNot Nothing)
             End Using
         Catch ex As Exception
-            ' After an exception this function falls through and returns False.
+            ' After an exception the category is treated as still holding stories.
             AppendException2(ex)
+            Return True
         Finally
             ExitMethod2(DebugMode.Database)
         End Try
