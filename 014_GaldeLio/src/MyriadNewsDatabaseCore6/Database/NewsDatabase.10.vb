@@ -140,7 +140,7 @@ Partial Public Class NewsDatabase
                     ' Nothing when no new process is created, and that counts as failure. The
                     ' publish outcome is never awaited.
                     Dim result = Process.Start(localCmsMessagePath, parameters) IsNot Nothing
-                    ___BRDebug.EnterMethod2(DebugMode.Database, $"Result:{result}")
+                    ___BRDebug.ExitMethod2(DebugMode.Database, $"Result:{result}")
                     Return New BooleanResult(result)
                 Catch ex As Exception
                     Dim exPt = ___BRDebug.ReportError("running the Send To CMS application", ex, True)
