@@ -19,6 +19,7 @@ Partial Public Class NewsDatabase
         ' A null bulletin is reported through the result with value 0 rather than thrown.
         If bulletin Is Nothing Then Return New IntegerResult(0, New ArgumentNullException(NameOf(bulletin)))
 
+        Dim originalReference As Integer = bulletin.Reference
         Try
             ' A Reference of zero or below marks a bulletin that has not been saved yet.
             Dim isNew As Boolean = (bulletin.Reference <= 0)
@@ -162,6 +163,7 @@ Partial Public Class NewsDatabase
 
         Catch ex As Exception
             ' Failures are returned, not thrown. The result value is then 0.
+            bulletin.Reference = originalReference
             Return New IntegerResult(0, ex)
         End Try
     End Function
