@@ -72,9 +72,9 @@ Partial Public Class NewsDatabase
             End Using
 
         Catch ex As Exception
+            Throw
         End Try
-        ' Any failure in connecting or reading also lands here, returning whatever was filled in
-        ' before the failure.
+        ' Any failure in connecting or reading is passed on to the caller.
         Return result
     End Function
 
