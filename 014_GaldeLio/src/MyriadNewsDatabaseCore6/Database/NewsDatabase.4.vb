@@ -36,6 +36,7 @@ Namespace MyriadNewsDatabaseCore6.Database
             ' check.
             Me._IsHousekeeping = True
 
+            Try
             RaiseEvent HouseKeepingStarted(Me, EventArgs.Empty)
 
             'Purge the edit history of old and deleted records.
@@ -55,7 +56,11 @@ Namespace MyriadNewsDatabaseCore6.Database
 
             ' Stamped only after every step, so the hourly check counts from the finish time.
             Me._LastHousekeepingUtc = DateTime.UtcNow
-            Me._IsHousekeeping = False
+            Catch pEx As Exception
+                AppendException2(pEx)
+            Finally
+                Me._IsHousekeeping = False
+            End Try
         End Function
 
         Private Async Function DoHouseKeepingEditHistoryAsync() As Task
