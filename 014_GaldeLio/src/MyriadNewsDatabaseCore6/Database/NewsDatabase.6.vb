@@ -197,6 +197,7 @@ Namespace MyriadNewsDatabaseCore6.Database
                                     NewsItemTypeEnum.StoryMedia, mediaId, DateTime.UtcNow, message)
                             Else
                                 ___BRDebug.Append2(DebugMode.WarningContinue, message)
+                                Continue For
                             End If
 
                             'At this point we have copied all to archive legitimately and deleted the source
