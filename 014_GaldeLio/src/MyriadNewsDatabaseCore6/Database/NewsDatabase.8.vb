@@ -103,13 +103,14 @@ Namespace MyriadNewsDatabaseCore6.Database
 				End Using
 			Catch ex As Exception
 				BRDebug.AppendException(ex)
+				returnValue = True
 			Finally
 #If DEBUG Then
 				BRDebug.ExitMethod()
 #End If
 			End Try
 
-			' After a logged exception this is still False.
+			' After a logged exception this is True, so the destination is treated as in use.
 			Return returnValue
 		End Function
 
