@@ -67,11 +67,11 @@ Namespace MyriadNewsDatabaseCore6.Database
                                 End Using
                             End If
 
-                            ' Keys are collected as strings for Join. For example, keys 3, 7 and
-                            ' 12 become "NOT IN (3,7,12)".
-                            items.Add(p.Reference)
-
                         End If
+
+                        ' Keys are collected as strings for Join. For example, keys 3, 7 and
+                        ' 12 become "NOT IN (3,7,12)".
+                        items.Add(p.Reference)
 
                     Next
 
