@@ -164,9 +164,9 @@ Namespace MyriadNewsDatabaseCore6.Database
             ' root gets 100 unless 100 is a default story key too. Steps of 100 leave room for
             ' child references under each root.
             newRef = (From c In rootCategories Order By c.Reference Descending Select c.Reference).Take(1).FirstOrDefault
-            Do While allReferences.Contains(newRef)
+            Do
                newRef += 100
-            Loop
+            Loop While allReferences.Contains(newRef)
          Else
             ' If the parent chain never reaches a root, newRef stays 0.
             Dim rootCat As Category = GetRootCategory(newCategory, rootCategories)
