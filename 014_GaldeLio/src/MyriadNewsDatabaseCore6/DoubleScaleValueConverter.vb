@@ -14,7 +14,7 @@ Public Class DoubleScaleValueConverter
 
         Dim density As Double = CDbl(value)
 
-        If IsNumeric(parameter) Then
+        If IsNumeric(parameter) AndAlso Not TypeOf parameter Is String Then
             Dim scale As Double = CDbl(parameter)
             Return density * scale
         Else

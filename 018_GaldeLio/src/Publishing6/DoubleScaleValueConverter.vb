@@ -15,9 +15,9 @@ Public Class DoubleScaleValueConverter
         If parameter Is Nothing Then Return value
         ' The value must convert to Double; Nothing becomes 0.
         Dim val As Double = CDbl(value)
-        ' A numeric parameter such as 0.5 or "0.5" is used directly, read with the current
-        ' culture.
-        If IsNumeric(parameter) Then
+        ' A numeric parameter such as 0.5 is used directly; a string goes to the invariant parse
+        ' below.
+        If IsNumeric(parameter) AndAlso Not TypeOf parameter Is String Then
             Dim scale As Double = CDbl(parameter)
             Return val * scale
         End If
