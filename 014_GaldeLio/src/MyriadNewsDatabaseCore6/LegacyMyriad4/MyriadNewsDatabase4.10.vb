@@ -71,7 +71,7 @@ Partial Public Class MyriadNewsDatabase4
             DatabaseSettings = settings
             Return New BooleanResult(True)
         Catch ex As Exception
-            Return New BooleanResult()
+            Return New BooleanResult(False, ex)
         End Try
     End Function
 
