@@ -54,9 +54,8 @@ Partial Public Class MyriadNewsDatabase4
     End Function
 
     ''' <summary>
-    ''' Writes one category and its children on the caller's connection, returning a failed result
-    ''' instead of throwing. A failure stops the rest of this subtree, but ids already added stay in
-    ''' catIDs.
+    ''' Writes one category and its children on the caller's connection. A failure is thrown on,
+    ''' so it ends the whole save before the prune.
     ''' </summary>
     Private Async Function WriteStoryCategoryAsync(conn As SqlConnection, cat As Category, catIDs As List(Of Integer)) As Task(Of BooleanResult)
 
@@ -77,12 +76,15 @@ Partial Public Class MyriadNewsDatabase4
                                              UserLong = @UserLong,
                                              IconReference = @IconReference WHERE [ItemNumber] = @ItemNumber 
             ELSE 
+            BEGIN
             INSERT INTO [StoryCategories] (ParentItemNumber, DefaultCategoryKey, SortKey, Description, BackColour, ForeColour, KillHours, UserLong, IconReference)
                                             VALUES 
-                                            (@ParentItemNumber, @DefaultCategoryKey, @SortKey, @Description, @BackColour, @ForeColour, @KillHours, @UserLong, @IconReference);", conn)
+                                            (@ParentItemNumber, @DefaultCategoryKey, @SortKey, @Description, @BackColour, @ForeColour, @KillHours, @UserLong, @IconReference);
+            SET @ItemNumber = SCOPE_IDENTITY();
+            END", conn)
 
                 With cmd.Parameters
-                    .AddWithValue("@ItemNumber", cat.Reference)
+                    .AddWithValue("@ItemNumber", cat.Reference).Direction = ParameterDirection.InputOutput
                     .AddWithValue("@DefaultCategoryKey", cat.DefaultCategoryKey)
                     .AddWithValue("@ParentItemNumber", cat.ParentReference)
                     .AddWithValue("@SortKey", cat.SortKey)
@@ -94,6 +96,7 @@ Partial Public Class MyriadNewsDatabase4
                     .AddWithValue("@IconReference", cat.IconReference)
 
                     Await DatabaseMethods.ExecuteNonQueryRetryAsync(cmd, 5, 250)
+                    cat.Reference = CInt(.Item("@ItemNumber").Value)
 
                 End With
 
@@ -107,11 +110,12 @@ Partial Public Class MyriadNewsDatabase4
             ' Recursion walks the whole subtree, so every descendant's Reference reaches catIDs
             ' and survives the prune.
             For Each child As Category In cat.Categories
+                child.ParentReference = cat.Reference
                 Await Me.WriteStoryCategoryAsync(conn, child, catIDs)
             Next
 
         Catch ex As Exception
-            Return New BooleanResult(ex)
+            Throw
         Finally
             ___BRDebug.ExitMethod2(DebugMode.Verbose, "", "WriteStoryCategoryAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadNewsDatabaseCore6\Legacy\MyriadNewsDatabase4.vb", 1915)
         End Try
