@@ -44,7 +44,7 @@ Partial Public Class MyriadNewsDatabase4
                     lst.Add(CStr(p.Reference))
                 Next
                 ' This must run after the loop, because it keeps only the IDs collected there.
-                Using cmd As New SqlCommand($"DELETE FROM [StoryPriorities] WHERE [ID] NOT IN ({Join(lst.ToArray, ",")})", cnn)
+                Using cmd As New SqlCommand(If(lst.Count = 0, "DELETE FROM [StoryPriorities]", $"DELETE FROM [StoryPriorities] WHERE [ID] NOT IN ({Join(lst.ToArray, ",")})"), cnn)
                     Await DatabaseMethods.ExecuteNonQueryRetryAsync(cmd, 5, 250)
                 End Using
             End Using
