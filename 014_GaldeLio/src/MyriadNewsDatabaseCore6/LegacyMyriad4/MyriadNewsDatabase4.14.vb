@@ -110,8 +110,8 @@ Partial Public Class MyriadNewsDatabase4
                 Await cmd.ExecuteNonQueryRetryAsync
             End Using
 
-            ' An ID is recorded only after its row is written, so a category whose write throws is
-            ' not kept by the delete above unless bulletins still use it.
+            ' An ID is recorded only after its row is written; a write that throws ends the whole
+            ' save before the delete above runs.
             existingCatIDs.Add(cat.Reference)
 
             ' Children are written depth-first after their parent, so the parent row already
@@ -127,7 +127,7 @@ Partial Public Class MyriadNewsDatabase4
 
             ' An exception here stops the remaining children of this category, and their IDs are
             ' never recorded.
-            Return New BooleanResult(ex)
+            Throw
 
         Finally
 
