@@ -62,7 +62,7 @@ Partial Public Class MyriadNewsDatabase4
 				Using cmd As New SqlCommand("SELECT TOP 1 ([Reference]) FROM [Stories] WHERE [Category] = @Cat", cn)
 					cmd.Parameters.AddWithValue("@Cat", category)
 					Dim result = Await ExecuteScalarRetryAsync(cmd, 5, 250)
-					Return New BooleanResult(result Is Nothing)
+					Return New BooleanResult(result IsNot Nothing)
 				End Using
 			End Using
 		Catch ex As Exception
@@ -78,7 +78,7 @@ Partial Public Class MyriadNewsDatabase4
 				Using cmd As New SqlCommand("SELECT TOP 1 ([Reference]) FROM [Stories] WHERE [Priority] = @Cat", cn)
 					cmd.Parameters.AddWithValue("@Cat", priority)
 					Dim result = Await ExecuteScalarRetryAsync(cmd, 5, 250)
-					Return New BooleanResult(result Is Nothing)
+					Return New BooleanResult(result IsNot Nothing)
 				End Using
 			End Using
 		Catch ex As Exception
@@ -94,7 +94,7 @@ Partial Public Class MyriadNewsDatabase4
 				Using cmd As New SqlCommand("SELECT TOP 1 ([Reference]) FROM [Bulletins] WHERE [Category] = @Cat", cn)
 					cmd.Parameters.AddWithValue("@Cat", category)
 					Dim result = Await ExecuteScalarRetryAsync(cmd, 5, 250)
-					Return New BooleanResult(result Is Nothing)
+					Return New BooleanResult(result IsNot Nothing)
 				End Using
 			End Using
 		Catch ex As Exception
