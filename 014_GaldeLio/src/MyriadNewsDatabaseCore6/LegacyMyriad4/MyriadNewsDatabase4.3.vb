@@ -48,7 +48,7 @@ Partial Public Class MyriadNewsDatabase4
                 .ExternalReference = SafeItem(Of String)(reader, "ExternalReference", "")
                 .Notes = SafeItem(Of String)(reader, "Notes", "")
 
-                .LastModifiedDateUtc = SafeItem(Of String)(reader, "LastModified", Nothing)
+                .LastModifiedDateUtc = SafeItem(Of Date)(reader, "LastModified", Nothing)
 
                 ' Nothing for a Date is Date.MinValue, the same fallback that Created uses.
                 .StartDateUtc = SafeItem(Of Date)(reader, "StartDate", Nothing)

@@ -171,8 +171,8 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
                                     .HasHighlightWords = SafeItem(Of Boolean)(rdr, "HasHighlightWords", Nothing),
                                     .Category = SafeItem(Of Integer)(rdr, "Category", Nothing),
                                     .Priority = SafeItem(Of Integer)(rdr, "Priority", Nothing),
-                                    .CreatedDateUtc = CDate(SafeItem(Of String)(rdr, "Created", Nothing)),
-                                    .LastModifiedDateUtc = CDate(SafeItem(Of String)(rdr, "LastModified", Nothing)),
+                                    .CreatedDateUtc = SafeItem(Of Date)(rdr, "Created", Nothing),
+                                    .LastModifiedDateUtc = SafeItem(Of Date)(rdr, "LastModified", Nothing),
                                     .Flags = SafeItem(Of Integer)(rdr, "Flags", 0)
                                 }
 
