@@ -114,6 +114,7 @@ Partial Public Class MyriadNewsDatabase4
         story.OriginalAudioFile = Left(story.OriginalAudioFile, 250)
         story.ExternalReference = Left(story.ExternalReference, 250)
 
+        Try
         Using myConnection = Await GetNewDbConnectionAsync
             Dim command As String
             'Create our command dependant upon what we want to do (new record or modify record)
@@ -356,6 +357,9 @@ Partial Public Class MyriadNewsDatabase4
             RaiseEvent StoryWritten(Me, New UnitaryEventArgs(Of NewsItemBase)(story))
             Return New IntegerResult(story.Reference)
         End Using
+        Finally
+            ExitMethod2(DebugMode.Main, "", methodName)
+        End Try
     End Function
 
 End Class
