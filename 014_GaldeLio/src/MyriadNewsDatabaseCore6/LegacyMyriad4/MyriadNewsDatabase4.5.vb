@@ -21,6 +21,8 @@ Partial Public Class MyriadNewsDatabase4
 
         If data Is Nothing OrElse data.Length = 0 Then Return New StringResult("", New ArgumentException(NameOf(data)))
 
+        Dim writtenPath As String = Nothing
+
         Try
             ' Write the file
             Dim storyFilesPath As String = Path.Combine(_FileLocations.News, "StoryFiles")
@@ -46,6 +48,7 @@ Partial Public Class MyriadNewsDatabase4
 
             ' Write the file.
             File.WriteAllBytes(fullPath, data)
+            writtenPath = fullPath
 
             ' The stored and returned name leaves out the "{reference}-" prefix that the file on
             ' disk carries.
@@ -74,6 +77,13 @@ Partial Public Class MyriadNewsDatabase4
 
         Catch ex As Exception
             ' Any exception from the file or database steps comes back as a failed result.
+            If writtenPath IsNot Nothing Then
+                Try
+                    File.Delete(writtenPath)
+                Catch deleteEx As Exception
+                    ___BRDebug.AppendException2(deleteEx)
+                End Try
+            End If
             Return New StringResult(False, ex)
         End Try
 
@@ -144,6 +154,8 @@ Partial Public Class MyriadNewsDatabase4
                 ' database step leaves the attachment files in place.
                 newTransaction.Complete()
 
+            End Using
+
                 ' Delete any attachments.
                 Dim filePath As String = Path.Combine(_FileLocations.News, "StoryFiles")
                 ' The dash after the reference keeps story 1 from matching files of story 12, e.g.
@@ -171,8 +183,6 @@ Partial Public Class MyriadNewsDatabase4
                         End Try
                     Next
                 End If
-
-            End Using
 
             Return New BooleanResult(True)
         Catch ex As Exception
