@@ -7,6 +7,7 @@ Imports GaldeLio.MyriadDatabaseCore6.News.Enums
 Imports GaldeLio.MyriadDatabaseCore6.News.Stories
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.Radio.Common
+Imports System.Collections.Generic
 Imports System.Data.SqlClient
 
 Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
@@ -47,12 +48,14 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
                 ' WriteStoryAsync saves the story below.
                 readStoryRes.Result.Category = StoryCategoryEnum.Archive
                 Using conn = Await GetNewDbConnectionAsync()
+                    Dim undoMoves As New List(Of Func(Of Task))
                     If readStoryRes?.Result?.MediaAttachments IsNot Nothing AndAlso readStoryRes.Result.MediaAttachments.Count > 0 Then
                         For Each mediaAttachment In readStoryRes.Result.MediaAttachments
                             ' A Nothing result from CanAutoAlterAudio counts as False, so that
                             ' attachment keeps its current audio id.
                             If CanAutoAlterAudio(mediaAttachment.MediaId)?.Result Then
                                 Dim newAudioId = _MyriadDatabase.Media.ReadFirstAvailableId(_DatabaseSettings.ArchiveAudioRangeStart, True)
+                                Dim oldAudioId = mediaAttachment.MediaId
                                 ' The id returned may fall outside the archive range, for example
                                 ' when that range has no free id. Audio is moved only to an id
                                 ' inside the range; otherwise the attachment stays where it is.
@@ -62,14 +65,23 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
                                     ' saved story never points at an id the audio did not reach.
                                     If moved Then
                                         mediaAttachment.MediaId = newAudioId
+                                        undoMoves.Add(Function() _MyriadDatabase.Media.MoveItemAsync(newAudioId, oldAudioId, Nothing, True))
                                     End If
                                 End If
                             End If
                         Next
                     End If
                     'Save the Story
-                    Dim saveStoryRes = Await WriteStoryAsync(readStoryRes.Result, False)
+                    Dim saveStoryRes As IntegerResult
+                    Try
+                        saveStoryRes = Await WriteStoryAsync(readStoryRes.Result, False)
+                    Catch ex As Exception
+                        saveStoryRes = New IntegerResult(0, ex)
+                    End Try
                     If saveStoryRes.Result = 0 Then
+                        For Each undoMove In undoMoves
+                            Await undoMove()
+                        Next
                         Dim msg As String = "Failed to move story's audio"
                         ___BRDebug.ExitMethod(msg)
                         Return New BooleanResult(saveStoryRes)
