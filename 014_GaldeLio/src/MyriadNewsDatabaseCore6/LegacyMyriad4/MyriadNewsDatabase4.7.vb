@@ -86,7 +86,8 @@ Partial Public Class MyriadNewsDatabase4
             Return New BooleanResult(True)
 
         Catch ex As Exception
-            Return New BooleanResult
+            Dim message As String = ReportError("writing the last item filed setting to the database", ex, True)
+            Return New BooleanResult(message, ex)
         End Try
 
     End Function
@@ -138,10 +139,10 @@ Partial Public Class MyriadNewsDatabase4
             End Using
 
         Catch ex As Exception
-
+            Throw
         End Try
 
-        ' Also reached after any error, with only the fields set before it.
+        ' Reached only when the read completed without error.
         Return result
 
     End Function
