@@ -27,6 +27,7 @@ Partial Public Class MyriadNewsDatabase4
     Public Overloads Async Function WriteBulletinAsync(bulletin As Bulletin) As Task(Of IntegerResult) Implements INewsDatabase.WriteBulletinAsync
         ' A missing bulletin is reported through the result instead of an exception.
         If bulletin Is Nothing Then Return New IntegerResult(0, New ArgumentNullException("bulletin"))
+        Dim originalReference As Integer = bulletin.Reference
 
         Try
             'New or Modified Bulletin
@@ -208,6 +209,7 @@ Partial Public Class MyriadNewsDatabase4
             Return New IntegerResult(bulletin.Reference)
         Catch ex As Exception
             ' Failures come back in the result instead of being thrown, with 0 as the reference.
+            bulletin.Reference = originalReference
             Return New IntegerResult(0, ex)
         End Try
 
