@@ -38,7 +38,7 @@ Public Class TextFieldTests
         Assert.Equal("none", New TextField With {.LineNumber = 9}.GetField(Story, "none"))
         ' A field with nothing that locates it keeps the default.
         Assert.Equal("none", New TextField().GetField(Story, "none"))
-        Assert.Equal("", New TextField With {.LineNumber = 1}.GetField("", "none"))
+        Assert.Equal("none", New TextField With {.LineNumber = 1}.GetField("", "none"))
     End Sub
 
     <Fact>

@@ -175,7 +175,7 @@ Namespace MyriadNewsDatabaseCore6.Processing
         ''' document order with nested cells included. Returns "" when there are too few cells or a
         ''' tag is unclosed. Tag matching ignores case.
         ''' </summary>
-        Private Function FindCellNumber(source As String, CellNumber As Long, CellCount As Long) As String
+        Private Function FindCellNumber(source As String, CellNumber As Long, ByRef CellCount As Long) As String
 
             Dim result As String = ""
             Dim position As Integer = 1
@@ -215,12 +215,13 @@ Namespace MyriadNewsDatabaseCore6.Processing
                     Dim tdPos As Integer = InStr(position, source, CELL_START, CompareMethod.Text)
 
                     If tdPos > 0 And tdPos < endPos Then
-                        Me._LastStartPosition += tdPos
+                        Me._LastStartPosition += tdPos - 1
                         Dim moreCellPosition As String = FindCellNumber(Mid(source, tdPos), CellNumber, CellCount)
                         If CellCount = CellNumber Then
                             result = moreCellPosition
                             Exit Do
                         End If
+                        Exit Do
                     End If
 
                 End If
@@ -430,12 +431,12 @@ Namespace MyriadNewsDatabaseCore6.Processing
 
             Dim result As String = ""
 
-            'If no string to process, exit
-            If source = "" Then Return result
-
             'Zero last start and end positions
             Me._LastStartPosition = 0
             Me._LastEndPosition = 0
+
+            'If no string to process, exit
+            If source = "" Then Return [Default]
 
             'Set the default value
             result = [Default]
@@ -476,14 +477,14 @@ Namespace MyriadNewsDatabaseCore6.Processing
                 If tmp = "" Then Return result
                 source = tmp
                 resultOK = True
-                Me._LastStartPosition += position
+                Me._LastStartPosition = System.Math.Max(Me._LastStartPosition, 1) + position - 1
             End If
 
             Dim tmpInt As Integer
 
             'If a start is provided, use it
             If Me.Start > 0 Then
-                Me._LastStartPosition += Me.Start
+                Me._LastStartPosition = System.Math.Max(Me._LastStartPosition, 1) + Me.Start.Value - 1
                 ' Start is 1-based, so 1 keeps the whole text. A start past the end yields "" and
                 ' returns Default.
                 tmp = Mid(source, Me.Start)
@@ -504,7 +505,7 @@ Namespace MyriadNewsDatabaseCore6.Processing
                 tmp = Mid(source, position)
                 If tmp = "" Then Return result
 
-                Me._LastStartPosition += position
+                Me._LastStartPosition = System.Math.Max(Me._LastStartPosition, 1) + position - 1
                 source = tmp
                 resultOK = True
             End If
@@ -584,7 +585,7 @@ Namespace MyriadNewsDatabaseCore6.Processing
         ''' Formatting is applied only for the listed field types and only when FieldFormat is set.
         ''' Dates are formatted only when IsDate accepts the value.
         ''' </summary>
-        Public Function SetField(DestinationString As String, FieldData As Object) As Boolean
+        Public Function SetField(ByRef DestinationString As String, FieldData As Object) As Boolean
 
             Dim fieldString As String
 
@@ -593,7 +594,7 @@ Namespace MyriadNewsDatabaseCore6.Processing
             Else
                 fieldString = FieldData
 
-                Select Case FieldType.ToLower
+                Select Case If(FieldType, "").ToLower
                     Case "time"
                         If Me.FieldFormat > "" Then
                             fieldString = Format(FieldData, Me.FieldFormat)
