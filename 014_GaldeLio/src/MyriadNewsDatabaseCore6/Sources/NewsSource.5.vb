@@ -294,7 +294,7 @@ Partial Public Class NewsSource
                                     End Try
 
                                     'What date have we got (if any)???
-                                    Dim dTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf.Type = TextFieldMemberEnum.Date).FirstOrDefault
+                                    Dim dTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf IsNot Nothing AndAlso tf.Type = TextFieldMemberEnum.Date).FirstOrDefault
                                     If dTextField IsNot Nothing Then
 
                                         zzz = dTextField.Field.GetField(storyInfo.StoryText, "")
@@ -309,6 +309,9 @@ Partial Public Class NewsSource
                                         Next
 
 
+                                    Else
+                                        'No date field, so the time string itself is parsed below and already holds the time
+                                        ts = TimeSpan.Zero
                                     End If
 
                                     Dim d As Date
@@ -333,13 +336,13 @@ Partial Public Class NewsSource
                                 ' again from the raw story text.
                                 Case Else
                                     'Body and/or Header
-                                    Dim bodyTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf.Type = TextFieldMemberEnum.Body).FirstOrDefault
+                                    Dim bodyTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf IsNot Nothing AndAlso tf.Type = TextFieldMemberEnum.Body).FirstOrDefault
                                     If bodyTextField IsNot Nothing AndAlso bodyTextField.Field.HasSettings Then
                                         'We can have a body field at position 0
                                         s.Body = bodyTextField.Field.GetField(storyInfo.StoryText, s.Body).Trim
                                     Else
                                         'No (useful) body field set, so just use everything below the Headers (if any)
-                                        Dim headerTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf.Type = TextFieldMemberEnum.Header).FirstOrDefault
+                                        Dim headerTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf IsNot Nothing AndAlso tf.Type = TextFieldMemberEnum.Header).FirstOrDefault
                                         If headerTextField IsNot Nothing AndAlso headerTextField.Field.HasSettings AndAlso headerTextField.Field.GetField(storyInfo.StoryText, "") > "" Then
 
                                             ' Mid is 1-based, so +1 starts just past the header's
