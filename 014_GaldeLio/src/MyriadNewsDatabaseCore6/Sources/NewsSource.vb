@@ -202,16 +202,18 @@ Namespace MyriadNewsDatabaseCore6.Sources
                 Me.AddToLog(String.Format("An error occurred checking for new stories: {0}", ex.Message))
             End Try
 
-            Me.DeleteTempFiles()
+            Try
+                Me.DeleteTempFiles()
 
-            Me.LastCheckedDateUtc = Date.UtcNow
+                Me.LastCheckedDateUtc = Date.UtcNow
 
-            Await Me.NewsDatabase.WriteNewsSourceLastCheckedAsync(Me, StoryId, StoryReference, StoryGuid, True)
+                Await Me.NewsDatabase.WriteNewsSourceLastCheckedAsync(Me, StoryId, StoryReference, StoryGuid, True)
+            Finally
+                Me.CheckingInProgress = False
+                ___BRDebug.ExitMethod2(DebugMode.News)
 
-            Me.CheckingInProgress = False
-            ___BRDebug.ExitMethod2(DebugMode.News)
-
-            Me._CanStopEvent.Set()
+                Me._CanStopEvent.Set()
+            End Try
 
             Return True
 
