@@ -681,7 +681,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
             Case NewsSourceTextBase.TextSourceTypeEnum.None
           End Select
 
-          If sourceCfg IsNot Nothing Then textS.ReadFromXElement(sourceCfg)
+          If sourceCfg IsNot Nothing AndAlso textS IsNot Nothing Then textS.ReadFromXElement(sourceCfg)
         End If
         If textS Is Nothing Then textS = New TextSourceFiles
         Me.TextConfiguration = textS
@@ -703,7 +703,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
             Case NewsSourceAudioBase.AudioSourceTypeEnum.None
           End Select
 
-          If sourceCfg IsNot Nothing Then audioS.ReadFromXElement(sourceCfg)
+          If sourceCfg IsNot Nothing AndAlso audioS IsNot Nothing Then audioS.ReadFromXElement(sourceCfg)
         End If
         ' Keeps the type consistent with the object, so the type never claims audio when
         ' AudioConfiguration is Nothing. Save then omits the audioConfiguration element (754).
@@ -933,7 +933,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
       End While
       If purgeNeeded Then
         Try
-          File.WriteAllText(_ProcessedAudioFileName, Join(_ProcessedAudio.ToArray, Environment.NewLine))
+          File.WriteAllText(_ProcessedAudioFileName, Join(_ProcessedAudio.ToArray, Environment.NewLine) & Environment.NewLine)
         Catch ex As Exception
         End Try
       End If
@@ -960,7 +960,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
           ' After a trim the file must be rewritten to match the list. Otherwise one line is
           ' appended.
           If purgeNeeded Then
-            File.WriteAllText(_ProcessedAudioFileName, Join(_ProcessedAudio.ToArray, Environment.NewLine))
+            File.WriteAllText(_ProcessedAudioFileName, Join(_ProcessedAudio.ToArray, Environment.NewLine) & Environment.NewLine)
           Else
             File.AppendAllLines(_ProcessedAudioFileName, {Reference})
           End If
@@ -1015,7 +1015,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
       End If
       If purgeNeeded Then
         Try
-          File.WriteAllText(_ProcessedStoryFileName, Join(_ProcessedStories.ToArray, Environment.NewLine))
+          File.WriteAllText(_ProcessedStoryFileName, Join(_ProcessedStories.ToArray, Environment.NewLine) & Environment.NewLine)
         Catch ex As Exception
         End Try
       End If
@@ -1037,7 +1037,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 
         Try
           If purgeNeeded Then
-            File.WriteAllText(_ProcessedStoryFileName, Join(_ProcessedStories.ToArray, Environment.NewLine))
+            File.WriteAllText(_ProcessedStoryFileName, Join(_ProcessedStories.ToArray, Environment.NewLine) & Environment.NewLine)
           Else
             File.AppendAllLines(_ProcessedStoryFileName, {Reference})
           End If
