@@ -27,7 +27,7 @@ Public Class NumberEqualsValueConverter
                                 culture As System.Globalization.CultureInfo) As Object _
                             Implements System.Windows.Data.IValueConverter.ConvertBack
         ' Checking the target writes the parameter back as given. Unchecking writes 0.
-        If Not value.Equals(True) Then
+        If value Is Nothing OrElse Not value.Equals(True) Then
             Return 0
         End If
         Return parameter
