@@ -13,7 +13,7 @@ Friend Class PrefixValueConverter
         Dim s = value.ToString
         Dim length As Integer
         ' A non-integer parameter leaves the text whole.
-        If Integer.TryParse(parameter.ToString, length) Then
+        If parameter IsNot Nothing AndAlso Integer.TryParse(parameter.ToString, length) Then
             If s.Length > length Then
                 Return s.Substring(0, length)
             End If
