@@ -24,7 +24,7 @@ Public Class StringListToStringConverter
   ''' </summary>
   Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements Windows.Data.IValueConverter.ConvertBack
 
-    If value Is Nothing Then Return New List(Of String)
+    If value Is Nothing OrElse value.ToString = "" Then Return New List(Of String)
 
     Return Split(value.ToString, parameter).ToList
 
