@@ -21,13 +21,13 @@ Namespace AutoPlayer
     End Sub
 
     ''' <summary>
-    ''' Negative input becomes 0. Input above 604800 becomes 604740, which is day 6 at 23:59:00. The
+    ''' Negative input becomes 0. Input of 604800 or above becomes 604740, which is day 6 at 23:59:00. The
     ''' other setters do not clamp.
     ''' </summary>
     Public Sub New(SecondInWeek As Integer)
       If SecondInWeek < 0 Then
         SecondInWeek = 0
-      ElseIf SecondInWeek > 7 * 24 * 60 * 60 Then
+      ElseIf SecondInWeek >= 7 * 24 * 60 * 60 Then
         SecondInWeek = 7 * 24 * 60 * 60 - 60
       End If
       ' Runs before any item listens, so this change reaches no handler.
