@@ -230,9 +230,9 @@ Public Class AutoPlayerSettings
         Dim GroupItems = From item In cartItems Where item.StartTime.Type = AutoPlayerItemTime.ItemStartType.PinToPrevious
 
         For Each Item In GroupItems
-            ' A pinned item joins the first group, in file order of the Fixed items, that starts
-            ' earlier than it; with no such group it stays in Items but belongs to no group.
-            Dim target As AutoPlayerItemGroup = (From g In groups Where g.StartTime.TotalSeconds < Item.StartTime.SecondInWeek).FirstOrDefault
+            ' A pinned item joins the latest group that starts earlier than it; with no such group
+            ' it stays in Items but belongs to no group.
+            Dim target As AutoPlayerItemGroup = (From g In groups Where g.StartTime.TotalSeconds < Item.StartTime.SecondInWeek Order By g.StartTime Descending).FirstOrDefault
             If target IsNot Nothing Then
                 Item.ItemGroup = target
                 target.Items.Add(Item)
@@ -376,8 +376,8 @@ Public Class AutoPlayerSettings
                     ' Enums are stored as their numeric values and read back by number, so the
                     ' enum values must not be renumbered.
                     itemElement.Add(New XElement("type", Val(AutoPlayerItem.ItemTypeEnum.MediaItem)))
-                    ' Only the first media id is saved, and an item with no id throws here.
-                    itemElement.Add(New XElement("mediaId", schedItem.MediaItemIds(0)))
+                    ' Only the first media id is saved; an item with no id gets no mediaId element.
+                    If schedItem.MediaItemIds.Count > 0 Then itemElement.Add(New XElement("mediaId", schedItem.MediaItemIds(0)))
                     itemElement.Add(New XElement("startType", Val(schedItem.StartTime.Type)))
                     itemElement.Add(New XElement("indexInGroup", schedItem.StartTime.IndexInGroup))
                     schedItemElement.Add(itemElement)
@@ -437,12 +437,18 @@ Public Class AutoPlayerSettings
         If fileExists Then
             ' A current-format file always takes precedence; the legacy file is only looked at
             ' when it is missing.
-            ReadCurrent()
+            If Not ReadCurrent() Then
+                ___BRDebug.ExitMethod2(, "Settings could not be read")
+                Return False
+            End If
         Else
             Dim legacyScheduleFilename = Path.Combine(folder, "Schedule.xml")
             If File.Exists(legacyScheduleFilename) Then
                 LegacyFilename = legacyScheduleFilename
-                ReadLegacy()
+                If Not ReadLegacy() Then
+                    ___BRDebug.ExitMethod2(, "Settings could not be read")
+                    Return False
+                End If
                 ' Saving straight after a legacy read creates the current file under
                 ' CurrentFilename, so later starts take the ReadCurrent path.
                 Write(context)
