@@ -63,8 +63,8 @@ Partial Public Class PlayoutManagerClient
       Else
         Await _HubProxy.Invoke(Of BooleanResult)("QaeStopEvents")
       End If
-    Catch
-
+    Catch ex As Exception
+      ReportError($"Changing QAE Events to {newvalue}", ex, True, False)
     End Try
   End Sub
 
