@@ -119,7 +119,7 @@ Namespace Connections.SignalR
                     ReportError(My.Resources.PlayoutStringResources.GettingSettingsFromMyriadPlayoutText,
                                 getSettings?.FailOrExceptionMessage,
                                 silentMode)
-                    ___BRDebug.ExitMethod2(DebugMode.Connections, "GetSettings failed - " & CStr(getSettings.FailOrExceptionMessage))
+                    ___BRDebug.ExitMethod2(DebugMode.Connections, "GetSettings failed - " & CStr(getSettings?.FailOrExceptionMessage))
                     Return ConnectResultEnum.OnAirMyriadConnectFail
                 Else
                     RemoteSettings = getSettings?.Result
@@ -219,6 +219,10 @@ Namespace Connections.SignalR
                     stations = r.Result
                 End If
             Catch ex As Exception
+                ReportError(My.Resources.PlayoutStringResources.ReadingStationInformationFromMyriadText, ex, silentMode, False)
+                Dim dummy = DisconnectAsync()
+                ___BRDebug.ExitMethod2(DebugMode.Connections, "Station Get Open Stations Failed")
+                Return ConnectResultEnum.OnAirMyriadConnectFail
             End Try
 
             If Not (stations Is Nothing OrElse stations.Count <= 0) Then
@@ -267,7 +271,10 @@ Namespace Connections.SignalR
                             End If
                         End If
                     Catch ex As Exception
-
+                        ReportError("reading the Station Enabler Code from Myriad", ex, silentMode, False)
+                        Dim dummy = DisconnectAsync()
+                        ___BRDebug.ExitMethod2(DebugMode.Connections, "Station Get Enabler Code Failed")
+                        Return ConnectResultEnum.OnAirMyriadConnectFail
                     End Try
                     'two types of connection - via proxy, or via controller over Myriad server. Noe - if connecting via proxy, we are after a remote editing session. If the enabler code isn't correct, let's stop here
                     If ConnectingViaRESProxy And Not settingsPagedDeviceHasMediaEngine Then
