@@ -77,6 +77,7 @@ Namespace Connections.SignalR
                             Using ms As New MemoryStream(result.Result, 0, result.Result.Count, False, True)
                                 Dim source = New BitmapImage()
                                 source.BeginInit()
+                                source.CacheOption = BitmapCacheOption.OnLoad
                                 source.StreamSource = ms
                                 source.EndInit()
                                 ' Freezing lets the bitmap be read from threads other than the one
