@@ -142,7 +142,7 @@ Partial Public Class ResClient
 
         Try
 
-            Dim result = Await _HubProxy.Invoke(Of IConnectionBase.LoginWithOTPCodeResult)("LoginWithOTPCode", userName, password, userCode, ClientApplicationTypeEnum.MyriadPlayout)
+            Dim result = Await _HubProxy.Invoke(Of IConnectionBase.LoginWithOTPCodeResult)("LoginWithOTPCode", userName, password, userCode, appType)
 
             Return result
         Catch ex As Exception
