@@ -107,7 +107,7 @@ Namespace Hardware
                 End If
                 ' If the setting is missing, the default 0 is passed to the ItemNumber setter,
                 ' which then applies ToRange.
-                Me.ItemNumber = XmlFn.ReadSettingFromXml(Of Integer)(value, "/itemNumber", 0)
+                Me.ItemNumber = XmlFn.ReadSettingFromXml(Of Integer)(value, "itemNumber", 0)
             End Set
         End Property
 
