@@ -226,7 +226,8 @@ Public Class ImportPlayout4Info
 								End If
 								If .ImportCRTitle Then s &= ",MusicTitle"
 								If .ImportCRISRC Then s &= ",ISRC"
-								If .ImportCRRecordingNumber Then s &= ",Performer,RecordingNumber"
+								If .ImportCRPerformer Then s &= ",Performer"
+								If .ImportCRRecordingNumber Then s &= ",RecordingNumber"
 								If .ImportCRRecordLabel Then s &= ",RecordLabel"
 								If .ImportCRComposer Then s &= ",Composer"
 								If .ImportCRPublisher Then s &= ",Publisher"
