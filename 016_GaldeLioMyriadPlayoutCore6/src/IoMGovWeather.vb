@@ -82,7 +82,7 @@ Public Class IoMGovWeather
     ' Remove HTML
     Dim doc As HtmlDocument = New HtmlDocument()
     doc.LoadHtml(input)
-    For Each node As HtmlNode In doc.DocumentNode.SelectNodes("//text()")
+    For Each node As HtmlNode In If(doc.DocumentNode.SelectNodes("//text()"), Enumerable.Empty(Of HtmlNode)())
       output &= node.InnerText.Trim & Environment.NewLine
     Next
     'Three steps to normalise whitespace
@@ -173,7 +173,7 @@ Public Class IoMGovWeather
         For Each e In item.Feed.Items
           Dim entry As New WeatherReport.WeatherParagraph
           entry.Title = item.Type.EnumDescription
-          entry.Value = FormatWeatherText(e.Summary.Text, item.Type)
+          entry.Value = FormatWeatherText(e.Summary?.Text, item.Type)
           ' The collection stays Nothing when no feed yielded items, which selects the fallback
           ' headline.
           If output.WeatherParagraphs Is Nothing Then

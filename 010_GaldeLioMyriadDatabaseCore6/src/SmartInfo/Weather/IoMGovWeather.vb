@@ -73,7 +73,7 @@ Namespace SmartInfo.Weather
 
             Dim doc As New HtmlAgilityPack.HtmlDocument()
             doc.LoadHtml(input)
-            For Each node As HtmlNode In doc.DocumentNode.SelectNodes("//text()")
+            For Each node As HtmlNode In If(doc.DocumentNode.SelectNodes("//text()"), Enumerable.Empty(Of HtmlNode)())
                 ' The newline only keeps neighbouring text nodes apart. The \s+ collapse below
                 ' turns it into a single space.
                 FormatResult &= node.InnerText.Trim & Environment.NewLine
@@ -189,7 +189,7 @@ Namespace SmartInfo.Weather
                     For Each item As SyndicationItem In Results.Feed.Items
                         Dim wx As New WeatherReport.WeatherParagraph With {
                             .Title = Results.Type.EnumDescription,
-                            .Value = FormatWeatherText(item.Summary.Text, Results.Type)
+                            .Value = FormatWeatherText(item.Summary?.Text, Results.Type)
                         }
                         ' The collection is created lazily, so it stays Nothing when no feed has
                         ' items. The headline fallback depends on that.
