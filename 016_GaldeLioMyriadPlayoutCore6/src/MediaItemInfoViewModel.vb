@@ -207,8 +207,8 @@ Public Class MediaItemInfoViewModel
             End If
             ' The history read and the rule checks run at the same time. An exception from either
             ' makes the result False.
-            Await Task.WhenAll(taskList)
-            Return True
+            Dim results = Await Task.WhenAll(taskList)
+            Return results.All(Function(r) r)
         Catch
             Return False
         End Try
@@ -281,7 +281,10 @@ Public Class MediaItemInfoViewModel
                 End While
 
                 Dim log = database.GetSharedPlayoutLog(stationId, silentMode)
-                If log Is Nothing Then Return False
+                If log Is Nothing Then
+                    Me.IsReadingScheduleHistory = False
+                    Return False
+                End If
 
                 If mediaId > 0 Then
                     'read item history
@@ -495,6 +498,7 @@ Public Class MediaItemInfoViewModel
 
                 Dim log = database.GetSharedPlayoutLog(stationId, True)
                 If log Is Nothing Then
+                    Me.IsReadingScheduleHistory = False
                     Return New BooleanResult(False, "Could not open a connection to the scheduled Log")
                 End If
 
@@ -548,6 +552,7 @@ Public Class MediaItemInfoViewModel
                     Catch ex As Exception
                         ' Unlike the item history read, a query failure here ends the read with
                         ' the reported message and publishes no history.
+                        Me.IsReadingScheduleHistory = False
                         Return New BooleanResult(False, ex) With {.FailMessage = ___BRDebug.ReportError("reading the Scheduled Log History from the database", ex, True)}
                     End Try
                 End Using
@@ -560,6 +565,7 @@ Public Class MediaItemInfoViewModel
                 Me.ScheduledLogHistory = tmpHistory
             End Using
         Catch ex As Exception
+            Me.IsReadingScheduleHistory = False
             Return New BooleanResult(False, ex) With {.FailMessage = ___BRDebug.ReportError("opening a connection to the database to read the Scheduled Log History", ex, True)}
         End Try
         Me.IsReadingScheduleHistory = False
@@ -638,8 +644,8 @@ Public Class MediaItemInfoViewModel
                                               Dim nearestPlay = (From d In .PreviousPlaysUtc Select scheduledDateLocal = d.ToLocalTime, separation = (d.ToLocalTime - testDateLocal.AddDays(-1)) Order By Math.Abs(separation.Ticks)).FirstOrDefault
                                               Dim detail = New RuleResult($"{nearestPlay.scheduledDateLocal.ToString("g")} ({nearestPlay.separation.ToString(If(nearestPlay.separation.Days <> 0, "d'd 'h'h 'm'm 's's'", "h'h 'm'm 's's'"))})", RuleResult.ResultEnum.Info)
                                               ' The previous-day and next-day checks write the
-                                              ' same Result, so when both days have plays the
-                                              ' next-day outcome at 559 is the one that remains.
+                                              ' same Result; the next-day check does not clear
+                                              ' a Failed result set here.
                                               If (Math.Abs(nearestPlay.separation.TotalSeconds) <= settings.Scheduling.ItemSepYestTomWarningThreshold.TotalSeconds) Then
                                                   itemSepYestTomRule.Result = RuleResult.ResultEnum.Failed
                                               Else
@@ -655,7 +661,7 @@ Public Class MediaItemInfoViewModel
                                               Dim detail = New RuleResult($"{nearestPlay.scheduledDateLocal.ToString("g")} ({nearestPlay.separation.ToString(If(nearestPlay.separation.Days <> 0, "d'd 'h'h 'm'm 's's'", "h'h 'm'm 's's'"))})", RuleResult.ResultEnum.Info)
                                               If (Math.Abs(nearestPlay.separation.TotalSeconds) <= settings.Scheduling.ItemSepYestTomWarningThreshold.TotalSeconds) Then
                                                   itemSepYestTomRule.Result = RuleResult.ResultEnum.Failed
-                                              Else
+                                              ElseIf itemSepYestTomRule.Result <> RuleResult.ResultEnum.Failed Then
                                                   itemSepYestTomRule.Result = RuleResult.ResultEnum.OK
                                               End If
 
@@ -673,7 +679,7 @@ Public Class MediaItemInfoViewModel
 
         ' Only the first artist's id is checked here, but every artist of the item is queried
         ' below.
-        If Me.MediaItemViewModel.MediaItem.Artists.Count > 0 AndAlso Me.MediaItemViewModel.MediaItem.Artists.FirstOrDefault.ArtistId > 0 Then
+        If Me.MediaItemViewModel.MediaItem IsNot Nothing AndAlso Me.MediaItemViewModel.MediaItem.Artists.Count > 0 AndAlso Me.MediaItemViewModel.MediaItem.Artists.FirstOrDefault.ArtistId > 0 Then
             'Check Artist Separation
             taskList.Add(Task.Run(Async Function() As Task(Of Boolean)
                                       For Each artist In Me.MediaItemViewModel.MediaItem.Artists
