@@ -54,7 +54,7 @@ Public Class FavouritesSetListItem : Implements INotifyPropertyChanged
             Return Me._Filename
         End Get
         Set(value As String)
-            If Me._Filename.Equals(value) = False Then
+            If String.Equals(Me._Filename, value) = False Then
                 Me._Filename = value
                 Me.NotifyPropertyChanged("Filename")
                 'Update Title with Filename
