@@ -102,6 +102,9 @@ Public Class OpenWeatherMapProvider
             ' The report is always constructed through the application's Dispatcher, never on
             ' the calling thread. Application.Current must exist when this runs.
             Application.Current.Dispatcher.Invoke(Sub() returnValue = New WeatherReport())
+            ' This runs before the one-day lastupdate value is read, so the report carries the
+            ' local time of this fetch unless a lastupdate value replaces it.
+            returnValue.WeatherLastUpdated = DateAndTime.Now
             Dim paragraphs = New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)
             Dim strPara As String, content As New List(Of String)
             'Read for the 1D option... This is one dimentional weather
@@ -193,7 +196,7 @@ Public Class OpenWeatherMapProvider
                     Dim content3 As String = ""
                     Dim strContent As String = ""
                     'Get data
-                    Dim valFrom As Date = XmlConvert.ToDateTime(el.@from, XmlDateTimeSerializationMode.Utc)
+                    Dim valFrom As Date = XmlConvert.ToDateTime(el.@from, XmlDateTimeSerializationMode.Utc).ToLocalTime
                     elSymbol = el.Descendants("symbol").FirstOrDefault
                     If elSymbol IsNot Nothing Then
                         strContent = $"Generally: {StrConv(elSymbol.@name, VbStrConv.ProperCase)}"
@@ -264,9 +267,6 @@ Public Class OpenWeatherMapProvider
 
             End If
 
-            ' This runs after the one-day lastupdate value is read, so on every successful
-            ' path the report carries the local time of this fetch.
-            returnValue.WeatherLastUpdated = DateAndTime.Now
             returnValue.WeatherParagraphs = paragraphs
             Return returnValue
         Catch ex As Exception

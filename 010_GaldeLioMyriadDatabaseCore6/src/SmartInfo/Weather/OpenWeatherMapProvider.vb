@@ -114,6 +114,8 @@ Namespace SmartInfo.Weather
                 ' Same dispatcher construction as above. resultReport2 must be set here before any
                 ' field is written.
                 Windows.Application.Current.Dispatcher.Invoke(Sub() resultReport2 = New WeatherReport)
+                ' The time of this fetch, unless a lastupdate value below replaces it.
+                resultReport2.WeatherLastUpdated = Now
                 Dim WeatherParagraphCollection As New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)
                 Dim WeatherComponents As New List(Of String)
                 Dim WeatherLastUpdated As DateTime
@@ -122,7 +124,7 @@ Namespace SmartInfo.Weather
                     Try
                         Dim WeatherLastUpdatedElement = doc1.Descendants(XName.Get("lastupdate")).FirstOrDefault()
                         ' A missing lastupdate passes Nothing to ToDateTime, which throws. The
-                        ' empty catch leaves the report time unset until the end of the method.
+                        ' empty catch leaves the time of this fetch in place.
                         WeatherLastUpdated = XmlConvert.ToDateTime(If(WeatherLastUpdatedElement Is Nothing, Nothing, WeatherLastUpdatedElement.@value), System.Xml.XmlDateTimeSerializationMode.Utc)
                         resultReport2.WeatherLastUpdated = WeatherLastUpdated.ToLocalTime
                     Catch ex As Exception
@@ -454,9 +456,6 @@ Namespace SmartInfo.Weather
                     Next
                 End If
 
-                ' This overwrites any time taken from lastupdate, so the reported time is always
-                ' the moment this method finished.
-                resultReport2.WeatherLastUpdated = Now
                 resultReport2.WeatherParagraphs = WeatherParagraphCollection
                 Return resultReport2
 
