@@ -328,6 +328,12 @@ Public Class PlayoutSettingsCore
 		' Reached only when no settings file exists, even after the v5 copy.
 		Guid = System.Guid.NewGuid()
 
+		' These startup values are applied on every load that finds no settings file.
+		Startup.AutoOpenDatabase = False
+		Startup.InitialDatabase = ""
+		Startup.AutoOpenStation = OpenOnStartupEnum.Prompt
+		Startup.InitialStationId = 0
+
 		' A successful registry import is written straight to the v6 file. Later loads then take
 		' the XML path.
 		If allowLegacyImport Then
@@ -337,15 +343,6 @@ Public Class PlayoutSettingsCore
 			'We will save the profile under the new filename, even if the legacy import is partial
 			If LoadLegacyProfile(profileName) Then SaveProfile()
 		End If
-
-		'Default settings
-		Guid = System.Guid.NewGuid()
-
-		' These startup values are applied on every load that finds no settings file.
-		Startup.AutoOpenDatabase = False
-		Startup.InitialDatabase = ""
-		Startup.AutoOpenStation = OpenOnStartupEnum.Prompt
-		Startup.InitialStationId = 0
 
 		Return True
 	End Function
