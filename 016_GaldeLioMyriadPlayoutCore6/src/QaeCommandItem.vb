@@ -156,6 +156,11 @@ Public Class QaeCommandItem
                             Me.SetItemCompletedDelay()
                         End If
                     End If
+                Else
+                    'No executioner returned - still play next item
+                    Me.CueNextItemNeeded(CueNextItemNeededReasonEnum.ImmediateCueOnItemPlay, True)
+                    'Mark this item complete
+                    Me.SetItemCompletedDelay()
                 End If
             Else
                 ' With no processor or no command text, the item still advances and completes, but
