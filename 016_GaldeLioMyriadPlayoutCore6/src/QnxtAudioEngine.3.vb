@@ -310,7 +310,7 @@ Partial Public Class QnxtAudioEngine
                 ChangeToStandbyMode(IQae.ChangeModeReasonEnum.NoItemsAvailable, True)
 
                 Dim np = Notifications.Manager.GetNotificationParams(Notifications.NotificationTypeEnum.ActiveItemsListReducing, Log.StationInfo.StationName)
-                DirectCast(_MyriadDatabase, MyriadDatabase).NotificationManager.TriggerNotificationAsync(Notifications.NotificationTypeEnum.SendLogUpdateFailed, CStr(Log.StationInfo.FamilySettingsStationId), np)
+                DirectCast(_MyriadDatabase, MyriadDatabase).NotificationManager.TriggerNotificationAsync(Notifications.NotificationTypeEnum.ActiveItemsListReducing, CStr(Log.StationInfo.FamilySettingsStationId), np)
             Else
 
                 ' In SegEdit the itemIndex is always going to be empty.
