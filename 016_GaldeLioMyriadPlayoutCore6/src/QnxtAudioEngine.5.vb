@@ -181,7 +181,7 @@ Partial Public Class QnxtAudioEngine
             End If
 
             'merge adverts to live sequence......
-            If FullLog.StationSettings.AdvertLogs.IsImportEnabled Then
+            If FullLog IsNot Nothing AndAlso FullLog.StationSettings.AdvertLogs.IsImportEnabled Then
                 ' Hours flagged DoesntWantAdvertLogMergeAtItsHourStart are skipped. The merge uses
                 ' the hour start time as both bounds.
                 If (changeModeArgs.ActualHourStartItem.HourFlags And ScheduledLogFlagsEnum.DoesntWantAdvertLogMergeAtItsHourStart) = 0 Then
