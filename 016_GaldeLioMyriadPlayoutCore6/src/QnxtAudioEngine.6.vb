@@ -227,7 +227,7 @@ Partial Public Class QnxtAudioEngine
 			Await UpdateActiveItemsListFromDatabaseAsync(True)
 		Else
 			' Creates new HOST item
-			If _MediaEngine.MediaPlayers.GetAvailablePlayerCount(MediaPlayerState.StatusEnum.LoadedAndPaused) < 0 Then
+			If _MediaEngine.MediaPlayers.GetAvailablePlayerCount(MediaPlayerState.StatusEnum.LoadedAndPaused) <= 0 Then
 
 				MessageBox.Show(PlayoutStringResources.ThereAreNoEmptyPlayersAvailableToUseText, PlayoutStringResources.StartLogPlaybackText, MessageBoxButton.OK, MessageBoxImage.Exclamation)
 				Debug.ExitMethod("No available players")
