@@ -279,7 +279,7 @@ Partial Public Class QnxtAudioEngine
                                     If readLogItem.MediaItem Is Nothing AndAlso readLogItem.MediaList Is Nothing Then
                                         _Dbg.Append($"Skipping item '{readLogItem.ToString}' as no media item", DebugMode.MethodAndVerbose)
                                         getLogItems.Remove(readLogItem)
-                                    Else
+                                    ElseIf readLogItem.MediaItem IsNot Nothing Then
 
                                         Dim populatedMediaItem = readLogItem.MediaItem
 
