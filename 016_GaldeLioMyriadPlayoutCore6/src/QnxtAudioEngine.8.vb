@@ -339,8 +339,10 @@ WeHavePickedALogItem:
 
                                 currentActiveQaeItem.UpdateTimingOverrides()
                                 Await currentActiveQaeItem.UpdateVolumeChangesAsync()
-                                currentActiveQaeItem.SecondaryQaeItem?.UpdateTimingOverrides()
-                                Await (currentActiveQaeItem.SecondaryQaeItem?.UpdateVolumeChangesAsync())
+                                If currentActiveQaeItem.SecondaryQaeItem IsNot Nothing Then
+                                    currentActiveQaeItem.SecondaryQaeItem.UpdateTimingOverrides()
+                                    Await currentActiveQaeItem.SecondaryQaeItem.UpdateVolumeChangesAsync()
+                                End If
                             End If
                             TriggerActiveItemLogItemUpdatedEvent(Me, New QaeBase.QaeItemEventArgs(currentActiveQaeItem))
 
