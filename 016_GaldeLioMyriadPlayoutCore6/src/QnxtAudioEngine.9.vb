@@ -175,7 +175,7 @@ Partial Public Class QnxtAudioEngine
 
             End Try
         End If
-        ___BRDebug.ExitMethod2(DebugMode.QaeVerbose, "Items left:" & CStr(_MarkDoneQueue.Count), "MarkDoneTimerElapsed", "D:\Developer\Repos\MyriadPlayout6\MyriadPlayoutCore6\QAE\QnxtAudioEngine.vb", 6337)
+        ___BRDebug.ExitMethod2(DebugMode.QaeVerbose, "Items left:" & CStr(If(_MarkDoneQueue?.Count, 0)), "MarkDoneTimerElapsed", "D:\Developer\Repos\MyriadPlayout6\MyriadPlayoutCore6\QAE\QnxtAudioEngine.vb", 6337)
     End Sub
 
 End Class
