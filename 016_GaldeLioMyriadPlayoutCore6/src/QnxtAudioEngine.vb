@@ -332,14 +332,14 @@ Partial Public Class QnxtAudioEngine
             Return
         End If
 
-        MetricsWatcher.TrackMetric("ItemsStartedCount", _ItemsStartedCount, sharedProps)
-        MetricsWatcher.TrackMetric("ItemsDumpedCount", _ItemsDumpedCount, sharedProps)
-
         If clearCounters Then
-            ' Interlocked.Exchange makes each reset atomic with respect to other Interlocked
-            ' updates of the same counter.
-            Interlocked.Exchange(_ItemsStartedCount, 0)
-            Interlocked.Exchange(_ItemsDumpedCount, 0)
+            ' Interlocked.Exchange reads and resets each counter in one atomic step, so the
+            ' reported value is exactly what was cleared.
+            MetricsWatcher.TrackMetric("ItemsStartedCount", Interlocked.Exchange(_ItemsStartedCount, 0), sharedProps)
+            MetricsWatcher.TrackMetric("ItemsDumpedCount", Interlocked.Exchange(_ItemsDumpedCount, 0), sharedProps)
+        Else
+            MetricsWatcher.TrackMetric("ItemsStartedCount", _ItemsStartedCount, sharedProps)
+            MetricsWatcher.TrackMetric("ItemsDumpedCount", _ItemsDumpedCount, sharedProps)
         End If
     End Sub
 
