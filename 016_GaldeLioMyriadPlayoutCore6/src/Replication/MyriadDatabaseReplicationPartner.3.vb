@@ -54,6 +54,10 @@ Partial Public Class MyriadDatabaseReplicationPartner
         Await Task.CompletedTask
         ' stationId must have a value, because .Value throws when it is Nothing.
         Dim allAttributes = CType(MyriadDatabase, Global.GaldeLio.MyriadDatabaseCore6.MyriadDatabaseBase).GetAllStationAttributes(stationId.Value, False)
+        allAttributes = allAttributes?.Where(
+          Function(a) (Not itemType.HasValue OrElse a.ItemType = itemType.Value) AndAlso
+          (Not attributeType.HasValue OrElse a.AttributeType = attributeType.Value)
+        ).ToList()
         Return New ObjectResult(Of List(Of Global.GaldeLio.MyriadMediaEngineCore6.StationAttribute))(allAttributes)
 
     End Function
@@ -68,8 +72,8 @@ Partial Public Class MyriadDatabaseReplicationPartner
     ) As Task(Of BooleanResult) _
         Implements IReplicationPartner.WriteStationAttributesAsync
 
-        ' A Nothing list fails, but an empty list succeeds: nothing is written, yet the sync date,
-        ' cache and item counts are still updated.
+        ' A Nothing list fails, but an empty list succeeds: the station's existing attributes are
+        ' removed, and the sync date, cache and item counts are still updated.
         If allAttributes Is Nothing Then
             Return New BooleanResult() With {
               .FailMessage = My.Resources.PlayoutStringResources.NoAttributesSuppliedText
@@ -82,8 +86,13 @@ Partial Public Class MyriadDatabaseReplicationPartner
 
             ' build a list of item type and attribute type currently used
 
-            For Each itemType In allAttributes.Where(Function(a) a IsNot Nothing).Select(Function(a) a.ItemType).Distinct().ToList()
-                For Each attributeType In allAttributes.Where(Function(a) a.ItemType = itemType).Select(Function(a) a.AttributeType).Distinct().ToList
+            Dim currentAttributes = CType(database, Global.GaldeLio.MyriadDatabaseCore6.MyriadDatabaseBase).GetAllStationAttributes(stationId, False)
+            Dim groupAttributes = allAttributes.Where(Function(a) a IsNot Nothing).Concat(
+              If(currentAttributes, New List(Of Global.GaldeLio.MyriadMediaEngineCore6.StationAttribute))
+            ).ToList()
+
+            For Each itemType In groupAttributes.Select(Function(a) a.ItemType).Distinct().ToList()
+                For Each attributeType In groupAttributes.Where(Function(a) a.ItemType = itemType).Select(Function(a) a.AttributeType).Distinct().ToList
 
                     Dim updateAttributes = allAttributes.Where(
                       Function(a) a.ItemType = itemType AndAlso
