@@ -206,10 +206,7 @@ Public Class MediaListViewModel
     ''' ListChangedEvent.
     ''' </summary>
     Public Sub New(mediaList As MediaList)
-        _MediaList = mediaList
-        For Each listItem As MediaListItem In Me.MediaList.Items
-            Items.Add(New MediaItemViewModel(listItem.MediaItem, True))
-        Next
+        Me.MediaList = mediaList
     End Sub
 End Class
 

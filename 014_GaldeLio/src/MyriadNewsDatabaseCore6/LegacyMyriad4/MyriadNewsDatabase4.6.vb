@@ -7,7 +7,6 @@ Imports GaldeLio.MyriadDatabaseCore6.News.Enums
 Imports GaldeLio.MyriadDatabaseCore6.News.Stories
 Imports GaldeLio.MyriadMediaEngineCore6
 Imports GaldeLio.Radio.Common
-Imports System.Collections.Generic
 Imports System.Data.SqlClient
 
 Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
