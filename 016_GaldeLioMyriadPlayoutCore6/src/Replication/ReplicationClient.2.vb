@@ -49,7 +49,7 @@ Namespace Replication
 
             RaiseLogEvent(PlayoutStringResources.CheckingReplicatingArtistGroupsText, LogEventLevelEnum.Healthy)
 
-            If remoteArtists Is Nothing Then
+            If remoteArtistGroups Is Nothing OrElse remoteArtists Is Nothing Then
                 RaiseLogEvent(PlayoutStringResources.CouldNotReadListArtistsFromRemoteDatabaseSoReplicationBeingSkippedText, LogEventLevelEnum.Warning)
                 Me._Metrics.TrackEvent("Exit", Metrics.GetPropertiesFromPairsArray(
                                                     {"reason", "failedToReadRemoteArtists"}), Nothing)
