@@ -30,6 +30,7 @@ Namespace Replication
 			'Get Stations from other database:
 			Dim destStationResult As ObjectResult(Of List(Of StationInfo)) = Await LocalReplication.ReadStationsAsync(Nothing)
 			Dim destStations As List(Of StationInfo) = If(destStationResult Is Nothing, Nothing, destStationResult.Result)
+			If destStations Is Nothing Then RaiseLogEvent(String.Format("Failed to read station information from local database: {0}", If(destStationResult Is Nothing, "", destStationResult.FailOrExceptionMessage)), LogEventLevelEnum.FatalFailure) : Return -1
 
 			Dim sourceStationResult As ObjectResult(Of List(Of StationInfo)) = Await RemoteReplication.ReadStationsAsync(Nothing)
 			If If(sourceStationResult Is Nothing, Nothing, sourceStationResult.FailOrExceptionMessage) > "" Then RaiseLogEvent(String.Format(My.Resources.PlayoutStringResources.FailedToReadStationInformationFromRemoteDatabaseText, sourceStationResult.FailOrExceptionMessage), LogEventLevelEnum.FatalFailure) : Return -1
@@ -87,6 +88,7 @@ Namespace Replication
 			'Get Stations from other database:
 			Dim sourceStationResult As ObjectResult(Of List(Of StationInfo)) = Await LocalReplication.ReadStationsAsync(New MyriadDatabaseBase.ReadStationsParams With {.IsEnabled = True})
 			Dim sourceStations As List(Of StationInfo) = If(sourceStationResult Is Nothing, Nothing, sourceStationResult.Result)
+			If sourceStations Is Nothing Then RaiseLogEvent(String.Format("Failed to read station information from local database: {0}", If(sourceStationResult Is Nothing, "", sourceStationResult.FailOrExceptionMessage)), LogEventLevelEnum.FatalFailure) : Return -1
 
 			Dim destStationResult As ObjectResult(Of List(Of StationInfo)) = Await RemoteReplication.ReadStationsAsync(Nothing)
 			If If(destStationResult Is Nothing, Nothing, destStationResult.FailOrExceptionMessage) > "" Then RaiseLogEvent(String.Format(My.Resources.PlayoutStringResources.FailedToReadStationInformationFromRemoteDatabaseText, destStationResult.FailOrExceptionMessage), LogEventLevelEnum.FatalFailure) : Return -1
