@@ -121,7 +121,7 @@ Partial Public Class SmartInfoEngine : Implements INotifyPropertyChanged, IDispo
 					Using cmd As New SqlCommand(sql.ToString, conn)
 						cmd.Parameters.Add("@ArtistId", SqlDbType.Int).Value = re.SelectedArtistId
 						Try
-							Dim info1 As SqlDataReader = Await cmd.ExecuteReaderRetryAsync(ct, 5, 250)
+							Using info1 As SqlDataReader = Await cmd.ExecuteReaderRetryAsync(ct, 5, 250)
 							Do While Await info1.ReadAsync(ct)
 								Select Case SafeItem(Of ArtistExternalInfo.ExternalInfoTypesEnum)(info1, "ExternalInfoType", Nothing)
 									Case ArtistExternalInfo.ExternalInfoTypesEnum.Facebook
@@ -142,6 +142,7 @@ Partial Public Class SmartInfoEngine : Implements INotifyPropertyChanged, IDispo
 
 								End Select
 							Loop
+							End Using
 						Catch ex As Exception
 						End Try
 					End Using

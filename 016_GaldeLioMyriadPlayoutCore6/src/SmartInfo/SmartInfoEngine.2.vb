@@ -81,7 +81,10 @@ Namespace SmartInfo
                 End If
                 ' Unlike the swallowed query errors, cancellation here escapes as
                 ' OperationCanceledException.
-                If ct.IsCancellationRequested Then ct.ThrowIfCancellationRequested()
+                If ct.IsCancellationRequested Then
+                    If basicDatabaseConnection IsNot Nothing Then basicDatabaseConnection.Dispose()
+                    ct.ThrowIfCancellationRequested()
+                End If
                 ' Read info for artists from external info database
                 If softInfo.SelectedArtistId > 0 AndAlso softInfo.WikipediaPage = "" Then
                     ' Do this call only if we have valid selected artistId and we have no current wikipage
@@ -98,7 +101,7 @@ Namespace SmartInfo
                             Using cmd As New SqlCommand(sb1.ToString, basicDatabaseConnection)
                                 cmd.Parameters.Add("@ArtistId", SqlDbType.Int).Value = softInfo.SelectedArtistId
                                 Try
-                                    Dim rdr As SqlDataReader = Await ExecuteReaderRetryAsync(cmd, ct, 5, 250).ConfigureAwait(False)
+                                    Using rdr As SqlDataReader = Await ExecuteReaderRetryAsync(cmd, ct, 5, 250).ConfigureAwait(False)
                                     While Await rdr.ReadAsync(ct).ConfigureAwait(False)
                                         Dim ty As ExternalInfoTypesEnum = SafeItem(Of ExternalInfoTypesEnum)(rdr, "ExternalInfoType", 0)
                                         Select Case ty
@@ -117,12 +120,16 @@ Namespace SmartInfo
                                                 End If
                                         End Select
                                     End While
+                                    End Using
                                 Catch ex As Exception
                                 End Try
                             End Using
                         Catch ex As Exception
                         End Try
-                        If ct.IsCancellationRequested Then ct.ThrowIfCancellationRequested()
+                        If ct.IsCancellationRequested Then
+                            basicDatabaseConnection.Dispose()
+                            ct.ThrowIfCancellationRequested()
+                        End If
                     End If
                 End If
                 If basicDatabaseConnection IsNot Nothing Then
