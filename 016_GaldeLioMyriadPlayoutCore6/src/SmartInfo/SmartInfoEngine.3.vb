@@ -114,9 +114,9 @@ Namespace SmartInfo
 
 
 			Try
-				' The reply is parsed as XML and the first "extract" element anywhere in it is
+				' The JSON reply is read as XML and the first "extract" element anywhere in it is
 				' used. A parse error returns False through the outer Catch.
-				Dim e As XElement = XDocument.Parse(result).Descendants(XName.Get("extract", "")).FirstOrDefault
+				Dim e As XElement = XDocument.Load(System.Runtime.Serialization.Json.JsonReaderWriterFactory.CreateJsonReader(System.Text.Encoding.UTF8.GetBytes(result), System.Xml.XmlDictionaryReaderQuotas.Max)).Descendants(XName.Get("extract", "")).FirstOrDefault
 				If e Is Nothing Then Return False
 
 				result = e.Value
