@@ -47,6 +47,7 @@ Partial Public Class SmartInfoEngine
       ' Stops overlapping reads from running at the same time.
       If _ReadingTrafficInProgress Then Return False
       _ReadingTrafficInProgress = True
+      Try
       If Me.LatestTrafficReport Is Nothing Then
          Await Application.Current.Dispatcher.InvokeAsync(AddressOf ClearLastestTrafficReport)
       End If
@@ -89,7 +90,9 @@ Partial Public Class SmartInfoEngine
             End Try
          End If
       End If
-      _ReadingTrafficInProgress = False
+      Finally
+         _ReadingTrafficInProgress = False
+      End Try
       ' True means a read was attempted, even when it produced no report.
       Return True
    End Function
