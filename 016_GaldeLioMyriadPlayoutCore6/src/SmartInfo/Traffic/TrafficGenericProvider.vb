@@ -57,9 +57,9 @@ Namespace SmartInfo.Traffic
             Dim rssData As SyndicationFeed = Nothing
 
             Try
-                Dim reader As XmlReader = XmlReader.Create(url)
-                rssData = SyndicationFeed.Load(reader)
-                reader.Close()
+                Using reader As XmlReader = XmlReader.Create(url)
+                    rssData = SyndicationFeed.Load(reader)
+                End Using
             Catch ex As Exception
                 ' The failure becomes a single Essential Alert incident, so it is still shown on
                 ' air instead of being lost.
@@ -106,7 +106,7 @@ Namespace SmartInfo.Traffic
                         With item
 
                             Dim newIncident As New TrafficIncident With {
-                                .Headline = If(item.Title.Text, "")
+                                .Headline = If(item.Title?.Text, "")
                             }
                             ' In VB, a Nothing string compares equal to "". This test therefore
                             ' fails for both a missing and an empty summary, and Content is tried
