@@ -31,6 +31,7 @@ Namespace Splits
             ' Waits at most 2 seconds. If the wait times out, the release still goes ahead without
             ' holding the semaphore.
             Dim isSemaphoreHeld As Boolean = Await _ConnectionStatusSemaphore.WaitAsync(2000)
+            Try
 
             ' to avoid reconnect loop
             IsConnectionRequested = False
@@ -51,11 +52,13 @@ Namespace Splits
             ' This runs after IsConnected is cleared, so the split status shows the disconnected
             ' state.
             UpdateSplitStatus()
+            Finally
             ' Release only if WaitAsync succeeded. Releasing a semaphore that was never taken
             ' would let an extra caller in.
             If isSemaphoreHeld Then
                 _ConnectionStatusSemaphore.Release()
             End If
+            End Try
             ___BRDebug.ExitMethod2()
         End Function
 #End Region
