@@ -158,13 +158,13 @@ Namespace Splits
         Public Overrides Function GetVolumeChangeReferencesAsync() _
             As Task(Of List(Of Integer))
 
-            Return Nothing
+            Return Task.FromResult(Of List(Of Integer))(New List(Of Integer))
 
         End Function
         Public Overrides Function GetVolumeChangesAsync() _
             As Task(Of List(Of VolumeChange))
 
-            Return Nothing
+            Return Task.FromResult(Of List(Of VolumeChange))(New List(Of VolumeChange))
 
         End Function
 #End Region
@@ -343,7 +343,7 @@ Namespace Splits
 
             ' Build the event args
             Dim action As New MediaPlayerState.PlayerEventArgs(
-                MediaPlayerState.PlayerEventArgs.ActionEnum.CueItem,
+                MediaPlayerState.PlayerEventArgs.ActionEnum.PlayItem,
                 State.MediaItem, MediaPlayerState.PlayModeEnum.Default,
                 actionSource)
             action.LogReference = LogReference
