@@ -116,6 +116,8 @@ Public MustInherit Class SplitPlayerBase
       Exit Sub
     End If
 
+    Dim groupsSnapshot As List(Of SplitGroup)
+
     SyncLock SplitGroupsLockObject
 
       If groupRanges IsNot Nothing Then
@@ -132,11 +134,13 @@ Public MustInherit Class SplitPlayerBase
         Next
       End If
 
+      groupsSnapshot = SplitGroups.Values.ToList
+
     End SyncLock
 
     ' Raised after the lock is released. Ranges are passed as the live list, and groups as a copy
     ' of the values.
-    RaiseEvent SplitGroupInformationUpdated(Me, SplitGroupRanges, SplitGroups.Values.ToList)
+    RaiseEvent SplitGroupInformationUpdated(Me, SplitGroupRanges, groupsSnapshot)
 
   End Sub
 
