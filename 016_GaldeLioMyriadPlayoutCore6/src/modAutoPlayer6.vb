@@ -39,7 +39,7 @@ Public Module modAutoPlayer6
         ' Seconds since the start of the culture's first weekday. For example, Wednesday 01:00:00
         ' in a Monday-first culture gives (3 - 1) * 86400 + 3600 = 176400. CInt rounds fractional
         ' seconds to a whole number.
-        Return CInt(((CInt(dtDate.DayOfWeek) - CInt(CultureInfo.CurrentCulture.DateTimeFormat.FirstDayOfWeek)) * 86400) + dtDate.TimeOfDay.TotalSeconds)
+        Return CInt((((CInt(dtDate.DayOfWeek) - CInt(CultureInfo.CurrentCulture.DateTimeFormat.FirstDayOfWeek) + 7) Mod 7) * 86400) + dtDate.TimeOfDay.TotalSeconds)
     End Function
 
     Public Sub GetDayOfWeekNames()

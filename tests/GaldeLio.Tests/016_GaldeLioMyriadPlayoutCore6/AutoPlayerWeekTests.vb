@@ -16,6 +16,8 @@ Public Class AutoPlayerWeekTests
         Try
             CultureInfo.CurrentCulture = New CultureInfo("en-GB")
             Assert.Equal(2 * 86400 + 3600, modAutoPlayer6.SecondInWeek(wednesday))
+            ' Sunday is the last day of a Monday-first week.
+            Assert.Equal(6 * 86400 + 3600, modAutoPlayer6.SecondInWeek(New Date(2026, 12, 20, 1, 0, 0)))
             CultureInfo.CurrentCulture = New CultureInfo("en-US")
             Assert.Equal(3 * 86400 + 3600, modAutoPlayer6.SecondInWeek(wednesday))
             Assert.Equal(0, modAutoPlayer6.SecondInWeek(New Date(2026, 12, 13)))
