@@ -246,6 +246,7 @@ Partial Public Class APItemPropertiesWindow
 	''' window is shown.
 	''' </summary>
 	Protected Overrides Sub OnSourceInitialized(e As System.EventArgs)
+		MyBase.OnSourceInitialized(e)
 		If TelerikMethods.Current.IsDarkTheme Then
 			BackgroundColourManager.HookWindowForBackground(Me)
 		End If
