@@ -120,7 +120,7 @@ Partial Public Class APListedView
     End Property
 
     Private Function CanSelectItemInMediaBrowser() As Boolean
-        Return (ViewModel.SelectedItemViewModel.Item.Type = AutoPlayerItem.ItemTypeEnum.Structured)
+        Return If(ViewModel?.SelectedItemViewModel?.Item?.Type = AutoPlayerItem.ItemTypeEnum.Structured, False)
     End Function
 
     Private Sub SelectItemInMediaBrowser()
@@ -147,6 +147,9 @@ Partial Public Class APListedView
                     Next
                     AutoPlayerItemViewModel.Item.IsSelected = True
                     ViewModel.SelectedItemViewModel = AutoPlayerItemViewModel
+                    _DeleteItemCommand.RaiseCanExecuteChanged()
+                    _EditItemCommand.RaiseCanExecuteChanged()
+                    _SelectItemInMediaBrowserCommand.RaiseCanExecuteChanged()
                     e.Handled = True
                 End If
             End If
