@@ -599,7 +599,7 @@ Public Class APTimeView
 
 #Region "Window events"
     Private Sub _resizeTimer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles _resizeTimer.Elapsed
-        OnResize()
+        DispatchService.Invoke(Sub() OnResize())
     End Sub
 
     Private Sub CreateItemRectangles()
@@ -711,7 +711,7 @@ Public Class APTimeView
     Private Sub UpdateItemRectangles(group As AutoPlayerItemGroup)
         ' Every rectangle of the group is removed, then the group is rebuilt if an item view model
         ' still belongs to it. A group that has been emptied ends up with no rectangles.
-        Dim rects = Rectangles.Where(Function(it) it.ItemViewModel.Item.ItemGroup Is group).ToList
+        Dim rects = Rectangles.Where(Function(it) it.ItemViewModel?.Item.ItemGroup Is group).ToList
         ' Remove the existing inserted rects
         If rects IsNot Nothing Then
             For Each r In rects
@@ -870,7 +870,7 @@ Public Class APTimeView
     End Function
 
     Private Function GetLineLength(pt1 As Point, pt2 As Point) As Double
-        Return Math.Sqrt((Math.Abs(pt1.X - pt2.X) * 2) + (Math.Abs(pt1.Y - pt2.Y) * 2))
+        Return Math.Sqrt((Math.Abs(pt1.X - pt2.X) ^ 2) + (Math.Abs(pt1.Y - pt2.Y) ^ 2))
     End Function
 
 #Region "Mouse button down"
@@ -927,6 +927,7 @@ Public Class APTimeView
 
     Public Sub DragCancelled() Implements IDragSource.DragCancelled
         _insertPoints = Nothing
+        _dragInfo = Nothing
     End Sub
 
     Public Function TryCatchOccurredException(exception As Exception) As Boolean Implements IDragSource.TryCatchOccurredException
@@ -960,6 +961,7 @@ Public Class APTimeView
                     Dim media = DirectCast(dropInfo.Data, MediaItemViewModel)
                     ' A media view model with no MediaItem cannot be inserted.
                     If media.MediaItem Is Nothing Then
+                        _dragInfo = Nothing
                         dropInfo.Effects = DragDropEffects.None
                         Exit Sub
                     Else
@@ -1211,7 +1213,7 @@ Public Class APTimeView
     End Sub
 
     Public Sub ItemGroupRemoved(group As AutoPlayerItemGroup) Implements IAutoPlayerEngineCallback.ItemGroupRemoved
-        Dim rects = Rectangles.Where(Function(r) r.ItemViewModel.Item.ItemGroup Is group).ToList
+        Dim rects = Rectangles.Where(Function(r) r.ItemViewModel?.Item.ItemGroup Is group).ToList
         For Each r In rects
             Rectangles.Remove(r)
         Next
