@@ -209,6 +209,15 @@ Public Class AudioMonitorView
                     AudioMonitor = New AudioMonitorLineIn(__audioMonitorSettings)
                 Case AudioMonitorSource.SourceTypeEnum.RemoteTCP
                     AudioMonitor = New AudioMonitorRemoteTCP(__audioMonitorSettings)
+                Case AudioMonitorSource.SourceTypeEnum.LoopbackCapture
+                    AudioMonitor = New AudioMonitorLoopbackCapture(__audioMonitorSettings)
+                Case AudioMonitorSource.SourceTypeEnum.ExternalMixerSource
+                    AudioMonitor = New AudioMonitorExternalMixer(__audioMonitorSettings)
+                    If __audioMonitorSettings.Source.ExternalMixerSourceReference.Equals("program", StringComparison.CurrentCultureIgnoreCase) Then
+                        _MixerLevelSource = MixerLevelSourceEnum.Program
+                    ElseIf __audioMonitorSettings.Source.ExternalMixerSourceReference.Equals("controlroom", StringComparison.CurrentCultureIgnoreCase) Then
+                        _MixerLevelSource = MixerLevelSourceEnum.ControlRoom
+                    End If
             End Select
             ' The new monitor is started only after StopTile has cleared _IsStarted. Otherwise
             ' StartTile would do nothing.
@@ -418,10 +427,14 @@ Public Class AudioMonitorView
 
             ' Startup runs on a pool thread after a 500 ms delay. Any exception it throws is
             ' turned into False, and the result is not awaited.
+            Dim __monitor As AudioMonitorBase = _AudioMonitor
             Task.Run(Async Function() As Task(Of Boolean)
                          Await Task.Delay(500)
+                         If Not _IsStarted OrElse __monitor IsNot _AudioMonitor Then
+                             Return False
+                         End If
                          Try
-                             Return _AudioMonitor.Startup
+                             Return __monitor.Startup
                          Catch
                              Return False
                          End Try
