@@ -301,8 +301,10 @@ Namespace AutoPlayer
                     Call UpdateTitle()
                 Case "StartTime"
                     NotifyPropertyChanged("StartTime")
+                    NotifyPropertyChanged("EndTime")
                 Case "Duration"
                     NotifyPropertyChanged("Length")
+                    NotifyPropertyChanged("EndTime")
                 Case "HasTimeClash"
                     NotifyPropertyChanged("HasTimeClash")
                 Case "IsSelected"
