@@ -261,6 +261,7 @@ Public Class AutoPlayerView
         End If
 
         ' The selection notification is sent whether or not the media browser is visible.
+        If apItem.MediaItemIds Is Nothing OrElse Not apItem.MediaItemIds.Any Then Return
         Dim msg As New EventNotificationStructure(EventNotificationStructure.SourceEnum.GAC, New MediaItemSelectedNotificationMessage(apItem.MediaItemIds.First, ViewModel.Context.StationId))
         RaiseEvent SendEventNotification(Me, msg)
     End Sub
