@@ -271,8 +271,14 @@ Public Class HardwareServerDeviceWindow : Implements INotifyPropertyChanged
             Dim connection As New Connection(configuration, $"{My.Computer.Name.ToUpper}-TestConnection." & Guid.NewGuid.ToString, "", "")
             Dim connectReturnCode = Await connection.ConnectAsync()
             If connectReturnCode = HardwareReturnCodeEnum.ConnectionSuccessful Then
-                _ServerDevices = Await connection.GetDevicesAsync
+                Dim fetchError As Exception = Nothing
+                Try
+                    _ServerDevices = Await connection.GetDevicesAsync
+                Catch fetchEx As Exception
+                    fetchError = fetchEx
+                End Try
                 Await connection.DisconnectAsync
+                If fetchError IsNot Nothing Then System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(fetchError).Throw()
             End If
 
             DevicesCombobox.ItemsSource = (From d In _ServerDevices Select d).ToList
@@ -295,6 +301,8 @@ Public Class HardwareServerDeviceWindow : Implements INotifyPropertyChanged
                 ReportError(Me, String.Format(MyriadDatabaseCore6.My.Resources.DatabaseResources.ConnectingToHardwareServerToGetDevicesErrorText, ServerAddress, ServerPort), EnumFunctions.GetEnumDescription(connectReturnCode), False)
             End If
         Catch ex As Exception
+            DevicesCombobox.ItemsSource = Nothing
+            DeviceReference = -1
             ReportError(Me, String.Format(MyriadDatabaseCore6.My.Resources.DatabaseResources.ConnectingToHardwareServerToGetDevicesErrorText, ServerAddress, ServerPort), ex, False, True)
         Finally
             ' Always cleared here, even on an exception, otherwise the Closing handler would keep
