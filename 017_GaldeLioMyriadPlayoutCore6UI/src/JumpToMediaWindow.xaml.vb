@@ -92,9 +92,9 @@ Partial Public Class JumpToMediaWindow
 
   Private Sub AddNumber_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)
     If e.Source Is zeroButton Then
-      e.CanExecute = Me._MediaId.ToString().Length <= Me._MaxMediaIdLength And Me._MediaId.ToString().Length > 0
+      e.CanExecute = Me._MediaId.ToString().Length < Me._MaxMediaIdLength And Me._MediaId.ToString().Length > 0
     Else
-      e.CanExecute = Me._MediaId.ToString().Length <= Me._MaxMediaIdLength
+      e.CanExecute = Me._MediaId.ToString().Length < Me._MaxMediaIdLength
     End If
   End Sub
 
