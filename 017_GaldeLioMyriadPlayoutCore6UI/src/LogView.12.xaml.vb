@@ -183,7 +183,7 @@ Partial Public Class LogView
             End If
 
         Catch ex As Exception
-
+            ___BRDebug.AppendException (ex)
         End Try
 
         ' This runs after the Try, so the flag is cleared even when the body throws.
@@ -263,7 +263,7 @@ Partial Public Class LogView
             End If
 
         Catch ex As Exception
-
+            ___BRDebug.AppendException (ex)
         End Try
 
         _IsScrolling = False
