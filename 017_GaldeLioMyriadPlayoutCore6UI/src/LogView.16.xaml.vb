@@ -115,7 +115,7 @@ Partial Public Class LogView
         If Not uiOpenFileDialog.ShowDialog Then Exit Sub
 
         Dim strFileNames = uiOpenFileDialog.FileNames
-        If uiOpenFileDialog.FileName > "" Then
+        If uiOpenFileDialog.FileName > "" AndAlso CurrentUser?.Preferences IsNot Nothing Then
             ' Store for Next time
             CurrentUser.Preferences.LogItems.LastImportPath = IO.Path.GetDirectoryName(uiOpenFileDialog.FileName)
             CurrentUser.Preferences.LogItems.LastImportFilterIndex = uiOpenFileDialog.FilterIndex
