@@ -112,7 +112,7 @@ Partial Public Class LogView
         ' Only a successful export releases the docked progress bar; the failure and zero paths
         ' leave it docked.
         If exportProgressClass IsNot Nothing Then
-          exportProgressClass.CurrentActionSuccess = ProgressItem.SuccessEnum.InProgress
+          exportProgressClass.CurrentActionSuccess = ProgressItem.SuccessEnum.Succeeded
           exportProgressClass.CurrentActionProgress = 100
           logView.AppCallback.ReleaseDockedProgressBar(logView, exportProgressClass)
           exportProgressClass = Nothing
