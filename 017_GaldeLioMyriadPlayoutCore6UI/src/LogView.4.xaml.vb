@@ -433,7 +433,7 @@ Partial Public Class LogView
 			If HasMultipleSelection Then
 				' Silent, since this runs on every CanExecute query and must not show message
 				' boxes.
-				If IsSelectionFullyEditable("cut", True) Is Nothing Then Return False
+				Return IsSelectionFullyEditable("cut", True) IsNot Nothing
 			Else
 				' A single selection falls back to the highlighted item.
 				item = _VisibleLogViewItems?.HighlitItem
