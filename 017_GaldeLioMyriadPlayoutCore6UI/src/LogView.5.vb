@@ -58,10 +58,10 @@ Partial Public Class LogView
                             ' Drops the seconds and moves to the next whole minute, so an
                             ' estimated start of 14:37:42 proposes 14:38:00.
                             newTime = New TimeSpan(newTime.Hours, newTime.Minutes, 0) + TimeSpan.FromMinutes(1)
-                            newTime = Min(newTime, New TimeSpan(0, newTime.Hours, 59, 59, 999))
                             If newTime >= New TimeSpan(1, 0, 0, 0) Then
                                 newTime = New TimeSpan(0, 23, 59, 59, 500)
                             End If
+                            newTime = Min(newTime, New TimeSpan(0, newTime.Hours, 59, 59, 999))
                             ' A soft recue asks for both the time and the early window. Other
                             ' timed types ask for hours and minutes only.
                             If itemType.Value = MyriadItemTypes.SoftRecueTime Then
