@@ -52,10 +52,10 @@ Partial Public Class LogView
 									' An item already on display is not inserted again.
 									If _CurrentSequenceLogDisplayItems.IndexOfItemSequence(insertedItem.ItemSequence) < 0 Then
 										' The position is the index of the first displayed item
-										' with a lower sequence, and the new item goes in at that
+										' with a higher sequence, and the new item goes in at that
 										' index.
-										Dim InsertedAfter = _CurrentSequenceLogDisplayItems.Select(Function(existingLogItem, i) New With {.LogItem = existingLogItem, .Index = i}).FirstOrDefault(Function(n) n.LogItem.ItemSequence < insertedItem.ItemSequence)
-										' With no lower item there is no anchor for the insert, so
+										Dim InsertedAfter = _CurrentSequenceLogDisplayItems.Select(Function(existingLogItem, i) New With {.LogItem = existingLogItem, .Index = i}).FirstOrDefault(Function(n) n.LogItem.ItemSequence > insertedItem.ItemSequence)
+										' With no higher item there is no anchor for the insert, so
 										' the whole view is reloaded instead.
 										If InsertedAfter Is Nothing Then
 											NeedToRefreshAll = True '2022-08-31 Must be bug where log invalidates but I haven't found why. Fix in release mode - catch item inserted at start of log somewhere other than the front so that it updates.
@@ -104,21 +104,25 @@ Partial Public Class LogView
 				Case Else
 					'Drill-down to the LogItem.
 					Dim changedItem As LogItem
+					Dim NeedToRefreshAll = False
 					SyncLock _CurrentSequenceLogDisplayItemsLock
 						changedItem = _CurrentSequenceLogDisplayItems.ItemByReference(e.ItemSequence.Reference)
 						' Changes to items not on display are not applied. Exit Select still
 						' releases the lock.
 						If changedItem Is Nothing Then 'Our collection did not have the item.
-							Dim NeedToRefreshAll = False
 							If (e.ChangeType = ILog.ItemChangeTypeEnum.ItemMoved OrElse e.ChangeType = ILog.ItemChangeTypeEnum.LogItemsUpdated) AndAlso TypeOf e.Value Is LogItemSequence Then
 								Dim valueLogItemSequence As LogItemSequence = DirectCast(e.Value, LogItemSequence)
 								If _CurrentSequenceLogDisplayItems.Count >= 1 AndAlso valueLogItemSequence.IsInRange(_CurrentSequenceLogDisplayItems.First.ItemSequence, _CurrentSequenceLogDisplayItems.Last.ItemSequence) Then
 									NeedToRefreshAll = True
 								End If
 							End If
-							Exit Select
+							If Not NeedToRefreshAll Then Exit Select
 						End If
 					End SyncLock
+					If NeedToRefreshAll Then
+						Await RefreshDisplayAsync()
+						Exit Select
+					End If
 					'Do the property change.
 					Select Case e.ChangeType
 						Case ILog.ItemChangeTypeEnum.ChainTypeChanged
