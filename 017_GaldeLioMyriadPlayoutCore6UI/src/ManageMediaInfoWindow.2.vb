@@ -111,10 +111,14 @@ Partial Public Class ManageMediaInfoWindow
         item.ItemStatus = item.ItemStatus And Not ItemStatusFlags.Deleted
 
         Dim fn As IntegerResult = Await Me.MyriadDatabase.Media.WriteArtistGroupAsync(item, MyriadMedia.WriteArtistGroupFlags.None)
+        If fn?.FailOrExceptionMessage > "" Then
+            MessageBox.Show(String.Format("{0}", fn.FailOrExceptionMessage), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            Exit Sub
+        End If
 
         ' Reloads the whole list rather than patching it, then moves the selection to the first
         ' group.
-        If fn?.Result = 0 Then
+        If fn?.Result > 0 Then
             Await Me.UpdateAllArtistGroupsAsync()
             Me.SelectedArtistGroup = Me.ArtistGroups?.FirstOrDefault
         End If
