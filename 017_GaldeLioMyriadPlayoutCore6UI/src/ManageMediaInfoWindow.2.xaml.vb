@@ -131,6 +131,7 @@ Partial Public Class ManageMediaInfoWindow
             End Try
         Else
             ArtistWikipedia = Nothing
+            ArtistBlueskyHandle = Nothing
             ArtistTwitter = Nothing
             ArtistInstagram = Nothing
         End If
