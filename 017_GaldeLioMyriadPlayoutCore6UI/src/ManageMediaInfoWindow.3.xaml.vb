@@ -188,6 +188,7 @@ Partial Public Class ManageMediaInfoWindow
             End Using
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
 
         Finally
             IsBusy = False
