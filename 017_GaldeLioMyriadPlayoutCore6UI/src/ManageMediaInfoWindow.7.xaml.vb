@@ -63,7 +63,10 @@ Partial Public Class ManageMediaInfoWindow
                     finalGroupToImportInfo = New ArtistGroupInfoToImportInfo With {.ArtistGroup = newArtistGroup, .IsNew = True}
                 Else
                     'update group
-                    If existingArtistGroup.IsDeleted Then existingArtistGroup.UnDelete()
+                    If existingArtistGroup.IsDeleted Then
+                        existingArtistGroup.UnDelete()
+                        finalGroupToImportInfo = New ArtistGroupInfoToImportInfo With {.ArtistGroup = existingArtistGroup}
+                    End If
 
                     If newArtistGroup?.Artists IsNot Nothing Then
                         For Each newArtist In newArtistGroup.Artists
@@ -84,8 +87,9 @@ Partial Public Class ManageMediaInfoWindow
                     End If
                 End If
 
-                ' A matched group is only listed when at least one artist was added. An empty
-                ' result therefore means every imported group already exists with all its artists.
+                ' A matched group is only listed when it was restored or at least one artist was
+                ' added. An empty result therefore means every imported group already exists with
+                ' all its artists.
                 If finalGroupToImportInfo IsNot Nothing Then groupsToImport.Add(finalGroupToImportInfo)
             Next newArtistGroup
 
