@@ -186,6 +186,7 @@ Partial Public Class ManageMediaInfoWindow
                 End If
             End Using
         Catch ex As Exception
+            MessageBox.Show(ex.Message, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
         Finally
             ' Finally also runs on the early exit when the user answers No, so IsBusy is
             ' always reset and any progress window is closed.
