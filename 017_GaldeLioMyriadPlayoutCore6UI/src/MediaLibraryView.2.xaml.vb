@@ -120,7 +120,6 @@ Partial Public Class MediaLibraryView
             Return DirectCast(_ViewModel.MyriadDatabaseBasic, MyriadDatabaseBase)
         End Get
         Set(Value As MyriadDatabaseBase)
-            SetMyriadDatabaseInterface(Value)
             If _ViewModel IsNot Nothing Then
                 If _ViewModel.MyriadDatabaseBasic Is Nothing OrElse Not _ViewModel.MyriadDatabaseBasic.Equals(Value) Then
                     SetMyriadDatabaseInterface(Value)
