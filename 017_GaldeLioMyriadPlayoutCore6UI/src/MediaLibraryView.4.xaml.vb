@@ -89,7 +89,7 @@ Partial Public Class MediaLibraryView
         If r?.Result = True Then
             Try
                 Dim source = _ViewModel.FilteredDisplayItems
-                source.RemoveAt(source.SelectedIndex)
+                source.Remove(viewModelItem)
 
             Catch ex As Exception
             End Try
