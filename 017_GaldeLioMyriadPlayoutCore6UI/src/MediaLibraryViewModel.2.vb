@@ -490,8 +490,8 @@ Partial Public Class MediaLibraryViewModel
                         Dim allAttrs As New ObservableCollection(Of StationAttribute)
                         If MyriadDatabaseBasic IsNot Nothing AndAlso
                            MyriadDatabaseBasic.StationsAttributes IsNot Nothing AndAlso
-                           MyriadDatabaseBasic.StationsAttributes.ContainsKey(_AttributesStationId) Then
-                            allAttrs.AddRange(MyriadDatabaseBasic.StationsAttributes(_AttributesStationId))
+                           MyriadDatabaseBasic.StationsAttributes.ContainsKey(_SearchMediaParams.AttributesStationId) Then
+                            allAttrs.AddRange(MyriadDatabaseBasic.StationsAttributes(_SearchMediaParams.AttributesStationId))
                         End If
                         _SearchMediaParams.AllAttributes = allAttrs
                     End If
