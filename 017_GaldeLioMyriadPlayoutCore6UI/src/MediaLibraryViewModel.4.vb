@@ -245,9 +245,9 @@ Partial Public Class MediaLibraryViewModel
           .BasicSearchText = If(selectedItem.ItemDescription, "")
           ResetMediaIdsCommand.Execute()
           .ResetFiltersCommand.Execute()
-          .SearchTitles = True
+          .SearchTitles = False
           .SearchArtists = False
-          .SearchItemDescription = False
+          .SearchItemDescription = True
           .SearchAlbumTitle = False
           .UseSearchDurationRange = False
 
