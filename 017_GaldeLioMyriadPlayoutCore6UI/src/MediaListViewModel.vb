@@ -168,10 +168,16 @@ Public Class MediaListViewModel
             Return _MediaList
         End Get
         Set(value As MediaList)
-            ' Assigning the same list again raises no notification. Items is filled from the
-            ' list only by the constructor.
+            ' Assigning the same list again raises no notification. Items is refilled from the
+            ' new list whenever a different list is assigned.
             If Me._MediaList Is Nothing OrElse Not Me._MediaList.Equals(value) Then
                 Me._MediaList = value
+                Items.Clear()
+                If value IsNot Nothing Then
+                    For Each item As MediaListItem In value.Items
+                        Items.Add(New MediaItemViewModel(item.MediaItem, True))
+                    Next
+                End If
                 NotifyPropertyChanged("MediaList")
             End If
         End Set
@@ -220,7 +226,7 @@ Public Class MediaListViewModel
     ''' mediaList must not be Nothing; its items are read straight away.
     ''' </summary>
     Public Sub New(mediaList As MediaList)
-        Me.MediaList = mediaList
+        Me._MediaList = mediaList
         For Each item As MediaListItem In Me.MediaList.Items
             Items.Add(New MediaItemViewModel(item.MediaItem, True))
         Next
