@@ -107,11 +107,12 @@ Partial Public Class MediaReportWindow
         ' The WaitCursor is restored when the Using block ends, so the summary message below shows
         ' with the normal cursor.
         Using waits As New WaitCursor
+            Dim p As ProgressBarWindow = Nothing
             Try
                 Me.IsBusy = True
 
                 Dim pc As New ProgressClass
-                Dim p As New ProgressBarWindow
+                p = New ProgressBarWindow
                 p.Owner = Me
                 p.Progress = pc
                 pc.SetStarted()
@@ -172,7 +173,11 @@ nextx:
 
                 Me.IsBusy = False
 
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Error)
             Finally
+                If p IsNot Nothing Then p.Close()
+                Me.IsBusy = False
                 ' restore the cursor (back to normal) 
             End Try
         End Using
