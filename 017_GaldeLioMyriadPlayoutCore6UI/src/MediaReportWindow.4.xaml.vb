@@ -124,9 +124,12 @@ Partial Public Class MediaReportWindow
             While mediaItemIndex <= mediaItemCount
                 Dim mediaItem = mediaItemViewModels(mediaItemIndex).MediaItem
 
-                ' Only items whose content is known to be missing are skipped. Other states
-                ' are still attempted, and skipping one does not move the progress bar.
-                If mediaItem.ContentExists <> ContentExistsEnum.No Then
+                ' Items whose content is known to be missing, and items that are neither Audio
+                ' nor Ident, are skipped. Other content states are still attempted, and
+                ' skipping one does not move the progress bar.
+                If mediaItem.ContentExists <> ContentExistsEnum.No AndAlso
+                   (mediaItemViewModels(mediaItemIndex).ContentType = MediaContentTypesEnum.Audio OrElse
+                    mediaItemViewModels(mediaItemIndex).ContentType = MediaContentTypesEnum.Ident) Then
                     progress.CurrentActionCaption = String.Format(PlayoutStringResources.Exporting0Of1MediaItemsEllipsisText, mediaItemIndex + 1, mediaItemViewModels.Count)
 
                     progress.CurrentActionCaption = String.Format(PlayoutStringResources.ExportingItem0Of1MediaItem2ToFileEllipsisText,
