@@ -73,9 +73,9 @@ Partial Public Class MediaReportWindow
                 progress.CurrentActionCaption = String.Format(PlayoutStringResources.CopyingMediaItem0To1EllipsisText, copyMediaItem.MediaId, copyToMediaId)
 
                 Dim itemCopied As Boolean = Await MediaLibraryControl.MyriadDatabase.Media.CopyItemAsync(copyMediaItem.MediaId, copyToMediaId, progress, False)
-                ' This is measured before the current item counts as done. With 4 items, it reads
-                ' 75 after the last one.
-                progress.CurrentActionProgress = itemIndex / copyMediaItems.Count * 100
+                ' This is measured after the current item counts as done. With 4 items, it reads
+                ' 100 after the last one.
+                progress.CurrentActionProgress = (itemIndex + 1) / copyMediaItems.Count * 100
                 If Not itemCopied Then
                     ' Answering No leaves the whole method, so no metric is recorded. The Finally
                     ' block still closes the progress window.
