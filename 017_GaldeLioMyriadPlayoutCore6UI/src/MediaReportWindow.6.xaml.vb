@@ -114,6 +114,7 @@ Partial Public Class MediaReportWindow
             ' button stays usable. Cancel signals the same token source passed to the copier.
             progressWindow.Show()
 
+            Try
             Dim sourceTypes = copyWindow.SourceMediaItemAttributes.Where(Function(x) x.Selected).Select(Function(y) y.AttributeTypeCode).ToList
             Dim copyResult = Await copier.CopyItemAttributesAsync(selectedMediaItems.Select(Function(x) x.MediaItem).ToList,
                                                                   sourceTypes,
@@ -145,6 +146,13 @@ Partial Public Class MediaReportWindow
                                 MessageBoxButton.OK,
                                 MessageBoxImage.Information)
             End If
+            Catch ex As Exception
+                progressWindow.Close()
+                MessageBox.Show(ex.Message,
+                                GetApplicationTitle(),
+                                MessageBoxButton.OK,
+                                MessageBoxImage.Error)
+            End Try
         End If
 
     End Sub
@@ -273,6 +281,7 @@ Partial Public Class MediaReportWindow
                 .Owner = Me
             }
 
+            progressWindow.Show()
             progressWindow.Progress.SetStarted()
 
             Dim deletedItems As New List(Of MediaItemViewModel)(itemCount)
