@@ -74,6 +74,10 @@ Partial Public Class MediaReportWindow
                 Dim insertPos As Integer = items.Count
                 Dim newItem As New MediaItemViewModel(e.ParamObject, False)
                 DbCoreShared.SetMediaItemViewModelFromDatabase(newItem, Me.MediaLibraryControl.ViewModel.MyriadDatabaseBasic, Me.MediaLibraryControl.ViewModel.StationId, -1)
+                For i As Integer = items.Count - 1 To 0 Step -1
+                    If items(i).MediaId = newItem.MediaId Then items.RemoveAt(i)
+                Next
+                insertPos = items.Count
                 ' Same ordering rule as for added media: before the first larger MediaId, or at
                 ' the end.
                 For i As Integer = 0 To items.Count - 1
