@@ -437,6 +437,10 @@ Public Class PadView
                     DbCoreShared.SetMediaItemViewModelFromDatabase(MediaItemVM, _MyriadDatabase, StationId, _AttributesStationId)
                     If CheckMediaItemDelegate IsNot Nothing Then
                         Dim isValid = Await CheckMediaItemDelegate.Invoke(Me, MediaItemVM?.MediaItem)
+                        If isValid = False Then
+                            Dim invalidIndex = _MediaListViewModel.Items.IndexOf(MediaItemVM)
+                            If invalidIndex >= 0 Then _MediaListViewModel.MediaList.Items.RemoveAt(invalidIndex)
+                        End If
                     End If
                 Catch ex As Exception
                 End Try
@@ -826,8 +830,9 @@ Public Class PadView
                                                           itemProgress.MultiLineCaption = String.Format(My.Resources.PlayoutStringResources.Exporting0ToTransportFileText, listItem.ToString)
                                                           AppCallback.DisplayDockedProgressBar(Me, itemProgress)
 
-                                                          Dim exportFiletitle = MyriadDatabaseBasic.DatabaseSettings.Media.GetExportFiletitle(listItem.MediaItem, "") & ".zip"
+                                                          Dim exportFiletitle = MyriadDatabaseBasic.DatabaseSettings.Media.GetExportFiletitle(listItem.MediaItem, "")
                                                           If exportFiletitle > "" Then
+                                                              exportFiletitle &= ".zip"
                                                               Dim exportFilename = Path.Combine(exportFolder, exportFiletitle)
                                                               Dim exportParams = New MyriadMedia.ExportTransportFileParams With {.Progress = itemProgress}
                                                               If MyriadDatabaseBasic.DatabaseSettings.Media.UseExportTransportFileFormat Then
@@ -880,6 +885,7 @@ Public Class PadView
         Try
             ' Only top-level .cls files are watched. If the watcher cannot be created, the
             ' exception is swallowed and the list is still read once, without live updates.
+            _AutoPlayerDirectoryWatcher?.Dispose()
             _AutoPlayerDirectoryWatcher = New FileSystemWatcher(SharedSettings.FileLocations.AutoPlayer, "*.cls")
             With _AutoPlayerDirectoryWatcher
                 .NotifyFilter = NotifyFilters.FileName Or NotifyFilters.DirectoryName Or NotifyFilters.LastWrite
@@ -947,6 +953,7 @@ Public Class PadView
                         ' Events are turned off before the watcher is dropped, so no handler runs
                         ' after the lists are hidden.
                         _AutoPlayerDirectoryWatcher.EnableRaisingEvents = False
+                        _AutoPlayerDirectoryWatcher.Dispose()
                         _AutoPlayerDirectoryWatcher = Nothing
                     End If
                 End If
@@ -1010,7 +1017,7 @@ Public Class PadView
     Public Async Sub OpenAutoPlayerPlaylistAsync(padlistName As String)
         ' Unlike LoadList, opening an AutoPlayer list replaces the current pad contents instead of
         ' appending to them.
-        _MediaListViewModel.MediaList.ClearItems()
+        If ClearPad() = False Then Exit Sub
         Await LoadListFileAsync(Path.Combine(SharedSettings.FileLocations.AutoPlayer, padlistName & ".cls"))
     End Sub
 
@@ -1087,6 +1094,7 @@ Public Class PadView
             If readResult.FailOrExceptionMessage > "" Then
                 MessageBox.Show(String.Format("{0}", readResult.FailOrExceptionMessage), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                 ExitMethod(String.Format("failed to read from database :{0}", readResult.FailOrExceptionMessage))
+                Exit Sub
             End If
             refreshedItems = readResult.Result
         Catch ex As Exception
@@ -1740,7 +1748,7 @@ Public Class PadView
                 End If
             Next
 
-            If logItems.Count = 0 Then Exit Sub
+            If logItems.Count <= 1 Then Exit Sub
 
             If .AddHour(hourStartUtc, logItems, True, My.Resources.PlayoutStringResources.SentFromPadText, True, False) Then
                 MessageBox.Show(String.Format(My.Resources.PlayoutStringResources.YourListHasBeenSentToLogForText, hourStartUtc.ToLocalTime.ToString), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
