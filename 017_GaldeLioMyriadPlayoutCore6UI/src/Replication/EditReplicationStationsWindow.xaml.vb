@@ -453,8 +453,11 @@ Public Class EditReplicationStationsWindow
 						progress.CurrentActionProgress = 95
 
 						'Update the list of remote stations to include the new one
-						Me.RemoteStations = (Await Me._RemotePartner.ReadStationsAsync(Nothing))?.Result
-						Me.UpdateMatchingStationsList()
+						Dim refreshedRemoteStations = (Await Me._RemotePartner.ReadStationsAsync(Nothing))?.Result
+						If refreshedRemoteStations IsNot Nothing Then
+							Me.RemoteStations = refreshedRemoteStations
+							Me.UpdateMatchingStationsList()
+						End If
 
 						progress.CurrentActionProgress = 100
 						progress.CurrentActionSuccess = Common6.ProgressItem.SuccessEnum.Successful
