@@ -100,8 +100,11 @@ Partial Public Class ReplicateMediaWindow
             _Cts = Nothing
         End Try
         Try
-            If _ReplicationClient.RemoteReplication IsNot Nothing Then
-                Await _ReplicationClient?.RemoteReplication?.CloseDatabaseAsync()
+            If _ReplicationClient?.RemoteReplication IsNot Nothing Then
+                Try
+                    Await _ReplicationClient?.RemoteReplication?.CloseDatabaseAsync()
+                Catch ex As Exception
+                End Try
             End If
             ' A ResClient exists only for a ResReplicationPartner, and one that is already closed
             ' is not disconnected again.
