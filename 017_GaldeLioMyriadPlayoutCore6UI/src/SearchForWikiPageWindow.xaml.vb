@@ -111,6 +111,7 @@ Friend Class SearchForWikiPageWindow
   End Property
   Private Sub SearchForArtist()
     _WindowWatcher.TrackEvent("SearchWikipediaForUser", GetPropertiesFromPairsArray("artistName", ArtistName), Nothing)
+    _CancelSource?.Cancel()
     _CancelSource = New CancellationTokenSource
     ' This call is not awaited. It returns at the first network wait, so a second search can start
     ' before the first finishes.
@@ -133,11 +134,13 @@ Friend Class SearchForWikiPageWindow
     Dim wikiUrlPrefix As String = _MyriadDatabase.DatabaseSettings.InternetServices.Urls(DatabaseSettings.InternetServicesSettings.UrlsEnum.WikipediaArticleBaseUrl).Url
     Dim result As String = Await GetURLContentsAsStringAsync(searchUrl, ct)
 
-    ' A cancelled search and an empty response are both reported as NotFound.
-    If ct.IsCancellationRequested Or result = "" Then
+    ' A cancelled search leaves the state to the search that replaced it.
+    If ct.IsCancellationRequested Then Exit Sub
+    ' An empty response is reported as NotFound.
+    If result = "" Then
       WikipediaInfoLevel = SmartInfoItem.InformationLevelEnum.NotFound
     Else
-      ' Any exception while parsing leaves WikipediaInfoLevel as it was and the results Nothing.
+      ' Any exception while parsing reports NotFound and leaves the results Nothing.
       Try
         Dim doc As XDocument = XDocument.Parse(result)
         ' The root is matched by local name, ignoring case, so any namespace is accepted.
@@ -197,6 +200,7 @@ Friend Class SearchForWikiPageWindow
         WikipediaSearchResults = results
         WikipediaInfoLevel = SmartInfoItem.InformationLevelEnum.Found
       Catch ex As Exception
+        WikipediaInfoLevel = SmartInfoItem.InformationLevelEnum.NotFound
       End Try
     End If
   End Sub
