@@ -197,7 +197,10 @@ Partial Public Class SegueEditor
                                         End If
 
 
-                                    Catch
+                                    Catch ex As Exception
+                                        'Keep the item on the processed audio if it is still under its side file name
+                                        If IO.File.Exists(TempFilename) Then VoiceLinkMediaItem.MediaLocation = TempFilename
+                                        ReportError(ex.Message, ex, False)
                                     End Try
                                 Catch ex As Exception
                                     ReportError(String.Format(My.Resources.PlayoutStringResources.DeletingOldFileValueErrorText, VoiceLinkMediaItem.MediaLocation), ex, False)
@@ -408,7 +411,7 @@ PromptForExtRef:
                 Dim VLExtroOffset As TimeSpan = VoiceLinkMediaItem.Extro.Start - VoiceLinkMediaItem.MediaLength.Start
                 Dim VLStartOffset As TimeSpan
                 Dim NextItemIndex As Integer = _RecordingSegueItemIndex + 1
-                Dim NextItem As SegueEditorItem = SegueItems(NextItemIndex)
+                Dim NextItem As SegueEditorItem = If(NextItemIndex < SegueItems.Count, SegueItems(NextItemIndex), Nothing)
                 If NextItem IsNot Nothing Then
                     VLStartOffset = If(VoiceLinkItem.LogItem.StartOffset, TimeSpan.FromSeconds(-1))
                     'IncomingDuckPoint takes into account the voicelink specific length too 
