@@ -23,7 +23,7 @@ Partial Public Class SegueEditor
             If .QaeState.Mode <> DbCoreShared.QaeModeEnum.Live Then .ChangeToStandbyMode(IQae.ChangeModeReasonEnum.SegueEditor_SegueReset, True)
         End With
 
-        For Each MediaPlayer In _PreviewMediaEngine.MediaPlayers.Players.Values.Where(Function(x) Equals(x, True))
+        For Each MediaPlayer In _PreviewMediaEngine.MediaPlayers.Players.Values.Where(Function(x) x IsNot Nothing)
             Await MediaPlayer.CloseAsync(MyriadMediaEngineCore6.MediaPlayerState.PlayerEventArgs.ActionSourceEnum.Unknown)
         Next
 
