@@ -867,7 +867,7 @@ Partial Public Class SegueEditor
 
 					segueItem.PerStationMediaListItem = Nothing
 
-					If segueItem.LogItem.MediaId > 0 Then
+					If segueItem.LogItem.MediaId > 0 AndAlso MultiStationVtStations IsNot Nothing Then
 						segueItem.PerStationMediaListItem = _MyriadDatabase.Media.ReadEntireItem(segueItem.LogItem.MediaId, True)
 						' Fallback item with zero length, typed as a voice track and titled from
 						' the placeholder params.
