@@ -32,6 +32,7 @@ Partial Public Class SegueEditor
         If _UpdateSegueItemTimingsInProgress = True Then Exit Function
 
         _UpdateSegueItemTimingsInProgress = True
+        Try
 
         'step through the items and calculate next length
         Dim TotalTime As TimeSpan = TimeSpan.Zero
@@ -182,6 +183,8 @@ Partial Public Class SegueEditor
                         StartSegueItem = segItems(Index2)
                         If StartSegueItem Is Nothing Then
                             Exit While
+                        ElseIf StartSegueItem.LogItem Is Nothing Then
+                            'entries without a log item are skipped, as in the main loop.
                         Else
                             Dim StartLogItem2 As LogItem = StartSegueItem.LogItem
                             If (StartLogItem2.ItemStatus = LogItemStatusEnum.Scheduled) And
@@ -304,7 +307,7 @@ Partial Public Class SegueEditor
 
                     ' The extro length of this item is carried forward as PreviousExtroLength
                     ' for a following voiceover's sweeper impact.
-                    If VoiceOverMediaItem IsNot Nothing Then
+                    If VoiceOverMediaItem?.Extro IsNot Nothing Then
                         'need to calculate the extro of this item.
                         PreviousExtroLength = VoiceOverMediaItem.MediaLength.End - VoiceOverMediaItem.Extro.Start
                     Else
@@ -725,8 +728,10 @@ Partial Public Class SegueEditor
         Me.NotifyPropertyChanged("HasEdits")
         Me.NotifyPropertyChanged("IsDeletable")
 
-        ' The flag is cleared only after the whole pass, so later calls can run again.
-        _UpdateSegueItemTimingsInProgress = False
+        Finally
+            ' The flag is cleared after the pass, even one that ends early, so later calls can run again.
+            _UpdateSegueItemTimingsInProgress = False
+        End Try
 
     End Function
 
