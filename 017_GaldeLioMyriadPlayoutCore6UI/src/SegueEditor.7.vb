@@ -221,8 +221,7 @@ Partial Public Class SegueEditor
                 If requestMode = StatusEnum.Playing Then
                     ' Worked numbers with FirstActionTime 30 s: Playing seeks to 28 s, Recording
                     ' with fixed timing to 27 s, otherwise 30 s minus PreviewTime, for example 25
-                    ' s at 5 s. With no user the seek goes to 10 s from the item's start, not 10 s
-                    ' before the segue.
+                    ' s at 5 s. With no user the seek goes to 10 s before the segue.
                     seekPosition = SegueItems(_QaeCurrentItemSegueItemIndex).FirstActionTime - TimeSpan.FromSeconds(2)
                 ElseIf requestMode = StatusEnum.Recording AndAlso
                     IsTimingEditable = False Then
@@ -231,7 +230,7 @@ Partial Public Class SegueEditor
                     If CurrentUser IsNot Nothing Then
                         seekPosition = SegueItems(_QaeCurrentItemSegueItemIndex).FirstActionTime - TimeSpan.FromSeconds(CurrentUser.Preferences.SegEdit.PreviewTime)
                     Else
-                        seekPosition = TimeSpan.FromSeconds(10)
+                        seekPosition = SegueItems(_QaeCurrentItemSegueItemIndex).FirstActionTime - TimeSpan.FromSeconds(10)
                     End If
 
                 End If
