@@ -182,7 +182,7 @@ Partial Public Class SegueEditor
 
                 If _VolEnvelopeQaeItem?.MediaPlayer?.State.HasContent Then
 
-                    Dim _VolItem = SegueItems.FirstOrDefault(Function(v) v.QaeLogItemViewModel.QaeItem Is _VolEnvelopeQaeItem)
+                    Dim _VolItem = SegueItems.FirstOrDefault(Function(v) v.QaeLogItemViewModel?.QaeItem Is _VolEnvelopeQaeItem)
                     If _VolItem IsNot Nothing AndAlso seekPosition.IsInRange(_VolItem.StartTimeInSegue, _VolItem.EndTimeInSegue) Then
                         Await _VolEnvelopeQaeItem.MediaPlayer.SeekPositionAsync(seekPosition - _VolItem.StartTimeInSegue, MediaPlayerState.PlayerEventArgs.ActionSourceEnum.User)
                     End If
