@@ -289,6 +289,7 @@ Partial Public Class SegueEditor
                     HelperWpf.TopMostMessageBox.Show(PlayoutStringResources.NoAvailableMediaIdsInVTRangeMessageText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
 
                 End If
+                _StartNewLinkInProgress = False
                 ___BRDebug.ExitMethod2(DebugMode.SegueEditor, "Failed to find available media Id")
                 Exit Sub
             End If
@@ -407,7 +408,7 @@ Partial Public Class SegueEditor
                 With Recorder
                     ' The level wait is armed only after playback has started, and only when
                     ' timing is editable.
-                    If CurrentUser.Preferences.SegEdit.UseLevelTrigger Then
+                    If CurrentUser.Preferences?.SegEdit IsNot Nothing AndAlso CurrentUser.Preferences.SegEdit.UseLevelTrigger Then
                         .WaitForLevel(MediaRecorderAudio.RecorderEventArgs.ActionSourceEnum.Internal)
                     End If
 
