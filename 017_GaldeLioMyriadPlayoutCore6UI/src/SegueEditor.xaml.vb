@@ -61,9 +61,9 @@ Partial Public Class SegueEditor
                 'Give us a minimum of margin, even if the user has it set to 0
                 Dim Margin = TimeSpan.FromSeconds(10)
                 If CurrentUser IsNot Nothing Then
-                    ' A signed-in user's preference replaces the 10-second default outright, so a
-                    ' preference of 0 gives no margin.
-                    Margin = TimeSpan.FromSeconds(CurrentUser.Preferences.SegEdit.ViewMarginSeconds)
+                    ' A signed-in user's preference is used when it exceeds the 10-second minimum,
+                    ' so a preference of 0 still gives the minimum margin.
+                    Margin = TimeSpan.FromSeconds(Math.Max(10, CurrentUser.Preferences.SegEdit.ViewMarginSeconds))
                 End If
                 If Item.EndTimeInSegue > LastVisibleTime - Margin Then
                     ' Scroll so the item's end sits one margin inside the right edge. For example,
