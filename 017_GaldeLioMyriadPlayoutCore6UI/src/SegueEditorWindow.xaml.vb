@@ -9,6 +9,8 @@ Imports GaldeLio.Common6.UI
 ''' Interaction logic for SegueEditorWindow.xaml
 ''' </summary>
 Partial Public Class SegueEditorWindow
+    Private _closeAfterSave As Boolean
+
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -34,6 +36,7 @@ Partial Public Class SegueEditorWindow
     End Sub
 
     Private Async Sub SegueEditorWindow_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing
+        If _closeAfterSave Then Exit Sub
         With SegEditView
             If .SegueEditor Is Nothing Then Exit Sub
             With .SegueEditor
@@ -59,8 +62,10 @@ Partial Public Class SegueEditorWindow
                             Exit Sub
                         Case Else
                             'Save the segue and close the editor
-                            If Not Await .SaveSegueAsync Then
-                                e.Cancel = True
+                            e.Cancel = True
+                            If Await .SaveSegueAsync Then
+                                _closeAfterSave = True
+                                Dispatcher.BeginInvoke(New Action(AddressOf Close))
                             End If
                             Exit Sub
                     End Select
