@@ -227,8 +227,8 @@ Namespace SmoothEdit
 
                                     ' Extract the stream URL from the media item
                                     Try
-                                        ' A parse failure is swallowed, so URL, retries and delay
-                                        ' keep whatever values the view model already held.
+                                        ' A parse failure, or a location with no URL, is logged and
+                                        ' URL, retries and delay fall back to the plain-string values.
                                         Dim Stream As MyriadMediaEngineCore6.MediaItemStreamLocation = Newtonsoft.Json.JsonConvert.DeserializeObject(Of MyriadMediaEngineCore6.MediaItemStreamLocation)(Me._MediaItem.MediaLocation)
                                         If (Stream IsNot Nothing) Then
                                             If (Stream.Url.StartsWith("contact:", StringComparison.InvariantCultureIgnoreCase)) Then
@@ -251,7 +251,11 @@ Namespace SmoothEdit
                                             Me.StreamConnectRetryDelay = Stream.ConnectRetryDelay
                                         End If
                                     Catch Ex As Exception
-                                        ' do nothing
+                                        ___BRDebug.Append("Unable to read stream location: " & Ex.Message, DebugMode.Standard, DebugIndent.None)
+                                        Me.IsUserStream = False
+                                        Me.StreamURL = Me._MediaItem.MediaLocation
+                                        Me.MaxStreamRetries = 5
+                                        Me.StreamConnectRetryDelay = TimeSpan.FromSeconds(10)
                                     End Try
                                 Else
                                     ' For internet types each of these three setters calls
@@ -618,11 +622,13 @@ Namespace SmoothEdit
                 Return Me._UseCustomPlayGain
             End Get
             Set(value As Boolean)
-                ' Both gain setters mark the item edited and refresh indicators only when the
-                ' value changes.
+                ' Both gain setters refresh indicators only when the value changes, and mark the
+                ' item edited only when it changes outside loading.
                 If (Not Me._UseCustomPlayGain.Equals(value)) Then
                     Me._UseCustomPlayGain = value
-                    Me.IsEdited = True
+                    If (Not Me.IsLoading) Then
+                        Me.IsEdited = True
+                    End If
                     Me.UpdatePlayGainIndicators()
                     Me.NotifyPropertyChanged("UseCustomPlayGain")
                 End If
@@ -640,7 +646,9 @@ Namespace SmoothEdit
             Set(value As Single)
                 If (Not Me._CustomPlayGain.Equals(value)) Then
                     Me._CustomPlayGain = value
-                    Me.IsEdited = True
+                    If (Not Me.IsLoading) Then
+                        Me.IsEdited = True
+                    End If
                     Me.UpdatePlayGainIndicators()
                     Me.NotifyPropertyChanged("CustomPlayGain")
                 End If
