@@ -149,9 +149,15 @@ Namespace Splits
 					ViewModel.StartDateTimeUtc = Date.UtcNow.Date.AddHours(Date.UtcNow.Hour)
 				End If
                 ' StartTile returns without waiting for the breaks to load.
+                Dim vm As SplitStationViewModel = ViewModel
                 Task.Run(Async Function() As Task
 							 'Load the data
-							 Await ViewModel.ReadBreaksAsync(True)
+							 Try
+								 If vm IsNot ViewModel Then Return
+								 Await vm.ReadBreaksAsync(True)
+							 Catch ex As Exception
+								 ___BRDebug.AppendException(ex)
+							 End Try
 						 End Function)
             Else
                 ViewModel = Nothing
@@ -279,7 +285,7 @@ Namespace Splits
         Private Async Sub HomeAsync()
             ' Does nothing until the player reports a break. The start is rounded down to the
             ' hour, e.g. a break at 14:37 gives 14:00.
-            If SplitPlayer.CurrentAdvertBreakDateTimeUtc > Date.MinValue Then
+            If SplitPlayer IsNot Nothing AndAlso ViewModel IsNot Nothing AndAlso SplitPlayer.CurrentAdvertBreakDateTimeUtc > Date.MinValue Then
                 ViewModel.StartDateTimeUtc = SplitPlayer.CurrentAdvertBreakDateTimeUtc.Date.AddHours(SplitPlayer.CurrentAdvertBreakDateTimeUtc.Hour)
                 Await ViewModel.ReadBreaksAsync
             End If
@@ -299,6 +305,7 @@ Namespace Splits
 
         Private Async Sub ScrollUpAsync()
             ' Pages back by one window, e.g. 12:00 with NumberHours 3 becomes 09:00.
+            If ViewModel Is Nothing Then Exit Sub
             ViewModel.StartDateTimeUtc -= TimeSpan.FromHours(ViewModel.NumberHours)
             Await ViewModel.ReadBreaksAsync
         End Sub
@@ -316,6 +323,7 @@ Namespace Splits
 
         Private Async Sub ScrollDownAsync()
             ' Pages forward by one window, e.g. 12:00 with NumberHours 3 becomes 15:00.
+            If ViewModel Is Nothing Then Exit Sub
             ViewModel.StartDateTimeUtc += TimeSpan.FromHours(ViewModel.NumberHours)
             Await ViewModel.ReadBreaksAsync
         End Sub
