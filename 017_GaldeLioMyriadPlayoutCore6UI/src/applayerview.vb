@@ -258,11 +258,14 @@ Public Class APPlayerView
         ' WPF formats bound text with en-US unless Language is set, so the current thread
         ' culture is applied to the time displays.
         Language = System.Windows.Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
+
+        ' Unloading removes the registration, so it is made again here; RegisterCallback
+        ' ignores a view already registered by the setter.
+        ViewModel?.Context?.RegisterCallback(Me)
     End Sub
 
     Private Sub APPlayerView_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
-        ' Loading again does not register again. Registration happens only in the ViewModel
-        ' setter, when a different value is assigned.
+        ' Loading again registers again with the current ViewModel's context.
         ViewModel?.Context?.UnregisterCallback(Me)
     End Sub
 
