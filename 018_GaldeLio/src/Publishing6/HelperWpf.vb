@@ -21,6 +21,7 @@ Public Module HelperWpf
     ''' </summary>
     Const SWP_NOSIZE As UInteger = &H1
     Const SWP_NOMOVE As UInteger = &H2
+    Const SWP_NOACTIVATE As UInteger = &H10
     ReadOnly HWND_BOTTOM As System.IntPtr = New System.IntPtr(1)
     ReadOnly HWND_TOP As System.IntPtr = New System.IntPtr(0)
 #End Region
@@ -236,7 +237,7 @@ Public Module HelperWpf
             ' handle is zero until the window's source exists, and the call's result is ignored.
             window.Dispatcher.Invoke(Sub()
                                          Dim hWnd As System.IntPtr = New WindowInteropHelper(window).Handle
-                                         Dim flags As UInteger = SWP_NOSIZE Or SWP_NOMOVE
+                                         Dim flags As UInteger = SWP_NOSIZE Or SWP_NOMOVE Or SWP_NOACTIVATE
                                          SetWindowPos(hWnd, HWND_BOTTOM, 0, 0, 0, 0, flags)
                                      End Sub)
         Catch ex As System.Exception
