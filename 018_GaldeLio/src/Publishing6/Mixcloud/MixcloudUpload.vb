@@ -6,7 +6,7 @@ Public Class MixcloudUpload
     Implements IPublishable
 
     ''' <summary>
-    ''' Created only when a conversion succeeds, so Close can use IsValueCreated to skip cleanup
+    ''' Created only when a conversion starts, so Close can use IsValueCreated to skip cleanup
     ''' when nothing was converted.
     ''' </summary>
     Private _tempFiles As New Lazy(Of List(Of String))
@@ -362,11 +362,10 @@ Public Class MixcloudUpload
             End If
         End If
 
-        ' Any gain other than 1 forces conversion, even for formats accepted as they are.
-        ' MediaStart and MediaEnd do not set this flag, so trimming is applied only when a
-        ' conversion happens anyway.
-        If Not _AudioFileRequiresConversion AndAlso CustomAudioGain <> 1 Then
-            'Gain adjust will require audio file conversion.
+        ' Any gain other than 1, or a MediaStart or MediaEnd value, forces conversion, even for
+        ' formats accepted as they are.
+        If Not _AudioFileRequiresConversion AndAlso (CustomAudioGain <> 1 OrElse MediaStart.HasValue OrElse MediaEnd.HasValue) Then
+            'Gain adjust or trimming will require audio file conversion.
             _AudioFileRequiresConversion = True
         End If
 
@@ -450,6 +449,8 @@ Public Class MixcloudUpload
                                                Dim params As New CopyAudioFileParams
                                                'Create a temp filename
                                                tempFile = IO.Path.Combine(IO.Path.GetTempPath, "MixcloudTemp-" & Guid.NewGuid.ToString & ".mp3") 'Mixcloud doesn't seem to like MP3 files being in a .m4a file, so convert it.
+                                               ' Registered for deletion by Close.
+                                               _tempFiles.Value.Add(tempFile)
 
                                                'Set destination format
                                                params.DestinationFormat = New AudioFormat(AudioFormat.FormatTypeEnum.MP3, AudioFormat.SamplerateEnum.Rate044100Hz, AudioFormat.ChannelsEnum.Stereo, AudioFormat.BitRateEnum.Rate320Kbps)
@@ -474,8 +475,6 @@ Public Class MixcloudUpload
                                                End If
 
                                                _AudioFileToUpload = tempFile
-                                               ' Registered for deletion by Close.
-                                               _tempFiles.Value.Add(tempFile)
                                            End Sub)
             dbg.ExitMethod("File converted")
             Return BooleanResult.TrueResult
@@ -499,13 +498,14 @@ Public Class MixcloudUpload
             'Check audio file length
             Dim ar As TimeSpanResult = MultimediaMethods.ReadAudioFileLength(AudioFile)
             If String.IsNullOrWhiteSpace(ar.FailOrExceptionMessage) = False Then Throw New Exception(ar.FailOrExceptionMessage)
-            ' The size estimate assumes 16,000 bytes per second of audio. For example, a 60-minute
-            ' file gives 3,600 s × 16,000 = 57,600,000 bytes. The 500 MB limit (524,288,000 bytes)
-            ' is reached at 32,768 s, about 9 hours 6 minutes.
-            Const bitrate As Double = 16000
+            ' The size estimate assumes 40,000 bytes per second (320 kbps) for a file to convert,
+            ' else 16,000. For example, a 60-minute file to convert gives 3,600 s × 40,000 =
+            ' 144,000,000 bytes. The 500 MB limit (524,288,000 bytes) is then reached at about
+            ' 13,107 s, about 3 hours 38 minutes.
+            Dim bitrate As Double = If(_AudioFileRequiresConversion, 40000, 16000)
             Dim bitrateInKBps = bitrate
-            ' CInt overflows beyond 2,147,483,647 bytes, which is about 134,218 s (37 hours) of
-            ' audio. The resulting OverflowException is caught and returned as a failure.
+            ' CInt overflows beyond 2,147,483,647 bytes, which is about 53,687 s (15 hours) of
+            ' audio to convert. The resulting OverflowException is caught and returned as a failure.
             Dim fileSize As Integer = CInt(ar.Result.TotalMilliseconds / 1000 * bitrateInKBps)
             If fileSize > 500 * 1024 * 1024 Then Throw New ArgumentException("The specified audio file would be larger than the maximum supported file size of 500MB after conversion.")
 
