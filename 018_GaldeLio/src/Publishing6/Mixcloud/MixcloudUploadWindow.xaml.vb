@@ -146,6 +146,7 @@ Partial Public Class MixcloudUploadWindow
             Try
                 Await Me.MixcloudPublisher.CheckIsAuthorisedAsync(False)
             Catch ex As Exception
+                MessageBox.Show(ex.Message, Common6.___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
             End Try
         End If
     End Sub
