@@ -42,7 +42,7 @@ Namespace Publishing6
                     ___BRDebug.EnterMethod(dt, dbgArgs)
                     Try
                         Try
-                            Using fileStream As New FileStream(_filePath, FileMode.Open)
+                            Using fileStream As New FileStream(_filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
                                 Dim buffer = New Byte(_bufferSize - 1) {}
                                 Dim fSize = fileStream.Length
 
@@ -91,7 +91,7 @@ Namespace Publishing6
         Protected Overrides Function TryComputeLength(ByRef length As Long) As Boolean
             Dim success As Boolean = False
             Try
-                Using fileStream As New FileStream(_filePath, FileMode.Open)
+                Using fileStream As New FileStream(_filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
                     length = fileStream.Length
                 End Using
                 success = True
