@@ -27,7 +27,7 @@ Public Class ProgressStreamContent
                             EnterMethod(___BRDebug.DebugMode, $"({_description})")
                             Try
                                 Try
-                                    Using file As New FileStream(_filePath, FileMode.Open)
+                                    Using file As New FileStream(_filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                                         ' bufferSize must be at least 1. With 0 the first Read
                                         ' returns 0 and nothing is written.
                                         Dim buffer As Byte() = New Byte(_bufferSize - 1) {}
@@ -67,7 +67,7 @@ Public Class ProgressStreamContent
     Protected Overrides Function TryComputeLength(ByRef length As Long) As Boolean
         Dim success As Boolean = False
         Try
-            Using file As New FileStream(_filePath, FileMode.Open)
+            Using file As New FileStream(_filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 length = file.Length
             End Using
             success = True
