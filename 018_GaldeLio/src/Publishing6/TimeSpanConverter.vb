@@ -33,10 +33,16 @@ Public NotInheritable Class TimeSpanConverter
     ''' <returns>Returns the parsed String value as a <see cref="TimeSpan" /> or throws an exception.</returns>
     ''' <exception cref="Exception">The String value can Not be converted To a TimeSpan.</exception>
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
-        ' A two-part string such as "1:30" parses as 1 hour 30 minutes, not 1 minute 30 seconds.
+        ' With the default LMinsSecs parts, a two-part string such as "1:30" is read as 1 minute 30 seconds.
         ' Parse failures, and values that are not strings, are rethrown to the caller.
         Try
-            Return TimeSpan.Parse(DirectCast(value, String))
+            Dim text As String = DirectCast(value, String)
+            Dim TrimPart As TrimTimeParts = CInt(If(TypeOf (parameter) Is TrimTimeParts, parameter, TrimTimeParts.LMinsSecs))
+            If TrimPart = TrimTimeParts.LMinsSecs AndAlso text IsNot Nothing AndAlso text.Split(":"c).Length = 2 Then
+                text = text.Trim()
+                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
+            End If
+            Return TimeSpan.Parse(text)
         Catch ex As Exception
             Throw
         End Try
