@@ -31,8 +31,15 @@ Public NotInheritable Class TimeSpanRoundUpConverter
 
     Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
         Try
-            ' The parsed text is not rounded on the way back.
-            Return TimeSpan.Parse(CType(value, String))
+            ' The parsed text is not rounded on the way back. With LMinsSecs, a two-part text
+            ' such as "01:30" is read as minutes and seconds.
+            Dim text As String = CType(value, String)
+            Dim trimType As TrimTimeParts = If(TypeOf parameter Is TrimTimeParts, CType(parameter, TrimTimeParts), TrimTimeParts.LMinsSecs)
+            If trimType = TrimTimeParts.LMinsSecs AndAlso text IsNot Nothing AndAlso text.Split(":"c).Length = 2 Then
+                text = text.Trim()
+                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
+            End If
+            Return TimeSpan.Parse(text)
         Catch ex As Exception
             Throw
         End Try

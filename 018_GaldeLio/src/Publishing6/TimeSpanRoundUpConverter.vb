@@ -32,10 +32,16 @@ Public NotInheritable Class TimeSpanRoundUpConverter
     ''' <returns>Returns the parsed String value as a <see cref="TimeSpan" /> or throws an exception.</returns>
     ''' <exception cref="Exception">The String value can Not be converted To a TimeSpan.</exception>
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
-        ' "1:30" parses as 1 hour 30 minutes, and the earlier rounding is not undone. Parse
-        ' failures and values that are not strings are rethrown.
+        ' With the minutes-seconds format, "1:30" parses as 1 minute 30 seconds, and the earlier
+        ' rounding is not undone. Parse failures and values that are not strings are rethrown.
         Try
-            Return TimeSpan.Parse(DirectCast(value, String))
+            Dim text As String = DirectCast(value, String)
+            Dim TrimPart As TrimTimeParts = CInt(If(TypeOf (parameter) Is TrimTimeParts, parameter, TrimTimeParts.LMinsSecs))
+            If text IsNot Nothing AndAlso TrimPart = TrimTimeParts.LMinsSecs AndAlso text.Split(":"c).Length = 2 Then
+                text = text.Trim()
+                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
+            End If
+            Return TimeSpan.Parse(text)
         Catch ex As Exception
             Throw
         End Try
