@@ -296,7 +296,7 @@ Namespace Global.GaldeLio.Common6
             Else
                 inString = inString.Replace("%", "[%]")
             End If
-            inString = inString.Replace(Chr(1), "[")
+            inString = inString.Replace(Chr(1), If(isSqlServer AndAlso IsLIKEquery, "[[]", "["))
             inString = inString.Replace(Chr(2), "]")
             Return (inString)
         End Function
@@ -770,9 +770,9 @@ Namespace Global.GaldeLio.Common6
         End Function
         Public Function GetNiceDurationString(totalDuration As System.TimeSpan) As String
             Dim thisString As String
-            ' The test is strictly greater than one day, and seconds are dropped. Example: 1 day 3
+            ' The test is one day or more, and seconds are dropped. Example: 1 day 3
             ' h 5 min gives "1 day, 3 hours, 5 mins". Anything under a minute gives "0 mins".
-            If totalDuration.TotalDays > 1 Then
+            If totalDuration.TotalDays >= 1 Then
                 thisString = String.Format("{0} {1}", totalDuration.Days, Pluralise("day", totalDuration.Days))
                 If totalDuration.Hours > 0 Then
                     thisString &= String.Format(", {0:0} {1}", totalDuration.Hours, Pluralise("hour", totalDuration.Hours))
@@ -781,7 +781,7 @@ Namespace Global.GaldeLio.Common6
                     thisString &= String.Format(", {0:0} {1}", totalDuration.Minutes, Pluralise("min", totalDuration.Minutes))
                 End If
             Else
-                If totalDuration.TotalHours > 1 Then
+                If totalDuration.TotalHours >= 1 Then
                     thisString = String.Format("{0} {1}", totalDuration.Hours, Pluralise("hour", totalDuration.Hours))
                     If totalDuration.Minutes > 0 Then
                         thisString &= String.Format(", {0:0} {1}", totalDuration.Minutes, Pluralise("min", totalDuration.Minutes))
