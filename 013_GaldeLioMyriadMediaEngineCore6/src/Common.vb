@@ -673,9 +673,8 @@ Namespace Global.GaldeLio
 				Implements IValueConverter.Convert
 			Dim ts As TimeSpan
 			If TimeSpan.TryParse(value.ToString, ts) Then
-				' Only the minutes component (0 to 59) is returned, not TotalMinutes. "01:30:00"
-				' gives 30, and ConvertBack of 30 gives 00:30:00.
-				Return ts.Minutes
+				' Whole total minutes, so "01:30:00" gives 90, and ConvertBack of 90 gives 01:30:00.
+				Return CLng(Math.Truncate(ts.TotalMinutes))
 			Else
 				Return DependencyProperty.UnsetValue
 			End If

@@ -11,8 +11,8 @@ Public Class TimeSpanToMinsConverter
                         Implements System.Windows.Data.IValueConverter.Convert
         Dim v As TimeSpan
         If TimeSpan.TryParse(value.ToString, v) Then
-            ' Minutes is only the minutes part, 0 to 59, so 1:30:00 gives 30, not 90.
-            Return v.Minutes
+            ' Whole total minutes, so 1:30:00 gives 90.
+            Return CLng(Math.Truncate(v.TotalMinutes))
         Else
             Return DependencyProperty.UnsetValue
         End If
@@ -23,7 +23,6 @@ Public Class TimeSpanToMinsConverter
                                 parameter As Object, _
                                 culture As System.Globalization.CultureInfo) As Object _
                             Implements System.Windows.Data.IValueConverter.ConvertBack
-        ' Builds a span of only those minutes, so any hours are lost on the way back.
         Return TimeSpan.FromMinutes(CInt(value))
     End Function
 

@@ -8,9 +8,9 @@ Public Class TimeSpanToMinsConverter
 		Dim result As TimeSpan = Nothing
 
 		If TimeSpan.TryParse(value.ToString, result) Then
-			' Minutes is the field (0–59), not total minutes: "01:30:00" shows 30. A Nothing
+			' Whole total minutes, so "01:30:00" shows 90. A Nothing
 			' value throws on ToString.
-			Return result.Minutes
+			Return CLng(Math.Truncate(result.TotalMinutes))
 		Else
 			Return System.Windows.DependencyProperty.UnsetValue
 		End If
