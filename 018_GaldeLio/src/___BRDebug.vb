@@ -536,6 +536,7 @@ Public Class ___BRDebug
                 s.AppendLine($"Source: {ex.Source}")
                 s.AppendLine("StackTrace:")
                 s.AppendLine(ex.StackTrace)
+                s.Append(t.ToString())
             End If
             ' If no startup entry was ever logged, _StartupFilePath is Nothing. The append then
             ' throws and is swallowed, so nothing is recorded.
@@ -716,13 +717,14 @@ Public Class ___BRDebug
         Else
             ' When back to sync, ensure timer stopped to avoid extra flush attempts
             Try
-                ' Turning async off only stops the timer. Entries already queued stay queued until
-                ' FlushQueuedLogs or FlushAsyncLogs runs.
+                ' Turning async off stops the timer, then any entries already queued are written
+                ' out below.
                 SyncLock _DebugLockObject
                     If _FlushTimer IsNot Nothing Then _FlushTimer.Stop()
                 End SyncLock
             Catch
             End Try
+            FlushQueuedLogs()
         End If
     End Sub
 
@@ -949,9 +951,20 @@ Public Class ___BRDebug
             Catch ex0 As Exception
                 ' squelch
             End Try
-            errMsg = ReportError(bWin, prompt, ex, silentMode, reportToMetrics)
+            Try
+                errMsg = ReportError(bWin, prompt, ex, silentMode, reportToMetrics)
+            Finally
+                If bWin IsNot Nothing Then bWin.Close()
+            End Try
         Else
-            errMsg = Application.Current.Dispatcher.Invoke(Function() ReportError(New Window With {.Topmost = True}, prompt, ex, silentMode, reportToMetrics))
+            errMsg = Application.Current.Dispatcher.Invoke(Function()
+                                                               Dim w As New Window With {.Topmost = True}
+                                                               Try
+                                                                   Return ReportError(w, prompt, ex, silentMode, reportToMetrics)
+                                                               Finally
+                                                                   w.Close()
+                                                               End Try
+                                                           End Function)
 
         End If
 
@@ -1029,7 +1042,12 @@ Public Class ___BRDebug
                                               ByVal silentMode As Boolean) As String
         ' The window is built on the calling thread without a dispatcher check, so this overload
         ' is for the UI thread.
-        Return ___BRDebug.ReportErrorInternal(New Window With {.Topmost = True}, prompt, description, silentMode)
+        Dim bWin As New Window With {.Topmost = True}
+        Try
+            Return ___BRDebug.ReportErrorInternal(bWin, prompt, description, silentMode)
+        Finally
+            bWin.Close()
+        End Try
     End Function
 
 
