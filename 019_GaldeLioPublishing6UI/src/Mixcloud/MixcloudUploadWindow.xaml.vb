@@ -167,6 +167,7 @@ Namespace Mixcloud
         End Sub
 
         Private Sub MixcloudUploadWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+            PublishDatePicker_Drop(Nothing, Nothing)
             HelperWpf.SetFrameworkElementCulture(Me)
             HelperWpf.RemoveWindowControlBoxes(Me)
         End Sub
@@ -231,12 +232,15 @@ Namespace Mixcloud
                         Dim httpRequest As HttpWebRequest = WebRequest.Create(String.Format("https://www.mixcloud.com/oauth/access_token?client_id={0}&redirect_uri={1}&client_secret={2}&code={3}", "YOUR_MIXCLOUD_CLIENT_ID", "www.publisher.example", "YOUR_MIXCLOUD_CLIENT_SECRET", code))
                         Using response As HttpWebResponse = Await httpRequest.GetResponseAsync
                             Using sr As Stream = response.GetResponseStream
-                                ' A Visual Basic array bound is inclusive, so this buffer holds
-                                ' 1025 bytes, and the single Read fills at most that many.
+                                ' The whole response stream is copied into the buffer, however
+                                ' many reads it takes.
                                 Dim sb(1024) As Byte
-                                sr.Read(sb, 0, sb.Length)
-                                ' Bytes the Read did not fill stay zero, so NUL characters are
-                                ' stripped before the text is parsed as JSON.
+                                Using ms As New MemoryStream
+                                    sr.CopyTo(ms)
+                                    sb = ms.ToArray
+                                End Using
+                                ' Any NUL characters are stripped before the text is parsed as
+                                ' JSON.
                                 Dim strTemp As String = Encoding.Default.GetString(sb, 0, sb.Length).Replace(ChrW(0), "").Trim
                                 Dim json = JsonConvert.DeserializeObject(strTemp)
                                 ' The response is JSON with an access_token field, stored on the
