@@ -25,7 +25,7 @@ Public Class MixcloudApi
   ''' </summary>
   Public Function LoginToMixcloud(owner As Window, centerOverElement As FrameworkElement) As ObjectResult(Of LoginResult)
     ' Shows the sign-in page as a modal dialog. The result stays a cancellation unless the
-    ' code-for-token exchange runs to the end.
+    ' code-for-token exchange runs to the end or fails.
     _authWindow = New SocialAuthWindow() With {.Owner = owner}
     AddHandler _authWindow.Navigating, AddressOf OnAuthWindowNavigating
     AddHandler _authWindow.Closed, AddressOf OnAuthWindowClosed
@@ -38,7 +38,7 @@ Public Class MixcloudApi
     ' The event is created already signalled, so Wait does not block here. ShowDialog is what
     ' holds this method until the window closes.
     _event = New ManualResetEventSlim(True)
-    ' This stays True unless the exchange reaches its last step. Closing with X or denying
+    ' This stays True unless the exchange reaches its last step or fails. Closing with X or denying
     ' access therefore both return the cancellation result.
     _cancelled = True   'Assume cancelled
     _authWindow.Navigate(New Uri(url))
@@ -75,10 +75,11 @@ Public Class MixcloudApi
       Try
         Dim req = DirectCast(WebRequest.Create(String.Format("https://www.mixcloud.com/oauth/access_token?client_id={0}&redirect_uri={1}&client_secret={2}&code={3}", "YOUR_MIXCLOUD_CLIENT_ID", "www.app-redirect.example", "YOUR_MIXCLOUD_CLIENT_SECRET", bearerCode)), HttpWebRequest)
         Using resp = DirectCast(Await req.GetResponseAsync, HttpWebResponse), stm = resp.GetResponseStream
-          ' This buffer holds 1025 bytes, because the VB bound is the upper index. Bytes the
-          ' Read leaves unused stay zero, which is why nulls are stripped before parsing.
-          Dim bytes(1024) As Byte
-          stm.Read(bytes, 0, bytes.Length)
+          ' This buffer holds the whole response, read to the end of the stream. Nulls are
+          ' still stripped before parsing.
+          Dim ms As New MemoryStream()
+          Await stm.CopyToAsync(ms)
+          Dim bytes = ms.ToArray()
           Dim respRaw As Object = JsonConvert.DeserializeObject(Encoding.Default.GetString(bytes, 0, bytes.Length).Replace(vbNullChar, "").Trim)  'Had a loose null in there causing a parsing error
           _result.Result = New LoginResult()
           _result.Result.Token = respRaw.Item("access_token")  'access token
@@ -88,6 +89,7 @@ Public Class MixcloudApi
         End Using
       Catch ex As Exception
         _result = New ObjectResult(Of LoginResult)(ex)
+        _cancelled = False
       Finally
         ' Closing the window raises Closed, which signals the event and lets ShowDialog return.
         _authWindow.Close()
