@@ -81,13 +81,13 @@ Partial Public Class AudioPlayer
 
             End If
             Me._CurrentEngine.VolumeScaleFactor = newVolumeScaleFactor
+            Await Task.Delay(50)
             ' The counters differ once another file has been opened, so the ramp stops and leaves
             ' the volume at the last step rather than fading the new file.
             If _LastOpenedFileCounter <> _OpenedFileCounter Then
                 AppendToSsDebugFile("AudPlay", _PlayerReference, "Exit ramp operation as file has changed during ramp", DebugMode.Error, DebugIndent.Level0)
                 Exit For
             End If
-            Await Task.Delay(50)
         Next
 
 
