@@ -256,12 +256,21 @@ Partial Public Class AudioRecorder
         FinishFileWriterLoop()
 
 
+        Dim finishFailed As Boolean = False
         If _AudioFile IsNot Nothing Then
             Try
-                ' Any failure here is swallowed so the rest of the teardown still runs.
+                ' Any failure here is recorded so the rest of the teardown still runs.
                 _AudioFile.FinishDestAudioFile()
-            Catch
+            Catch ex As Exception
+                _DebugWriter.ReportError("finishing the AudioFile", ex, SilentMode)
+                finishFailed = True
                 'drop through to dispose call
+            End Try
+
+            Try
+                ' Dispose finishes the file again, so after a failed finish it may throw too.
+                _AudioFile.Dispose()
+            Catch
             End Try
         End If
 
@@ -282,6 +291,10 @@ Partial Public Class AudioRecorder
         _PreviousBuffer = Nothing
         _BaseCurrentSamplesAtLastResume = 0
         _TimeRecordedBeforeLastPause = TimeSpan.Zero
+        If finishFailed Then
+            _DebugWriter.ExitMethod2(, "Failed to finish file")
+            Return False
+        End If
         _DebugWriter.ExitMethod2(, "Success")
         Return True
 
