@@ -675,7 +675,7 @@ Public MustInherit Class AudioRecorderBase
                 ' OK
             Case Else
                 _DebugWriter.ExitMethod2(DebugMode.Method, "Cannot switch to Waiting For Level from " & _Status.ToString())
-                Return True
+                Return False
         End Select
 
         ' The recorder is waiting for the level to be high enough so we know what to do if this is turned off later
@@ -836,11 +836,15 @@ Public MustInherit Class AudioRecorderBase
                         End Try
                     Catch ex As Exception
                         ' The copy error is reported with messages not suppressed. success
-                        ' stays True, so RecordingSaved is still raised.
+                        ' becomes False, so the audio stays in the temporary file and
+                        ' RecordingSaved is not raised.
                         ReportError($"moving the temporary file '{_RecordingFilename}' to '{_DestinationFilename}'", ex, False)
+                        success = False
                     End Try
                 End If
+            End If
 
+            If success Then
                 If _PeakFile IsNot Nothing Then
                     PeakFile.UpdatePeakFileHeader(recInfo.Filename, "")
                 End If
