@@ -209,7 +209,7 @@ Public MustInherit Class PlayerBase
             If newGain.Equals(0) Then newGain = 1
             ' The stored gain never goes below 0, e.g. -2 reads back as 0.
             _PlayGain = Math.Max(0, newGain)
-            DoSetPlayGainWork(newGain)
+            DoSetPlayGainWork(_PlayGain)
         End Set
     End Property
 
