@@ -246,7 +246,7 @@ Friend Class SMX6PlayerWrapper
 
 	Public ReadOnly Property CanSeek As Boolean
 		Get
-			Return _smxPlayer.CanSeek
+			Return If(_smxPlayer?.CanSeek, False)
 		End Get
 	End Property
 
@@ -344,6 +344,7 @@ Friend Class SMX6PlayerWrapper
 		Status = StatusEnum.Closing
 
 		If _metadataTimer IsNot Nothing Then
+			_metadataTimer.Stop()
 			RemoveHandler _metadataTimer.Tick, AddressOf MetadataTimerTick
 			_metadataTimer = Nothing
 		End If
@@ -505,7 +506,7 @@ Friend Class SMX6PlayerWrapper
 			If _OpenParams.AudioSourceType = SmxTypes.AudioSourceTypeEnum.FileUrl AndAlso
 			   params.LoopItems?.Any() = True Then
 
-				_loops = params.LoopItems
+				_loops = New List(Of LoopItem)(params.LoopItems)
 
 				' The upper index is clamped to 0..Smx.MaxLoops, so at most MaxLoops + 1 loops are
 				' registered. For example, 3 loop items give indices 0 to 2.
@@ -549,10 +550,9 @@ Friend Class SMX6PlayerWrapper
 							d = TimeSpan.FromHours(12)
 						End If
 
-						' The derived cap is stored in MaximumDuration itself, so it is no longer
-						' zero or less. Later opens keep reusing it instead of deriving a new one.
-						MaximumDuration = d
-						_smxPlayer.MaxDuration = MaximumDuration
+						' The derived cap goes to the engine player only, so MaximumDuration stays
+						' unset and later opens derive their own cap.
+						_smxPlayer.MaxDuration = d
 					End If
 
 			End Select
@@ -571,9 +571,9 @@ Friend Class SMX6PlayerWrapper
 			If paramsAsOpenParams.AudioSourceType = SmxTypes.AudioSourceTypeEnum.MFStream AndAlso Smx.EnableMfStreamMetadata Then
 				If _metadataTimer Is Nothing Then
 					_metadataTimer = New System.Windows.Threading.DispatcherTimer()
+					AddHandler _metadataTimer.Tick, AddressOf MetadataTimerTick
 				End If
 				_metadataTimer.Interval = TimeSpan.FromSeconds(5)
-				AddHandler _metadataTimer.Tick, AddressOf MetadataTimerTick
 				_metadataTimer.Start()
 			End If
 
@@ -721,11 +721,12 @@ Friend Class SMX6PlayerWrapper
 	Private Sub _smxPlayer_LoopEnded(sender As Object, e As SmxLoopEndedEventArgs) Handles _smxPlayer.LoopEnded
 		' Loop events lock on the engine player, so iteration updates from LoopStarted and
 		' LoopEnded do not interleave.
-		Monitor.Enter(_smxPlayer)
+		Dim player = _smxPlayer
+		Monitor.Enter(player)
 		' RepeatsCompleted is zero-based against CurrentIteration. Two completed repeats give
 		' iteration 3.
 		_activeLoop.CurrentIteration = CType(e.RepeatsCompleted + 1, Integer)
-		Monitor.Exit(_smxPlayer)
+		Monitor.Exit(player)
 
 		CallBack?.LoopCompleted(Me, e)
 
@@ -733,13 +734,14 @@ Friend Class SMX6PlayerWrapper
 
 	Private Sub _smxPlayer_LoopStarted(sender As Object, e As SmxLoopStartedEventArgs) Handles _smxPlayer.LoopStarted
 
-		Monitor.Enter(_smxPlayer)
+		Dim player = _smxPlayer
+		Monitor.Enter(player)
 		' Only the first start moves the count from 0 to 1, so counts already set by LoopEnded are
 		' not reset.
 		If _activeLoop.CurrentIteration = 0 Then
 			_activeLoop.CurrentIteration = 1
 		End If
-		Monitor.Exit(_smxPlayer)
+		Monitor.Exit(player)
 
 	End Sub
 
