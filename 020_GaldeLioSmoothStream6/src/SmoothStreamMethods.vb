@@ -57,8 +57,8 @@ Public Module SmoothStreamMethods
             Dim device = sdi.Name
             ' Native names can carry a null terminator followed by leftover characters, so the
             ' text from the embedded null onward is dropped.
-            If device.IndexOf(vbNullChar, StringComparison.InvariantCultureIgnoreCase) > 0 Then
-                device = device.Substring(0, device.IndexOf(vbNullChar, StringComparison.InvariantCultureIgnoreCase))
+            If device.IndexOf(vbNullChar, StringComparison.Ordinal) > 0 Then
+                device = device.Substring(0, device.IndexOf(vbNullChar, StringComparison.Ordinal))
             End If
             If device = "" Then device = "<Unknown Device>"
 
@@ -98,8 +98,8 @@ Public Module SmoothStreamMethods
         Else
 
             Dim device = sdi.Name
-            If device.IndexOf(vbNullChar, StringComparison.InvariantCultureIgnoreCase) > 0 Then
-                device = device.Substring(0, device.IndexOf(vbNullChar, StringComparison.InvariantCultureIgnoreCase))
+            If device.IndexOf(vbNullChar, StringComparison.Ordinal) > 0 Then
+                device = device.Substring(0, device.IndexOf(vbNullChar, StringComparison.Ordinal))
             End If
             If device = "" Then device = "<Unknown Device>"
 
