@@ -224,14 +224,14 @@ Public Class VolumeChange
         ' anything.
         If rawArray.Count < 5 Then Return False
         ' Val reads a period as the decimal point, stops at the first character it cannot parse
-        ' and gives 0 for text with no leading number. The volumes and the reference go through
-        ' CSng and CInt, which throw on such text.
+        ' and gives 0 for text with no leading number. The volumes go through an invariant
+        ' Single.Parse and the reference through CInt, which throw on such text.
         StartTime = TimeSpan.FromSeconds(Val(rawArray(0)))
         ' Values are assigned through the properties, so bound views get change events as each
         ' field is set.
-        StartVolume = CSng(rawArray(1))
+        StartVolume = Single.Parse(rawArray(1), System.Globalization.CultureInfo.InvariantCulture)
         Duration = TimeSpan.FromSeconds(Val(rawArray(2)))
-        EndVolume = CSng(rawArray(3))
+        EndVolume = Single.Parse(rawArray(3), System.Globalization.CultureInfo.InvariantCulture)
         Reference = CInt(rawArray(4))
         Return True
     End Function

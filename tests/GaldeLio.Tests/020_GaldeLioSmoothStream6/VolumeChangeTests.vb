@@ -16,6 +16,20 @@ Namespace SmoothStream6
             Assert.Equal(TimeSpan.FromSeconds(5.5), copy.EndTime)
         End Sub
 
+        <Fact>
+        Public Sub SettingsText_ReadsFractionalVolumesInACommaCulture()
+            Dim saved = Globalization.CultureInfo.CurrentCulture
+            Try
+                Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                Dim change As New VolumeChange("0,12.5,1,87.5,1")
+
+                Assert.Equal(12.5F, change.StartVolume)
+                Assert.Equal(87.5F, change.EndVolume)
+            Finally
+                Globalization.CultureInfo.CurrentCulture = saved
+            End Try
+        End Sub
+
         <Theory>
         <InlineData("")>
         <InlineData("2.5;100;3;20;7")>
