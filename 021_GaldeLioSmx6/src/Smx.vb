@@ -135,13 +135,17 @@ Public Class Smx
             ReadOverrides()
         Catch ex As Exception
             ' The exception is rethrown after logging, but the Finally block still runs first.
-            ' When hr is 0, devices are enumerated before the caller sees the error.
+            ' A step that fails after MFStartup shuts Media Foundation down again and resets hr,
+            ' so no devices are enumerated.
             Call ___BRDebug.AppendException2(ex)
+            If hr = 0 Then
+                NativeMethods.MFShutdown()
+                hr = -1
+            End If
             Throw
         Finally
-            ' hr is only assigned by MFStartup, so this flag follows that call alone. If MFStartup
-            ' returned 0 but a later step threw, the flag still becomes True while the exception
-            ' propagates.
+            ' hr is 0 only when MFStartup succeeded and every later step completed, so the flag
+            ' stays False when an exception propagates.
             _isInitialised = hr = 0
             If _isInitialised Then
 
@@ -229,90 +233,90 @@ Public Class Smx
                     ' get timespan overrides
                     Dim maxLoopDurationString As String = regKey.GetValue(NameOf(MaxLoopDuration), MaxLoopDuration).ToString()
                     timeSpanVal = MaxLoopDuration
-                    ' TimeSpan.TryParse sets its output to TimeSpan.Zero when parsing fails. An
-                    ' unreadable registry value therefore gives zero, not the default copied in on
-                    ' the line above. The same holds for every TimeSpan override below.
-                    TimeSpan.TryParse(maxLoopDurationString, timeSpanVal)
+                    ' TimeSpan.TryParse sets its output to TimeSpan.Zero when parsing fails, so an
+                    ' unreadable registry value restores the default. The same holds for every
+                    ' TimeSpan override below.
+                    If Not TimeSpan.TryParse(maxLoopDurationString, timeSpanVal) Then timeSpanVal = MaxLoopDuration
                     MaxLoopDuration = timeSpanVal
 
                     ' get MaxLoops override
                     Dim MaxLoopsString As String = CStr(regKey.GetValue(NameOf(MaxLoops), MaxLoops))
                     Dim maxLoopsVal As Integer = MaxLoops
                     ' Integer.TryParse sets its output to 0 on failure, so an unparsable value
-                    ' gives MaxLoops = 0 rather than 32.
-                    Integer.TryParse(MaxLoopsString, maxLoopsVal)
+                    ' restores the default. The same holds for the Integer overrides below.
+                    If Not Integer.TryParse(MaxLoopsString, maxLoopsVal) Then maxLoopsVal = MaxLoops
                     MaxLoops = maxLoopsVal
 
                     ' get MaxLoopRepeats override
                     Dim maxLoopRepeatsString As String = CStr(regKey.GetValue(NameOf(MaxLoopRepeats), MaxLoopRepeats))
                     maxLoopsVal = CInt(MaxLoopRepeats)
-                    Integer.TryParse(maxLoopRepeatsString, maxLoopsVal)
+                    If Not Integer.TryParse(maxLoopRepeatsString, maxLoopsVal) Then maxLoopsVal = CInt(MaxLoopRepeats)
                     ' A negative registry value makes CUInt throw OverflowException. The outer
                     ' Catch then skips every override after this one and the configuration log as
-                    ' well. Values above Integer.MaxValue fail the parse and give 0.
+                    ' well. Values above Integer.MaxValue fail the parse and keep the default.
                     MaxLoopRepeats = CUInt(maxLoopsVal)
 
                     ' get timespan overrides
                     Dim maxQueueDurationString As String = regKey.GetValue(NameOf(MaxQueueDuration), MaxQueueDuration).ToString()
                     timeSpanVal = MaxQueueDuration
-                    TimeSpan.TryParse(maxQueueDurationString, timeSpanVal)
+                    If Not TimeSpan.TryParse(maxQueueDurationString, timeSpanVal) Then timeSpanVal = MaxQueueDuration
                     MaxQueueDuration = timeSpanVal
 
                     'MinNetworkQueueDuration
                     Dim mnqdString As String = regKey.GetValue(NameOf(MinNetworkQueueDuration), MinNetworkQueueDuration).ToString()
                     timeSpanVal = MinNetworkQueueDuration
-                    TimeSpan.TryParse(mnqdString, timeSpanVal)
+                    If Not TimeSpan.TryParse(mnqdString, timeSpanVal) Then timeSpanVal = MinNetworkQueueDuration
                     MinNetworkQueueDuration = timeSpanVal
 
                     ' get timespan overrides
                     Dim MinLoopDurationString As String = regKey.GetValue(NameOf(MinLoopDuration), MinLoopDuration).ToString()
                     timeSpanVal = MinLoopDuration
-                    TimeSpan.TryParse(MinLoopDurationString, timeSpanVal)
+                    If Not TimeSpan.TryParse(MinLoopDurationString, timeSpanVal) Then timeSpanVal = MinLoopDuration
                     MinLoopDuration = timeSpanVal
 
                     Dim strMinLoopEndBeforeAudioEnd As String = regKey.GetValue(NameOf(MinLoopEndBeforeAudioEnd), MinLoopEndBeforeAudioEnd).ToString()
                     timeSpanVal = MinLoopEndBeforeAudioEnd
-                    TimeSpan.TryParse(strMinLoopEndBeforeAudioEnd, timeSpanVal)
+                    If Not TimeSpan.TryParse(strMinLoopEndBeforeAudioEnd, timeSpanVal) Then timeSpanVal = MinLoopEndBeforeAudioEnd
                     MinLoopEndBeforeAudioEnd = timeSpanVal
 
                     Dim strMinLoopStart As String = regKey.GetValue(NameOf(MinLoopStart), MinLoopStart).ToString()
                     timeSpanVal = MinLoopStart
-                    TimeSpan.TryParse(strMinLoopStart, timeSpanVal)
+                    If Not TimeSpan.TryParse(strMinLoopStart, timeSpanVal) Then timeSpanVal = MinLoopStart
                     MinLoopStart = timeSpanVal
 
                     Dim strMaxSeekBeforeAudioEnd As String = regKey.GetValue(NameOf(MaxSeekBeforeAudioEnd), MaxSeekBeforeAudioEnd).ToString()
                     timeSpanVal = MaxSeekBeforeAudioEnd
-                    TimeSpan.TryParse(strMaxSeekBeforeAudioEnd, timeSpanVal)
+                    If Not TimeSpan.TryParse(strMaxSeekBeforeAudioEnd, timeSpanVal) Then timeSpanVal = MaxSeekBeforeAudioEnd
                     MaxSeekBeforeAudioEnd = timeSpanVal
 
                     Dim openTimeoutString As String = regKey.GetValue(NameOf(OpenTimeout), OpenTimeout).ToString()
                     timeSpanVal = OpenTimeout
-                    TimeSpan.TryParse(openTimeoutString, timeSpanVal)
+                    If Not TimeSpan.TryParse(openTimeoutString, timeSpanVal) Then timeSpanVal = OpenTimeout
                     OpenTimeout = timeSpanVal
 
                     ' get timout overrides
                     Dim silenceFlushDurationString As String = regKey.GetValue(NameOf(SilenceFlushDuration), SilenceFlushDuration).ToString()
                     timeSpanVal = SilenceFlushDuration
-                    TimeSpan.TryParse(silenceFlushDurationString, timeSpanVal)
+                    If Not TimeSpan.TryParse(silenceFlushDurationString, timeSpanVal) Then timeSpanVal = SilenceFlushDuration
                     SilenceFlushDuration = timeSpanVal
 
                     ' get timout overrides
                     Dim postRenderWaitDurationString As String = regKey.GetValue(NameOf(PostRenderWait), PostRenderWait).ToString()
                     timeSpanVal = PostRenderWait
-                    TimeSpan.TryParse(postRenderWaitDurationString, timeSpanVal)
+                    If Not TimeSpan.TryParse(postRenderWaitDurationString, timeSpanVal) Then timeSpanVal = PostRenderWait
                     PostRenderWait = timeSpanVal
 
                     'AudioClientBufferDuration
                     Dim audioClientBufferDurationString As String = regKey.GetValue(NameOf(AudioClientBufferSize), AudioClientBufferSize).ToString()
                     timeSpanVal = AudioClientBufferSize
-                    TimeSpan.TryParse(audioClientBufferDurationString, timeSpanVal)
+                    If Not TimeSpan.TryParse(audioClientBufferDurationString, timeSpanVal) Then timeSpanVal = AudioClientBufferSize
                     AudioClientBufferSize = timeSpanVal
 
                     Dim useMMCSSValString As String = CStr(regKey.GetValue(NameOf(UseMMCSS), UseMMCSS))
                     Dim useMMCSSVal As Boolean = UseMMCSS
                     ' Boolean.TryParse sets its output to False on failure, so an unparsable
-                    ' string turns this setting off whatever its default.
-                    Boolean.TryParse(useMMCSSValString, useMMCSSVal)
+                    ' string restores the default.
+                    If Not Boolean.TryParse(useMMCSSValString, useMMCSSVal) Then useMMCSSVal = UseMMCSS
                     UseMMCSS = useMMCSSVal
 
                     ' This is used as read, with no parsing. Whatever string the registry holds
@@ -321,48 +325,48 @@ Public Class Smx
 
                     Dim strStarvationThreshold As String = regKey.GetValue(NameOf(StarvationThreshold), StarvationThreshold).ToString()
                     timeSpanVal = StarvationThreshold
-                    TimeSpan.TryParse(strStarvationThreshold, timeSpanVal)
+                    If Not TimeSpan.TryParse(strStarvationThreshold, timeSpanVal) Then timeSpanVal = StarvationThreshold
                     StarvationThreshold = timeSpanVal
 
                     Dim strEnableMfStreamMetadata As String = CStr(regKey.GetValue(NameOf(EnableMfStreamMetadata), EnableMfStreamMetadata))
                     Dim EnableMfStreamMetadataVal As Boolean = EnableMfStreamMetadata
-                    Boolean.TryParse(strEnableMfStreamMetadata, EnableMfStreamMetadataVal)
+                    If Not Boolean.TryParse(strEnableMfStreamMetadata, EnableMfStreamMetadataVal) Then EnableMfStreamMetadataVal = EnableMfStreamMetadata
                     EnableMfStreamMetadata = EnableMfStreamMetadataVal
 
                     'MFNETSOURCE_AUTORECONNECTLIMIT
                     Dim Str_MFNETSOURCE_AUTORECONNECTLIMIT As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_AUTORECONNECTLIMIT), MFNETSOURCE_AUTORECONNECTLIMIT))
                     Dim Int_MFNETSOURCE_AUTORECONNECTLIMIT As Integer = MFNETSOURCE_AUTORECONNECTLIMIT
-                    Integer.TryParse(Str_MFNETSOURCE_AUTORECONNECTLIMIT, Int_MFNETSOURCE_AUTORECONNECTLIMIT)
+                    If Not Integer.TryParse(Str_MFNETSOURCE_AUTORECONNECTLIMIT, Int_MFNETSOURCE_AUTORECONNECTLIMIT) Then Int_MFNETSOURCE_AUTORECONNECTLIMIT = MFNETSOURCE_AUTORECONNECTLIMIT
                     MFNETSOURCE_AUTORECONNECTLIMIT = Int_MFNETSOURCE_AUTORECONNECTLIMIT
 
                     'MFNETSOURCE_BUFFERINGTIME
                     Dim Str_MFNETSOURCE_BUFFERINGTIME As String = regKey.GetValue(NameOf(MFNETSOURCE_BUFFERINGTIME), MFNETSOURCE_BUFFERINGTIME).ToString()
                     timeSpanVal = MFNETSOURCE_BUFFERINGTIME
-                    TimeSpan.TryParse(Str_MFNETSOURCE_BUFFERINGTIME, timeSpanVal)
+                    If Not TimeSpan.TryParse(Str_MFNETSOURCE_BUFFERINGTIME, timeSpanVal) Then timeSpanVal = MFNETSOURCE_BUFFERINGTIME
                     MFNETSOURCE_BUFFERINGTIME = timeSpanVal
 
                     'MFNETSOURCE_MAXBUFFERTIMEMS
                     Dim Str_MFNETSOURCE_MAXBUFFERTIMEMS As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_MAXBUFFERTIMEMS), MFNETSOURCE_MAXBUFFERTIMEMS))
                     Dim Int_MFNETSOURCE_MAXBUFFERTIMEMS As Integer = MFNETSOURCE_MAXBUFFERTIMEMS
-                    Integer.TryParse(Str_MFNETSOURCE_MAXBUFFERTIMEMS, Int_MFNETSOURCE_MAXBUFFERTIMEMS)
+                    If Not Integer.TryParse(Str_MFNETSOURCE_MAXBUFFERTIMEMS, Int_MFNETSOURCE_MAXBUFFERTIMEMS) Then Int_MFNETSOURCE_MAXBUFFERTIMEMS = MFNETSOURCE_MAXBUFFERTIMEMS
                     MFNETSOURCE_MAXBUFFERTIMEMS = Int_MFNETSOURCE_MAXBUFFERTIMEMS
 
                     'MFNETSOURCE_ENABLE_PRIVATEMODE
                     Dim Str_MFNETSOURCE_ENABLE_PRIVATEMODE As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_ENABLE_PRIVATEMODE), MFNETSOURCE_ENABLE_PRIVATEMODE))
                     Dim Bool_MFNETSOURCE_ENABLE_PRIVATEMODE As Boolean = MFNETSOURCE_ENABLE_PRIVATEMODE
-                    Boolean.TryParse(Str_MFNETSOURCE_ENABLE_PRIVATEMODE, Bool_MFNETSOURCE_ENABLE_PRIVATEMODE)
+                    If Not Boolean.TryParse(Str_MFNETSOURCE_ENABLE_PRIVATEMODE, Bool_MFNETSOURCE_ENABLE_PRIVATEMODE) Then Bool_MFNETSOURCE_ENABLE_PRIVATEMODE = MFNETSOURCE_ENABLE_PRIVATEMODE
                     MFNETSOURCE_ENABLE_PRIVATEMODE = Bool_MFNETSOURCE_ENABLE_PRIVATEMODE
 
                     'MFNETSOURCE_THINNINGENABLED
                     Dim Str_MFNETSOURCE_THINNINGENABLED As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_THINNINGENABLED), MFNETSOURCE_THINNINGENABLED))
                     Dim Bool_MFNETSOURCE_THINNINGENABLED As Boolean = MFNETSOURCE_THINNINGENABLED
-                    Boolean.TryParse(Str_MFNETSOURCE_THINNINGENABLED, Bool_MFNETSOURCE_THINNINGENABLED)
+                    If Not Boolean.TryParse(Str_MFNETSOURCE_THINNINGENABLED, Bool_MFNETSOURCE_THINNINGENABLED) Then Bool_MFNETSOURCE_THINNINGENABLED = MFNETSOURCE_THINNINGENABLED
                     MFNETSOURCE_THINNINGENABLED = Bool_MFNETSOURCE_THINNINGENABLED
 
                     ' last but not least...
                     Dim NetworkReadTimeoutString As String = regKey.GetValue(NameOf(NetworkReadTimeout), NetworkReadTimeout).ToString()
                     timeSpanVal = NetworkReadTimeout
-                    TimeSpan.TryParse(NetworkReadTimeoutString, timeSpanVal)
+                    If Not TimeSpan.TryParse(NetworkReadTimeoutString, timeSpanVal) Then timeSpanVal = NetworkReadTimeout
                     NetworkReadTimeout = timeSpanVal
                 End If
             End Using
