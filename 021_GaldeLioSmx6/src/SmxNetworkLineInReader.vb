@@ -263,7 +263,7 @@ Friend Class SmxNetworkLineInReader
                     If _params.SourceType = SmxTypes.AudioSourceTypeEnum.LineIn OrElse
                      (_samples.TotalDuration < MaxQueueDuration AndAlso
                       Interlocked.Read(_SamplesRequested) < 50) Then
-                        _SamplesRequested = Interlocked.Increment(_SamplesRequested)
+                        Interlocked.Increment(_SamplesRequested)
 
                         Try
                             ' MF_SOURCE_READER_FIRST_AUDIO_STREAM
@@ -658,6 +658,7 @@ Friend Class SmxNetworkLineInReader
             _sourceReaderInterface.SetCurrentMediaType(&HFFFFFFFDUI, IntPtr.Zero, mediaType)
 
             ' Now get the actual stream parameters.
+            SmxMethods.FinalReleaseComObject(decoderOutputType, "mediaType")
             _sourceReaderInterface.GetCurrentMediaType(&HFFFFFFFDUI, decoderOutputType)
 
             ' Set _duration.
@@ -733,6 +734,7 @@ Friend Class SmxNetworkLineInReader
             Throw
         Finally
             SmxMethods.FinalReleaseComObject(decoderOutputType, "mediaType")
+            SmxMethods.FinalReleaseComObject(mediaType, "mediaType")
             COM.NativeMethods.PropVariantClear(_mediaSourcePropVar)
             ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
         End Try
@@ -1016,7 +1018,6 @@ Friend Class SmxNetworkLineInReader
 
             _totalTimeBuffering = TimeSpan.Zero
             _statsKey = New PropertyKey()
-            disposedValue = True
             BufferingState = ISmxSourceReader.BufferingStateEnum.Idle
             _format = Nothing
             _bufferingStartTimeUtc = Nothing
@@ -1052,7 +1053,7 @@ Friend Class SmxNetworkLineInReader
     ''' pSample - NULL or a pointer to an instance of the sample read
     ''' </summary>
     Private Sub OnSampleRead(ByVal hrStatus As Integer, ByVal dwStreamIndex As UInt32, ByVal dwStreamFlags As MF_SOURCE_READER_FLAG, ByVal llTimestamp As Long, ByVal pSample As IMFSample)
-        _SamplesRequested = Interlocked.Decrement(_SamplesRequested)
+        Interlocked.Decrement(_SamplesRequested)
 
         ' While a seek is pending, samples read before it are dropped instead of queued. The
         ' connect thread flushes and repositions before the next read.
