@@ -112,6 +112,7 @@ Friend Class SmxOpusReader
                     ResultMessage = 1
                     Exit Function
                 ElseIf samplesRead = 0 Then
+                    If bufferData.Count > 0 Then Exit Do
                     Result = samplesRead
                     ResultMessage = 2
                     Exit Function
@@ -209,10 +210,13 @@ Friend Class SmxOpusReader
             opusReader = New SmxOpusReader
             Await opusReader.OpenFileAsync(url, openTimeout)
         Catch ex As TaskCanceledException
+            opusReader?.Dispose()
             opusReader = Nothing
             ' A cancelled open is reported to the caller as a TimeoutException.
             Throw New TimeoutException($"A timeout occurred ({openTimeout}) attempting to open the Media 'url'")
         Catch ex As Exception
+            ' A timed out open releases its own handle once the native call returns.
+            If TypeOf ex IsNot TimeoutException Then opusReader?.Dispose()
             opusReader = Nothing
             Throw
         Finally
@@ -239,7 +243,7 @@ Friend Class SmxOpusReader
 
         Try
             Using openCancellation = New CancellationTokenSource(openTimeout) 'Throw a timeout exception after opentimeout
-                Await Task.Run(
+                Dim openTask As Task = Task.Run(
                     Sub()
                         Dim Result As OpusAudio.OpusApi.OpusErrorCodeEnum = OpusAudio.OpusApi.OpenFile(_OpusApi, path)
                         If Result <> 0 Then 'Not open
@@ -250,9 +254,16 @@ Friend Class SmxOpusReader
                             OnFileOpened()
                         End If
                     End Sub, openCancellation.Token)
+                If Await Task.WhenAny(openTask, Task.Delay(openTimeout)) IsNot openTask Then
+                    ' The native open cannot be interrupted, so the handle is released once it returns.
+                    openTask.ContinueWith(Sub(t) Dispose())
+                    Throw New TimeoutException($"A timeout occurred ({openTimeout}) attempting to open the Media 'url'")
+                End If
+                Await openTask
             End Using
 
         Catch ex As TaskCanceledException
+            Dispose()
             Throw New TimeoutException($"A timeout occurred ({openTimeout}) attempting to open the Media 'url'")
 
         Catch ex As Exception
