@@ -406,6 +406,7 @@ Public NotInheritable Class SmxPlayer
         ' The state must be Opened before the player thread starts. That thread stops as soon as
         ' it sees Closing or Closed.
         SetState(Smx.PlayerStateEnum.Opened)
+        SetVolume(_RequestedVolume)
 
         _PlayerThread = New Thread(AddressOf PlayerThread)
         _PlayerThread.IsBackground = True
@@ -467,7 +468,7 @@ Public NotInheritable Class SmxPlayer
     lDescription.Append($"SourceType:{params.SourceType}, ")
     lDescription.Append($"Channels:{params.Channels}, ")
     lDescription.Append($"OpenTimeout:{params.OpenTimeout}, ")
-    lDescription.Append($"Device:{params.OutputDevice.Name}, ")
+    lDescription.Append($"Device:{params.OutputDevice?.Name}, ")
     lDescription.Append($"Rate:{params.Rate}, ")
     lDescription.Append($"PreservePitch:{params.PreservePitch}")
     ___BRDebug.Append2(___BRDebug.DebugMode, $"Params: {lDescription.ToString}")
@@ -648,6 +649,8 @@ Public NotInheritable Class SmxPlayer
     SmxMethods.FinalReleaseComObject(_AudioRenderClient, "_AudioRenderClient")
 
     SmxMethods.FinalReleaseComObject(_AudioClock, "_AudioClock")
+
+    SmxMethods.FinalReleaseComObject(_AudioStreamVolume, "_AudioStreamVolume")
 
     _smxClock?.Close()
     _smxClock = Nothing
@@ -889,6 +892,7 @@ Public NotInheritable Class SmxPlayer
     ___BRDebug.EnterMethod2(DebugMode.Verbose, "")
 
     Dim lSourceMinQueueDuration As TimeSpan
+    Dim lCloseRequested As Boolean
 
     Try
       Thread.BeginThreadAffinity()
@@ -923,6 +927,12 @@ Public NotInheritable Class SmxPlayer
         If _readerThreadCueRequested Then
           _readerThreadCueRequested = False
           CueInternal(_ReaderThreadSeekTime)
+
+          ' A refused cue leaves the state as it was, so only the waiting caller is released.
+          If GetState() <> Smx.PlayerStateEnum.Cuing Then
+            _cueReadyEvent.Set()
+            Continue While
+          End If
 
           ' Ensure buffer is not too empty.
           Dim lCueFillBuffersElapsed As Stopwatch = Stopwatch.StartNew
@@ -974,6 +984,7 @@ Public NotInheritable Class SmxPlayer
 
         If _readerThreadCloseRequested Then
           _readerThreadCloseRequested = False
+          lCloseRequested = True
           Exit While
         End If
 
@@ -1063,8 +1074,8 @@ Public NotInheritable Class SmxPlayer
 
       ' This is where the semaphore taken by Close is released. The check on CurrentCount avoids
       ' releasing a semaphore nobody holds. The Try covers another thread releasing it between
-      ' the check and the Release.
-      If _FileChangeInProgressSemaphore.CurrentCount = 0 Then
+      ' the check and the Release. Without a Close request, Open still holds it.
+      If lCloseRequested AndAlso _FileChangeInProgressSemaphore.CurrentCount = 0 Then
         Try
           _FileChangeInProgressSemaphore.Release()
         Catch ex As Exception
@@ -1076,7 +1087,12 @@ Public NotInheritable Class SmxPlayer
 
     Catch ex As Exception
       ___BRDebug.AppendException2(ex)
-      Throw
+      ' The reader cannot carry on, so the player is closed here.
+      Try
+        CloseInternal(SmxTypes.AudioEndReachedReasonEnum.SourceError, True)
+      Catch ex2 As Exception
+        ___BRDebug.AppendException2(ex2)
+      End Try
     End Try
 
     ___BRDebug.Append2(___BRDebug.DebugMode, "Raising Closed event")
@@ -1757,8 +1773,8 @@ Public NotInheritable Class SmxPlayer
       End If
 
       _seekReadyEvent.Reset()
-      _readerThreadSeekRequested = True
       _ReaderThreadSeekTime = newPosition
+      _readerThreadSeekRequested = True
       _seekIsFromLoop = False
       If _seekReadyEvent.Wait(TimeSpan.FromSeconds(4)) Then
         Return SmxTypes.S_OK
@@ -2093,7 +2109,7 @@ Public NotInheritable Class SmxPlayer
     _sourceReader?.Dispose()
     _sourceReader = Nothing
 
-    If _openParams.SourceType = SmxTypes.AudioSourceTypeEnum.LineIn Then
+    If _openParams IsNot Nothing AndAlso _openParams.SourceType = SmxTypes.AudioSourceTypeEnum.LineIn Then
       Try
         _MediaSource?.Shutdown()
       Catch ex As Exception
@@ -2110,9 +2126,9 @@ Public NotInheritable Class SmxPlayer
     _baseTimePlayed = TimeSpan.Zero
     _lastPlayStartTimeUtc = Nothing
 
-    ' Duration is reset before _openParams is cleared, because its setter reads
+    ' The source duration is reset directly, because the Duration setter reads
     ' _openParams.Rate.
-    Me.Duration = TimeSpan.Zero
+    _sourceDuration = TimeSpan.Zero
     _renderDuration = TimeSpan.Zero
     _MaxDuration = TimeSpan.Zero
     _CanSeek = False
@@ -2518,7 +2534,7 @@ Public NotInheritable Class SmxPlayer
                                 Dim lString As String
                                 Dim lValue As New COM.PropVariant
                                 Dim lDataList As New List(Of Tuple(Of String, String))
-                                Dim lNameOfsetsAddressList As Integer
+                                Dim lNameOfsetsAddressList As IntPtr
                                 Try
                                   Dim lSelected As Boolean
                                   Dim lStreamDescriptor As MediaFoundation.IMFStreamDescriptor = Nothing
@@ -2527,13 +2543,13 @@ Public NotInheritable Class SmxPlayer
                                   lStreamDescriptor.GetStreamIdentifier(lSteamIdentifier)
                                   _MetadataProvider.GetMFMetadata(_PresentationDescriptor, lSteamIdentifier, 0, lMetaData)
                                   lMetaData.GetAllPropertyNames(lPropVariant)
-                                  lNameOfsetsAddressList = lPropVariant.blobVal.Data.ToInt32
+                                  lNameOfsetsAddressList = lPropVariant.blobVal.Data
                                   For i As Integer = 0 To lPropVariant.blobVal.Length - 1
-                                    lString = Marshal.PtrToStringAuto(New IntPtr(Marshal.ReadInt32(New IntPtr(lNameOfsetsAddressList))))
+                                    lString = Marshal.PtrToStringAuto(Marshal.ReadIntPtr(lNameOfsetsAddressList))
                                     lMetaData.GetProperty(lString, lValue)
                                     Dim lItem2 As String = Marshal.PtrToStringAuto(lValue.pointerValue)
                                     lDataList.Add(New Tuple(Of String, String)(lString, lItem2))
-                                    lNameOfsetsAddressList += Marshal.SizeOf(GetType(IntPtr))
+                                    lNameOfsetsAddressList = IntPtr.Add(lNameOfsetsAddressList, Marshal.SizeOf(GetType(IntPtr)))
                                     COM.NativeMethods.PropVariantClear(lValue)
                                   Next
                                   ltcs.SetResult(Nothing)
