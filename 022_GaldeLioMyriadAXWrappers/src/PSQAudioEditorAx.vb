@@ -43,7 +43,7 @@ Public Class PSQAudioEditorAx
         CopyGetOrPut = 6
         CopyToClipboard = 7
         PasteFromFile = 10
-        Mix = 1
+        Mix = 11
         MixFromFile = 12
         ConvertSampleType = 20
         Resample = 30
