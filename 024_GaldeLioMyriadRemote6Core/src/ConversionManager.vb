@@ -18,7 +18,9 @@ Public Class ConversionManager
 
     Public Shared ReadOnly Property Items As IReadOnlyDictionary(Of String, ConversionProgress)
         Get
-            Return _Items
+            SyncLock _Items
+                Return New Dictionary(Of String, ConversionProgress)(_Items)
+            End SyncLock
         End Get
     End Property
 
