@@ -79,22 +79,32 @@ Public Class RESX509Certificate
         Try
             For Each Store In stores
                 ' Each store must already exist and is opened for writing. An exception in one
-                ' store stops the loop, so any stores after it are not processed.
-                Store.Open(OpenFlags.ReadWrite Or OpenFlags.OpenExistingOnly)
-                ' Iterating from the end keeps the lower indices pointing at the same certificates
-                ' after a removal.
-                For i As Integer = Store.Certificates.Count - 1 To 0 Step -1
-                    Dim cert As X509Certificate2 = Store.Certificates(i)
-                    ' As in FindByFriendlyName, a Nothing or empty friendlyName matches every
-                    ' certificate without a friendly name and removes it.
-                    If cert.FriendlyName = friendlyName Then
-                        Store.Remove(cert)
-                    End If
-                Next i
+                ' store is logged and the stores after it are still processed.
+                Try
+                    Store.Open(OpenFlags.ReadWrite Or OpenFlags.OpenExistingOnly)
+                    ' Iterating from the end keeps the lower indices pointing at the same
+                    ' certificates after a removal.
+                    For i As Integer = Store.Certificates.Count - 1 To 0 Step -1
+                        Dim cert As X509Certificate2 = Store.Certificates(i)
+                        ' As in FindByFriendlyName, a Nothing or empty friendlyName matches every
+                        ' certificate without a friendly name and removes it.
+                        If cert.FriendlyName = friendlyName Then
+                            Store.Remove(cert)
+                        End If
+                    Next i
+                Catch ex As Exception
+                    AppendException(ex)
+                End Try
                 Store.Dispose()
             Next
         Catch ex As Exception
             AppendException(ex)
+        Finally
+            If stores IsNot Nothing Then
+                For Each s In stores
+                    s?.Dispose()
+                Next
+            End If
         End Try
     End Sub
 
@@ -109,17 +119,27 @@ Public Class RESX509Certificate
             For Each Store In stores
                 ' This follows the same open, remove and dispose rules as
                 ' PurgePreviousByFriendlyName.
-                Store.Open(OpenFlags.ReadWrite Or OpenFlags.OpenExistingOnly)
-                For i As Integer = Store.Certificates.Count - 1 To 0 Step -1
-                    Dim cert As X509Certificate2 = Store.Certificates(i)
-                    If cert.FriendlyName = subject Then
-                        Store.Remove(cert)
-                    End If
-                Next i
+                Try
+                    Store.Open(OpenFlags.ReadWrite Or OpenFlags.OpenExistingOnly)
+                    For i As Integer = Store.Certificates.Count - 1 To 0 Step -1
+                        Dim cert As X509Certificate2 = Store.Certificates(i)
+                        If cert.Subject = $"CN={subject}" Then
+                            Store.Remove(cert)
+                        End If
+                    Next i
+                Catch ex As Exception
+                    AppendException(ex)
+                End Try
                 Store.Dispose()
             Next
         Catch ex As Exception
             AppendException(ex)
+        Finally
+            If stores IsNot Nothing Then
+                For Each s In stores
+                    s?.Dispose()
+                Next
+            End If
         End Try
     End Sub
 
