@@ -13,7 +13,6 @@ Imports GaldeLio.Common6.UI
 Imports GaldeLio.Common6.XamlUI
 Imports GaldeLio.Localisation
 Imports GaldeLio.MyriadMediaEngineCore6.UI.My.Resources
-Imports GaldeLio.MyriadMediaEngineCore6.UI.My.Resources
 Imports GaldeLio.Smx6
 Imports GaldeLio.SmoothStream6
 Imports Prism.Commands
@@ -409,7 +408,7 @@ Public Class MediaEngineSettingsWindow
     If NumberPlayersLocked = False Then
       ' This checks the range in the control rather than the bound value, because the value has
       ' not yet been pushed to the source.
-      If Not ModGeneral.IsInRange(NumberPlayersTextbox.Value.Value, 0, PlayerSettings.MaximumNumberPlayers) Then
+      If Not NumberPlayersTextbox.Value.HasValue OrElse Not ModGeneral.IsInRange(NumberPlayersTextbox.Value.Value, 0, PlayerSettings.MaximumNumberPlayers) Then
         MessageBox.Show(String.Format(MediaResources.YouMustEnterANumberFrom0ToValueText,
                                       PlayerSettings.MaximumNumberPlayers.ToString), MediaResources.SetNumberOfMediaPlayersText, MessageBoxButton.OK, MessageBoxImage.Exclamation)
         Return
