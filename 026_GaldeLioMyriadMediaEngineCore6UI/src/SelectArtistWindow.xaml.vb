@@ -106,7 +106,7 @@ Partial Public Class SelectArtistWindow
     ''' </summary>
     Public Shared Function Show(centerOverElement As FrameworkElement, artistInfos As List(Of ArtistInfo), Optional params As SelectArtistParams = Nothing) As String
         ___BRDebug.EnterMethod2(DebugMode.Trace, "")
-        If artistInfos Is Nothing Then ___BRDebug.ExitMethod2(DebugMode.Trace, "No artistInfos supplied")
+        If artistInfos Is Nothing Then ___BRDebug.ExitMethod2(DebugMode.Trace, "No artistInfos supplied") : Return Nothing
         If params Is Nothing Then params = New SelectArtistParams()
         ' Nothing compares as "" in VB, so an absent prompt gets no colon. The change lands on
         ' the caller's params: "Choose artist" becomes "Choose artist:", and "Choose artist: "
