@@ -106,7 +106,7 @@ Partial Public Class SelectItemTitleWindow
     ''' </summary>
     Public Shared Function Show(centerOverElement As FrameworkElement, itemTitleInfos As List(Of ItemTitleInfo), Optional params As SelectItemTitleParams = Nothing) As String
         ___BRDebug.EnterMethod2(DebugMode.Trace, "")
-        If itemTitleInfos Is Nothing Then ___BRDebug.ExitMethod2(DebugMode.Trace, "No ItemTitleInfos supplied")
+        If itemTitleInfos Is Nothing Then ___BRDebug.ExitMethod2(DebugMode.Trace, "No ItemTitleInfos supplied") : Return Nothing
         If params Is Nothing Then params = New SelectItemTitleParams()
         ' VB compares Nothing as "", so a missing prompt is left alone. The caller's object is
         ' changed in place: "Pick one" becomes "Pick one:", while "Pick one: " stays as is
