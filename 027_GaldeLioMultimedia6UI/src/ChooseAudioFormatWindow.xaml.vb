@@ -92,7 +92,8 @@ Partial Friend Class ChooseAudioFormatWindow
             Return _AudioFormat.FormatType
         End Get
         Set(value As AudioFormat.FormatTypeEnum)
-            ' Unlike the getter, this assumes _AudioFormat is set.
+            ' Without a format yet, a new one is created first so there is a format to change.
+            If _AudioFormat Is Nothing Then Me.AudioFormat = Nothing
             If Not _AudioFormat.FormatType.Equals(value) Then
                 _AudioFormat.FormatType = value
                 ' Sample rates are refilled before bitrates because the valid bitrates are
@@ -184,7 +185,9 @@ Partial Friend Class ChooseAudioFormatWindow
         Next
         AllowedSampleRates = list
         'work around to rebuild ItemsSource binding of editvalue.
+        _ResettingSampleRate = True
         AudioFormat.SampleRate = 0
+        _ResettingSampleRate = False
         ' Dropping SampleRate to 0 and then restoring the value saved before the refill forces a
         ' change notification even when the rate is unchanged. That makes the combo re-select the
         ' rate from its new item list.
@@ -192,6 +195,7 @@ Partial Friend Class ChooseAudioFormatWindow
     End Sub
 
     Private WithEvents _AudioFormat As AudioFormat
+    Private _ResettingSampleRate As Boolean
 
     Public Property AudioFormat As AudioFormat
         Get
@@ -209,6 +213,8 @@ Partial Friend Class ChooseAudioFormatWindow
     End Property
 
     Private Sub _AudioFormat_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles _AudioFormat.PropertyChanged
+        ' The temporary zero rate set while refilling sample rates is not a real change.
+        If _ResettingSampleRate Then Return
         ' A change to channels also changes which bitrates are valid.
         If e.PropertyName.Equals("SampleRate", StringComparison.InvariantCultureIgnoreCase) Or _
            e.PropertyName.Equals("Channels", StringComparison.InvariantCultureIgnoreCase) Then
