@@ -176,7 +176,7 @@ Public Class WaveformRenderer
         'Apply the scalefactor to the bitmap.
         If _AutoScale = True Then
             'We need to work out the autoscale value
-            If hdr.MaxLeftLevel > 0 And hdr.MaxLeftLevel > hdr.MaxRightLevel Then
+            If hdr.MaxLeftLevel > 0 And hdr.MaxLeftLevel >= hdr.MaxRightLevel Then
                 scaleFactor = Short.MaxValue / hdr.MaxLeftLevel
             ElseIf hdr.MaxRightLevel > 0 And hdr.MaxRightLevel > hdr.MaxLeftLevel Then
                 scaleFactor = Short.MaxValue / hdr.MaxRightLevel
