@@ -108,7 +108,7 @@ Partial Public Class Application
 
         Dim tsBackgroundColor = System.Windows.Media.Color.FromArgb(255, 32, 32, 32)
         Dim tsBackgroundBrush = New SolidColorBrush(tsBackgroundColor)
-        Application.Current.Resources("TabStripHeaderColor") = tabBackgroundColor
+        Application.Current.Resources("TabStripHeaderColor") = tsBackgroundColor
         Application.Current.Resources("TabStripHeaderBrush") = tsBackgroundBrush
 
         Dim tabTextColor = System.Windows.Media.Color.FromArgb(255, 255, 255, 255)
@@ -162,12 +162,11 @@ Partial Public Class Application
   End Function
 
   ''' <summary>
-  ''' ExitInProgress is set first, so that Application_Exit, raised by the Shutdown below, returns
-  ''' without repeating the shutdown work. Errors from closing are swallowed so that Shutdown is
-  ''' always reached.
+  ''' ExitInProgress is set before the Shutdown below, so that Application_Exit, raised by it,
+  ''' returns without repeating the shutdown work. Errors from closing are swallowed so that
+  ''' Shutdown is always reached.
   ''' </summary>
   Private Async Function SparkleHandler_CloseApplicationAsync() As Task Handles SparkleHandler.CloseApplicationAsync
-    ExitInProgress = True
     Try
       ' MainWindow is a UI object, so it is closed through the dispatcher. This handler is not
       ' assumed to run on the UI thread, because ShowsUIOnMainThread is False.
@@ -175,6 +174,7 @@ Partial Public Class Application
       Await ShutdownApplicationAsync()
     Catch ex As Exception
     End Try
+    ExitInProgress = True
     Await Dispatcher.InvokeAsync(Sub() Shutdown())
   End Function
 
@@ -553,6 +553,7 @@ Partial Public Class Application
     End If
     If (storyCount.FailOrExceptionMessage > "") Then
       ___BRDebug.ExitMethod2(DebugMode.Visible, "Failed to read v4 story count")
+      newsDatabase4.CloseDatabase()
       Return New IntegerResult(storyCount)
     End If
 
@@ -648,9 +649,9 @@ Partial Public Class Application
       Return New IntegerResult(errMsg, ex)
     Finally
       progWindow.Close()
+      newsDatabase4.CloseDatabase()
     End Try
 
-    newsDatabase4.CloseDatabase()
     newsDatabase4 = Nothing
     ___BRDebug.ExitMethod2(DebugMode.Visible, "")
     Return New IntegerResult(result)
@@ -1048,8 +1049,8 @@ Partial Public Class Application
       Console.Title = $"{Info.ProductName} v{Info.Version} - '{AzureStorage.StationName}'"
       If (azSettings.SharedSettings IsNot Nothing) Then
         azSettings.SharedSettings.ProfileName = profileName
+        Me.SharedSettings = azSettings.SharedSettings
       End If
-      Me.SharedSettings = azSettings.SharedSettings
       CaptureSettings.InitialDatabase = azSettings.DatabasesLocationSettings.databaseName
       azSettings = Nothing
     End If
