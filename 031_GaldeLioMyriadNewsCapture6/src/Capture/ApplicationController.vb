@@ -59,7 +59,7 @@ Namespace Capture
                 ''' </summary>
                 Public Property TimeToNextCheck As String
 
-                <JsonConverter(GetType(StringEnumConverter))>
+                <Global.Newtonsoft.Json.JsonConverter(GetType(StringEnumConverter))>
                 <EnumDataType(GetType(NewsSource.StatusEnum))>
                 Public Property Status As NewsSource.StatusEnum
             End Class
