@@ -141,6 +141,7 @@ Public Class NewsSourceSettingsWindow
     ''' first failure is shown. The dialog stays open until every check passes.
     ''' </summary>
     Private Async Sub OkButton_Click(sender As Object, e As Windows.RoutedEventArgs) Handles OkButton.Click
+        Try
         If String.IsNullOrWhiteSpace(Source.Name) Then
             MessageBox.Show("The Source Name cannot be empty.", GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
         ElseIf String.IsNullOrEmpty(Source.ConfigurationFile) Then
@@ -179,6 +180,9 @@ Public Class NewsSourceSettingsWindow
                 DialogResult = True
             End If
         End If
+        Catch ex As Exception
+            ReportError("checking the News Source settings", ex, False)
+        End Try
     End Sub
 
     Private Async Sub SuggestMediaRange()
