@@ -57,7 +57,7 @@ Public Class UserManagement
 #End Region
 #Region "User Configuration"
 
-    Private Shared Sub OnCreateNewContact(sender As Object, e As DirectoryEventArgs)
+    Private Shared Async Sub OnCreateNewContact(sender As Object, e As DirectoryEventArgs)
         Dim contactWindow As New ContactWindow(My.Application.DirectoryDatabase)
         contactWindow.Owner = HelperWpf.FindParent(Of Window)(sender)
         ' Falls back to the main window when the sender is not inside a window.
@@ -71,7 +71,7 @@ Public Class UserManagement
         If contactItem Is Nothing Then contactItem = New Contact
         ' New contacts are created with login allowed.
         contactItem.AllowLogin = True
-        contactWindow.InitialiseAsync(contactItem, AddressOf EditContactsPermissionHandler, Nothing, Nothing, AddressOf PopulateAllowedStationHoursDelegate, AddressOf AddAllowedStationHoursDelegate, AddressOf EditAllowedStationHoursDelegate)
+        Await contactWindow.InitialiseAsync(contactItem, AddressOf EditContactsPermissionHandler, Nothing, Nothing, AddressOf PopulateAllowedStationHoursDelegate, AddressOf AddAllowedStationHoursDelegate, AddressOf EditAllowedStationHoursDelegate)
         contactWindow.Show()
 
         contactWindow = Nothing
@@ -233,6 +233,7 @@ Public Class UserManagement
         ' Add edited hours.
         newInfo.AllowedDayHours.Clear()
         If items.Count = 0 Then
+            newInfo.DayNumber = 0
             allowedStationHours.Add(newInfo)
         Else
             For Each item In items
