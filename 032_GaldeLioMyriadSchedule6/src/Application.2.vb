@@ -132,8 +132,8 @@ Partial Public Class Application
                         If tempContact IsNot Nothing Then
                             Await DirectoryDatabase.LogoutAsync
                             DirectoryDatabase.LoginContact(tempContact, True)
+                            DirectoryDatabase.CurrentUser.SecurityGroup = tempContact.SecurityGroup
                         End If
-                        DirectoryDatabase.CurrentUser.SecurityGroup = tempContact.SecurityGroup
                     End If
                 End If
             End If
@@ -152,6 +152,7 @@ Partial Public Class Application
 
         Dim userPreferences = Preferences.LoadUserPreferences(user.LoginName, My.Application.SharedSettings.FileLocations.Users, My.Application.CmdLineSilent)
         If userPreferences Is Nothing Then
+            Await DirectoryDatabase.LogoutAsync
             My.Application.IsLoginProcessActive = False
             ___BRDebug.ExitMethod2(DebugMode.Login, "failed to Preferences.LoadUserPreferences", "PromptForLoginAsync", "D:\Developer\Repos\MyriadPlayout6\Shared\MyriadShared6\MyriadShared-ApplicationShared.vb", 1149)
             Return False
