@@ -52,7 +52,8 @@ Partial Public Class Application
                         ' here. The user is still signed in and nothing has been saved yet.
                         If Await editorWindow.CancelHideAsync Then
                             ___BRDebug.ExitMethod2(DebugMode.D5, "User cancelled via Media Editor", "LogoutAsync", "D:\Developer\Repos\MyriadPlayout6\Shared\MyriadShared6\MyriadShared-ApplicationShared.vb", 1447)
-                            Return True
+                            My.MyWpfExtension.Application.AllMainWindows.ToList.ForEach(Sub(mainWindow) mainWindow.RestoreMainMenuHousing(True))
+                            Return False
                         Else
                             Await editorWindow.CloseMeAsync(False)
                         End If
@@ -61,7 +62,8 @@ Partial Public Class Application
                         Dim assignmentWindow As ClockAssignmentSetWindow = openWindow
                         If Await assignmentWindow.PromptCancelCloseAsync Then
                             ___BRDebug.ExitMethod2(DebugMode.D5, "User cancelled via ClockAssignmentSetWindow", "LogoutAsync", "D:\Developer\Repos\MyriadPlayout6\Shared\MyriadShared6\MyriadShared-ApplicationShared.vb", 1457)
-                            Return True
+                            My.MyWpfExtension.Application.AllMainWindows.ToList.ForEach(Sub(mainWindow) mainWindow.RestoreMainMenuHousing(True))
+                            Return False
                         Else
                             Try
                                 'discard any changes
@@ -201,6 +203,7 @@ Partial Public Class Application
         If profileName = "" Then
             ___BRDebug.ReportError(MediaResources.LoadingTheMediaEngineBecauseNoProfileWasSuppliedErrorText, Nothing, SuppressApplicationMessageBoxes)
             ___BRDebug.ExitMethod2(DebugMode.D5, "no profileName", "CreateSharedMediaEngineAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadSchedule6\Application.xaml.vb", 289)
+            Return False
         End If
 
         ' The media location resolver is set before the profile loads.
