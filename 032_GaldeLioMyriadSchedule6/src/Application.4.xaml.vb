@@ -377,9 +377,9 @@ Partial Public Class Application
 			.MyriadDatabase = MyriadDatabase
 		}
 			' Screens are numbered from 1, ordered left to right and then top to bottom on ties. A
-			' FirstScreenNumber larger than the number of attached screens indexes past the end of
+			' FirstScreenNumber larger than the number of attached screens uses the last screen in
 			' the list.
-			Dim DisplayScreen = Forms.Screen.AllScreens.OrderBy(Function(w) w.Bounds.Left).ThenBy(Function(w) w.Bounds.Top).ToList(.FirstScreenNumber - 1).WorkingArea
+			Dim DisplayScreen = Forms.Screen.AllScreens.OrderBy(Function(w) w.Bounds.Left).ThenBy(Function(w) w.Bounds.Top).ToList(Math.Min(.FirstScreenNumber, Forms.Screen.AllScreens.Length) - 1).WorkingArea
 
 			SingleWindow.WindowState = WindowState.Normal
 			SingleWindow.Left = DisplayScreen.Left
