@@ -93,7 +93,7 @@ Partial Public Class Application
 
 45:         End If
 
-46:         If Res <> SharedSettings.LoadSettingsResultEnum.Cancel Then
+46:         If Res <> SharedSettings.LoadSettingsResultEnum.Success Then
 
 
 47:             Dim UES As New ScheduleSettingsWindow(ProfileName)
@@ -262,7 +262,7 @@ Partial Public Class Application
 199:                Return MyriadMediaEngineCore6.ExitCodesEnum.CouldntOpenThePlayoutDatabase
 200:            End If
 
-201:            If .DatabaseSettings.Remote.StoreReplicationInformation AndAlso DirectoryDatabase.DirectorySettings.StoreReplicationInformation = False Then
+201:            If .DatabaseSettings.Remote.StoreReplicationInformation AndAlso DirectoryDatabase IsNot Nothing AndAlso DirectoryDatabase.DirectorySettings.StoreReplicationInformation = False Then
 202:                DirectoryDatabase.DirectorySettings.StoreReplicationInformation = True
 203:                DirectoryDatabase.WriteSettings(DirectoryDatabase.DirectorySettings)
 204:            End If
