@@ -270,7 +270,7 @@ Partial Public Class Application
                     If e.SpecificDateTimeUtc > Nothing Then
                         Await AlreadyOpenWindow.LogView.JumpToAsync(e.SpecificDateTimeUtc)
                     ElseIf e.Item IsNot Nothing Then
-                        Await AlreadyOpenWindow.LogView.JumpToAsync(e.Item.ItemSequence, 1)
+                        Await AlreadyOpenWindow.LogView.JumpToAsync(e.Item.ItemSequence, 0)
                     ElseIf e.SpecificItemSequence.SequenceBase > 0 Then
                         Await AlreadyOpenWindow.LogView.JumpToAsync(e.SpecificItemSequence, 0)
                     End If
