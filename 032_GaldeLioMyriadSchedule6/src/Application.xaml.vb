@@ -319,7 +319,7 @@ Partial Public Class Application
             engineTile.PadMediaList = Nothing
         End If
         If TypeOf viewTile Is IViewTileDirectory Then
-            DirectCast(viewTile, IViewTileDirectory).DirectoryDatabase = DirectoryDatabase
+            DirectCast(viewTile, IViewTileDirectory).DirectoryDatabase = Nothing
         End If
         If TypeOf viewTile Is IViewTileDatabase Then
             With DirectCast(viewTile, IViewTileDatabase)
