@@ -296,9 +296,13 @@ Partial Friend Class DesktopAppShared
                                                 If (CInt(Keyboard.Modifiers) And ModifierKeys.Shift) <> 0 Then
                                                     playerIndex = playerIndex + 4
                                                 End If
-                                                My.MyWpfExtension.Application.MediaPlayerCloseCommand.
-                                                    Execute(My.MyWpfExtension.Application.MediaEngine.
-                                                    MediaPlayers.Players(playerIndex))
+                                                If ModGeneral.IsInRange(playerIndex, 1,
+                                                        My.MyWpfExtension.Application.MediaEngine.
+                                                        MediaPlayers.NumberPlayers) Then
+                                                    My.MyWpfExtension.Application.MediaPlayerCloseCommand.
+                                                        Execute(My.MyWpfExtension.Application.MediaEngine.
+                                                        MediaPlayers.Players(playerIndex))
+                                                End If
                                                 keyDown.Handled = True
                                                 Exit Sub
                                         End Select
