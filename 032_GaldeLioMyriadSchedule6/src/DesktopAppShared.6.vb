@@ -81,7 +81,7 @@ Partial Class DesktopAppShared
             ' Leaving the loop keeps i at the current index, so the loop after it releases slots
             ' from this item onward. With 5 files and an exit at index 2, items 2, 3 and 4 are
             ' released.
-            If success = False Or (e.StartMediaId > 0 And db.Media.IsMediaIdValid(currentMediaId - 1) = False) Then Exit For
+            If success = False Or (e.StartMediaId > 0 And db.Media.IsMediaIdValid(item.MediaId) = False) Then Exit For
 
             If item.Params IsNot Nothing Then
                 With item
@@ -107,6 +107,9 @@ Partial Class DesktopAppShared
                                 My.Application.CurrentUser.Preferences.MediaItems.MostRecentNewMediaItemId = item.MediaId
                             End If
 
+                        ElseIf item.MediaId > 0 Then
+                            ' A failed package import gives its reserved slot back.
+                            Await db.Media.ReleaseReservedItemAsync(item.MediaId, False)
                         End If
 
                     Case Else
