@@ -60,6 +60,8 @@ Partial Friend Class MainWindow
             BackgroundColourManager.HookWindowForBackground(Me)
         End If
 
+        MyBase.OnSourceInitialized(e)
+
     End Sub
 
     Private Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded
@@ -304,7 +306,7 @@ Partial Friend Class MainWindow
     End Property
 
     Private Function CanBrowseRemoteMedia(item As ActiveStationInfo) As Boolean
-        If _MyriadDatabase?.DatabaseSettings?.Remote?.ConnectToRemotePlayout <> True Then Return False
+        If Not If(_MyriadDatabase?.DatabaseSettings?.Remote?.ConnectToRemotePlayout, False) Then Return False
         If CurrentUser?.MyriadPermissions?.General Is Nothing Then Return False
         ' Either of the two database edit permissions is enough to browse remote media.
         Return CurrentUser.MyriadPermissions.General.CanEditDatabaseSettings = True OrElse CurrentUser.MyriadPermissions.General.CanEditStationAttributes = True
@@ -433,9 +435,9 @@ Partial Friend Class MainWindow
         ' Marking the click handled stops it bubbling to handlers on parent elements.
         e.Handled = True
 
-        ' Execute does not run CanOpenAdditionalLogView first. ActiveStation must be non-null here
-        ' because OpenAdditionalLogView dereferences it.
-        OpenAdditionalLogViewCommand.Execute(ActiveStation)
+        ' Execute does not run CanOpenAdditionalLogView first. OpenAdditionalLogView dereferences
+        ' the station, so nothing is opened without one.
+        If ActiveStation IsNot Nothing Then OpenAdditionalLogViewCommand.Execute(ActiveStation)
 
     End Sub
 
