@@ -304,7 +304,7 @@ Partial Class MainWindow
     End Property
 
     Private Function CanDisplayLogAnalysis() As Boolean
-        Return True
+        Return HasActiveStation
     End Function
 
     Private Sub DisplayLogAnalysis()
