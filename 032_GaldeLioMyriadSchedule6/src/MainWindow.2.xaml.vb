@@ -162,10 +162,11 @@ Partial Friend Class MainWindow
 
     Public Sub ProcessUserLoggingOut(ByVal loggingOutUser As MyriadUser) Implements IMainWindowBasic.ProcessUserLoggingOut
 
-        ' The width is saved only while the pane is shown and laid out. A collapsed column reports
-        ' an ActualWidth of 0, which would overwrite the saved width. This must run before
-        ' ProcessUserLoggedOut clears CurrentUser.
-        If IsResearchPaneActuallyVisible AndAlso ResearchPaneColumn.ActualWidth > 0 Then
+        ' The width is saved only while the pane is shown, expanded and laid out. A hidden column
+        ' reports an ActualWidth of 0 and a collapsed pane its strip's width, either of which
+        ' would overwrite the saved width. This must run before ProcessUserLoggedOut clears
+        ' CurrentUser.
+        If IsResearchPaneActuallyVisible AndAlso ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
             If CurrentUser?.Preferences?.ScheduleEdit IsNot Nothing Then
                 CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
             End If

@@ -388,7 +388,7 @@ Partial Friend Class MainWindow
                 ' The current width is stored before the column is zeroed, so showing the pane
                 ' again restores it. A zero ActualWidth is skipped so that an already hidden
                 ' column doesn't overwrite the saved width.
-                If ResearchPaneColumn.ActualWidth > 0 Then
+                If ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
                     If CurrentUser?.Preferences?.ScheduleEdit IsNot Nothing Then
                         CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
                     End If
@@ -402,7 +402,7 @@ Partial Friend Class MainWindow
         Else
             ' When the pane is unavailable, only the width is saved. The column sizes are left as
             ' they are.
-            If ResearchPaneColumn.ActualWidth > 0 Then
+            If ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
                 If CurrentUser?.Preferences?.ScheduleEdit IsNot Nothing Then
                     CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
                 End If
