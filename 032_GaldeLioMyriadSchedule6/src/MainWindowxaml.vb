@@ -80,7 +80,7 @@ Partial Class MainWindow
                 For Each kvp In lst
                     If TypeOf kvp.Value Is MediaRecorderAudio Then
                         Dim mrdr As MediaRecorderAudio = CType(kvp.Value, MediaRecorderAudio)
-                        If mrdr.Status = MediaDeviceStatusEnum.RecorderPaused Then
+                        If mrdr.Status <> MediaDeviceStatusEnum.RecorderPaused Then
                             mrdr.PauseRecording(RecorderEventArgs.ActionSourceEnum.User)
                         End If
                         ' Yes is the default here, so pressing Enter saves the recording. Choosing
