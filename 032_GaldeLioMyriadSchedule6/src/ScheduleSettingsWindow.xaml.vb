@@ -448,6 +448,7 @@ Partial Class ScheduleSettingsWindow
                         UpdateStationName()
                     End If
                     cursor.DisableCursorOverride = False
+                    db.CloseDatabase()
                 End If
             End Using
         Else
@@ -481,6 +482,7 @@ Partial Class ScheduleSettingsWindow
                         Next
                     End If
                     UpdateStationName()
+                    .CloseDatabase()
                     ' Skips the reset below. Reached whenever the database opened, even when no
                     ' station infos came back.
                     Exit Sub
