@@ -70,7 +70,7 @@ Partial Friend Class SetupWizard
         _Progress.AddAction(My.Resources.SetupWizardResources.InstallingLocaldbEngineText)
         swLocalDbInstallSw = Stopwatch.StartNew
         Try
-            Dim myProcess As New Process
+            Using myProcess As New Process
             myProcess.StartInfo.FileName = "msiexec.exe"
             myProcess.StartInfo.Arguments = "/passive /i """ & InstallerPath & """ IACCEPTSQLLOCALDBLICENSETERMS=YES"
             If myProcess.Start Then
@@ -86,8 +86,10 @@ Partial Friend Class SetupWizard
                         Return False
                 End Select
             End If
+            End Using
         Catch ex As Exception
-
+            _Progress.CurrentActionSuccess = ProgressItem.SuccessEnum.Failed
+            ReportError(My.Resources.SetupWizardResources.InstallingLocaldbEngineText, ex)
         End Try
         swLocalDbInstallSw.Stop()
         _WindowMetrics.TrackMetric("LocalDBInstallDuration", swLocalDbInstallSw.ElapsedMilliseconds, Props)
