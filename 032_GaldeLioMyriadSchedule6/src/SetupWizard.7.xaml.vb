@@ -36,8 +36,8 @@ Partial Class SetupWizard
         'Don't do this unless the account hasn't been created yet (side effect of running in debug)
         If Me.AutoCreateUserAccount AndAlso Not (Me._DidCreateUserAccount OrElse (Me._DirectoryDatabase IsNot Nothing)) Then
             Dim productInfo As New ProductInfo("SetupWizard", "SETUP", "Myriad Schedule v6", 10105)
-            ' Once this is assigned, the guard above skips the whole block on any later call,
-            ' whether or not the account was created.
+            ' Once this is assigned, the guard above skips the whole block on any later call; a
+            ' failed creation clears it below so that a retry runs the block again.
             Me._DirectoryDatabase = New DirectoryDatabase(productInfo)
             With Me._DirectoryDatabase
                 .LoadProfile(profileName, True)
@@ -56,6 +56,7 @@ Partial Class SetupWizard
                         ' it False.
                         Me._DidCreateUserAccount = True
                     Catch ex As Exception
+                        Me._DirectoryDatabase = Nothing
                         ReportError(My.Resources.SetupWizardResources.CreatingANewAccountInTheSecurityDatabaseErrorText, ex, False)
                         ExitMethod2(DebugMode.Trace, "couldn't create user account")
                         Return False
@@ -177,6 +178,7 @@ Partial Class SetupWizard
                 End If
                 Dim newStationExportResult As IntegerResult = Await Me._MyriadDatabase.WriteNewStationExportAsync(Me.SelectedStationExportSettings)
                 If (newStationExportResult?.FailOrExceptionMessage() > "") Then
+                    MessageBox.Show(newStationExportResult.FailOrExceptionMessage(), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
                 End If
             End If
 
