@@ -179,7 +179,7 @@ Partial Class SetupWizard
                 TimeoutTask = Task.Run(Async Function()
                                            Try
                                                While DateTime.UtcNow < StartTime AndAlso Not TimeoutSource.IsCancellationRequested
-                                                   progress.Progress = (DateTime.UtcNow - StartTime).TotalSeconds / timeOutDuration
+                                                   progress.Progress = 100 * (1 + (DateTime.UtcNow - StartTime).TotalSeconds / timeOutDuration)
                                                    Await Task.Delay(TimeSpan.FromSeconds(0.5), TimeoutSource.Token) ' Update twice a second and check cancellation
                                                End While
                                            Catch ex As Exception
@@ -200,8 +200,10 @@ Partial Class SetupWizard
                                     End Function)
 
 
-                ' Await both tasks
-                Await Task.WhenAll(TimeoutTask, TestTask)
+                ' Await the test, then stop the timeout loop
+                TestResult = Await TestTask
+                TimeoutSource.Cancel()
+                Await TimeoutTask
             End Using
         Catch ex As Exception
             ' Errors are recorded here and the method then returns whatever TestResult holds.
