@@ -134,7 +134,7 @@ Partial Public Class SmoothEditWindow
     End Function
 
     Public Async Sub DoJog(jog As IJogable.JogDirection) Implements IJogable.DoJog
-        If Not _DoingJogShuffleSemaphore.Wait(0) Then
+        If _DoingJogShuffleSemaphore.Wait(0) Then
             Try
                 Try
                     ' Jogging is ignored while recording.
