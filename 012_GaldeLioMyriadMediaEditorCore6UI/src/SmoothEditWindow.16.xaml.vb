@@ -42,6 +42,7 @@ Partial Public Class SmoothEditWindow
             {"audioEdited", Me._IsAudioEdited.ToString}
         }
         Dim doubleProperties As New Dictionary(Of String, Double)
+        Dim ownsSave As Boolean = False
 
         If (Me.TransportStatus = SmoothEditTransportStatusEnum.StatusRecording) Then
             Await Me.RecordActionAsync
@@ -335,11 +336,12 @@ Partial Public Class SmoothEditWindow
             End If
 
             Me.ViewModel.UpdateLevelsFromPlayGain()
-            ' This blocks a second save while one is running. The Finally block clears the flag on
-            ' every exit from the Try, including the validation returns above.
+            ' This blocks a second save while one is running. The Finally block clears the flag only
+            ' when this call set it.
             If (Me._IsSaving) Then Return False
 
             Me._IsSaving = True
+            ownsSave = True
             Dim totalSaveTimer As Stopwatch = Stopwatch.StartNew
             Using saveWaitCursor As New WaitCursor
 
@@ -634,7 +636,7 @@ Partial Public Class SmoothEditWindow
             Call ReportError(My.Resources.PlayoutStringResources.SavingTheMediaItemText, ex, False, False)
             Return False
         Finally
-            Me._IsSaving = False
+            If ownsSave Then Me._IsSaving = False
         End Try
 
     End Function

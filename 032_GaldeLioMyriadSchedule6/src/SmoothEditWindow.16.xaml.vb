@@ -56,6 +56,7 @@ Partial Public Class SmoothEditWindow
             {"edited", _IsEdited.ToString},
             {"audioEdited", _IsAudioEdited.ToString}}
         Dim measurements = New Dictionary(Of String, Double)
+        Dim ownsSave As Boolean = False
 
         ' An active recording is finished first, so the recorded audio is part of what gets
         ' validated and saved.
@@ -294,6 +295,7 @@ Partial Public Class SmoothEditWindow
                     Return False
                 End If
                 _IsSaving = True
+                ownsSave = True
 
                 Dim sw = Stopwatch.StartNew
                 Using w As New WaitCursor
@@ -604,7 +606,7 @@ Partial Public Class SmoothEditWindow
             ExitMethod2(DebugMode.Media, "Exception during save")
             Return False
         Finally
-            _IsSaving = False
+            If ownsSave Then _IsSaving = False
         End Try
 
     End Function
