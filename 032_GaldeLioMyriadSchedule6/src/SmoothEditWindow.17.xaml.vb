@@ -172,6 +172,7 @@ Partial Public Class SmoothEditWindow
 			End If
 
 		Catch ex As Exception
+			System.Windows.MessageBox.Show(String.Format("{0}", ex.Message), GetApplicationTitle, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Warning)
         Finally
             ' The Finally runs on every exit from the Try, including the early Exit Sub after a
             ' failed restore, so the progress bar is always hidden.
