@@ -311,6 +311,10 @@ Partial Public Class SmoothEditWindow
     End Sub
 
     Private Sub ProcessHwLineAssignmentEventAsync(assignment As LineAssignmentBase, isOn As Boolean, triggerOnClear As Boolean, sourceReference As String)
+        If Not Dispatcher.CheckAccess() Then
+            Dispatcher.Invoke(Sub() ProcessHwLineAssignmentEventAsync(assignment, isOn, triggerOnClear, sourceReference))
+            Exit Sub
+        End If
         ' IsActive must be read on the UI thread, and Invoke blocks until it has been. Only
         ' the active editor window reacts to hardware lines, so other open editors ignore the
         ' same event.
