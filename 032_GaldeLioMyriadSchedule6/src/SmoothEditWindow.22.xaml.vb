@@ -224,6 +224,8 @@ Partial Public Class SmoothEditWindow
         System.IO.File.Delete(newFile)
       Catch ex As Exception
       End Try
+    Else
+      HideProgressBar()
     End If
 
 myExit:
