@@ -317,6 +317,7 @@ Partial Public Class SmoothEditWindow
                         markerToDelete = 1000 + _MediaItem.Loops.Count
                         While markerToDelete <= 1999
                             If Not .DeleteMarker(markerToDelete) Then Exit While
+                            markerToDelete += 1
                         End While
 
                         For i = 0 To _MediaItem.NowPlayingItems.Count - 1
@@ -333,6 +334,7 @@ Partial Public Class SmoothEditWindow
                         markerToDelete = 2000 + _MediaItem.NowPlayingItems.Count
                         While markerToDelete <= 2999
                             If Not .DeleteMarker(markerToDelete) Then Exit While
+                            markerToDelete += 1
                         End While
                     End If
                 End With
