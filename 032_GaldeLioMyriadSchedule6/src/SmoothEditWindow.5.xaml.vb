@@ -39,7 +39,7 @@ Partial Public Class SmoothEditWindow
             DbCoreShared.SetMediaItemViewModelFromDatabase(_RelatedMediaItemsViewModel(I), MyriadDatabase, StationId, MyriadDatabase.GetStationAttributesId(StationId))
         Next
         While MediaItems.Count > _RelatedMediaItemsViewModel.Count
-            MediaItems.Remove(MediaItems.Last())
+            MediaItems.RemoveAt(MediaItems.Count - 1)
         End While
         ' Keeps a selection whenever the list is non-empty, so the media item's selected index is
         ' never left at -1 while entries exist.
