@@ -266,7 +266,7 @@ Partial Public Class SmoothEditWindow
         EnterMethod2(, "", "RunTestedLogItemsReport")
         MetricsWatcher.TrackEvent("RunTestedLogItemsReport")
 
-        Dim selectedStationId As Integer = 0
+        Dim selectedStationId As Integer = -1
         ' Only enabled master stations are offered, not child stations.
         Dim stationsOnDB As List(Of StationInfo) = _MyriadDatabase.GetEnabledStationsByType(StationInfo.StationTypeEnum.Master, False)
         If stationsOnDB.Count = 1 Then
