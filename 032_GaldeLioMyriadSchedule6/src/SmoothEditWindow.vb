@@ -348,6 +348,7 @@ Partial Public Class SmoothEditWindow
 
                 filename = saveFileDialog.FileName
             Catch ex As Exception
+                ReportError(String.Format("removing the existing file '{0}' before exporting the audio section", saveFileDialog.FileName), ex, False)
                 HideProgressBar()
                 Return False
             End Try
