@@ -649,11 +649,8 @@ Public MustInherit Class CopyAudioFileBase
         If maxRightRMSdB.HasValue AndAlso (Not levSum.RightRMSClassic.HasValue OrElse maxRightRMSdB > levSum.RightRMSClassic) Then levSum.RightRMSClassic = maxRightRMSdB
         ' I dont do modern or LUFS here, assume you use a discrete function for that
 
-        If levSum Is _LevelsSummary Then
-            NotifyPropertyChanged("LevelsSummary")
-        Else
-            LevelsSummary = levSum  'send it
-        End If
+        _LevelsSummary = levSum  'send it
+        NotifyPropertyChanged("LevelsSummary")
     End Sub
 
     ''' <summary>

@@ -2017,9 +2017,6 @@ Public Module MultimediaMethods
                                 GoTo Case_FileSuccess
                             End Using
 
-                        Case Else
-                            Exit Select
-
                     End Select
                 Case AudioFormat.FormatTypeEnum.Mp3
                     Dim mp3Format As New WaveFormat(audioFormat.SampleRate, 16, audioFormat.Channels)

@@ -25,9 +25,6 @@ Public Class ToneGenerator
         Dim summpledValue As Integer
         Dim T As Double = 1.0 / outputFrequency
         Dim t1 As Double = 0.0
-        ' The end time is set to a whole number of sample periods, so the loop stops after roughly
-        ' numSamples frames.
-        Dim t2 As Double = numSamples / outputFrequency
         Dim retBuffer As New List(Of Short)
 
         ' Each pass adds one frame of two values, left then right, so the list length is twice the
