@@ -405,10 +405,6 @@ Public Class AutoImporterOneDriveHelper
             BRDebug2.Append(ex)
             Return New ObjectResult(Of List(Of OneDriveFolder))(Nothing, ex.Message)
         End Try
-
-        Result.Result = folderInfo.OrderBy(Function(di) di.DriveItem.Name).ToList
-
-        Return Result
     End Function
 
     Public Async Function GetDescendantFilesExAsync(rootFolder As OneDriveFolder, outputFolders As List(Of OneDriveFolder), includeSubDirectories As Boolean) As Task(Of BooleanResult)

@@ -158,7 +158,6 @@ Partial Public Class AutoSchedule
                     End If
                     If havePriorScheduleProgress Then
                         .AppCallback.ReleaseDockedProgressBar(.Sender, schedulingProgress)
-                        schedulingProgress = Nothing
                     End If
                     ExitMethod2(DebugMode.Progress, "No Clock Assignment Sets")
                     Return New AutoScheduleResult With {.FailureReason = My.Resources.DatabaseResources.NoClockAssignmentSetsFoundText, .SchedulingResult = False}
@@ -194,7 +193,6 @@ Partial Public Class AutoSchedule
                 End If
                 If havePriorScheduleProgress Then
                     .AppCallback.ReleaseDockedProgressBar(.Sender, schedulingProgress)
-                    schedulingProgress = Nothing
                 End If
                 ExitMethod2(DebugMode.Progress, "Clock Assignment Set missing")
                 Return New AutoScheduleResult With {.FailureReason = My.Resources.DatabaseResources.ClockAssignmentSetCouldNotBeFoundText, .SchedulingResult = False}

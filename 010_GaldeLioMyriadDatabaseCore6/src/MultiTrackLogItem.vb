@@ -345,6 +345,7 @@ Public Class ReaperExport
     "
 
             For Each track In tracks.Take(MAX_LOG_ITEMS)
+                Dim trackIndex = tracks.IndexOf(track)
                 For index = 0 To track.Items.Count - 1
                     Dim item = track.Items(index)
                     Dim trackGuid = Guid.NewGuid()
@@ -442,7 +443,7 @@ Public Class ReaperExport
       >" & Environment.NewLine
 
                     If _Progress IsNot Nothing Then
-                        _Progress.CurrentActionProgress = ((tracks.IndexOf(track) + 1) / tracks.Count) * 100
+                        _Progress.CurrentActionProgress = ((trackIndex + 1) / tracks.Count) * 100
                     End If
                 Next
             Next

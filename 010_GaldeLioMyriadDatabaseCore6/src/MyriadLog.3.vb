@@ -58,12 +58,6 @@ Partial Public Class MyriadLog
                             End If
 
                         End Using
-                    Catch ex As Exception
-                        ' A read failure and "no earlier item" both return Nothing, so callers
-                        ' cannot tell them apart.
-                        DebugOnly.ReportError(String.Format("Reading previous log item sequence from reference {0}", startReference), ex, True, False)
-                        Return Nothing
-
                     Finally
                         DbConnection.Close()
 
@@ -74,6 +68,8 @@ Partial Public Class MyriadLog
             End Using
 
         Catch ex As Exception
+            ' A read failure and "no earlier item" both return Nothing, so callers
+            ' cannot tell them apart.
             DebugOnly.ReportError(String.Format("Reading previous log item sequence from reference {0}", startReference), ex, True, False)
             Return Nothing
 
@@ -170,10 +166,6 @@ Partial Public Class MyriadLog
                             End If
 
                         End Using
-
-                    Catch ex As Exception
-                        DebugOnly.ReportError(String.Format("Reading log item sequence at offset {0} from {1}:{2}", offset, sequence.SequenceBase, sequence.SequenceIndex), ex, silentMode, False)
-                        Return Nothing
 
                     Finally
                         DbConnection.Close()

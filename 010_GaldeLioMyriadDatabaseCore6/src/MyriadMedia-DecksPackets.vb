@@ -246,18 +246,14 @@ Partial Public Class MyriadMedia
 
                     Using command As New SqlClient.SqlCommand(query.ToString, connection)
 
-                        ' A failure while reading returns Nothing, the same as a failure in the
-                        ' connection or command setup, so callers never get a partial list.
-                        Try
-                            Using reader = Await command.ExecuteReaderAsync()
-                                Do While reader.Read
-                                    Dim aRange As MediaRange = FillMediaRangeFromDataReader(reader)
-                                    rangesList.Add(aRange)
-                                Loop
-                            End Using
-                        Catch ex As Exception
-                            Return Nothing
-                        End Try
+                        ' A failure while reading returns Nothing (Catch below), the same as a failure
+                        ' in the connection or command setup, so callers never get a partial list.
+                        Using reader = Await command.ExecuteReaderAsync()
+                            Do While reader.Read
+                                Dim aRange As MediaRange = FillMediaRangeFromDataReader(reader)
+                                rangesList.Add(aRange)
+                            Loop
+                        End Using
 
                     End Using
 

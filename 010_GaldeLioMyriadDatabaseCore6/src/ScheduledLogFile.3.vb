@@ -200,12 +200,7 @@ Partial Public Class ScheduledLogFile
                                         Try
                                             ' If parsing fails, duration stays zero.
                                             Dim lengthStr As String = fields(idx).Replace("""", "").Trim()
-                                            Dim lengthSeconds As Double
-                                            If Double.TryParse(lengthStr, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, lengthSeconds) Then
-                                                duration = TimeSpan.FromSeconds(lengthSeconds)
-                                            Else
-                                                duration = TimeSpan.Parse(lengthStr)
-                                            End If
+                                            duration = If(EncoParsers.ParseSeconds(lengthStr), TimeSpan.Parse(lengthStr))
                                         Catch ex As Exception
                                         End Try
                                         If cartNo <> 0 Then Exit For 'If you have both the cart number and duration we are done (assuming it will be after cart number in the CSV file)
@@ -220,7 +215,7 @@ Partial Public Class ScheduledLogFile
                 parser.Close()
             End Using
         Catch ex As Exception
-            ReportError(ex.Message, ex, silentMode)
+            ReportError(String.Format(My.Resources.DatabaseResources.ReadingLogFileValueText, fileName), ex, silentMode)
             Return False
         End Try
         ' Every exception in the block above is reported, and this function then returns

@@ -809,18 +809,19 @@ Public Class EditAiVoiceLinkWindow
         Await GenerateMediaAsync()
     End Sub
 
-    Private Async Function GenerateMediaAsync() As Task
+    Private Async Function GenerateMediaAsync() As Task(Of Boolean)
         Dim progress As New ProgressClass(My.Resources.VoiceResources.GeneratingVoiceLinkText, False) With {.MultiLine = True}
         Dim progressWindow As New ProgressBarWindow(progress)
         progressWindow.Owner = Me
         CenterOverElement(progressWindow, Me)
         progressWindow.Show()
 
-        Await GenerateMediaAsync(progress)
+        Dim mediaGenerated = Await GenerateMediaAsync(progress)
         progressWindow.Close()
+        Return mediaGenerated
     End Function
 
-    Private Async Function GenerateMediaAsync(progress As ProgressClass) As Task
+    Private Async Function GenerateMediaAsync(progress As ProgressClass) As Task(Of Boolean)
         CheckVoiceLinkContents()
 
         ' While tags remain, the user may have the script filled in first, with GPT chosen as for
@@ -832,7 +833,7 @@ Public Class EditAiVoiceLinkWindow
             ' The same progress object is passed so only one progress window is shown. The nested
             ' call clears IsBusy, which is why it is set again below.
             If Not Await GenerateScriptAsync(True, AiVoiceLink.Params.UseManualScript = False AndAlso AiVoiceLink.Params.UseGptScript, progress) Then
-                Return
+                Return False
             End If
         End If
 
@@ -842,6 +843,7 @@ Public Class EditAiVoiceLinkWindow
         ' there first.
         AiVoiceLink.Sections = VoiceLinkSections.ToList
 
+        Dim mediaGenerated = False
         Using busyCursor As New WaitCursor
             Dim voiceLinkResultObject As ObjectResult(Of MyriadMediaEngineCore6.MediaItem)
 
@@ -855,7 +857,7 @@ Public Class EditAiVoiceLinkWindow
                 busyCursor.DisableCursorOverride = True
                 MessageBox.Show(String.Format("{0}", voiceLinkResultObject?.FailOrExceptionMessage), GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
                 IsBusy = False
-                Return
+                Return False
             Else
                 ' Rebuilding through the setter also clears the user-edited flag.
                 VoiceLinkSections = New TrulyObservableCollection(Of AiVoiceLinkSection)(AiVoiceLink.Sections)
@@ -868,6 +870,7 @@ Public Class EditAiVoiceLinkWindow
                     LogItem.SaveNeeded = True
 
                     MediaItem = newMediaItem
+                    mediaGenerated = True
 
                     Await SimpleMediaPlayerView.SetMediaItemAsync(LogItem.MediaItem)
 
@@ -887,6 +890,7 @@ Public Class EditAiVoiceLinkWindow
         End Using
 
         IsBusy = False
+        Return mediaGenerated
     End Function
 #End Region
 #Region " Delete Media "
@@ -1196,9 +1200,7 @@ Public Class EditAiVoiceLinkWindow
                         IsBusy = False
                         Return
                     Case MessageBoxResult.Yes
-                        Dim previousMediaItem As MyriadMediaEngineCore6.MediaItem = MediaItem
-                        Await GenerateMediaAsync()
-                        If MediaItem IsNot Nothing AndAlso MediaItem IsNot previousMediaItem Then
+                        If Await GenerateMediaAsync() Then
                             AiVoiceLink.Status = AiVoiceLinkStatusEnum.ScriptMediaAudioValidated
                         End If
                     Case MessageBoxResult.No

@@ -103,7 +103,7 @@ Public Class EditLogItemNotesWindow
         Else
             ' ToList takes a snapshot so that removing notes does not change the sequence being
             ' enumerated.
-            For Each n In Me._LogItem.Notes.Where(Function(i) i.NoteType = MyriadMediaEngineCore6.NoteType.NotesTypeEnum.NotesPresenterNotes OrElse i.NoteType = 501).ToList
+            For Each n In Me._LogItem.Notes.Where(Function(i) i.NoteType = MyriadMediaEngineCore6.NoteType.NotesTypeEnum.NotesPresenterNotes OrElse i.NoteType = MyriadMediaEngineCore6.NoteType.NotesTypeEnum.ListenerRequest).ToList
                 Me._LogItem.Notes.Remove(n)
             Next
         End If

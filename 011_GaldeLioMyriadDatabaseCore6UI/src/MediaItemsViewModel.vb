@@ -204,14 +204,15 @@ Public Class MediaItemsViewModel
 						End If
 					Else
 						Try
-							If Items.IndexOf(CType(dropInfo.DragInfo.Data, MediaItemViewModel)) < .InsertIndex Then
+							Dim fromIndex = Items.IndexOf(CType(dropInfo.DragInfo.Data, MediaItemViewModel))
+							If fromIndex < .InsertIndex Then
 								' Move removes the item before reinserting it, so an index
 								' past the source drops by one. For example, item 0 dropped
 								' after item 2 gives InsertIndex 3 and Move(0, 2), which
 								' leaves it just after that item.
-								Move(Items.IndexOf(CType(dropInfo.DragInfo.Data, MediaItemViewModel)), .InsertIndex - 1)
+								Move(fromIndex, .InsertIndex - 1)
 							Else
-								Move(Items.IndexOf(CType(dropInfo.DragInfo.Data, MediaItemViewModel)), .InsertIndex)
+								Move(fromIndex, .InsertIndex)
 							End If
 						Catch ex As Exception
 

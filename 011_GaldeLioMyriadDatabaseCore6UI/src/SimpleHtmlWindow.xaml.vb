@@ -58,11 +58,10 @@ Public Class SimpleHtmlWindow
                 End If
                 If ShowLargeFonts Then
                     FullHtmlText = DbCoreMethods.ProcessHtml(text, ShowLargeFonts, FontFamily, False)
-                    WebControl.NavigateToString(FullHtmlText)
                 Else
                     FullHtmlText = text
-                    WebControl.NavigateToString(FullHtmlText)
                 End If
+                WebControl.NavigateToString(FullHtmlText)
                 ' Reached only after a successful read, so a failure keeps the old title.
                 FileTitle = IO.Path.GetFileNameWithoutExtension(filename)
             Catch ex As Exception

@@ -161,16 +161,16 @@ Partial Class StationSettingsWindow
     Private Async Function WaitForGeoCoordinateWatcherAsync() As Task(Of Boolean)
         ' Checks the status every 50 ms. The loop stops only when the status is Ready or Disabled,
         ' or when the caller sets the watcher to Nothing.
-        While _Locationwatcher IsNot Nothing
+        Do
             Dim watcher As GeoCoordinateWatcher = _Locationwatcher
-            If watcher Is Nothing Then Exit While
+            If watcher Is Nothing Then Exit Do
             Dim status As GeoPositionStatus = watcher.Status
             If status = GeoPositionStatus.Ready OrElse status = GeoPositionStatus.Disabled Then
                 Return True
             Else
                 Await Task.Delay(50)
             End If
-        End While
+        Loop
         Return False
     End Function
 

@@ -1952,7 +1952,7 @@ SkipPass3:
                     Return False
                 End If
 
-                Dim percentage = (hour - firstHour) * 100 / (1 + dayAdvertBreaks.Keys.Last - dayAdvertBreaks.Keys.First)
+                Dim percentage = (hour - firstHour) * 100 / (1 + lastHour - firstHour)
                 SetCurrentProgress(String.Format(My.Resources.DatabaseResources.SchedulingForValueAndHourText, dayLocal.ToShortDateString, hour.ToString("00")), percentage, Nothing)
 
                 If dayAdvertBreaks.ContainsKey(hour) Then

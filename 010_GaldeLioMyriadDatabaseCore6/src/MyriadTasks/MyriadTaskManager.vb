@@ -312,9 +312,8 @@ Namespace MyriadTasks
             Dim floatingTask As MyriadTaskBase = Nothing
             Dim runningTaskCount As Integer
             SyncLock _TasksLockObject
-                ' GetRunningTasksCount takes the same lock again. SyncLock is re-entrant on the
-                ' same thread, so this does not deadlock.
-                runningTaskCount = GetRunningTasksCount()
+                Dim runningTasks = _Tasks.Where(Function(t) _RunningStatuses.Contains(t.Status)).ToList()
+                runningTaskCount = runningTasks.Count
                 ' Tasks are disposed only when none are running, and they stay in _Tasks
                 ' afterwards.
                 If runningTaskCount = 0 Then
@@ -323,7 +322,7 @@ Namespace MyriadTasks
                     Next
                 ElseIf runningTaskCount = 1 Then
                     ' Note there is a race condition here, if it finishes after we check the count we might be in trouble, but what is going to happen if it does.. whatever runs last?
-                    floatingTask = If(_Tasks.FirstOrDefault(Function(t) _RunningStatuses.Contains(t.Status)), _Tasks.First())
+                    floatingTask = runningTasks(0)
                 End If
             End SyncLock
             ' The check throws before the timers are stopped, so a refused shutdown leaves the

@@ -220,13 +220,7 @@ Public Class WatchMediaMyriadTask
                 Dim getIdsResult = Await MyriadDatabase.Media.ReadItemsModifiedAsync(mediaIdNoRanges.ToList())
                 ' A failed read aborts the task before any notification is sent.
                 If Not String.IsNullOrWhiteSpace(getIdsResult.FailOrExceptionMessage) Then
-                    Const DebugLevel As DebugMode = DebugMode.Error
-                    Dim errorMessage = $"Failed to read Media Last Modified dates: {getIdsResult.FailOrExceptionMessage}"
-
-                    Append(errorMessage, DebugLevel)
-
-                    TaskResult = New BooleanResult(False, getIdsResult.FailOrExceptionMessage)
-                    SetStatus(TaskStatusEnum.Faulted)
+                    FailReadingModifiedDates(getIdsResult.FailOrExceptionMessage)
                     Exit Try
                 End If
 
@@ -245,13 +239,7 @@ Public Class WatchMediaMyriadTask
                 'Read the range
                 Dim readRangeResult = Await MyriadDatabase.Media.ReadItemsModifiedByRangeAsync(idRange.MediaIdStart, idRange.MediaIdEnd)
                 If Not String.IsNullOrWhiteSpace(readRangeResult.FailOrExceptionMessage) Then
-                    Const DebugLevel As DebugMode = DebugMode.Error
-                    Dim errorMessage = $"Failed to read Media Last Modified dates: {readRangeResult.FailOrExceptionMessage}"
-
-                    Append(errorMessage, DebugLevel)
-
-                    TaskResult = New BooleanResult(False, readRangeResult.FailOrExceptionMessage)
-                    SetStatus(TaskStatusEnum.Faulted)
+                    FailReadingModifiedDates(readRangeResult.FailOrExceptionMessage)
                     Exit Try
                 End If
                 ' When Result is Nothing, the range adds neither results nor absent ids.
@@ -364,6 +352,12 @@ Public Class WatchMediaMyriadTask
         Return TaskResult
 
     End Function
+
+    Private Sub FailReadingModifiedDates(failMessage As String)
+        Append($"Failed to read Media Last Modified dates: {failMessage}", DebugMode.Error)
+        TaskResult = New BooleanResult(False, failMessage)
+        SetStatus(TaskStatusEnum.Faulted)
+    End Sub
 
 
 End Class

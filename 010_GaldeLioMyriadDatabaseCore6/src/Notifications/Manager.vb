@@ -113,19 +113,19 @@ Namespace Notifications
 
     ''' <summary>Utility method to return the NotificationParams deserialized from the specified JSON string - includes failover if the string cannot be parsed</summary>
     Public Shared Function GetNotificationParamsFromString(notificationType As NotificationTypeEnum, paramsJson As String, ParamArray parameters As String()) As NotificationParams
-      Dim params As NotificationParams
+      Dim params As NotificationParams = Nothing
       Try
         params = JsonConvert.DeserializeObject(Of NotificationParams)(If(paramsJson, ""))
-        If params Is Nothing Then
-          Throw New JsonSerializationException("No notification parameters could be read.")
-        End If
       Catch ex As Exception
+        ' A parse failure leaves params Nothing, so the fallback below is used.
+      End Try
+      If params Is Nothing Then
         params = New NotificationParams
 
         If (parameters IsNot Nothing) AndAlso (parameters.Count > 0) Then
           params.FallbackInformation = String.Format("Myriad Playout {0}: {1}", EnumFunctions.EnumDescription(notificationType), String.Join("-", parameters))
         End If
-      End Try
+      End If
 
       Call PopulateNotificationParams(params, parameters)
       Return params

@@ -360,13 +360,13 @@ Namespace Research
          Dim smartInfoTask As Task(Of SmartInfoItem) = Nothing
 
          'smartinfo
-         If params.ReadSmartInfo Then
-            If params.SmartInfoSongFactsType.HasValue AndAlso _SmartInfoEngine IsNot Nothing Then _SmartInfoEngine.SongfactsFactType = params.SmartInfoSongFactsType.Value
+         If params.ReadSmartInfo AndAlso _SmartInfoEngine IsNot Nothing Then
+            If params.SmartInfoSongFactsType.HasValue Then _SmartInfoEngine.SongfactsFactType = params.SmartInfoSongFactsType.Value
             ' Smart info starts before the start delay, so it runs during the wait.
-            smartInfoTask = _SmartInfoEngine?.DisplayMediaItemAsync(itemVM.MediaItem, Nothing, params.StartDelay = TimeSpan.Zero, True)
+            smartInfoTask = _SmartInfoEngine.DisplayMediaItemAsync(itemVM.MediaItem, Nothing, params.StartDelay = TimeSpan.Zero, True)
             ' When smart info is not in the wait list, reading Result below blocks until that task
             ' finishes.
-            If params.WaitForSmartInfo AndAlso smartInfoTask IsNot Nothing Then taskList.Add(smartInfoTask)
+            If params.WaitForSmartInfo Then taskList.Add(smartInfoTask)
          End If
 
          Try

@@ -239,9 +239,6 @@ ORDER BY
                                                 Dim existing As ItemCountByAttributeStructure = toReturn.FirstOrDefault(Function(i) i.ItemType = currentItemType AndAlso i.AttributeType = 1 AndAlso i.AttributeNumber = 0)
 
                                                 If existing IsNot Nothing Then
-                                                    ' The average is set to zero only when nothing was
-                                                    ' counted before, because this query reads no lengths.
-                                                    If existing.NonSchedulableItemCount = 0 Then existing.NonSchedulableAverageLength = TimeSpan.Zero
                                                     existing.NonSchedulableItemCount += itemCount
                                                 Else
                                                     ' Added as the held attribute (type 1, number 0)

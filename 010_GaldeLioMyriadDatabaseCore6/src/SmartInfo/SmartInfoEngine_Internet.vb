@@ -192,8 +192,6 @@ Partial Public Class SmartInfoEngine
 			' when there is no provider.
 			_ReadingWeatherInProgressSemaphore.Release()
 		End Try
-
-		Return True
 	End Function
 
 

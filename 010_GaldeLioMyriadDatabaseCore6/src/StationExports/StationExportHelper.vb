@@ -58,6 +58,13 @@ Namespace StationExports
         End Function
 
         ''' <summary>
+        ''' The time of day of a UTC time as "HH:mm:ss", written in UTC or local time.
+        ''' </summary>
+        Public Function GetTimeString(dateTimeUtc As Date, exportAsUtc As Boolean) As String
+            Return If(exportAsUtc, dateTimeUtc.ToUniversalTime, dateTimeUtc.ToLocalTime).ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        ''' <summary>
         ''' The plain form of a log file: one line per good media item, of its start time (UTC or
         ''' local), media field, title, artist and length in whole seconds, between delimiters. A
         ''' field holding the delimiter is quoted, as the CSV layout writes it.
@@ -67,8 +74,7 @@ Namespace StationExports
                 Using csvWriter As New CsvHelper.CsvWriter(writer, New CsvHelper.Configuration.CsvConfiguration(Globalization.CultureInfo.InvariantCulture) With {.HasHeaderRecord = False, .Delimiter = delimiter})
                     For Each logItem In If(logItems, New List(Of LogItem))
                         If Not MyriadMediaEngineCore6.MediaEngCoreShared.IsMyriadTypeMediaItem(logItem.ItemType, False) OrElse logItem.ItemStatus <> LogItemStatusEnum.Good Then Continue For
-                        Dim startTime As Date = If(exportAsUtc, logItem.EstimatedStartDateTimeUtc.ToUniversalTime, logItem.EstimatedStartDateTimeUtc.ToLocalTime)
-                        For Each field In {startTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), GetMediaIdString(logItem, mediaAsExtRef), logItem.ItemTitle, logItem.ItemSubTitle, ToInvariantString(CInt(logItem.EffectiveMainLength.TotalSeconds))}
+                        For Each field In {GetTimeString(logItem.EstimatedStartDateTimeUtc, exportAsUtc), GetMediaIdString(logItem, mediaAsExtRef), logItem.ItemTitle, logItem.ItemSubTitle, ToInvariantString(CInt(logItem.EffectiveMainLength.TotalSeconds))}
                             csvWriter.WriteField(field)
                         Next
                         csvWriter.NextRecord()

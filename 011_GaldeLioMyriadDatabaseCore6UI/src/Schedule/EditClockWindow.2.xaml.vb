@@ -340,8 +340,9 @@ Namespace Schedule
                         MessageBox.Show($"{result.FailOrExceptionMessage()}",
                                         ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK,
                                         MessageBoxImage.Exclamation)
+                        OkButton.IsEnabled = True
+                        Exit Sub
                     End If
-                    If result?.Result = False Then OkButton.IsEnabled = True : Exit Sub
                     ' Cleared so the Closing handler does not ask about discarding changes that
                     ' were just saved.
                     IsEdited = False

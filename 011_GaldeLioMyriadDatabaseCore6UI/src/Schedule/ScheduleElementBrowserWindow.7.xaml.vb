@@ -99,11 +99,11 @@ Partial Public Class ScheduleElementBrowserWindow
 			Dim RenamedSet As ClockAssignmentSetInfo = CType(SelectedItem, ClockAssignmentSetInfo)
 			Dim OldSetName As String = RenamedSet.SetName
 			Dim OldLastModifiedDateTimeUtc = RenamedSet.LastModifiedDateTimeUtc
-			With CType(SelectedItem, ClockAssignmentSetInfo)
+			With RenamedSet
 				.SetName = theSetName
 				.LastModifiedDateTimeUtc = Date.UtcNow
 			End With
-			Dim A As BooleanResult = Await _MyriadDatabase.ScheduleStorage.WriteClockAssignmentSetAsync(CType(SelectedItem, ClockAssignmentSetInfo), WriteFlags.UpdateLastModifiedTime)
+			Dim A As BooleanResult = Await _MyriadDatabase.ScheduleStorage.WriteClockAssignmentSetAsync(RenamedSet, WriteFlags.UpdateLastModifiedTime)
 			' VB string comparison treats Nothing as empty. So a Nothing result, or one with an
 			' empty message, counts as success and refreshes the list.
 			If A?.FailOrExceptionMessage > "" Then

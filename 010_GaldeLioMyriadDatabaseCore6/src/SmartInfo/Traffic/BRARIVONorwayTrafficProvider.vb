@@ -731,11 +731,10 @@ Public Class BRARIVONorwayTrafficProvider
                 ' Deserialize the XML content into the MessageContainer class
                 Const RootNode As String = "messageContainer"
                 Const Namespace1 As String = "http://datex2.eu/schema/3/messageContainer"
-                Dim xmlDocOrGeneratorType As New XmlRootAttribute
-                xmlDocOrGeneratorType.ElementName = RootNode
-                xmlDocOrGeneratorType.IsNullable = False
-                xmlDocOrGeneratorType.Namespace = Namespace1
-                If _messageContainerSerializer Is Nothing Then _messageContainerSerializer = New XmlSerializer(GetType(BRARIVONorwayService.MessageContainer), xmlDocOrGeneratorType)
+                If _messageContainerSerializer Is Nothing Then
+                    Dim xmlDocOrGeneratorType As New XmlRootAttribute With {.ElementName = RootNode, .IsNullable = False, .Namespace = Namespace1}
+                    _messageContainerSerializer = New XmlSerializer(GetType(BRARIVONorwayService.MessageContainer), xmlDocOrGeneratorType)
+                End If
                 Dim mySerializer As XmlSerializer = _messageContainerSerializer
                 Using strReader As New System.IO.StringReader(messageContainer)
                     Using xmlReader As Xml.XmlReader = Xml.XmlReader.Create(strReader)

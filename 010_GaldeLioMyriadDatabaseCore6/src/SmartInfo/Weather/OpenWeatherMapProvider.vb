@@ -310,8 +310,9 @@ Namespace SmartInfo.Weather
                         WeatherComponents.Clear()
                         Dim WeatherParagraph As New WeatherReport.WeatherParagraph
                         ' A slot without a from attribute makes ToDateTime throw. That is outside
-                        ' any inner Try, so the whole fetch becomes the error report.
-                        Dim TimeStamp As DateTime = XmlConvert.ToDateTime(ForecastTimePeriodNode.@from, System.Xml.XmlDateTimeSerializationMode.Utc)
+                        ' any inner Try, so the whole fetch becomes the error report. The time is
+                        ' parsed in UTC mode and converted to local time.
+                        Dim TimeStamp As DateTime = XmlConvert.ToDateTime(ForecastTimePeriodNode.@from, System.Xml.XmlDateTimeSerializationMode.Utc).ToLocalTime
                         item_Symbol_data = ForecastTimePeriodNode.Descendants(XName.Get("symbol")).FirstOrDefault()
                         If item_Symbol_data IsNot Nothing Then
                             Document = "Summary: " & StrConv(item_Symbol_data.@name, VbStrConv.ProperCase)
@@ -445,9 +446,8 @@ Namespace SmartInfo.Weather
                         End If
 
 
-                        ' TimeStamp was parsed in UTC mode and is converted to local time here. The
-                        ' time text follows the current culture.
-                        WeatherParagraph.Title = String.Format("{0} {1}", TimeStamp.ToLocalTime.DayOfWeek.ToString, TimeStamp.ToLocalTime.ToShortTimeString)
+                        ' The time text follows the current culture.
+                        WeatherParagraph.Title = String.Format("{0} {1}", TimeStamp.DayOfWeek.ToString, TimeStamp.ToShortTimeString)
                         WeatherParagraph.Value = Join(WeatherComponents.ToArray, "." & vbLf)
                         WeatherParagraphCollection.Add(WeatherParagraph)
                         ' The headline comes only from the first forecast slot.

@@ -78,13 +78,9 @@ Namespace StationExports.GenericText
 
                 Dim columns As New CsvColumns
 
-                If _ExportAsUtc Then
-                    ' Only the time of day is written, e.g. "14:05:30". The date is not part of a
-                    ' record.
-                    columns.ScheduledTime = logItem.EstimatedStartDateTimeUtc.ToUniversalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
-                Else
-                    columns.ScheduledTime = logItem.EstimatedStartDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
-                End If
+                ' Only the time of day is written, e.g. "14:05:30". The date is not part of a
+                ' record.
+                columns.ScheduledTime = GetTimeString(logItem.EstimatedStartDateTimeUtc, _ExportAsUtc)
                 columns.Title = logItem.ItemTitle
                 columns.Artist = logItem.ItemSubTitle
                 ' CInt uses banker's rounding: 182.5 s gives 182 and 183.5 s gives 184.

@@ -45,19 +45,19 @@ Class RcsZettaAsciiConLogFile
                 ' The default air time is the estimated start. Time markers and held spots replace
                 ' it with their reference time. The clock is local unless the export is set to
                 ' UTC.
-                entry.AirTime = If(Not _ExportAsUtc, logItem.EstimatedStartDateTimeUtc.ToLocalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.EstimatedStartDateTimeUtc.ToUniversalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+                entry.AirTime = StationExportHelper.GetTimeString(logItem.EstimatedStartDateTimeUtc, _ExportAsUtc)
                 entry.BackTime = " "
                 If logItem.ItemType = MyriadItemTypes.HardTime Then
                     entry.EventType = "HARD"
-                    entry.AirTime = If(Not _ExportAsUtc, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.ReferenceDateTimeUtc.ToUniversalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+                    entry.AirTime = StationExportHelper.GetTimeString(logItem.ReferenceDateTimeUtc, _ExportAsUtc)
                     entry.Title = String.Format(My.Resources.GeneralResources.ValueTimeMarkerText, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss"))
                 ElseIf logItem.ItemType = MyriadItemTypes.SoftTime Then
                     entry.EventType = "SOFT"
-                    entry.AirTime = If(Not _ExportAsUtc, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.ReferenceDateTimeUtc.ToUniversalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+                    entry.AirTime = StationExportHelper.GetTimeString(logItem.ReferenceDateTimeUtc, _ExportAsUtc)
                     entry.Title = String.Format(My.Resources.GeneralResources.ValueTimeMarkerText, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss"))
                 ElseIf logItem.ItemType = MyriadItemTypes.Rest Then
                     entry.EventType = "REST"
-                    entry.AirTime = If(Not _ExportAsUtc, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.ReferenceDateTimeUtc.ToUniversalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+                    entry.AirTime = StationExportHelper.GetTimeString(logItem.ReferenceDateTimeUtc, _ExportAsUtc)
                     entry.Title = String.Format(My.Resources.GeneralResources.ValueTimeMarkerText, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss"))
                 ElseIf logItem.EffectiveItemType = MyriadItemTypes.Command OrElse logItem.EffectiveItemType = MyriadItemTypes.Script Then 'mal-174, mal-288
                     entry.EventType = "COMT"
@@ -88,7 +88,7 @@ Class RcsZettaAsciiConLogFile
                     entry.Title = txt
                 ElseIf logItem.ItemType = MyriadItemTypes.Spot AndAlso logItem.ItemStatus = LogItemStatusEnum.Bad Then
                     entry.EventType = "HOLD"
-                    entry.AirTime = If(Not _ExportAsUtc, logItem.ReferenceDateTimeUtc.ToLocalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.ReferenceDateTimeUtc.ToUniversalTime().ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+                    entry.AirTime = StationExportHelper.GetTimeString(logItem.ReferenceDateTimeUtc, _ExportAsUtc)
                     ' Only the minutes and seconds of the reference time appear, unconverted, so a
                     ' break at 10:15:00 shows 15:00.
                     entry.Title = String.Format(My.Resources.GeneralResources.ValueCommercialBreakText, logItem.ReferenceDateTimeUtc.ToString("mm\:ss"))

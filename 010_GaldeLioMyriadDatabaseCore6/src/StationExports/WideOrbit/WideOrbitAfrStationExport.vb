@@ -56,7 +56,7 @@ Namespace StationExports.WideOrbit
           For Each logItem In _LogItems
             Dim line As New WideOrbitEntryFields
             ' The time column follows the same UTC or local choice that is used for filenames.
-            line.ScheduledTime = If(_ExportAsUtc, logItem.EstimatedStartDateTimeUtc.ToUniversalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.EstimatedStartDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+            line.ScheduledTime = StationExportHelper.GetTimeString(logItem.EstimatedStartDateTimeUtc, _ExportAsUtc)
 
             If logItem.ItemType = MyriadItemTypes.TimeMarker Then
               line.SyncCode = "#"
@@ -75,7 +75,7 @@ Namespace StationExports.WideOrbit
               line.EventTypeOrID = "TM"
               ' A bad commercial break takes its time from the reference time, not the estimated
               ' start.
-              line.ScheduledTime = If(_ExportAsUtc, logItem.ReferenceDateTimeUtc.ToUniversalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture), logItem.ReferenceDateTimeUtc.ToLocalTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+              line.ScheduledTime = StationExportHelper.GetTimeString(logItem.ReferenceDateTimeUtc, _ExportAsUtc)
               ' Shows minutes and seconds only. For example, a reference time of 14:30:00 gives
               ' "30:00 Commercial Break".
               line.Title = logItem.ReferenceDateTimeUtc.ToString("mm\:ss") & " Commercial Break"

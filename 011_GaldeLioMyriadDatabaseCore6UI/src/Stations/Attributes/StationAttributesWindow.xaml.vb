@@ -205,9 +205,7 @@ Partial Public Class StationAttributesWindow
                   ' updated. Target numbers are not changed; only station, aliases, colour and
                   ' description come from the source.
                   Do While i > thisAttributes.Attributes.Count
-                    Dim countBefore = thisAttributes.Attributes.Count
-                    Call AddAttribute(attrTypeInfo)
-                    If thisAttributes.Attributes.Count = countBefore Then
+                    If Not AddAttribute(attrTypeInfo) Then
                       Exit For
                     End If
                   Loop
@@ -267,7 +265,7 @@ Partial Public Class StationAttributesWindow
     End Get
   End Property
 
-  Private Sub AddAttribute(ati As AttributeTypeInfoViewModel)
+  Private Function AddAttribute(ati As AttributeTypeInfoViewModel) As Boolean
     If ati IsNot Nothing Then
       Dim isCharacteristic = MediaEngineCoreMethods.IsCharacteristicAttribute(ati.Info.AttributeType)
 
@@ -288,11 +286,12 @@ Partial Public Class StationAttributesWindow
       newAttr.BackColor = MyriadDatabase.GetAttributeDefaultColor(newAttr.ItemType, newAttr.AttributeType, newAttr.AttributeNumber)
 
       Dim ad = New AttributeDetails(newAttr)
-      Call AddNewAttribute(ati, ad, False)
+      Return AddNewAttribute(ati, ad, False)
     End If
-  End Sub
+    Return False
+  End Function
 
-  Private Sub AddNewAttribute(ati As AttributeTypeInfoViewModel, newAttrDetails As AttributeDetails, silentMode As Boolean)
+  Private Function AddNewAttribute(ati As AttributeTypeInfoViewModel, newAttrDetails As AttributeDetails, silentMode As Boolean) As Boolean
     ' Characteristic attributes are capped at 6 entries. Imports pass silentMode True so that a
     ' long list does not raise one message per rejected name.
     If MediaEngineCoreMethods.IsCharacteristicAttribute(ati.Info.AttributeType) AndAlso ati.Attributes.Count >= 6 Then
@@ -304,6 +303,7 @@ Partial Public Class StationAttributesWindow
           MessageBoxImage.Exclamation
         )
       End If
+      Return False
 
     Else
       ati.Attributes.Add(newAttrDetails)
@@ -319,8 +319,9 @@ Partial Public Class StationAttributesWindow
       If deletedAttrDetails IsNot Nothing Then
         _DeletedAttributes.Remove(deletedAttrDetails)
       End If
+      Return True
     End If
-  End Sub
+  End Function
 
 
   Private _EditAliasesCommand As New DelegateCommand(Of StationAttribute)(AddressOf EditAliases)
@@ -665,8 +666,7 @@ Partial Public Class StationAttributesWindow
                             Dim newAttr = New StationAttribute(SelectedStationId, attrTypeInfo.ItemType, attrType.Value, nextAttrNum, itemName)
                             newAttr.BackColor = MyriadDatabase.GetAttributeDefaultColor(newAttr.ItemType, newAttr.AttributeType, newAttr.AttributeNumber)
                             Dim ad = New AttributeDetails(newAttr)
-                            Call AddNewAttribute(attrTypeInfo, ad, True)
-                            If attrTypeInfo.Attributes.LastOrDefault Is ad Then
+                            If AddNewAttribute(attrTypeInfo, ad, True) Then
                               addedCount += 1
                             End If
                           End If
@@ -818,8 +818,7 @@ Partial Public Class StationAttributesWindow
                         Dim newAttr = New StationAttribute(SelectedStationId, thisItemType, attrTypeInfo.AttributeType, nextAttrNum, itemName)
                         newAttr.BackColor = MyriadDatabase.GetAttributeDefaultColor(newAttr.ItemType, newAttr.AttributeType, newAttr.AttributeNumber)
                         Dim ad = New AttributeDetails(newAttr)
-                        Call AddNewAttribute(SelectedItemTypeAttribute.SelectedAttributeViewModel, ad, True)
-                        If attributes.LastOrDefault Is ad Then
+                        If AddNewAttribute(SelectedItemTypeAttribute.SelectedAttributeViewModel, ad, True) Then
                           addedCount += 1
                         End If
                       End If
