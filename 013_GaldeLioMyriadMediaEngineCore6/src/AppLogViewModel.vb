@@ -61,10 +61,7 @@ Public Class AppLogViewModel : Implements INotifyPropertyChanged, IDisposable
         If items IsNot Nothing Then
             ' ToList copies the list, so the sender can change its own list while this loop runs.
             For Each item In items.ToList()
-                If item.ItemDateTime <> Nothing Then
-                    _NewItems.Enqueue(item)
-                    _DispatcherTimer.Start()
-                End If
+                _AppLog_ItemAdded(sender, item)
             Next
         End If
     End Sub

@@ -75,7 +75,6 @@ Public Class MediaNowPlayingItemViewModel
             If _Model IsNot Nothing Then
                 If _Model.ItemTitle Is Nothing OrElse Not _Model.ItemTitle.Equals(value) Then
                     _Model.ItemTitle = value
-                    NotifyPropertyChanged("ItemTitle")
                 End If
             End If
         End Set

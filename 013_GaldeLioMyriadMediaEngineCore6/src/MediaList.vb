@@ -52,9 +52,7 @@ Public Class MediaList
                         If m IsNot Nothing Then AddHandler CType(m, INotifyPropertyChanged).PropertyChanged, AddressOf _Items_ItemPropertyChangedEvent
                     Next
                 Else
-                    For Each m As Object In Me.Items
-                        If m IsNot Nothing Then RemoveHandler CType(m, INotifyPropertyChanged).PropertyChanged, AddressOf _Items_ItemPropertyChangedEvent
-                    Next
+                    DetachItemHandlers()
                 End If
                 NotifyPropertyChanged("ObserveItemChanges")
             End If
@@ -113,10 +111,13 @@ Public Class MediaList
 
     Public Sub ClearItems()
         ' Silly wrapper to make this easier to call than from VBA
+        DetachItemHandlers()
+        Me.Items.Clear()
+    End Sub
+    Private Sub DetachItemHandlers()
         For Each m As Object In Me.Items
             If m IsNot Nothing Then RemoveHandler CType(m, INotifyPropertyChanged).PropertyChanged, AddressOf _Items_ItemPropertyChangedEvent
         Next
-        Me.Items.Clear()
     End Sub
     Public Sub RemoveAllPauses()
         Dim i As Integer = 0
@@ -842,9 +843,7 @@ Public Class MediaList
         If Not Me.disposedValue Then
             If disposing Then
                 If Me._Items IsNot Nothing Then
-                    For Each m As Object In Me._Items
-                        If m IsNot Nothing Then RemoveHandler CType(m, INotifyPropertyChanged).PropertyChanged, AddressOf _Items_ItemPropertyChangedEvent
-                    Next
+                    DetachItemHandlers()
                     Me.Items.Clear()
                     Me.Items = Nothing
                 End If

@@ -616,16 +616,11 @@ Public Class MediaListPlayer
     ''' requested.
     ''' </summary>
     Private ReadOnly _EngineWorkRequested As New ManualResetEventSlim(True) 'Timeout=50
-    Private _MoveNextItemToCurrentRequested As Boolean = False
     Private _CheckListPlayerStatusRequested As Boolean = False
     Private _UpdateTimingRequested As Boolean = False
     ''' <summary>
     ''' Each request sets its flag before signalling, so the woken loop finds the flag already set.
     ''' </summary>
-    Private Sub RequestMoveNextItemToCurrent()
-        _MoveNextItemToCurrentRequested = True
-        _EngineWorkRequested.Set()
-    End Sub
     Public Sub RequestCheckListPlayerStatus()
         _CheckListPlayerStatusRequested = True
         _EngineWorkRequested.Set()
@@ -965,7 +960,7 @@ Public Class MediaListPlayer
 
     ''' <summary>
     ''' Starts the engine loop on a task. It runs while the list is running and no stop is
-    ''' requested, handling move, status and timing requests in that order on each pass.
+    ''' requested, handling status and timing requests in that order on each pass.
     ''' </summary>
     Friend Function StartEngineLoop() As Boolean
         ___BRDebug.Append("MediaListPlayer.StartEngineLoop", DebugMode.Medium)
@@ -976,15 +971,6 @@ Public Class MediaListPlayer
             _StopEngineLoop = False
 
             Do While _IsListRunning AndAlso Not _StopEngineLoop
-                If _MoveNextItemToCurrentRequested Then
-                    ___BRDebug.Append("Calling MoveNextItemToCurrent as Requested", DebugMode.Medium)
-                    ' The request flag is cleared only when the move succeeds, so a failed move is
-                    ' tried again on every later pass until it works or the loop ends.
-                    If Await MoveNextItemToCurrentAsync(True) Then
-                        _MoveNextItemToCurrentRequested = False
-                    End If
-                End If 'If _MoveNextItemToCurrentRequested Then
-
                 If _CheckListPlayerStatusRequested Then
                     ___BRDebug.Append("Calling CheckListPlayerStatus as Requested", DebugMode.Medium)
                     ' If the semaphore is busy, the request flag stays set, so the status check
@@ -1019,7 +1005,7 @@ Public Class MediaListPlayer
 
                 End If 'If _UpdateTimingRequested
 
-                ' The event is reset only after all three flags have been read. A request that
+                ' The event is reset only after both flags have been read. A request that
                 ' arrives between a flag check and this Reset loses its signal, but its flag stays
                 ' set, so the next pass picks it up within the 50 ms timeout.
                 _EngineWorkRequested.Reset()
@@ -1035,9 +1021,6 @@ Public Class MediaListPlayer
                 End Try
 
             Loop 'While _IsListRunning and Not _StopEngineLoop
-
-            'cancel any position index change
-            _MoveNextItemToCurrentRequested = False
 
             'cancel any checking request
             _CheckListPlayerStatusRequested = False
@@ -1114,7 +1097,7 @@ Public Class MediaListPlayer
             Status = MediaPlayerState.StatusEnum.Cued
             Args.Handled = True
             RaiseEvent ActionEvent(Me, Args)
-            Dim QueuedOK = Await MoveNextItemToCurrentAsync(False) 'dont use RequestMoveNextItemToCurrent because that starts playing at once
+            Dim QueuedOK = Await MoveNextItemToCurrentAsync(False)
             If Not QueuedOK Then
                 ___BRDebug.ExitMethod2(DebugMode.Medium, "Failed to PlayNextItem")
                 Return False

@@ -149,11 +149,9 @@ Public Class MediaNowPlayingItem
       If _End < _Start Then
         _Start = _End
         NotifyPropertyChanged("Start")
-        UpdateLength()
-      Else
-        'update the length
-        UpdateLength()
       End If
+      'update the length
+      UpdateLength()
     End Set
   End Property
   Private _End As TimeSpan

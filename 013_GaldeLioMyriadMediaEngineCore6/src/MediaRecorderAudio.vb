@@ -902,7 +902,6 @@ Public Class MediaRecorderAudio
 
 
                 End With
-                _Initialised = True
             Case Else
         End Select
         _Initialised = _SmoothRecorder IsNot Nothing

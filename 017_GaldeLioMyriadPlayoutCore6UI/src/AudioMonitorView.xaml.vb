@@ -152,25 +152,29 @@ Public Class AudioMonitorView
             ' Only the first audioMonitorSettings element in this namespace is read.
             __AudioMonitorSettings.SetXml(x.Elements(XName.Get("audioMonitorSettings", "http://schemas.galdelio.com/audioMonitor/2016/audioMonitorSettings")).FirstOrDefault)
         End If
-        Select Case __AudioMonitorSettings.Source.SourceType
+        CreateAudioMonitor(__AudioMonitorSettings)
+        Return True
+    End Function
+
+    Private Sub CreateAudioMonitor(settings As AudioMonitorSettings)
+        Select Case settings.Source.SourceType
             Case AudioMonitorSource.SourceTypeEnum.LineIn
-                AudioMonitor = New AudioMonitorLineIn(__AudioMonitorSettings)
+                AudioMonitor = New AudioMonitorLineIn(settings)
             Case AudioMonitorSource.SourceTypeEnum.RemoteTCP
-                AudioMonitor = New AudioMonitorRemoteTCP(__AudioMonitorSettings)
+                AudioMonitor = New AudioMonitorRemoteTCP(settings)
             Case AudioMonitorSource.SourceTypeEnum.LoopbackCapture
-                AudioMonitor = New AudioMonitorLoopbackCapture(__AudioMonitorSettings)
+                AudioMonitor = New AudioMonitorLoopbackCapture(settings)
             Case AudioMonitorSource.SourceTypeEnum.ExternalMixerSource
-                AudioMonitor = New AudioMonitorExternalMixer(__AudioMonitorSettings)
+                AudioMonitor = New AudioMonitorExternalMixer(settings)
                 ' The reference is matched ignoring case. If it is neither "program" nor
                 ' "controlroom", the previous choice is kept, which is Program by default.
-                If __AudioMonitorSettings.Source.ExternalMixerSourceReference.Equals("program", StringComparison.CurrentCultureIgnoreCase) Then
+                If settings.Source.ExternalMixerSourceReference.Equals("program", StringComparison.CurrentCultureIgnoreCase) Then
                     _MixerLevelSource = MixerLevelSourceEnum.Program
-                ElseIf __AudioMonitorSettings.Source.ExternalMixerSourceReference.Equals("controlroom", StringComparison.CurrentCultureIgnoreCase) Then
+                ElseIf settings.Source.ExternalMixerSourceReference.Equals("controlroom", StringComparison.CurrentCultureIgnoreCase) Then
                     _MixerLevelSource = MixerLevelSourceEnum.ControlRoom
                 End If
         End Select
-        Return True
-    End Function
+    End Sub
 
     Public Function GetXml() As XElement Implements IViewTile.GetXml
         'Remove the namespaces from this - in future if we ever need a namespace the code here will need to change
@@ -204,21 +208,7 @@ Public Class AudioMonitorView
             ' monitor is the one shut down before it is replaced.
             StopTile(False)
 
-            Select Case __audioMonitorSettings.Source.SourceType
-                Case AudioMonitorSource.SourceTypeEnum.LineIn
-                    AudioMonitor = New AudioMonitorLineIn(__audioMonitorSettings)
-                Case AudioMonitorSource.SourceTypeEnum.RemoteTCP
-                    AudioMonitor = New AudioMonitorRemoteTCP(__audioMonitorSettings)
-                Case AudioMonitorSource.SourceTypeEnum.LoopbackCapture
-                    AudioMonitor = New AudioMonitorLoopbackCapture(__audioMonitorSettings)
-                Case AudioMonitorSource.SourceTypeEnum.ExternalMixerSource
-                    AudioMonitor = New AudioMonitorExternalMixer(__audioMonitorSettings)
-                    If __audioMonitorSettings.Source.ExternalMixerSourceReference.Equals("program", StringComparison.CurrentCultureIgnoreCase) Then
-                        _MixerLevelSource = MixerLevelSourceEnum.Program
-                    ElseIf __audioMonitorSettings.Source.ExternalMixerSourceReference.Equals("controlroom", StringComparison.CurrentCultureIgnoreCase) Then
-                        _MixerLevelSource = MixerLevelSourceEnum.ControlRoom
-                    End If
-            End Select
+            CreateAudioMonitor(__audioMonitorSettings)
             ' The new monitor is started only after StopTile has cleared _IsStarted. Otherwise
             ' StartTile would do nothing.
             StartTile()

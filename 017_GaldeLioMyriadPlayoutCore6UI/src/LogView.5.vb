@@ -61,7 +61,6 @@ Partial Public Class LogView
                             If newTime >= New TimeSpan(1, 0, 0, 0) Then
                                 newTime = New TimeSpan(0, 23, 59, 59, 500)
                             End If
-                            newTime = Min(newTime, New TimeSpan(0, newTime.Hours, 59, 59, 999))
                             ' A soft recue asks for both the time and the early window. Other
                             ' timed types ask for hours and minutes only.
                             If itemType.Value = MyriadItemTypes.SoftRecueTime Then

@@ -69,10 +69,13 @@ Partial Public Class ManageMediaInfoWindow
 
 		' Merged artists are dropped from the local list instead of reloading it; the target
 		' artist stays. A failed merge may have merged some artists, so the list is read again.
-		For Each aft As ArtistInfo In selArts
-			If aft.ArtistId <> selArtIer.ArtistId AndAlso Not idr.FailOrExceptionMessage > "" Then _AllArtists.RemoveAll(Function(x) x.ArtistId = aft.ArtistId)
-		Next
-		If idr.FailOrExceptionMessage > "" Then Await UpdateAllArtistsAsync()
+		If idr.FailOrExceptionMessage > "" Then
+			Await UpdateAllArtistsAsync()
+		Else
+			For Each aft As ArtistInfo In selArts
+				If aft.ArtistId <> selArtIer.ArtistId Then _AllArtists.RemoveAll(Function(x) x.ArtistId = aft.ArtistId)
+			Next
+		End If
 		Await UpdateVisibleArtistsAsync()
 		' Keep the previous selection if the target artist is not among the visible artists.
 		SelectedArtist = If(VisibleArtists.FirstOrDefault(Function(x) x.ArtistId = selArtIer.ArtistId), SelectedArtist)

@@ -171,8 +171,6 @@ nextx:
                 MetricsWatcher.TrackEvent("CheckExternalReferences", GetPropertiesFromPairsArray(
                                              "ItemsChangedCount", ToInvariantString(intItemsChanged)))
 
-                Me.IsBusy = False
-
             Catch ex As Exception
                 MessageBox.Show(ex.Message, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Error)
             Finally

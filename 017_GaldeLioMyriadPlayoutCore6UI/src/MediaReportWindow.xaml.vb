@@ -71,13 +71,12 @@ Partial Public Class MediaReportWindow
 
             Case MyriadMedia.MyriadMediaEventArgsBase.ActionFlags.ModifyMedia
                 Dim items As MediaItemsViewModel = Me.MediaLibraryControl.ViewModel.FilteredDisplayItems
-                Dim insertPos As Integer = items.Count
                 Dim newItem As New MediaItemViewModel(e.ParamObject, False)
                 DbCoreShared.SetMediaItemViewModelFromDatabase(newItem, Me.MediaLibraryControl.ViewModel.MyriadDatabaseBasic, Me.MediaLibraryControl.ViewModel.StationId, -1)
                 For i As Integer = items.Count - 1 To 0 Step -1
                     If items(i).MediaId = newItem.MediaId Then items.RemoveAt(i)
                 Next
-                insertPos = items.Count
+                Dim insertPos As Integer = items.Count
                 ' Same ordering rule as for added media: before the first larger MediaId, or at
                 ' the end.
                 For i As Integer = 0 To items.Count - 1

@@ -523,7 +523,7 @@ Public Class ___BRDebug
 
                 '' Grab some exceptional information!
                 Dim digCount As Integer = 1
-                Dim t As System.Text.StringBuilder = New StringBuilder($"EXCEPTION: {ex.Message}{System.Environment.NewLine}{ex.StackTrace}{System.Environment.NewLine}")
+                Dim t As System.Text.StringBuilder = New StringBuilder()
                 Dim inEx As Exception = ex.InnerException
                 While inEx IsNot Nothing
                     t.Append($"INNER EXCEPTION {digCount}: {inEx.Message}{System.Environment.NewLine}{inEx.StackTrace}{System.Environment.NewLine}")
@@ -715,16 +715,8 @@ Public Class ___BRDebug
         If enabled Then
             EnsureFlushTimerCreated()
         Else
-            ' When back to sync, ensure timer stopped to avoid extra flush attempts
-            Try
-                ' Turning async off stops the timer, then any entries already queued are written
-                ' out below.
-                SyncLock _DebugLockObject
-                    If _FlushTimer IsNot Nothing Then _FlushTimer.Stop()
-                End SyncLock
-            Catch
-            End Try
-            FlushQueuedLogs()
+            ' When back to sync, stop the timer and write out any entries already queued
+            FlushAsyncLogs()
         End If
     End Sub
 

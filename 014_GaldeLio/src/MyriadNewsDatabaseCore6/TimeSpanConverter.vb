@@ -27,13 +27,8 @@ Public NotInheritable Class TimeSpanConverter
             ' Parsing uses the current culture. Bad text or Nothing throws and is rethrown
             ' unchanged, so the binding sees the parse exception. With LMinsSecs, a two-part
             ' text such as "01:30" is read as minutes and seconds.
-            Dim text As String = CType(value, String)
             Dim trimType As TrimTimeParts = If(TypeOf parameter Is TrimTimeParts, CType(parameter, TrimTimeParts), TrimTimeParts.LMinsSecs)
-            If trimType = TrimTimeParts.LMinsSecs AndAlso text IsNot Nothing AndAlso text.Split(":"c).Length = 2 Then
-                text = text.Trim()
-                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
-            End If
-            Return TimeSpan.Parse(text)
+            Return ParseTrimmedTime(CType(value, String), trimType)
         Catch ex As Exception
             Throw
         End Try

@@ -571,7 +571,7 @@ Public MustInherit Class HardwareManagerBase
             Get
                 ' The checks run in this order, and Assignment.IsValid is consulted only after the
                 ' address, description and assignment object pass.
-                If Address.IsEmpty() OrElse Not Address.HasValidLineSettings() Then Return False
+                If Not Address.HasValidLineSettings() Then Return False
 
 
                 ' Because of the fallback, this only fails when the stored text is whitespace or

@@ -54,7 +54,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
         Await Task.CompletedTask
         ' stationId must have a value, because .Value throws when it is Nothing.
         Dim allAttributes = CType(MyriadDatabase, Global.GaldeLio.MyriadDatabaseCore6.MyriadDatabaseBase).GetAllStationAttributes(stationId.Value, False)
-        allAttributes = allAttributes?.Where(
+        allAttributes = allAttributes.Where(
           Function(a) (Not itemType.HasValue OrElse a.ItemType = itemType.Value) AndAlso
           (Not attributeType.HasValue OrElse a.AttributeType = attributeType.Value)
         ).ToList()
@@ -87,9 +87,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
             ' build a list of item type and attribute type currently used
 
             Dim currentAttributes = CType(database, Global.GaldeLio.MyriadDatabaseCore6.MyriadDatabaseBase).GetAllStationAttributes(stationId, False)
-            Dim groupAttributes = allAttributes.Where(Function(a) a IsNot Nothing).Concat(
-              If(currentAttributes, New List(Of Global.GaldeLio.MyriadMediaEngineCore6.StationAttribute))
-            ).ToList()
+            Dim groupAttributes = allAttributes.Where(Function(a) a IsNot Nothing).Concat(currentAttributes).ToList()
 
             For Each itemType In groupAttributes.Select(Function(a) a.ItemType).Distinct().ToList()
                 For Each attributeType In groupAttributes.Where(Function(a) a.ItemType = itemType).Select(Function(a) a.AttributeType).Distinct().ToList

@@ -102,7 +102,7 @@ Partial Public Class ReplicateMediaWindow
         Try
             If _ReplicationClient?.RemoteReplication IsNot Nothing Then
                 Try
-                    Await _ReplicationClient?.RemoteReplication?.CloseDatabaseAsync()
+                    Await _ReplicationClient.RemoteReplication.CloseDatabaseAsync()
                 Catch ex As Exception
                 End Try
             End If

@@ -36,13 +36,8 @@ Public NotInheritable Class TimeSpanConverter
         ' With the default LMinsSecs parts, a two-part string such as "1:30" is read as 1 minute 30 seconds.
         ' Parse failures, and values that are not strings, are rethrown to the caller.
         Try
-            Dim text As String = DirectCast(value, String)
             Dim TrimPart As TrimTimeParts = CInt(If(TypeOf (parameter) Is TrimTimeParts, parameter, TrimTimeParts.LMinsSecs))
-            If TrimPart = TrimTimeParts.LMinsSecs AndAlso text IsNot Nothing AndAlso text.Split(":"c).Length = 2 Then
-                text = text.Trim()
-                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
-            End If
-            Return TimeSpan.Parse(text)
+            Return ParseTrimmedTime(DirectCast(value, String), TrimPart)
         Catch ex As Exception
             Throw
         End Try

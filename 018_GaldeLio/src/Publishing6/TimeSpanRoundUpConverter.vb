@@ -35,13 +35,8 @@ Public NotInheritable Class TimeSpanRoundUpConverter
         ' With the minutes-seconds format, "1:30" parses as 1 minute 30 seconds, and the earlier
         ' rounding is not undone. Parse failures and values that are not strings are rethrown.
         Try
-            Dim text As String = DirectCast(value, String)
             Dim TrimPart As TrimTimeParts = CInt(If(TypeOf (parameter) Is TrimTimeParts, parameter, TrimTimeParts.LMinsSecs))
-            If text IsNot Nothing AndAlso TrimPart = TrimTimeParts.LMinsSecs AndAlso text.Split(":"c).Length = 2 Then
-                text = text.Trim()
-                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
-            End If
-            Return TimeSpan.Parse(text)
+            Return ParseTrimmedTime(DirectCast(value, String), TrimPart)
         Catch ex As Exception
             Throw
         End Try

@@ -593,6 +593,17 @@ Namespace Global.GaldeLio.Common6
             If currentValue.TotalSeconds < 0 Then Return ("-" & retString)
             Return (retString)
         End Function
+        ''' <summary>
+        ''' Parses with the current culture. With LMinsSecs, a two-part text such as "1:30" is read
+        ''' as minutes and seconds.
+        ''' </summary>
+        Public Function ParseTrimmedTime(ByVal text As String, ByVal requiredParts As TrimTimeParts) As TimeSpan
+            If requiredParts = TrimTimeParts.LMinsSecs AndAlso text IsNot Nothing AndAlso text.Split(":"c).Length = 2 Then
+                text = text.Trim()
+                text = If(text.StartsWith("-"), "-0:" & text.Substring(1), "0:" & text)
+            End If
+            Return TimeSpan.Parse(text)
+        End Function
         Public Function RoundDownToHour(ByVal value As DateTime) As DateTime
             Dim ans As DateTime
             ans = New DateTime(value.Year, value.Month, value.Day, value.Hour, 0, 0)

@@ -281,7 +281,7 @@ Namespace MyriadNewsDatabaseCore6.Database
           If story.MediaAttachments.Any Then
             For Each objStoryMedia As StoryMediaAttachment In story.MediaAttachments
               If objStoryMedia.Reference = Nothing Then
-                objStoryMedia.Position = story.MediaAttachments.TakeWhile(Function(i) i IsNot objStoryMedia).Count + 1
+                objStoryMedia.Position = story.MediaAttachments.IndexOf(objStoryMedia) + 1
               End If
 
               ' Attachments without a Reference are inserted and get a new identity, while

@@ -219,7 +219,6 @@ Namespace MyriadNewsDatabaseCore6.Processing
                         Dim moreCellPosition As String = FindCellNumber(Mid(source, tdPos), CellNumber, CellCount)
                         If CellCount = CellNumber Then
                             result = moreCellPosition
-                            Exit Do
                         End If
                         Exit Do
                     End If
