@@ -721,12 +721,11 @@ Friend Class SMX6PlayerWrapper
 	Private Sub _smxPlayer_LoopEnded(sender As Object, e As SmxLoopEndedEventArgs) Handles _smxPlayer.LoopEnded
 		' Loop events lock on the engine player, so iteration updates from LoopStarted and
 		' LoopEnded do not interleave.
-		Dim player = _smxPlayer
-		Monitor.Enter(player)
-		' RepeatsCompleted is zero-based against CurrentIteration. Two completed repeats give
-		' iteration 3.
-		_activeLoop.CurrentIteration = CType(e.RepeatsCompleted + 1, Integer)
-		Monitor.Exit(player)
+		SyncLock _smxPlayer
+			' RepeatsCompleted is zero-based against CurrentIteration. Two completed repeats give
+			' iteration 3.
+			_activeLoop.CurrentIteration = CType(e.RepeatsCompleted + 1, Integer)
+		End SyncLock
 
 		CallBack?.LoopCompleted(Me, e)
 
@@ -734,14 +733,13 @@ Friend Class SMX6PlayerWrapper
 
 	Private Sub _smxPlayer_LoopStarted(sender As Object, e As SmxLoopStartedEventArgs) Handles _smxPlayer.LoopStarted
 
-		Dim player = _smxPlayer
-		Monitor.Enter(player)
-		' Only the first start moves the count from 0 to 1, so counts already set by LoopEnded are
-		' not reset.
-		If _activeLoop.CurrentIteration = 0 Then
-			_activeLoop.CurrentIteration = 1
-		End If
-		Monitor.Exit(player)
+		SyncLock _smxPlayer
+			' Only the first start moves the count from 0 to 1, so counts already set by LoopEnded are
+			' not reset.
+			If _activeLoop.CurrentIteration = 0 Then
+				_activeLoop.CurrentIteration = 1
+			End If
+		End SyncLock
 
 	End Sub
 

@@ -232,20 +232,18 @@ Public Class Smx
 
                     ' get timespan overrides
                     Dim maxLoopDurationString As String = regKey.GetValue(NameOf(MaxLoopDuration), MaxLoopDuration).ToString()
-                    timeSpanVal = MaxLoopDuration
-                    ' TimeSpan.TryParse sets its output to TimeSpan.Zero when parsing fails, so an
-                    ' unreadable registry value restores the default. The same holds for every
-                    ' TimeSpan override below.
-                    If Not TimeSpan.TryParse(maxLoopDurationString, timeSpanVal) Then timeSpanVal = MaxLoopDuration
-                    MaxLoopDuration = timeSpanVal
+                    ' TimeSpan.TryParse sets its output to TimeSpan.Zero when parsing fails, so the
+                    ' value is only taken on success and an unreadable registry value keeps the
+                    ' default. The same holds for every TimeSpan override below.
+                    If TimeSpan.TryParse(maxLoopDurationString, timeSpanVal) Then MaxLoopDuration = timeSpanVal
 
                     ' get MaxLoops override
                     Dim MaxLoopsString As String = CStr(regKey.GetValue(NameOf(MaxLoops), MaxLoops))
-                    Dim maxLoopsVal As Integer = MaxLoops
-                    ' Integer.TryParse sets its output to 0 on failure, so an unparsable value
-                    ' restores the default. The same holds for the Integer overrides below.
-                    If Not Integer.TryParse(MaxLoopsString, maxLoopsVal) Then maxLoopsVal = MaxLoops
-                    MaxLoops = maxLoopsVal
+                    Dim maxLoopsVal As Integer
+                    ' Integer.TryParse sets its output to 0 on failure, so the value is only taken
+                    ' on success and an unparsable value keeps the default. The same holds for the
+                    ' Integer overrides below.
+                    If Integer.TryParse(MaxLoopsString, maxLoopsVal) Then MaxLoops = maxLoopsVal
 
                     ' get MaxLoopRepeats override
                     Dim maxLoopRepeatsString As String = CStr(regKey.GetValue(NameOf(MaxLoopRepeats), MaxLoopRepeats))
@@ -258,116 +256,84 @@ Public Class Smx
 
                     ' get timespan overrides
                     Dim maxQueueDurationString As String = regKey.GetValue(NameOf(MaxQueueDuration), MaxQueueDuration).ToString()
-                    timeSpanVal = MaxQueueDuration
-                    If Not TimeSpan.TryParse(maxQueueDurationString, timeSpanVal) Then timeSpanVal = MaxQueueDuration
-                    MaxQueueDuration = timeSpanVal
+                    If TimeSpan.TryParse(maxQueueDurationString, timeSpanVal) Then MaxQueueDuration = timeSpanVal
 
                     'MinNetworkQueueDuration
                     Dim mnqdString As String = regKey.GetValue(NameOf(MinNetworkQueueDuration), MinNetworkQueueDuration).ToString()
-                    timeSpanVal = MinNetworkQueueDuration
-                    If Not TimeSpan.TryParse(mnqdString, timeSpanVal) Then timeSpanVal = MinNetworkQueueDuration
-                    MinNetworkQueueDuration = timeSpanVal
+                    If TimeSpan.TryParse(mnqdString, timeSpanVal) Then MinNetworkQueueDuration = timeSpanVal
 
                     ' get timespan overrides
                     Dim MinLoopDurationString As String = regKey.GetValue(NameOf(MinLoopDuration), MinLoopDuration).ToString()
-                    timeSpanVal = MinLoopDuration
-                    If Not TimeSpan.TryParse(MinLoopDurationString, timeSpanVal) Then timeSpanVal = MinLoopDuration
-                    MinLoopDuration = timeSpanVal
+                    If TimeSpan.TryParse(MinLoopDurationString, timeSpanVal) Then MinLoopDuration = timeSpanVal
 
                     Dim strMinLoopEndBeforeAudioEnd As String = regKey.GetValue(NameOf(MinLoopEndBeforeAudioEnd), MinLoopEndBeforeAudioEnd).ToString()
-                    timeSpanVal = MinLoopEndBeforeAudioEnd
-                    If Not TimeSpan.TryParse(strMinLoopEndBeforeAudioEnd, timeSpanVal) Then timeSpanVal = MinLoopEndBeforeAudioEnd
-                    MinLoopEndBeforeAudioEnd = timeSpanVal
+                    If TimeSpan.TryParse(strMinLoopEndBeforeAudioEnd, timeSpanVal) Then MinLoopEndBeforeAudioEnd = timeSpanVal
 
                     Dim strMinLoopStart As String = regKey.GetValue(NameOf(MinLoopStart), MinLoopStart).ToString()
-                    timeSpanVal = MinLoopStart
-                    If Not TimeSpan.TryParse(strMinLoopStart, timeSpanVal) Then timeSpanVal = MinLoopStart
-                    MinLoopStart = timeSpanVal
+                    If TimeSpan.TryParse(strMinLoopStart, timeSpanVal) Then MinLoopStart = timeSpanVal
 
                     Dim strMaxSeekBeforeAudioEnd As String = regKey.GetValue(NameOf(MaxSeekBeforeAudioEnd), MaxSeekBeforeAudioEnd).ToString()
-                    timeSpanVal = MaxSeekBeforeAudioEnd
-                    If Not TimeSpan.TryParse(strMaxSeekBeforeAudioEnd, timeSpanVal) Then timeSpanVal = MaxSeekBeforeAudioEnd
-                    MaxSeekBeforeAudioEnd = timeSpanVal
+                    If TimeSpan.TryParse(strMaxSeekBeforeAudioEnd, timeSpanVal) Then MaxSeekBeforeAudioEnd = timeSpanVal
 
                     Dim openTimeoutString As String = regKey.GetValue(NameOf(OpenTimeout), OpenTimeout).ToString()
-                    timeSpanVal = OpenTimeout
-                    If Not TimeSpan.TryParse(openTimeoutString, timeSpanVal) Then timeSpanVal = OpenTimeout
-                    OpenTimeout = timeSpanVal
+                    If TimeSpan.TryParse(openTimeoutString, timeSpanVal) Then OpenTimeout = timeSpanVal
 
                     ' get timout overrides
                     Dim silenceFlushDurationString As String = regKey.GetValue(NameOf(SilenceFlushDuration), SilenceFlushDuration).ToString()
-                    timeSpanVal = SilenceFlushDuration
-                    If Not TimeSpan.TryParse(silenceFlushDurationString, timeSpanVal) Then timeSpanVal = SilenceFlushDuration
-                    SilenceFlushDuration = timeSpanVal
+                    If TimeSpan.TryParse(silenceFlushDurationString, timeSpanVal) Then SilenceFlushDuration = timeSpanVal
 
                     ' get timout overrides
                     Dim postRenderWaitDurationString As String = regKey.GetValue(NameOf(PostRenderWait), PostRenderWait).ToString()
-                    timeSpanVal = PostRenderWait
-                    If Not TimeSpan.TryParse(postRenderWaitDurationString, timeSpanVal) Then timeSpanVal = PostRenderWait
-                    PostRenderWait = timeSpanVal
+                    If TimeSpan.TryParse(postRenderWaitDurationString, timeSpanVal) Then PostRenderWait = timeSpanVal
 
                     'AudioClientBufferDuration
                     Dim audioClientBufferDurationString As String = regKey.GetValue(NameOf(AudioClientBufferSize), AudioClientBufferSize).ToString()
-                    timeSpanVal = AudioClientBufferSize
-                    If Not TimeSpan.TryParse(audioClientBufferDurationString, timeSpanVal) Then timeSpanVal = AudioClientBufferSize
-                    AudioClientBufferSize = timeSpanVal
+                    If TimeSpan.TryParse(audioClientBufferDurationString, timeSpanVal) Then AudioClientBufferSize = timeSpanVal
 
                     Dim useMMCSSValString As String = CStr(regKey.GetValue(NameOf(UseMMCSS), UseMMCSS))
-                    Dim useMMCSSVal As Boolean = UseMMCSS
-                    ' Boolean.TryParse sets its output to False on failure, so an unparsable
-                    ' string restores the default.
-                    If Not Boolean.TryParse(useMMCSSValString, useMMCSSVal) Then useMMCSSVal = UseMMCSS
-                    UseMMCSS = useMMCSSVal
+                    Dim useMMCSSVal As Boolean
+                    ' Boolean.TryParse sets its output to False on failure, so the value is only
+                    ' taken on success and an unparsable string keeps the default.
+                    If Boolean.TryParse(useMMCSSValString, useMMCSSVal) Then UseMMCSS = useMMCSSVal
 
                     ' This is used as read, with no parsing. Whatever string the registry holds
                     ' replaces the class name.
                     MMCSSClassName = CStr(regKey.GetValue(NameOf(MMCSSClassName), MMCSSClassName))
 
                     Dim strStarvationThreshold As String = regKey.GetValue(NameOf(StarvationThreshold), StarvationThreshold).ToString()
-                    timeSpanVal = StarvationThreshold
-                    If Not TimeSpan.TryParse(strStarvationThreshold, timeSpanVal) Then timeSpanVal = StarvationThreshold
-                    StarvationThreshold = timeSpanVal
+                    If TimeSpan.TryParse(strStarvationThreshold, timeSpanVal) Then StarvationThreshold = timeSpanVal
 
                     Dim strEnableMfStreamMetadata As String = CStr(regKey.GetValue(NameOf(EnableMfStreamMetadata), EnableMfStreamMetadata))
-                    Dim EnableMfStreamMetadataVal As Boolean = EnableMfStreamMetadata
-                    If Not Boolean.TryParse(strEnableMfStreamMetadata, EnableMfStreamMetadataVal) Then EnableMfStreamMetadataVal = EnableMfStreamMetadata
-                    EnableMfStreamMetadata = EnableMfStreamMetadataVal
+                    Dim EnableMfStreamMetadataVal As Boolean
+                    If Boolean.TryParse(strEnableMfStreamMetadata, EnableMfStreamMetadataVal) Then EnableMfStreamMetadata = EnableMfStreamMetadataVal
 
                     'MFNETSOURCE_AUTORECONNECTLIMIT
                     Dim Str_MFNETSOURCE_AUTORECONNECTLIMIT As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_AUTORECONNECTLIMIT), MFNETSOURCE_AUTORECONNECTLIMIT))
-                    Dim Int_MFNETSOURCE_AUTORECONNECTLIMIT As Integer = MFNETSOURCE_AUTORECONNECTLIMIT
-                    If Not Integer.TryParse(Str_MFNETSOURCE_AUTORECONNECTLIMIT, Int_MFNETSOURCE_AUTORECONNECTLIMIT) Then Int_MFNETSOURCE_AUTORECONNECTLIMIT = MFNETSOURCE_AUTORECONNECTLIMIT
-                    MFNETSOURCE_AUTORECONNECTLIMIT = Int_MFNETSOURCE_AUTORECONNECTLIMIT
+                    Dim Int_MFNETSOURCE_AUTORECONNECTLIMIT As Integer
+                    If Integer.TryParse(Str_MFNETSOURCE_AUTORECONNECTLIMIT, Int_MFNETSOURCE_AUTORECONNECTLIMIT) Then MFNETSOURCE_AUTORECONNECTLIMIT = Int_MFNETSOURCE_AUTORECONNECTLIMIT
 
                     'MFNETSOURCE_BUFFERINGTIME
                     Dim Str_MFNETSOURCE_BUFFERINGTIME As String = regKey.GetValue(NameOf(MFNETSOURCE_BUFFERINGTIME), MFNETSOURCE_BUFFERINGTIME).ToString()
-                    timeSpanVal = MFNETSOURCE_BUFFERINGTIME
-                    If Not TimeSpan.TryParse(Str_MFNETSOURCE_BUFFERINGTIME, timeSpanVal) Then timeSpanVal = MFNETSOURCE_BUFFERINGTIME
-                    MFNETSOURCE_BUFFERINGTIME = timeSpanVal
+                    If TimeSpan.TryParse(Str_MFNETSOURCE_BUFFERINGTIME, timeSpanVal) Then MFNETSOURCE_BUFFERINGTIME = timeSpanVal
 
                     'MFNETSOURCE_MAXBUFFERTIMEMS
                     Dim Str_MFNETSOURCE_MAXBUFFERTIMEMS As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_MAXBUFFERTIMEMS), MFNETSOURCE_MAXBUFFERTIMEMS))
-                    Dim Int_MFNETSOURCE_MAXBUFFERTIMEMS As Integer = MFNETSOURCE_MAXBUFFERTIMEMS
-                    If Not Integer.TryParse(Str_MFNETSOURCE_MAXBUFFERTIMEMS, Int_MFNETSOURCE_MAXBUFFERTIMEMS) Then Int_MFNETSOURCE_MAXBUFFERTIMEMS = MFNETSOURCE_MAXBUFFERTIMEMS
-                    MFNETSOURCE_MAXBUFFERTIMEMS = Int_MFNETSOURCE_MAXBUFFERTIMEMS
+                    Dim Int_MFNETSOURCE_MAXBUFFERTIMEMS As Integer
+                    If Integer.TryParse(Str_MFNETSOURCE_MAXBUFFERTIMEMS, Int_MFNETSOURCE_MAXBUFFERTIMEMS) Then MFNETSOURCE_MAXBUFFERTIMEMS = Int_MFNETSOURCE_MAXBUFFERTIMEMS
 
                     'MFNETSOURCE_ENABLE_PRIVATEMODE
                     Dim Str_MFNETSOURCE_ENABLE_PRIVATEMODE As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_ENABLE_PRIVATEMODE), MFNETSOURCE_ENABLE_PRIVATEMODE))
-                    Dim Bool_MFNETSOURCE_ENABLE_PRIVATEMODE As Boolean = MFNETSOURCE_ENABLE_PRIVATEMODE
-                    If Not Boolean.TryParse(Str_MFNETSOURCE_ENABLE_PRIVATEMODE, Bool_MFNETSOURCE_ENABLE_PRIVATEMODE) Then Bool_MFNETSOURCE_ENABLE_PRIVATEMODE = MFNETSOURCE_ENABLE_PRIVATEMODE
-                    MFNETSOURCE_ENABLE_PRIVATEMODE = Bool_MFNETSOURCE_ENABLE_PRIVATEMODE
+                    Dim Bool_MFNETSOURCE_ENABLE_PRIVATEMODE As Boolean
+                    If Boolean.TryParse(Str_MFNETSOURCE_ENABLE_PRIVATEMODE, Bool_MFNETSOURCE_ENABLE_PRIVATEMODE) Then MFNETSOURCE_ENABLE_PRIVATEMODE = Bool_MFNETSOURCE_ENABLE_PRIVATEMODE
 
                     'MFNETSOURCE_THINNINGENABLED
                     Dim Str_MFNETSOURCE_THINNINGENABLED As String = CStr(regKey.GetValue(NameOf(MFNETSOURCE_THINNINGENABLED), MFNETSOURCE_THINNINGENABLED))
-                    Dim Bool_MFNETSOURCE_THINNINGENABLED As Boolean = MFNETSOURCE_THINNINGENABLED
-                    If Not Boolean.TryParse(Str_MFNETSOURCE_THINNINGENABLED, Bool_MFNETSOURCE_THINNINGENABLED) Then Bool_MFNETSOURCE_THINNINGENABLED = MFNETSOURCE_THINNINGENABLED
-                    MFNETSOURCE_THINNINGENABLED = Bool_MFNETSOURCE_THINNINGENABLED
+                    Dim Bool_MFNETSOURCE_THINNINGENABLED As Boolean
+                    If Boolean.TryParse(Str_MFNETSOURCE_THINNINGENABLED, Bool_MFNETSOURCE_THINNINGENABLED) Then MFNETSOURCE_THINNINGENABLED = Bool_MFNETSOURCE_THINNINGENABLED
 
                     ' last but not least...
                     Dim NetworkReadTimeoutString As String = regKey.GetValue(NameOf(NetworkReadTimeout), NetworkReadTimeout).ToString()
-                    timeSpanVal = NetworkReadTimeout
-                    If Not TimeSpan.TryParse(NetworkReadTimeoutString, timeSpanVal) Then timeSpanVal = NetworkReadTimeout
-                    NetworkReadTimeout = timeSpanVal
+                    If TimeSpan.TryParse(NetworkReadTimeoutString, timeSpanVal) Then NetworkReadTimeout = timeSpanVal
                 End If
             End Using
 

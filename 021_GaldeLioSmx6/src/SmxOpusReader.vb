@@ -210,7 +210,6 @@ Friend Class SmxOpusReader
             opusReader = New SmxOpusReader
             Await opusReader.OpenFileAsync(url, openTimeout)
         Catch ex As TaskCanceledException
-            opusReader?.Dispose()
             opusReader = Nothing
             ' A cancelled open is reported to the caller as a TimeoutException.
             Throw New TimeoutException($"A timeout occurred ({openTimeout}) attempting to open the Media 'url'")

@@ -95,7 +95,6 @@ Public Class RESX509Certificate
                 Catch ex As Exception
                     AppendException(ex)
                 End Try
-                Store.Dispose()
             Next
         Catch ex As Exception
             AppendException(ex)
@@ -130,7 +129,6 @@ Public Class RESX509Certificate
                 Catch ex As Exception
                     AppendException(ex)
                 End Try
-                Store.Dispose()
             Next
         Catch ex As Exception
             AppendException(ex)

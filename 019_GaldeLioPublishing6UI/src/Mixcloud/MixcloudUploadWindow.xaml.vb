@@ -234,7 +234,7 @@ Namespace Mixcloud
                             Using sr As Stream = response.GetResponseStream
                                 ' The whole response stream is copied into the buffer, however
                                 ' many reads it takes.
-                                Dim sb(1024) As Byte
+                                Dim sb As Byte()
                                 Using ms As New MemoryStream
                                     sr.CopyTo(ms)
                                     sb = ms.ToArray
