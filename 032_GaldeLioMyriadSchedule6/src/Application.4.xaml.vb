@@ -379,7 +379,8 @@ Partial Public Class Application
 			' Screens are numbered from 1, ordered left to right and then top to bottom on ties. A
 			' FirstScreenNumber larger than the number of attached screens uses the last screen in
 			' the list.
-			Dim DisplayScreen = Forms.Screen.AllScreens.OrderBy(Function(w) w.Bounds.Left).ThenBy(Function(w) w.Bounds.Top).ToList(Math.Min(.FirstScreenNumber, Forms.Screen.AllScreens.Length) - 1).WorkingArea
+			Dim SortedScreens = Forms.Screen.AllScreens.OrderBy(Function(w) w.Bounds.Left).ThenBy(Function(w) w.Bounds.Top).ToList
+			Dim DisplayScreen = SortedScreens(Math.Min(.FirstScreenNumber, SortedScreens.Count) - 1).WorkingArea
 
 			SingleWindow.WindowState = WindowState.Normal
 			SingleWindow.Left = DisplayScreen.Left

@@ -107,9 +107,6 @@ Partial Class DesktopAppShared
                                 My.Application.CurrentUser.Preferences.MediaItems.MostRecentNewMediaItemId = item.MediaId
                             End If
 
-                        ElseIf item.MediaId > 0 Then
-                            ' A failed package import gives its reserved slot back.
-                            Await db.Media.ReleaseReservedItemAsync(item.MediaId, False)
                         End If
 
                     Case Else
@@ -137,25 +134,21 @@ Partial Class DesktopAppShared
 
                             End If
 
-                        ElseIf item.MediaId > 0 Then
-                            ' A failed file import gives its reserved slot back.
-                            Await db.Media.ReleaseReservedItemAsync(item.MediaId, False)
                         End If
 
                 End Select
 
-            Else
+            End If
 
-                ' Skipped items still free their reservation and report success, so declining the
-                ' duplicate warning does not show as an error.
-                If item.MediaId > 0 Then
-                    Await db.Media.ReleaseReservedItemAsync(item.MediaId, False)
-                End If
+            ' Failed and skipped items give their reserved slot back.
+            If item.Success = False AndAlso item.MediaId > 0 Then
+                Await db.Media.ReleaseReservedItemAsync(item.MediaId, False)
+            End If
 
-                If item?.Params?.Progress IsNot Nothing Then
-                    item.Params.Progress.CurrentActionSuccess = ProgressItem.SuccessEnum.Success
-                End If
-
+            ' Skipped items report success, so declining the duplicate warning does not show as an
+            ' error.
+            If item.Skipped AndAlso item?.Params?.Progress IsNot Nothing Then
+                item.Params.Progress.CurrentActionSuccess = ProgressItem.SuccessEnum.Success
             End If
 
             ' Awaiting an empty dispatcher operation lets queued UI work run before the next file

@@ -166,10 +166,8 @@ Partial Friend Class MainWindow
         ' reports an ActualWidth of 0 and a collapsed pane its strip's width, either of which
         ' would overwrite the saved width. This must run before ProcessUserLoggedOut clears
         ' CurrentUser.
-        If IsResearchPaneActuallyVisible AndAlso ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
-            If CurrentUser?.Preferences?.ScheduleEdit IsNot Nothing Then
-                CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
-            End If
+        If IsResearchPaneActuallyVisible Then
+            SaveResearchPaneWidth()
         End If
 
         LayoutManager.ProcessUserLoggingOut(loggingOutUser)

@@ -388,11 +388,7 @@ Partial Friend Class MainWindow
                 ' The current width is stored before the column is zeroed, so showing the pane
                 ' again restores it. A zero ActualWidth is skipped so that an already hidden
                 ' column doesn't overwrite the saved width.
-                If ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
-                    If CurrentUser?.Preferences?.ScheduleEdit IsNot Nothing Then
-                        CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
-                    End If
-                End If
+                SaveResearchPaneWidth()
                 ' MinWidth must drop to 0 before the width is set. Otherwise the 260 or 36 minimum
                 ' from the visible state would keep the column open.
                 ResearchPaneColumn.MinWidth = 0
@@ -402,17 +398,22 @@ Partial Friend Class MainWindow
         Else
             ' When the pane is unavailable, only the width is saved. The column sizes are left as
             ' they are.
-            If ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
-                If CurrentUser?.Preferences?.ScheduleEdit IsNot Nothing Then
-                    CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
-                End If
-            End If
+            SaveResearchPaneWidth()
         End If
 
         ' Both properties are computed and have no backing field, so bindings are refreshed
         ' explicitly after every change.
         NotifyPropertyChanged(NameOf(IsResearchPaneAvailable))
         NotifyPropertyChanged(NameOf(IsResearchPaneActuallyVisible))
+    End Sub
+
+    ''' <summary>
+    ''' Saves the column width unless the column is 0 wide or the pane is collapsed to its strip.
+    ''' </summary>
+    Private Sub SaveResearchPaneWidth()
+        If ResearchPaneColumn.ActualWidth > 0 AndAlso CurrentUser?.Preferences?.ScheduleEdit?.IsResearchPaneExpanded = True Then
+            CurrentUser.Preferences.ScheduleEdit.ResearchPaneWidth = ResearchPaneColumn.ActualWidth
+        End If
     End Sub
 
 

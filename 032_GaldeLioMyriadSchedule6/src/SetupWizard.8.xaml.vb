@@ -191,12 +191,9 @@ Partial Class SetupWizard
                 ' Run the test task itself
                 TestTask = Task.Run(Async Function() As Task(Of Boolean)
                                         Dim ConnectTest As New SQLServerConnectionManager
-                                        ' The result goes into the outer variable, so it stays
-                                        ' False if the test throws before assigning it.
-                                        TestResult = ConnectTest.TestSQLServerConnection(SQLConnectionSettings,
-                                                                                         True,
-                                                                                         silentMode)
-                                        Return TestResult
+                                        Return ConnectTest.TestSQLServerConnection(SQLConnectionSettings,
+                                                                                   True,
+                                                                                   silentMode)
                                     End Function)
 
 

@@ -315,10 +315,9 @@ Partial Public Class SmoothEditWindow
             Dispatcher.Invoke(Sub() ProcessHwLineAssignmentEventAsync(assignment, isOn, triggerOnClear, sourceReference))
             Exit Sub
         End If
-        ' IsActive must be read on the UI thread, and Invoke blocks until it has been. Only
-        ' the active editor window reacts to hardware lines, so other open editors ignore the
-        ' same event.
-        If Dispatcher.Invoke(Function() IsActive) = False Then Exit Sub
+        ' Only the active editor window reacts to hardware lines, so other open editors ignore
+        ' the same event.
+        If IsActive = False Then Exit Sub
         ' A line going off is ignored unless the assignment also acts on clear. Other-device
         ' events always pass True, so both of their edges reach the actions below.
         If isOn = False AndAlso triggerOnClear = False Then Exit Sub
