@@ -7,7 +7,7 @@ namespace GaldeLio.MyriadCoreGrpc6 {
 #region Services
 /// <summary>
 /// The MediaEngine calls whose messages are in MediaEngineControl.proto: the same service name and
-/// helpers as the calls in MediaEngine.2.cs, written the way grpc_csharp_plugin writes them.
+/// helpers as the calls in MediaEngine.Service.cs, written the way grpc_csharp_plugin writes them.
 /// </summary>
 public static partial class MediaEngine
 {
