@@ -46,13 +46,6 @@ End Class
 ''' <summary>
 ''' Enter and Leave trace a method at the verbose level.
 ''' </summary>
-Friend NotInheritable Class ___DortaNex
-    Inherits ___BRDebug
-End Class
-
-''' <summary>
-''' Enter and Leave trace a method at the verbose level.
-''' </summary>
 Friend NotInheritable Class BRDebug2
 
     Public Shared Sub Enter(Optional message As String = "",

@@ -113,7 +113,7 @@ Partial Public Class MyriadLog
         '  Let us test if this is the current hour.
         Dim currentHour As Boolean = False
         Dim lastCurrentItem = False
-        ___DortaNex.Append("Checking for Current hour", DebugMode.Flow, DebugIndent.None)
+        ___BRDebug.Append("Checking for Current hour", DebugMode.Flow, DebugIndent.None)
         ' Current-hour handling needs both the QAE state and the on-air control. Otherwise every
         ' hour is treated as not current.
         If _QaeState IsNot Nothing And _OnAirControl IsNot Nothing Then
@@ -221,10 +221,10 @@ Partial Public Class MyriadLog
 
         filteredTimings("start") = timer.ElapsedMilliseconds
         '  Iterate through items
-        ___DortaNex.Append("Iterate through Log", DebugMode.Flow, DebugIndent.None)
+        ___BRDebug.Append("Iterate through Log", DebugMode.Flow, DebugIndent.None)
         '  Initializations
-        Dim index2 As Integer
-        Dim logItemTiming2 As LogItemTiming
+        Dim itemIndex As Integer
+        Dim itemTiming As LogItemTiming
         Dim relativeExtroLength As TimeSpan
         Dim mainTrackLength As TimeSpan
         Dim sweeperOffset As TimeSpan
@@ -233,64 +233,64 @@ Partial Public Class MyriadLog
         Dim sweeperStartTimeUtc As DateTime
         Dim itemImpactsNextTime As Boolean
         Dim itemWillPlay As Boolean
-        ' index2 is declared outside the loop because it is advanced at the sweeper look-ahead and
+        ' itemIndex is declared outside the loop because it is advanced at the sweeper look-ahead and
         ' read after the loop.
-        For index2 = 0 To logItemTimings.Count - 1
-            logItemTiming2 = logItemTimings(index2)
+        For itemIndex = 0 To logItemTimings.Count - 1
+            itemTiming = logItemTimings(itemIndex)
             '  Initializations for each item
             relativeExtroLength = TimeSpan.Zero
-            mainTrackLength = logItemTiming2.ActualLength
+            mainTrackLength = itemTiming.ActualLength
             sweeperOffset = TimeSpan.Zero
-            status = logItemTiming2.ItemStatus
+            status = itemTiming.ItemStatus
             sweeperLogItemTiming = Nothing
             sweeperStartTimeUtc = rollingStartTimeUtc
             logItemStartTimeUtc = rollingStartTimeUtc
             itemImpactsNextTime = True
 
             '  Pre-hook-check - Is this item skipped in this method?
-            If logItemTiming2.ItemType = MyriadItemTypes.SectionHead Then
+            If itemTiming.ItemType = MyriadItemTypes.SectionHead Then
 
                 '  Section Heads do not trigger hook reads
                 itemImpactsNextTime = True
                 ' The base hour's section head becomes the hour start sequence written with the
                 ' overall duration.
-                If logItemTiming2.ItemSequence.SequenceBase = params.StartSequenceBase Then
+                If itemTiming.ItemSequence.SequenceBase = params.StartSequenceBase Then
                     '  grab first hour start if this is the first hour
-                    hourStartSequence = logItemTiming2.ItemSequence
+                    hourStartSequence = itemTiming.ItemSequence
                 End If
 
             Else
 
                 '  Pre-hook-check
-                If (logItemTiming2.ItemStatus And LogItemStatusEnum.Bad) <> 0 Then
+                If (itemTiming.ItemStatus And LogItemStatusEnum.Bad) <> 0 Then
                     itemImpactsNextTime = False
                 End If
-                If (logItemTiming2.ItemStatus And LogItemStatusEnum.SoftDeleted) <> 0 Then
+                If (itemTiming.ItemStatus And LogItemStatusEnum.SoftDeleted) <> 0 Then
                     itemImpactsNextTime = False
                 End If
-                If (logItemTiming2.ItemStatus And LogItemStatusEnum.Dropped) <> 0 And params.UseAutoFadeInfo Then
+                If (itemTiming.ItemStatus And LogItemStatusEnum.Dropped) <> 0 And params.UseAutoFadeInfo Then
                     itemImpactsNextTime = False
                 End If
-                If logItemTiming2.MediaItemTiming IsNot Nothing Then
+                If itemTiming.MediaItemTiming IsNot Nothing Then
                     '  Check for Item Scheduling
-                    If Not logItemTiming2.MediaItemTiming.IsValidForDateTime(logItemStartTimeUtc) Then
+                    If Not itemTiming.MediaItemTiming.IsValidForDateTime(logItemStartTimeUtc) Then
                         itemImpactsNextTime = False
                     Else
                         '  Ignoring an item with Start/End Hour restrictions
-                        If StationSettings.Qae.SkipHourRestrictedItems AndAlso logItemTiming2.MediaItemTiming.ItemScheduling IsNot Nothing AndAlso
-                                logItemTiming2.MediaItemTiming.ItemScheduling.IsHourRestricted(logItemStartTimeUtc) Then
+                        If StationSettings.Qae.SkipHourRestrictedItems AndAlso itemTiming.MediaItemTiming.ItemScheduling IsNot Nothing AndAlso
+                                itemTiming.MediaItemTiming.ItemScheduling.IsHourRestricted(logItemStartTimeUtc) Then
                             itemImpactsNextTime = False
                         End If
                     End If
                 End If
 
                 '  If the Item has already played, it'll have a PlayedLength, and therefore impacts an up coming post.
-                If itemImpactsNextTime AndAlso logItemTiming2.HasPlayed Then
+                If itemImpactsNextTime AndAlso itemTiming.HasPlayed Then
                     '  OK, This item has already played, or started playing, so does not impact the Next Post.
                     itemImpactsNextTime = False
-                    logItemStartTimeUtc = logItemTiming2.EstimatedStartDateTimeUtc
+                    logItemStartTimeUtc = itemTiming.EstimatedStartDateTimeUtc
                     rollingStartTimeUtc = logItemStartTimeUtc   '    This keeps track of when the current hour is now ending.
-                    relativeExtroLength = logItemTiming2.PlayedLength
+                    relativeExtroLength = itemTiming.PlayedLength
                     mainTrackLength = relativeExtroLength
                 End If
             End If
@@ -299,26 +299,26 @@ Partial Public Class MyriadLog
             If itemImpactsNextTime Then
                 '  Do the work......
                 '  Get Length tweaked.
-                If logItemTiming2.SpecificLength IsNot Nothing Then
+                If itemTiming.SpecificLength IsNot Nothing Then
                     '  Check for a cut length, set from last play on a continium length track.
                     '  This timer represents the log item length
-                    mainTrackLength = CType(logItemTiming2.SpecificLength, TimeSpan)
-                ElseIf logItemTiming2.MediaItemTiming IsNot Nothing Then
+                    mainTrackLength = CType(itemTiming.SpecificLength, TimeSpan)
+                ElseIf itemTiming.MediaItemTiming IsNot Nothing Then
                     '  Get Length from Embedded info.
-                    mainTrackLength = logItemTiming2.MediaItemTiming.GetMainLength()
+                    mainTrackLength = itemTiming.MediaItemTiming.GetMainLength()
                 End If
 
-                Select Case logItemTiming2.ItemType
+                Select Case itemTiming.ItemType
                     Case MyriadItemTypes.SectionHead
                         '  End of primary playlist reached here
                         mainTrackLength = TimeSpan.Zero
                         ' A section head after the start position is the next hour boundary, so it
                         ' is reported as HourEnd and the scan stops there. The hour's own section
                         ' head, at or before the start, is passed over.
-                        If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
+                        If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                             If nextTimeFound = False Then
-                                params.RetNextTimeEventSequence = logItemTiming2.ItemSequence
-                                params.RetNextTimeEventDateTimeUtc = logItemTiming2.SequenceBaseDateTimeUtc
+                                params.RetNextTimeEventSequence = itemTiming.ItemSequence
+                                params.RetNextTimeEventDateTimeUtc = itemTiming.SequenceBaseDateTimeUtc
                                 params.RetNextTimeItemType = QaeState.NextTimeItemTypeEnum.HourEnd
                                 nextTimeFound = True
                             End If
@@ -331,11 +331,11 @@ Partial Public Class MyriadLog
                         ' Only the first time marker after the start position becomes the next
                         ' time event. Scanning continues so that durations to the hour end are
                         ' still summed.
-                        If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
+                        If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                             If nextTimeFound = False Then
-                                params.RetNextTimeEventSequence = logItemTiming2.ItemSequence
+                                params.RetNextTimeEventSequence = itemTiming.ItemSequence
                                 params.RetNextTimeItemType = QaeState.NextTimeItemTypeEnum.AbsoluteTime
-                                params.RetNextTimeEventDateTimeUtc = logItemTiming2.ReferenceDateTimeUtc
+                                params.RetNextTimeEventDateTimeUtc = itemTiming.ReferenceDateTimeUtc
                                 nextTimeFound = True
                             End If
                         End If
@@ -343,14 +343,14 @@ Partial Public Class MyriadLog
                     Case MyriadItemTypes.RelativeTime
                         '  Special log item for time
                         mainTrackLength = TimeSpan.Zero
-                        If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
+                        If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                             If nextTimeFound = False Then
-                                params.RetNextTimeEventSequence = logItemTiming2.ItemSequence
+                                params.RetNextTimeEventSequence = itemTiming.ItemSequence
                                 params.RetNextTimeItemType = QaeState.NextTimeItemTypeEnum.SoftTime
                                 ' FirstInformation is read as the number of seconds the soft time
                                 ' may be hit early. For example, 30 gives 00:00:30.
-                                params.RetNextTimeEarlyDuration = TimeSpan.FromSeconds(CDbl(logItemTiming2.FirstInformation))
-                                params.RetNextTimeEventDateTimeUtc = logItemTiming2.ReferenceDateTimeUtc
+                                params.RetNextTimeEarlyDuration = TimeSpan.FromSeconds(CDbl(itemTiming.FirstInformation))
+                                params.RetNextTimeEventDateTimeUtc = itemTiming.ReferenceDateTimeUtc
                                 nextTimeFound = True
                             End If
                         End If
@@ -362,7 +362,7 @@ Partial Public Class MyriadLog
                         mainTrackLength = TimeSpan.Zero
                         Exit Select
                     Case MyriadItemTypes.Silence
-                        relativeExtroLength = logItemTiming2.ReferenceLength
+                        relativeExtroLength = itemTiming.ReferenceLength
                         mainTrackLength = relativeExtroLength
                         Exit Select
                     Case MyriadItemTypes.Track, MyriadItemTypes.IntroOutroLink, MyriadItemTypes.OutCue,
@@ -373,8 +373,8 @@ Partial Public Class MyriadLog
                         ' And binds tighter than AndAlso here. In the current hour, once the main
                         ' item has been passed, a count-in or voice track whose status is not
                         ' exactly Good takes no time.
-                        If logItemTiming2.ItemType = MyriadItemTypes.CountIn OrElse logItemTiming2.ItemType = MyriadItemTypes.VoiceTrack Then
-                            If currentHour And Not lastCurrentItem AndAlso logItemTiming2.ItemStatus <> LogItemStatusEnum.Good Then
+                        If itemTiming.ItemType = MyriadItemTypes.CountIn OrElse itemTiming.ItemType = MyriadItemTypes.VoiceTrack Then
+                            If currentHour And Not lastCurrentItem AndAlso itemTiming.ItemStatus <> LogItemStatusEnum.Good Then
                                 relativeExtroLength = TimeSpan.Zero
                                 mainTrackLength = TimeSpan.Zero
                                 applyExtroChanges = False
@@ -390,74 +390,72 @@ Partial Public Class MyriadLog
                                 ' This replaces any existing media timing, even when extro changes
                                 ' were just disabled. MediaEnd equal to ExtroStart gives a zero
                                 ' sweeper offset in the standard calculation.
-                                logItemTiming2.MediaItemTiming = New LogItemTiming.MediaItemTimingClass() With {
+                                itemTiming.MediaItemTiming = New LogItemTiming.MediaItemTimingClass() With {
                                         .ContentType = MediaContentTypesEnum.VoiceTrack,
-                                        .MediaEnd = logItemTiming2.ActualLength,
-                                        .ExtroStart = logItemTiming2.ActualLength
+                                        .MediaEnd = itemTiming.ActualLength,
+                                        .ExtroStart = itemTiming.ActualLength
                                     }
                             End If
                         End If
 
                         ' Items without media timing or without a length get no extro here, so
                         ' they add nothing to the rolling time.
-                        If applyExtroChanges AndAlso logItemTiming2.MediaItemTiming IsNot Nothing AndAlso logItemTiming2.MediaItemTiming.HasLength Then
+                        If applyExtroChanges AndAlso itemTiming.MediaItemTiming IsNot Nothing AndAlso itemTiming.MediaItemTiming.HasLength Then
 
                             '  Do custom cases first
                             Dim extroLengthSet As Boolean = False
                             Dim retSweeperInfo As GetSweeperImpactResult
 
                             '  We are in abbreviated impact mode.....
-                            If logItemTiming2.ChainType = LogItemChainTypeEnum.Sweep AndAlso logItemTiming2.StartOffset IsNot Nothing Then
+                            If itemTiming.ChainType = LogItemChainTypeEnum.Sweep AndAlso itemTiming.StartOffset IsNot Nothing Then
                                 '  OK.  We have Custom extro settings......
 
                                 extroLengthSet = True
 
                                 ' Set Relative Extro length
-                                If logItemTiming2.StartOffset > TimeSpan.Zero Then
+                                If itemTiming.StartOffset > TimeSpan.Zero Then
                                     '  Item is going to end after the following sweeper begins.
-                                    logItemStartTimeUtc = rollingStartTimeUtc + If(logItemTiming2.StartOffset Is Nothing, TimeSpan.Zero, CType(logItemTiming2.StartOffset, TimeSpan))
+                                    logItemStartTimeUtc = rollingStartTimeUtc + If(itemTiming.StartOffset Is Nothing, TimeSpan.Zero, CType(itemTiming.StartOffset, TimeSpan))
                                     relativeExtroLength = TimeSpan.Zero
                                 Else
                                     '  Item stops before the following sweeper begins.
                                     logItemStartTimeUtc = rollingStartTimeUtc
-                                    relativeExtroLength = logItemTiming2.GetEffectiveRelativeExtro(True)
+                                    relativeExtroLength = itemTiming.GetEffectiveRelativeExtro(True)
                                 End If
 
-                            ElseIf logItemTiming2.ChainType = LogItemChainTypeEnum.Sweep Then
+                            ElseIf itemTiming.ChainType = LogItemChainTypeEnum.Sweep Then
                                 '  OK.  We have an End of Hour sweeper, but need to check for abbreviate mode.
 
                                 If StationSettings.Qae.SweeperPosition <> StationSettings.SweeperPositionEnum.Dry Then
                                     '  Loop forward to the end of the hour
-                                    Dim index3 As Integer = index2 + 1
+                                    Dim lookAheadIndex As Integer = itemIndex + 1
                                     Dim foundSweeper As Boolean = False
-                                    Dim sweeperLogItem3 As LogItemTiming = Nothing
+                                    Dim followingItemTiming As LogItemTiming = Nothing
                                     ' Look ahead from the sweep-chained item. Items whose status
                                     ' is not exactly Good, album spots, and intro/outro links
                                     ' without media timing are passed over. The first other item
                                     ' decides the result.
-                                    While index3 < logItemTimings.Count
+                                    While lookAheadIndex < logItemTimings.Count
 
                                         '  Get the Item Status.
-                                        sweeperLogItem3 = logItemTimings(index3)
+                                        followingItemTiming = logItemTimings(lookAheadIndex)
                                         ' A Nothing entry ends the look-ahead with no sweeper
                                         ' found.
-                                        If sweeperLogItem3 Is Nothing Then
+                                        If followingItemTiming Is Nothing Then
                                             Exit While
                                         End If
 
-                                        '  Grab Non-Nullable type
-                                        Dim sweeperLogItem4 As LogItemTiming = sweeperLogItem3
 
                                         '  Check the Item status
-                                        If sweeperLogItem4.ItemStatus = LogItemStatusEnum.Good AndAlso sweeperLogItem4.ItemType <> MyriadItemTypes.AlbumSpot Then
-                                            If sweeperLogItem4.ItemType <> MyriadItemTypes.IntroOutroLink OrElse sweeperLogItem4.MediaItemTiming IsNot Nothing Then
+                                        If followingItemTiming.ItemStatus = LogItemStatusEnum.Good AndAlso followingItemTiming.ItemType <> MyriadItemTypes.AlbumSpot Then
+                                            If followingItemTiming.ItemType <> MyriadItemTypes.IntroOutroLink OrElse followingItemTiming.MediaItemTiming IsNot Nothing Then
                                                 ' The deciding item must be sweepable over, have
                                                 ' media timing, not be sweep-chained itself, have a
                                                 ' length and have a positive intro end. Otherwise no
                                                 ' sweeper is applied and the default extro
                                                 ' calculation below is used.
-                                                If Not (MyriadMediaEngineCore6.MediaEngCoreShared.IsMyriadTypeSweepableOver(sweeperLogItem4.ItemType, True) And sweeperLogItem4.MediaItemTiming IsNot Nothing And sweeperLogItem4.ChainType <> LogItemChainTypeEnum.Sweep) OrElse
-                                                        Not sweeperLogItem4.MediaItemTiming.HasLength OrElse Not sweeperLogItem4.MediaItemTiming.IntroEnd > TimeSpan.Zero Then
+                                                If Not (MyriadMediaEngineCore6.MediaEngCoreShared.IsMyriadTypeSweepableOver(followingItemTiming.ItemType, True) And followingItemTiming.MediaItemTiming IsNot Nothing And followingItemTiming.ChainType <> LogItemChainTypeEnum.Sweep) OrElse
+                                                        Not followingItemTiming.MediaItemTiming.HasLength OrElse Not followingItemTiming.MediaItemTiming.IntroEnd > TimeSpan.Zero Then
                                                     Exit While
                                                 End If
                                                 foundSweeper = True
@@ -465,40 +463,39 @@ Partial Public Class MyriadLog
                                             End If
                                         End If
 
-                                        sweeperLogItem4 = Nothing
-                                        index3 += 1
+                                        lookAheadIndex += 1
                                     End While
 
                                     ' The two references swap here: sweeperLogItemTiming becomes
                                     ' the sweep-chained item, which starts at the rolling time.
-                                    ' logItemTiming2 becomes the following item, which is
+                                    ' itemTiming becomes the following item, which is
                                     ' processed for the rest of this pass, and its start is pushed
                                     ' back by the sweeper impact.
                                     If foundSweeper Then
                                         sweeperStartTimeUtc = rollingStartTimeUtc
-                                        sweeperLogItemTiming = logItemTiming2       '  This is the main log item, not the following sweeper
-                                        logItemTiming2 = sweeperLogItem3                          '  This is the following sweeper
-                                        status = logItemTiming2.ItemStatus
-                                        mainTrackLength = logItemTiming2.MediaItemTiming.GetMainLength()
+                                        sweeperLogItemTiming = itemTiming       '  This is the main log item, not the following sweeper
+                                        itemTiming = followingItemTiming                          '  This is the following sweeper
+                                        status = itemTiming.ItemStatus
+                                        mainTrackLength = itemTiming.MediaItemTiming.GetMainLength()
                                         relativeExtroLength = TimeSpan.Zero
 
                                         '  OK, Maintain current index to the End of Hour sweeper is dealt with correctly.
-                                        index2 = index3
+                                        itemIndex = lookAheadIndex
 
-                                        retSweeperInfo = GetSweeperImpact(sweeperOffset, logItemTiming2.MediaItemTiming, sweeperLogItemTiming.MediaItemTiming)
+                                        retSweeperInfo = GetSweeperImpact(sweeperOffset, itemTiming.MediaItemTiming, sweeperLogItemTiming.MediaItemTiming)
                                         If retSweeperInfo IsNot Nothing Then
                                             incrementAmount = retSweeperInfo.SweeperImpact
                                         Else
                                             incrementAmount = TimeSpan.Zero
                                         End If
 
-                                        If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
+                                        If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                                             '  This is a following sweeper, but is also later than the Next Post.
                                             '  Increment the rolling start time by longest impact of this impacting sweeper only....
                                             logItemStartTimeUtc = rollingStartTimeUtc + incrementAmount
                                             rollingStartTimeUtc = logItemStartTimeUtc
                                             If Not nextTimeFound Then
-                                                ___DortaNex.Append($"incrementing totalItemDurationUntilNextTime ({totalItemDurationUntilNextTime}) by sweeperOffset {incrementAmount}", DebugMode.FlowDetail, DebugIndent.None)
+                                                ___BRDebug.Append($"incrementing totalItemDurationUntilNextTime ({totalItemDurationUntilNextTime}) by sweeperOffset {incrementAmount}", DebugMode.FlowDetail, DebugIndent.None)
                                                 totalItemDurationUntilNextTime += incrementAmount
                                             End If
                                             totalItemDurationUntilNextHourStart += incrementAmount
@@ -517,8 +514,8 @@ Partial Public Class MyriadLog
 
                                 '  The default calculation code.
                                 If params.UseAutoFadeInfo And _MyriadDatabase.MediaEngineSettings IsNot Nothing Then
-                                    If logItemTiming2.HasAutoTrimFade Then
-                                        relativeExtroLength += logItemTiming2.GetEffectiveRelativeExtro(True)
+                                    If itemTiming.HasAutoTrimFade Then
+                                        relativeExtroLength += itemTiming.GetEffectiveRelativeExtro(True)
                                         sweeperOffset = _MyriadDatabase.DatabaseSettings.PlayerVolumes.GetFadePostDuration(StationSettings.Qae.PlayerFadeDuration)
                                         extroLengthSet = True
                                     End If
@@ -527,15 +524,15 @@ Partial Public Class MyriadLog
 
                             If Not extroLengthSet Then
                                 '  Standard Extro Calc.....
-                                relativeExtroLength += logItemTiming2.GetEffectiveRelativeExtro(True)
+                                relativeExtroLength += itemTiming.GetEffectiveRelativeExtro(True)
                                 ' Example: a media end of 3:30 and an extro start of 3:20 give a
                                 ' 10 second sweeper offset.
-                                sweeperOffset = logItemTiming2.MediaItemTiming.MediaEnd - logItemTiming2.MediaItemTiming.ExtroStart
+                                sweeperOffset = itemTiming.MediaItemTiming.MediaEnd - itemTiming.MediaItemTiming.ExtroStart
                             End If
                         End If
 
                     Case MyriadItemTypes.Autohook
-                        Dim item As LogItemTiming = logItemTiming2
+                        Dim item As LogItemTiming = itemTiming
                         Dim autoHookFormat As AutoHookParams = StationSettings.AutoHooks.Defaults
                         If item.FirstInformationString > "" Then
                             ' JSON that cannot be parsed, or that yields Nothing, leaves the
@@ -555,7 +552,7 @@ Partial Public Class MyriadLog
                             If autoHookFormat.LiveMode AndAlso item.Settings > "" Then
                                 '  Deserialize AutoHook Live list.
                                 Try
-                                    Dim testListItems As List(Of AutoHookListItem) = JsonConvert.DeserializeObject(Of List(Of AutoHookListItem))(logItemTiming2.Settings)
+                                    Dim testListItems As List(Of AutoHookListItem) = JsonConvert.DeserializeObject(Of List(Of AutoHookListItem))(itemTiming.Settings)
                                     If HasItems(testListItems) Then
                                         testList = New MediaList
                                         For Each testListItem As AutoHookListItem In testListItems
@@ -580,13 +577,13 @@ Partial Public Class MyriadLog
                                 End Try
                             Else
                                 '  Pre hook call logging for performance monitoring.
-                                filteredTimings("PreHookRead" & logItemTiming2.ItemSequence.Reference) = timer.ElapsedMilliseconds
+                                filteredTimings("PreHookRead" & itemTiming.ItemSequence.Reference) = timer.ElapsedMilliseconds
 
                                 '  Use all info from the log to build the hook list.
-                                Dim hookItems As MediaList = ReadItemsWithHooks(logItemTiming2.ItemSequence.SequenceBase, logItemTiming2.ItemSequence.SequenceIndex, autoHookFormat.StopAtNextHook, CType(autoHookFormat.NumberHours, Integer), silentMode)
+                                Dim hookItems As MediaList = ReadItemsWithHooks(itemTiming.ItemSequence.SequenceBase, itemTiming.ItemSequence.SequenceIndex, autoHookFormat.StopAtNextHook, CType(autoHookFormat.NumberHours, Integer), silentMode)
 
                                 '  Post hook call logging for performance monitoring.
-                                filteredTimings("PostHookRead" & logItemTiming2.ItemSequence.Reference) = timer.ElapsedMilliseconds
+                                filteredTimings("PostHookRead" & itemTiming.ItemSequence.Reference) = timer.ElapsedMilliseconds
 
                                 ' With no hook items, the alternate media item supplies the
                                 ' timing. If it cannot be set, any existing media timing is kept.
@@ -595,10 +592,10 @@ Partial Public Class MyriadLog
                                 If hookItems Is Nothing Then
                                     Dim newMediaItemTiming = New LogItemTiming.MediaItemTimingClass()
                                     If newMediaItemTiming.SetFromMediaItem(_MyriadDatabase.Media.ReadItem(autoHookFormat.AlternateMediaId, True), Nothing) Then
-                                        logItemTiming2.MediaItemTiming = newMediaItemTiming
+                                        itemTiming.MediaItemTiming = newMediaItemTiming
                                     End If
-                                    If logItemTiming2.MediaItemTiming IsNot Nothing Then
-                                        relativeExtroLength = logItemTiming2.GetEffectiveRelativeExtro(True)
+                                    If itemTiming.MediaItemTiming IsNot Nothing Then
+                                        relativeExtroLength = itemTiming.GetEffectiveRelativeExtro(True)
                                         mainTrackLength = relativeExtroLength
                                     Else
                                         relativeExtroLength = TimeSpan.Zero
@@ -607,7 +604,7 @@ Partial Public Class MyriadLog
                                 Else
                                     ' The list is built for the item's stored estimated start, not
                                     ' the start being computed in this pass.
-                                    testList = _MyriadDatabase.Media.CreateAutoHookList(hookItems, autoHookFormat, StationId, AttributesStationId, logItemTiming2.ItemSequence.SequenceBase, logItemTiming2.EstimatedStartDateTimeUtc, silentMode)
+                                    testList = _MyriadDatabase.Media.CreateAutoHookList(hookItems, autoHookFormat, StationId, AttributesStationId, itemTiming.ItemSequence.SequenceBase, itemTiming.EstimatedStartDateTimeUtc, silentMode)
                                 End If
                             End If
                             If testList IsNot Nothing Then
@@ -615,9 +612,9 @@ Partial Public Class MyriadLog
                                 ' The list's summary media item defines the hook's timing. Its
                                 ' full effective extro is used as both the length and the advance.
                                 If newMediaItemTiming.SetFromMediaItem(testList.SummaryMediaItem(), AttributesStationId) Then
-                                    logItemTiming2.MediaItemTiming = newMediaItemTiming
+                                    itemTiming.MediaItemTiming = newMediaItemTiming
                                 End If
-                                relativeExtroLength = logItemTiming2.GetEffectiveRelativeExtro(True)
+                                relativeExtroLength = itemTiming.GetEffectiveRelativeExtro(True)
                                 mainTrackLength = relativeExtroLength
                             End If
                         End If
@@ -637,7 +634,7 @@ Partial Public Class MyriadLog
                     '  This is the current hour, and we are the controllers.
                     Dim isBeyondLastCurrentItem = False
                     If _QaeState IsNot Nothing Then
-                        If logItemTiming2.ItemSequence.IsAfter(_QaeState.MainItemSequence) Then
+                        If itemTiming.ItemSequence.IsAfter(_QaeState.MainItemSequence) Then
                             isBeyondLastCurrentItem = True
                         End If
                     End If
@@ -651,17 +648,16 @@ Partial Public Class MyriadLog
                 ' Only items after the start position can be saved or advance the rolling time
                 ' here. Items at or before it move the timeline only through the played-item path
                 ' and the main-item reset.
-                If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
-                    Dim logItemTiming3 As LogItemTiming = logItemTiming2
+                If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                     ' A change in start time, length or status marks the item for saving and
                     ' reports changes made.
-                    If Not logItemTiming3.EstimatedStartDateTimeUtc.Equals(logItemStartTimeUtc) Or logItemTiming3.ActualLength <> mainTrackLength Or logItemTiming3.ItemStatus <> status Then
-                        logItemTiming3.SaveStatus = LogItemTiming.SaveStatusEnum.SaveNeeded
+                    If Not itemTiming.EstimatedStartDateTimeUtc.Equals(logItemStartTimeUtc) Or itemTiming.ActualLength <> mainTrackLength Or itemTiming.ItemStatus <> status Then
+                        itemTiming.SaveStatus = LogItemTiming.SaveStatusEnum.SaveNeeded
                         ' An item that will not play keeps its stored start time but still takes
                         ' the new length and status.
-                        If itemWillPlay Then logItemTiming3.EstimatedStartDateTimeUtc = logItemStartTimeUtc
-                        logItemTiming3.ItemStatus = status
-                        logItemTiming3.ActualLength = mainTrackLength
+                        If itemWillPlay Then itemTiming.EstimatedStartDateTimeUtc = logItemStartTimeUtc
+                        itemTiming.ItemStatus = status
+                        itemTiming.ActualLength = mainTrackLength
                         params.RetChangesMade = True
                     End If
 
@@ -673,7 +669,7 @@ Partial Public Class MyriadLog
                         ' timing.
                         If itemWillPlay And sweeperLogItemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then sweeperLogItemTiming.EstimatedStartDateTimeUtc = sweeperStartTimeUtc
                         If sweeperLogItemTiming.MediaItemTiming IsNot Nothing Then sweeperLogItemTiming.ActualLength = sweeperLogItemTiming.MediaItemTiming.GetMainLength()
-                        ___DortaNex.Append($"Updating Sweeper Log Item {params.ToString()} start to {sweeperLogItemTiming.EstimatedStartDateTimeUtc.ToLocalTime.ToString()}", DebugMode.FlowDetail, DebugIndent.None)
+                        ___BRDebug.Append($"Updating Sweeper Log Item {params.ToString()} start to {sweeperLogItemTiming.EstimatedStartDateTimeUtc.ToLocalTime.ToString()}", DebugMode.FlowDetail, DebugIndent.None)
                         params.RetChangesMade = True
                     End If
 
@@ -684,10 +680,10 @@ Partial Public Class MyriadLog
                     ' Time markers pin the rolling time to their reference time whatever the items
                     ' before them summed to. Items after a 10:30 marker start at 10:30 even if
                     ' earlier items ran over or short.
-                    If logItemTiming2.ItemType = MyriadItemTypes.AbsoluteTime Then
-                        rollingStartTimeUtc = logItemTiming2.ReferenceDateTimeUtc
-                    ElseIf logItemTiming2.ItemType = MyriadItemTypes.HourTime Then
-                        rollingStartTimeUtc = logItemTiming2.ReferenceDateTimeUtc
+                    If itemTiming.ItemType = MyriadItemTypes.AbsoluteTime Then
+                        rollingStartTimeUtc = itemTiming.ReferenceDateTimeUtc
+                    ElseIf itemTiming.ItemType = MyriadItemTypes.HourTime Then
+                        rollingStartTimeUtc = itemTiming.ReferenceDateTimeUtc
                     End If
 
 
@@ -698,21 +694,21 @@ Partial Public Class MyriadLog
 
                 '  OK, we have the start time of the next post, so check if we are after that, otherwise this won't work.
                 '  The rollingStartTimeUTc needs to be accumulated after the next post set to correctly track next posting..
-                If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
+                If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                     '  OK, we have the start time of the next post.
                     If Not nextTimeFound Then
-                        ___DortaNex.Append($"incrementing totalItemDurationUntilNextTime ({totalItemDurationUntilNextTime}) by impactLength {relativeExtroLength}", DebugMode.FlowDetail, DebugIndent.None)
+                        ___BRDebug.Append($"incrementing totalItemDurationUntilNextTime ({totalItemDurationUntilNextTime}) by impactLength {relativeExtroLength}", DebugMode.FlowDetail, DebugIndent.None)
                         totalItemDurationUntilNextTime += relativeExtroLength
                     End If
                     totalItemDurationUntilNextHourStart += relativeExtroLength
                 End If
 
                 '  When searching for the FIRST soft time following the impact of this post, still track the length of the item.
-                If logItemTiming2.ItemSequence.IsAtLeast(params.StartSequenceBase, params.StartSequenceIndex) And Not firstSoftTimeOriginalDurationAfterNext Then
-                    If logItemTiming2.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
+                If itemTiming.ItemSequence.IsAtLeast(params.StartSequenceBase, params.StartSequenceIndex) And Not firstSoftTimeOriginalDurationAfterNext Then
+                    If itemTiming.ItemSequence.IsAfter(params.StartSequenceBase, params.StartSequenceIndex) Then
                         durationToNextHourHit += relativeExtroLength
                     End If
-                    If logItemTiming2.ChainType = LogItemChainTypeEnum.Break Then
+                    If itemTiming.ChainType = LogItemChainTypeEnum.Break Then
                         firstSoftTimeOriginalDurationAfterNext = True
                     End If
                 End If
@@ -720,14 +716,14 @@ Partial Public Class MyriadLog
             Else
 
                 '  OK, this Doesn't Impact Next Time
-                ___DortaNex.Append($"DoWork=false, updating rollingStartTimeUtc ({rollingStartTimeUtc}) by impactLength {relativeExtroLength}", DebugMode.FlowDetail, DebugIndent.None)
+                ___BRDebug.Append($"DoWork=false, updating rollingStartTimeUtc ({rollingStartTimeUtc}) by impactLength {relativeExtroLength}", DebugMode.FlowDetail, DebugIndent.None)
                 rollingStartTimeUtc += relativeExtroLength
             End If
 
             '  Do anything with a nasty if the last current item, reset the rolling start time to the main playlist.
             If _QaeState IsNot Nothing Then
-                If logItemTiming2.ItemSequence.Reference = _QaeState.MainItemSequence.Reference Then ' NOTE: should only really get this far once
-                    ___DortaNex.Append($"Force changing rollingStartTimeUtc from {rollingStartTimeUtc} back to current item end time {_QaeState.MainItemEndDateTimeUtc}.", DebugMode.FlowDetail, DebugIndent.None)
+                If itemTiming.ItemSequence.Reference = _QaeState.MainItemSequence.Reference Then ' NOTE: should only really get this far once
+                    ___BRDebug.Append($"Force changing rollingStartTimeUtc from {rollingStartTimeUtc} back to current item end time {_QaeState.MainItemEndDateTimeUtc}.", DebugMode.FlowDetail, DebugIndent.None)
                     rollingStartTimeUtc = _QaeState.MainItemEndDateTimeUtc
                 End If
             End If
@@ -756,7 +752,7 @@ Partial Public Class MyriadLog
         filteredTimings("postWriteMs") = timer.ElapsedMilliseconds
 
         '  Are we at the end of the playlist?
-        If index2 >= logItemTimings.Count And Not nextTimeFound Then
+        If itemIndex >= logItemTimings.Count And Not nextTimeFound Then
             '  Yes, so set next time to the next hour.
             params.RetNextTimeEventDateTimeUtc = baseStartDateTimeUtc.AddHours(1)
             params.RetNextTimeEventSequence = New LogItemSequence(LogItemSequence.GetSequenceBaseFromUtcDateTime(params.RetNextTimeEventDateTimeUtc), 0)
