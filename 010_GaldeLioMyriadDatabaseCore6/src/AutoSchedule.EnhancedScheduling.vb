@@ -815,10 +815,10 @@ Partial Public Class AutoSchedule
                                 eventValues("hoursInAdvance") = Math.Floor((hourDateTimeUtc - Date.UtcNow).TotalHours)
 
                                 Dim virtualSongCategoryCount = (From i In thisHourInfo.LogItems Where i.ItemType = MyriadItemTypes.Song AndAlso i.SchedulerSettings.GetFirstScheduledAttribute(AttributeTypeInfo.AttributesTypeEnum.Category) = -101).Count
-                                eventValues("VirtualSongCategoryCount") = CInt(virtualSongCategoryCount)
+                                eventValues("VirtualSongCategoryCount") = virtualSongCategoryCount
 
                                 Dim simulcastSongCategoryCount = (From i In thisHourInfo.LogItems Where i.ItemType = MyriadItemTypes.Song AndAlso i.SchedulerSettings.GetFirstScheduledAttribute(AttributeTypeInfo.AttributesTypeEnum.Category) = -2).Count
-                                eventValues("SimulcastSongCategoryCount") = CInt(simulcastSongCategoryCount)
+                                eventValues("SimulcastSongCategoryCount") = simulcastSongCategoryCount
 
                                 ' Counts runs of consecutive songs. Example: S S L S S S B S gives
                                 ' runs of 2, 3 and 1, so the average is 2, the minimum 1 and the

@@ -11,8 +11,7 @@ Public Class CueFileReader
     Public Shared Async Function ReadItemsAsync(filename As String) As System.Threading.Tasks.Task(Of ObjectResult(Of List(Of MediaNowPlayingItem)))
         Try
             Using reader = File.OpenText(filename)
-                Dim result = Await ReadFromTextReaderAsync(reader)
-                Return result
+                Return Await ReadFromTextReaderAsync(reader)
             End Using 'reader.
         Catch ex As Exception
             Dim message As String = ReportError(String.Format(My.Resources.DatabaseResources.ReadingCueItemsFromFileValueText, filename), ex, False)
@@ -25,8 +24,7 @@ Public Class CueFileReader
 
         Try
             Using reader = New StringReader(fileContents)
-                Dim result = Await ReadFromTextReaderAsync(reader)
-                Return result
+                Return Await ReadFromTextReaderAsync(reader)
             End Using 'reader.
         Catch ex As Exception
             ' The message embeds the whole text that was passed in.

@@ -1943,7 +1943,7 @@ Imports Newtonsoft.Json.Converters
 
         If Me.ItemReference > "" Then sLog = AddStringSection2(sLog, "IRef", Me.ItemReference, "=", True, " ")
         If Me.ExtSchedulerReference > "" Then sLog = AddStringSection2(sLog, "ExtSchRef", Me.ExtSchedulerReference, "=", True, " ")
-        If Me.ItemStatus <> 0 Then sLog = AddStringSection2(sLog, "IStatus", ToInvariantString(Me.ItemStatus), "=", False, " ")
+        If Me.ItemStatus <> LogItemStatusEnum.Empty Then sLog = AddStringSection2(sLog, "IStatus", ToInvariantString(Me.ItemStatus), "=", False, " ")
         If Me.ItemFlags <> 0 Then sLog = AddStringSection2(sLog, "IFlags", ToInvariantString(Me.ItemFlags), "=", False, " ")
 
         If HasPlayed Then
@@ -1953,7 +1953,7 @@ Imports Newtonsoft.Json.Converters
         If Me.PlayingLocation <> 0 Then sLog = AddStringSection2(sLog, "PlyLoc", ToInvariantString(Me.PlayingLocation), "=", False, " ")
 
         'store end type
-        If Me.ChainType <> 0 Then
+        If Me.ChainType <> LogItemChainTypeEnum.Stop Then
             ' Both end types get the same value.
             sLog = AddStringSection2(sLog, "SchEndType", ToInvariantString(Me.ChainType), "=", False, " ")
             sLog = AddStringSection2(sLog, "ActEndType", ToInvariantString(Me.ChainType), "=", False, " ")
@@ -2190,7 +2190,7 @@ Imports Newtonsoft.Json.Converters
             logItemX.Add(If(Me._CreatedDateTime > DateTime.MinValue, XmlFn.ToXElement(Me._CreatedDateTime, "created"), Nothing))
             logItemX.Add(If(Me._LastModifiedDateTime > DateTime.MinValue, XmlFn.ToXElement(Me._LastModifiedDateTime, "lastModified"), Nothing))
             logItemX.Add(If(Me._PlayingLocation <> 0, <playingLocation><%= ToInvariantString(Me._PlayingLocation) %></playingLocation>, Nothing))
-            logItemX.Add(If(Me._PlayingState <> 0, <playingState><%= Me.PlayingState.EnumName %></playingState>, Nothing))
+            logItemX.Add(If(Me._PlayingState <> LogItemPlayingStateEnum.None, <playingState><%= Me.PlayingState.EnumName %></playingState>, Nothing))
             logItemX.Add(If(Me._PlayedDateTime = DateTime.MinValue, Nothing, XmlFn.ToXElement(Me._PlayedDateTime, "played")))
             logItemX.Add(If(Me._PlayedLength = TimeSpan.Zero, Nothing, XmlFn.ToXElement(Me._PlayedLength, "playedLength")))
             logItemX.Add(If(Me._PlayedLocation <> 0, <playedLocation><%= ToInvariantString(Me._PlayedLocation) %></playedLocation>, Nothing))

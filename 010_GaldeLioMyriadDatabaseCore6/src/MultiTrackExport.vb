@@ -174,7 +174,7 @@ Public Class MultiTrackExport
                 {"hourDuration", hourDuration},
                 {"numberItems", _SessionTracks.Count}
                 }
-            metrics2.Add("timeTakenDuration", CType(sWatch.ElapsedMilliseconds, Double))
+            metrics2.Add("timeTakenDuration", sWatch.ElapsedMilliseconds)
 
             _MetricsWatcher.TrackEvent("MultiTrackFileExported", metrics, metrics2)
 

@@ -256,16 +256,16 @@ Partial Public Class MyriadLog
                                 If noAdvertsProgressItem IsNot Nothing Then noAdvertsProgressItem.Caption = String.Format(My.Resources.DatabaseResources.DownloadingLogFileValueText, currentFilename)
 
                                 ' attempt to download the advert log file
-                                Dim result2 As BooleanResult
+                                Dim downloadResult As BooleanResult
                                 Using ftpHelper As New FtpHelper(StationSettings.AdvertLogs.FtpHost, StationSettings.AdvertLogs.FtpPassiveMode, StationSettings.AdvertLogs.FtpUsername, StationSettings.AdvertLogs.FtpPassword)
-                                    result2 = Await ftpHelper.DownloadFtpFileAsync(ftpUri.LocalPath, downloadedFilepath, noAdvertsProgressItem)
+                                    downloadResult = Await ftpHelper.DownloadFtpFileAsync(ftpUri.LocalPath, downloadedFilepath, noAdvertsProgressItem)
                                 End Using
                                 ' On a failed download, currentFilename keeps the remote name,
                                 ' and that name is still passed to LoadFileAsync below. If
                                 ' loading fails, the slot is set to Nothing.
-                                If result2.Result = False Then
+                                If downloadResult.Result = False Then
                                     ' we cannot download the advert log file
-                                    LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdvertsMerged, currentHour, currentHour, String.Format(My.Resources.GeneralResources.ErrorDownloadingLogFileValueErrorText, currentFilename, result2.FailMessage), DirectoryEventStatusEnum.Failure)
+                                    LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdvertsMerged, currentHour, currentHour, String.Format(My.Resources.GeneralResources.ErrorDownloadingLogFileValueErrorText, currentFilename, downloadResult.FailMessage), DirectoryEventStatusEnum.Failure)
                                 Else
                                     ' we have downloaded it
                                     currentFilename = downloadedFilepath
@@ -291,13 +291,13 @@ Partial Public Class MyriadLog
                                 End If
 
                                 If noAdvertsProgressItem IsNot Nothing Then noAdvertsProgressItem.Caption = String.Format(My.Resources.DatabaseResources.DownloadingLogFileValueText, currentFilename)
-                                Dim result2 As BooleanResult
+                                Dim downloadResult As BooleanResult
                                 Using dropboxHelper As New LogFilesDropboxHelper(StationSettings.AdvertLogs)
                                     ' attempt to download the advert log file
-                                    result2 = Await dropboxHelper.DownloadFileAsync(dropboxUri.OriginalString, downloadedFilepath, noAdvertsProgressItem)
+                                    downloadResult = Await dropboxHelper.DownloadFileAsync(dropboxUri.OriginalString, downloadedFilepath, noAdvertsProgressItem)
                                 End Using
-                                If result2.Result = False Then
-                                    LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdvertsMerged, currentHour, currentHour, String.Format(My.Resources.GeneralResources.ErrorDownloadingLogFileValueErrorText, currentFilename, result2.FailMessage), DirectoryEventStatusEnum.Failure)
+                                If downloadResult.Result = False Then
+                                    LogActionWithDatesToHistory(SecurityLogging.ScheduledLogEventIdsEnum.LogAdvertsMerged, currentHour, currentHour, String.Format(My.Resources.GeneralResources.ErrorDownloadingLogFileValueErrorText, currentFilename, downloadResult.FailMessage), DirectoryEventStatusEnum.Failure)
                                 Else
                                     ' we have downloaded it
                                     currentFilename = downloadedFilepath

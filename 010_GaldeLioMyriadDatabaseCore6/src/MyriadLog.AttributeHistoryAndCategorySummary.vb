@@ -200,22 +200,22 @@ and [Log].SequenceBase>=@StartSequence AND [Log].SequenceBase<=@EndSequence"
 
             tasks = New List(Of Task)
 
-            Dim task1 As Task(Of ObjectResult(Of List(Of Schedule.Storage.ReadStationArtistCountsResult)))
-            task1 = MyriadDatabase.ScheduleStorage.ReadStationArtistCountByAttributeAsync(_AttributesStationId,
+            Dim artistCountsTask As Task(Of ObjectResult(Of List(Of Schedule.Storage.ReadStationArtistCountsResult)))
+            artistCountsTask = MyriadDatabase.ScheduleStorage.ReadStationArtistCountByAttributeAsync(_AttributesStationId,
                                                                                         itemType,
                                                                                         AttributesTypeEnum.Category,
                                                                                         ct)
-            tasks.Add(task1)
+            tasks.Add(artistCountsTask)
 
-            Dim task2 As Task(Of ObjectResult(Of List(Of ReadAttributesCountResult)))
+            Dim hourCountsTask As Task(Of ObjectResult(Of List(Of ReadAttributesCountResult)))
             Dim startWeekUTC As Date
             Dim endWeekUTC As Date
             'Find out how many different hours each category appears on
             startWeekUTC = StartOfWeek(startDateLocal).ToUniversalTime
             ' The week ends one minute before the next week starts.
             endWeekUTC = startWeekUTC.AddDays(7).AddMinutes(-1)
-            task2 = ReadAttributeCountsForHoursAsync(startWeekUTC, endWeekUTC, CType(itemType, MyriadItemTypes), ReadAttributeCountsEnum.Category, ct)
-            tasks.Add(task2)
+            hourCountsTask = ReadAttributeCountsForHoursAsync(startWeekUTC, endWeekUTC, CType(itemType, MyriadItemTypes), ReadAttributeCountsEnum.Category, ct)
+            tasks.Add(hourCountsTask)
 
             ' The artist and hour queries run together. After WhenAll, reading .Result below does
             ' not block.
@@ -227,12 +227,12 @@ and [Log].SequenceBase>=@StartSequence AND [Log].SequenceBase<=@EndSequence"
             readCountResults = MyriadDatabase.ScheduleStorage.GetAllCategoryInfoForItemType(_AttributesStationId, itemType)
 
             Dim artistCountResults As List(Of Schedule.Storage.ReadStationArtistCountsResult)
-            artistCountResults = task1.Result.Result
-            If artistCountResults Is Nothing Then Return New ObjectResult(Of Schedule.CategoriesAnalysisResults) With {.FailMessage = task1.Result.FailMessage}
+            artistCountResults = artistCountsTask.Result.Result
+            If artistCountResults Is Nothing Then Return New ObjectResult(Of Schedule.CategoriesAnalysisResults) With {.FailMessage = artistCountsTask.Result.FailMessage}
 
             Dim playsOnMoreThanOneHourCounts As List(Of ReadAttributesCountResult)
-            playsOnMoreThanOneHourCounts = task2.Result.Result
-            If playsOnMoreThanOneHourCounts Is Nothing Then Return New ObjectResult(Of Schedule.CategoriesAnalysisResults) With {.FailMessage = task2.Result.FailMessage}
+            playsOnMoreThanOneHourCounts = hourCountsTask.Result.Result
+            If playsOnMoreThanOneHourCounts Is Nothing Then Return New ObjectResult(Of Schedule.CategoriesAnalysisResults) With {.FailMessage = hourCountsTask.Result.FailMessage}
 
             Dim result As New Schedule.CategoriesAnalysisResults
             result.Categories = New List(Of Schedule.CategoryAnalysisSummary)

@@ -197,7 +197,7 @@ WHERE MediaScheduling.MediaId = Media.MediaId  AND MediaScheduling.StationId=@At
                                             .Ending = SafeItem(Of MediaEndingEnum)(rdr, "Ending", Nothing)
                                             ' Loops is treated as present only when its text is
                                             ' not blank.
-                                            .HasLoops = CBool(Not String.IsNullOrWhiteSpace(SafeItem(rdr, "Loops", CType(Nothing, String))))
+                                            .HasLoops = Not String.IsNullOrWhiteSpace(SafeItem(rdr, "Loops", CType(Nothing, String)))
                                             Dim startDateTime As Date = SafeItem(rdr, "MediaStartDateUtc", Date.MinValue)
                                             If startDateTime > Date.MinValue Then
                                                 .StartDateTime = startDateTime

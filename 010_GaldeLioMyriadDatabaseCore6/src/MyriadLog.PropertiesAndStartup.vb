@@ -304,11 +304,11 @@ Partial Public Class MyriadLog
     ''' </summary>
     Public Function GetEmptyLogHour(Of T As {New, LogItem})(ByVal hourDateUtc As Date) As List(Of T)
         Dim retobject As New List(Of T)
-        Dim startitem1 As New ILog.HourStartItem() With {.HourStartDateTimeUtc = hourDateUtc.ToUniversalTime()}
-        startitem1.SequenceBase = LogItemSequence.GetSequenceBaseFromUtcDateTime(startitem1.HourStartDateTimeUtc)
-        startitem1.ShowName = My.Resources.DatabaseResources.NonScheduledHourWithBracketsText
-        startitem1.HourMode = DbCoreShared.QaeModeEnum.LiveAssist
-        Dim startitem As T = startitem1.GetAsLogItem(Of T)()
+        Dim hourStartItem As New ILog.HourStartItem() With {.HourStartDateTimeUtc = hourDateUtc.ToUniversalTime()}
+        hourStartItem.SequenceBase = LogItemSequence.GetSequenceBaseFromUtcDateTime(hourStartItem.HourStartDateTimeUtc)
+        hourStartItem.ShowName = My.Resources.DatabaseResources.NonScheduledHourWithBracketsText
+        hourStartItem.HourMode = DbCoreShared.QaeModeEnum.LiveAssist
+        Dim startitem As T = hourStartItem.GetAsLogItem(Of T)()
         With startitem
             .ItemStatus = LogItemStatusEnum.Bad
             .EstimatedStartDateTimeUtc = hourDateUtc

@@ -239,10 +239,10 @@ Partial Public Class MyriadMedia
             For Each [loop] In .Loops
               ' A loop whose start is zero is left completely untouched, even if its middle or end
               ' are set.
-              If CType([loop], MediaTiming).Start > TimeSpan.Zero Then
-                If CType([loop], MediaTiming).Start > TimeSpan.Zero Then CType([loop], MediaTiming).Start = Max(CType([loop], MediaTiming).Start - discardDuration, TimeSpan.Zero)
-                If CType([loop], MediaTiming).Middle > TimeSpan.Zero Then CType([loop], MediaTiming).Middle = Max(CType([loop], MediaTiming).Middle - discardDuration, TimeSpan.Zero)
-                If CType([loop], MediaTiming).End > TimeSpan.Zero Then CType([loop], MediaTiming).End = Max(CType([loop], MediaTiming).End - discardDuration, TimeSpan.Zero)
+              If [loop].Start > TimeSpan.Zero Then
+                If [loop].Start > TimeSpan.Zero Then [loop].Start = Max([loop].Start - discardDuration, TimeSpan.Zero)
+                If [loop].Middle > TimeSpan.Zero Then [loop].Middle = Max([loop].Middle - discardDuration, TimeSpan.Zero)
+                If [loop].End > TimeSpan.Zero Then [loop].End = Max([loop].End - discardDuration, TimeSpan.Zero)
               End If
             Next
             If .Hook.Start > TimeSpan.Zero Then .Hook.Start = Max(.Hook.Start - discardDuration, TimeSpan.Zero)

@@ -60,7 +60,7 @@ Partial Public Class MyriadMedia
             With readResult
                 ' A record with ItemStatus 0 and a non-negative length counts as occupying the
                 ' slot. Other records fall through and the import proceeds over them.
-                If (.ItemStatus = 0) AndAlso (.TotalLength >= TimeSpan.Zero) Then
+                If (.ItemStatus = MediaItem.ItemStatusFlags.Normal) AndAlso (.TotalLength >= TimeSpan.Zero) Then
                     If params.ForceOverrideExistingItem Then
                         ' Deleting the existing item must not bump its last-modified date.
                         Dim writeItemFlags = WriteMediaItemFlags.InhibitAutoUpdateLastModified

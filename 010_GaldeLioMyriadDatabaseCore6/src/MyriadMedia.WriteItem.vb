@@ -23,7 +23,7 @@ Partial Public Class MyriadMedia
     ''' <param name="additionalInfo">A bit mask indicating extra data outside of the mediaitem class to write</param>
     ''' <param name="flags">Additional write options<seealso cref="WriteMediaItemFlags"/></param>
     ''' <returns>True if successfull other wise returns false if an error was encountered</returns>
-    Public Function WriteItem(mediaItem As GaldeLio.MyriadMediaEngineCore6.MediaItem, Optional additionalInfo As GaldeLio.MyriadCore6.MediaItemAdditionalInfoEnum = 0, Optional flags As WriteMediaItemFlags = WriteMediaItemFlags.WriteMetadataToFile) As Boolean
+    Public Function WriteItem(mediaItem As GaldeLio.MyriadMediaEngineCore6.MediaItem, Optional additionalInfo As GaldeLio.MyriadCore6.MediaItemAdditionalInfoEnum = GaldeLio.MyriadCore6.MediaItemAdditionalInfoEnum.None, Optional flags As WriteMediaItemFlags = WriteMediaItemFlags.WriteMetadataToFile) As Boolean
         ' DebugId is built before the null check so entry logging also works when mediaItem is
         ' Nothing.
         Dim DebugId = If(mediaItem Is Nothing, "<No MediaItem>", mediaItem.ToString)

@@ -123,7 +123,7 @@ Partial Public Class MyriadMedia
                         ' InPacket is true when the item already has a packet with the same
                         ' category index and number.
                         addAttributeCommand.Parameters("@InPacket").Value = packetsForItem.Any(Function(packet) packet.CategoryIndex = attribute.AttributeIndex _
-                        AndAlso packet.CategoryNumber = CInt(attribute.AttributeNumber))
+                        AndAlso packet.CategoryNumber = attribute.AttributeNumber)
 
                         Try
                             Await ExecuteNonQueryRetryAsync(addAttributeCommand, 5, 250)
@@ -167,7 +167,7 @@ Partial Public Class MyriadMedia
                             ' Each new deck entry goes 30 after the current last position in
                             ' that category deck, so it lands at the end. For example, a last
                             ' position of 120 gives 150.
-                            addToCategoryDeckCommand.Parameters("@Position").Value = _MyriadDatabase.ScheduleStorage.ReadLastDeckPosition(attribute.StationId, itemType, CInt(attribute.AttributeNumber), silentMode) + 30
+                            addToCategoryDeckCommand.Parameters("@Position").Value = _MyriadDatabase.ScheduleStorage.ReadLastDeckPosition(attribute.StationId, itemType, attribute.AttributeNumber, silentMode) + 30
 
                             Try
                                 Dim added As Boolean = CBool(ExecuteNonQueryRetry(addToCategoryDeckCommand, 5, 250))

@@ -245,7 +245,7 @@ Partial Public Class ScheduledLogFile
                                 If readItemTypeResult.IsSweeper Then .ChainType = LogItemChainTypeEnum.Sweep
                                 ' No type from the lookup means audio for a positive ID,
                                 ' otherwise a timed event.
-                                If .ItemType = 0 Then
+                                If .ItemType = MyriadItemTypes.Empty Then
                                     If .MediaId > 0 Then
                                         .ItemType = MyriadItemTypes.Audio
                                     Else

@@ -440,8 +440,7 @@ Public Class TimeAsWords
             End Select
         End If
 
-        Dim s = String.Join(" ", parts.ToArray())
-        Return s
+        Return String.Join(" ", parts.ToArray())
     End Function
 
     ''' <summary>

@@ -104,8 +104,7 @@ Public Class WebUtilitiesShared
         ' A network error, an unsuccessful status or an oversized body all give Nothing, so
         ' callers must check for it.
         Try
-            Dim result As Byte() = Await _SharedHttpClient.GetByteArrayAsync(url)
-            Return result
+            Return Await _SharedHttpClient.GetByteArrayAsync(url)
         Catch
 
         End Try

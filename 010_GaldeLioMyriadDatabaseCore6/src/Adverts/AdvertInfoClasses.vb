@@ -95,10 +95,7 @@ Friend Class AdvertInfo
             ' This is zero when there is no advert or no media item, so such entries add nothing
             ' to BreakLength.
             If Advert?.MediaItem IsNot Nothing Then
-                Dim result = ModGeneral.Max(Advert.MediaItem.TotalLength, TimeSpan.Zero)
-
-
-                Return result
+                Return ModGeneral.Max(Advert.MediaItem.TotalLength, TimeSpan.Zero)
             Else
                 Return TimeSpan.Zero
             End If
@@ -108,8 +105,7 @@ Friend Class AdvertInfo
     Public ReadOnly Property TailDuration As TimeSpan
         Get
             If TailMediaItem IsNot Nothing Then
-                Dim result = ModGeneral.Max(TailMediaItem.MediaLength.Length, TimeSpan.Zero)
-                Return result
+                Return ModGeneral.Max(TailMediaItem.MediaLength.Length, TimeSpan.Zero)
             Else
                 Return TimeSpan.Zero
             End If

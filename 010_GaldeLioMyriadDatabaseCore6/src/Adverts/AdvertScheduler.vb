@@ -2199,29 +2199,29 @@ SkipPass3:
                                     ' copy only on a later sweep.
                                     addRangePass = False
 
-                                    For Each bbbb In breaks
+                                    For Each brk In breaks
 
                                         'NB Note that it is possible for the current hour to already have an advert in it whether because
                                         'the scheduler has added an advert for the current hour (if the flag is on) and other special day codes in previous days for the hour.
 
-                                        If forcePass OrElse Not strictlyOneItemPerHour OrElse Not addedHours.Contains(bbbb.LogHour) Then
+                                        If forcePass OrElse Not strictlyOneItemPerHour OrElse Not addedHours.Contains(brk.LogHour) Then
 
-                                            If Not stuffed.ContainsKey(bbbb.LogHour) Then
-                                                AddToAppLog(bbbb.LogHour, "", LOG_SEP_1)
-                                                AddToAppLog(bbbb.LogHour, "", String.Format(My.Resources.DatabaseResources.ValueSchedulingBreaksStageRangesText, ModGeneral.ToShortDateTimeString(breakTimeUtc.ToLocalTime.Date.AddHours(bbbb.LogHour))))
-                                                AddToAppLog(bbbb.LogHour, "", LOG_SEP_1)
-                                                stuffed.Add(bbbb.LogHour, True)
+                                            If Not stuffed.ContainsKey(brk.LogHour) Then
+                                                AddToAppLog(brk.LogHour, "", LOG_SEP_1)
+                                                AddToAppLog(brk.LogHour, "", String.Format(My.Resources.DatabaseResources.ValueSchedulingBreaksStageRangesText, ModGeneral.ToShortDateTimeString(breakTimeUtc.ToLocalTime.Date.AddHours(brk.LogHour))))
+                                                AddToAppLog(brk.LogHour, "", LOG_SEP_1)
+                                                stuffed.Add(brk.LogHour, True)
                                             End If
 
                                             ' forcePass is passed as isForcing, so the second
                                             ' round skips hard collisions. Range stages never
                                             ' check soft collisions.
-                                            Dim failInfo As AdvertFailInfo = TryStuffAdvert(adinfo, bbbb, stage, forcePass, 1)
-                                            'simple count add to bbbb
+                                            Dim failInfo As AdvertFailInfo = TryStuffAdvert(adinfo, brk, stage, forcePass, 1)
+                                            'simple count add to brk
                                             If failInfo.FailReason IsNot Nothing Then
 
-                                                If Diagnostic Then AddToAppLog(bbbb.LogHour, "", String.Format(My.Resources.DatabaseResources.AdvertNotAddedToBreakLogText, Localisation.My.Resources.GeneralResources.FailTextUpper, GetItemTitleForAppLog(adinfo), bbbb.BreakTime, If(failInfo.FailReason.HasValue, EnumDescription(failInfo.FailReason.Value), Localisation.My.Resources.GeneralResources.UnknownText)))
-                                                AddToRejectedItems(bbbb, New GaldeLio.MyriadDatabaseCore6.Schedule.RejectedItem(_Params.StationId, MyriadItemTypes.Advert, adinfo.Advert.MediaId, failInfo.FailReason.Value, 1, failInfo.RelatedId1, failInfo.RelatedId2, Nothing))
+                                                If Diagnostic Then AddToAppLog(brk.LogHour, "", String.Format(My.Resources.DatabaseResources.AdvertNotAddedToBreakLogText, Localisation.My.Resources.GeneralResources.FailTextUpper, GetItemTitleForAppLog(adinfo), brk.BreakTime, If(failInfo.FailReason.HasValue, EnumDescription(failInfo.FailReason.Value), Localisation.My.Resources.GeneralResources.UnknownText)))
+                                                AddToRejectedItems(brk, New GaldeLio.MyriadDatabaseCore6.Schedule.RejectedItem(_Params.StationId, MyriadItemTypes.Advert, adinfo.Advert.MediaId, failInfo.FailReason.Value, 1, failInfo.RelatedId1, failInfo.RelatedId2, Nothing))
 
                                             Else
                                                 'Need to know that something was added in any range loop
@@ -2231,7 +2231,7 @@ SkipPass3:
                                                 If alreadyScheduledCount < requiredCountForRange Then
 
                                                     If strictlyOneItemPerHour And Not forcePass Then
-                                                        addedHours.Add(bbbb.LogHour)
+                                                        addedHours.Add(brk.LogHour)
                                                     End If
                                                 Else
                                                     'finished

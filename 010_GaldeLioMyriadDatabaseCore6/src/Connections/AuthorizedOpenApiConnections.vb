@@ -40,8 +40,7 @@ Namespace Connections
             Else
                 ' The token is taken from the identity's Dsa claim. A Nothing result means the
                 ' token was never cached or has expired.
-                Dim userInfo = IsApiKeyValidated(identity.FindFirst(ClaimTypes.Dsa)?.Value)
-                Return userInfo
+                Return IsApiKeyValidated(identity.FindFirst(ClaimTypes.Dsa)?.Value)
             End If
         End Function
 

@@ -61,22 +61,22 @@ Namespace Credentials
                             If Await reader.ReadAsync Then
                                 Dim credentialInfo As New CredentialInfo
                                 FillCredential(reader, credentialInfo)
-                                Dim bullshit As String = "Success"
-                                Debug.Append(bullshit)
+                                Dim message As String = "Success"
+                                Debug.Append(message)
                                 ' Not found returns an empty result with no exception, which keeps
                                 ' it distinct from the error path in the Catch.
                                 Return New ObjectResult(Of CredentialInfo)(credentialInfo)
                             Else
-                                Dim bullshit As String = "No Credential found"
-                                Debug.Append(bullshit)
+                                Dim message As String = "No Credential found"
+                                Debug.Append(message)
                                 Return New ObjectResult(Of CredentialInfo)
                             End If
                         End Using
                     End Using
                 End Using
             Catch ex As Exception
-                Dim bullshit As String = Debug.ReportError($"reading Credential Reference ({reference}) from the database", ex)
-                Return New ObjectResult(Of CredentialInfo)(bullshit, ex)
+                Dim message As String = Debug.ReportError($"reading Credential Reference ({reference}) from the database", ex)
+                Return New ObjectResult(Of CredentialInfo)(message, ex)
             Finally
                 Debug.ExitMethod
             End Try
@@ -109,20 +109,20 @@ Namespace Credentials
                                             credential.Secret = Crypto.CryptoAesCbc.DecryptString(storedSecret)
                                     End Select
                                 End If
-                                Dim bullshit As String = "Success"
-                                Debug.Append(bullshit)
+                                Dim message As String = "Success"
+                                Debug.Append(message)
                                 Return New ObjectResult(Of Credential)(credential)
                             Else
-                                Dim bullshit As String = "No Credential found"
-                                Debug.Append(bullshit)
+                                Dim message As String = "No Credential found"
+                                Debug.Append(message)
                                 Return New ObjectResult(Of Credential)
                             End If
                         End Using
                     End Using
                 End Using
             Catch ex As Exception
-                Dim bullshit As String = Debug.ReportError($"reading Credential Reference ({reference}) from the database", ex)
-                Return New ObjectResult(Of Credential)(bullshit, ex)
+                Dim message As String = Debug.ReportError($"reading Credential Reference ({reference}) from the database", ex)
+                Return New ObjectResult(Of Credential)(message, ex)
             Finally
                 Debug.ExitMethod
             End Try
@@ -223,12 +223,12 @@ Namespace Credentials
                         End Try
                     End If
                 End If
-                Dim bullshit As String = $"Success - {credentialList.Count} credentials found"
-                Debug.Append(bullshit)
+                Dim message As String = $"Success - {credentialList.Count} credentials found"
+                Debug.Append(message)
                 Return New ObjectResult(Of List(Of CredentialInfo))(credentialList)
             Catch ex As Exception
-                Dim bullshit As String = Debug.ReportError($"reading Credentials for StationId ({If(stationId.HasValue, stationId.Value.ToString, "NULL")}) and CredentialType ({credentialType}) from the database", ex)
-                Return New ObjectResult(Of List(Of CredentialInfo))(bullshit, ex)
+                Dim message As String = Debug.ReportError($"reading Credentials for StationId ({If(stationId.HasValue, stationId.Value.ToString, "NULL")}) and CredentialType ({credentialType}) from the database", ex)
+                Return New ObjectResult(Of List(Of CredentialInfo))(message, ex)
             Finally
                 Debug.ExitMethod
             End Try
@@ -246,9 +246,9 @@ Namespace Credentials
             ' This check sits before EnterMethod and outside the Try, so the Finally's ExitMethod
             ' never runs without a matching EnterMethod.
             If credential Is Nothing Then
-                Dim bullshit As String = My.Resources.DatabaseResources.CredentialObjectNullCallingWritecredentialasyncText
-                Debug.Append(bullshit)
-                Return New IntegerResult(bullshit, Nothing)
+                Dim message As String = My.Resources.DatabaseResources.CredentialObjectNullCallingWritecredentialasyncText
+                Debug.Append(message)
+                Return New IntegerResult(message, Nothing)
             End If
             Debug.EnterMethod($"Reference: {credential.Reference}, Type: {credential.CredentialType}")
             Try
@@ -295,12 +295,12 @@ Namespace Credentials
                         If credential.Reference > 0 Then 'Update
                             Dim result As Integer = Await dbCmd.ExecuteNonQueryAsync
                             If result > 0 Then
-                                Dim bullshit As String = $"Success - Updated Reference {credential.Reference}"
-                                Debug.Append(bullshit)
+                                Dim message As String = $"Success - Updated Reference {credential.Reference}"
+                                Debug.Append(message)
                                 Return New IntegerResult(credential.Reference)
                             Else
-                                Dim bullshit As String = $"No rows updated for Reference {credential.Reference}"
-                                Debug.Append(bullshit)
+                                Dim message As String = $"No rows updated for Reference {credential.Reference}"
+                                Debug.Append(message)
                                 ' An update that matches no row is reported as a failure and is
                                 ' never turned into an insert.
                                 Return New IntegerResult(String.Format(My.Resources.DatabaseResources.NoCredentialFoundWithReference0Text, credential.Reference), Nothing)
@@ -310,15 +310,15 @@ Namespace Credentials
                             ' Writing the new Reference back means a second save of the same
                             ' object updates this row instead of inserting a duplicate.
                             credential.Reference = rowReference
-                            Dim bullshit As String = $"Success - Inserted new Reference {rowReference}"
-                            Debug.Append(bullshit)
+                            Dim message As String = $"Success - Inserted new Reference {rowReference}"
+                            Debug.Append(message)
                             Return New IntegerResult(rowReference)
                         End If
                     End Using
                 End Using
             Catch ex As Exception
-                Dim bullshit As String = Debug.ReportError(String.Format(My.Resources.DatabaseResources.WritingCredentialReference0ToDatabaseText, credential.Reference), ex)
-                Return New IntegerResult(bullshit, ex)
+                Dim message As String = Debug.ReportError(String.Format(My.Resources.DatabaseResources.WritingCredentialReference0ToDatabaseText, credential.Reference), ex)
+                Return New IntegerResult(message, ex)
             Finally
                 Debug.ExitMethod
             End Try
@@ -337,19 +337,19 @@ Namespace Credentials
                         dbCmd.Parameters.AddWithValue("@Reference", reference)
                         Dim result As Integer = Await dbCmd.ExecuteNonQueryAsync
                         If result > 0 Then
-                            Dim bullshit As String = "Success"
-                            Debug.Append(bullshit)
+                            Dim message As String = "Success"
+                            Debug.Append(message)
                             Return New BooleanResult(True)
                         Else
-                            Dim bullshit As String = "No rows deleted"
-                            Debug.Append(bullshit)
+                            Dim message As String = "No rows deleted"
+                            Debug.Append(message)
                             Return New BooleanResult(False, String.Format(My.Resources.DatabaseResources.NoCredentialFoundWithReference0Text, reference))
                         End If
                     End Using
                 End Using
             Catch ex As Exception
-                Dim bullshit As String = Debug.ReportError(String.Format(My.Resources.DatabaseResources.DeletingCredentialReference0FromDatabaseText, reference), ex)
-                Return New BooleanResult(False, bullshit, ex)
+                Dim message As String = Debug.ReportError(String.Format(My.Resources.DatabaseResources.DeletingCredentialReference0FromDatabaseText, reference), ex)
+                Return New BooleanResult(False, message, ex)
             Finally
                 Debug.ExitMethod
             End Try

@@ -434,10 +434,10 @@ Public Class BroadcastDotRadio
                 result_.EnsureSuccessStatusCode()
 
                 Dim json As String = Await result_.Content.ReadAsStringAsync
-                Dim respomse As SystemAlertNotificationResponse = JsonConvert.DeserializeObject(Of SystemAlertNotificationResponse)(json)
+                Dim response As SystemAlertNotificationResponse = JsonConvert.DeserializeObject(Of SystemAlertNotificationResponse)(json)
                 ' success is read through "?.", so an empty or "null" response body gives Nothing,
                 ' which becomes False here instead of throwing.
-                result = respomse?.success
+                result = response?.success
             End Using
             Return New BooleanResult(result)
         Catch ex As Exception
@@ -478,8 +478,8 @@ Public Class BroadcastDotRadio
                 result_.EnsureSuccessStatusCode()
 
                 Dim json As String = Await result_.Content.ReadAsStringAsync
-                Dim respomse As SystemAlertNotificationResponse = JsonConvert.DeserializeObject(Of SystemAlertNotificationResponse)(json)
-                result = respomse?.success
+                Dim response As SystemAlertNotificationResponse = JsonConvert.DeserializeObject(Of SystemAlertNotificationResponse)(json)
+                result = response?.success
             End Using
             Return New BooleanResult(result)
         Catch ex As Exception
@@ -509,8 +509,8 @@ Public Class BroadcastDotRadio
                 result_.EnsureSuccessStatusCode()
 
                 Dim json As String = Await result_.Content.ReadAsStringAsync
-                Dim respomse As SystemAlertNotificationResponse = JsonConvert.DeserializeObject(Of SystemAlertNotificationResponse)(json)
-                result = respomse?.success
+                Dim response As SystemAlertNotificationResponse = JsonConvert.DeserializeObject(Of SystemAlertNotificationResponse)(json)
+                result = response?.success
             End Using
             Return New BooleanResult(result)
         Catch ex As Exception

@@ -136,8 +136,7 @@ Namespace Global.GaldeLio
 
         Public Shared Async Function GetURLContentsAsStringAsync(url As String, ct As Threading.CancellationToken) As Task(Of String)
             If _SharedHttpClient Is Nothing Then InitialiseSharedHttpClient()
-            Dim s As String = Await GetURLContentsAsStringAsync(url, _SharedHttpClient, ct)
-            Return s
+            Return Await GetURLContentsAsStringAsync(url, _SharedHttpClient, ct)
         End Function
 
 
@@ -152,8 +151,7 @@ Namespace Global.GaldeLio
             End If
             Try
                 Using response As HttpResponseMessage = Await httpClient.GetAsync(url, HttpCompletionOption.ResponseContentRead, ct)
-                    Dim s As String = Await response.Content.ReadAsStringAsync()
-                    Return s
+                    Return Await response.Content.ReadAsStringAsync()
                 End Using
             Catch
                 Return ""

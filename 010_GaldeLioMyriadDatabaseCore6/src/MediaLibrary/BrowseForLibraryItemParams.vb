@@ -40,7 +40,7 @@ Namespace MediaLibrary
 
         'This denotes a slot and attempts to look for the necessary item type that was scheduled. It is actually
         'the time of the one before the one we want to schedule, because this one has already been scheduled at this point.
-        '(G#13715) Its a yucky name to represent this, but anyway.
+        'Its a yucky name to represent this, but anyway.
         Public IgnoreLogReference As Integer = 0
         Public LogItemDateTimeLocal As DateTime
 

@@ -89,8 +89,7 @@ Namespace Research
       Public Function GetStationAttributesId() As Integer
          ' Nothing in an Integer function returns 0.
          If MyriadDatabase Is Nothing OrElse StationInfo?.Model Is Nothing Then Return Nothing
-         Dim StationAttributesId = MyriadDatabase.GetStationAttributesId(GetStationId)
-         Return StationAttributesId
+         Return MyriadDatabase.GetStationAttributesId(GetStationId)
       End Function
 
       Private WithEvents _SmartInfoEngine As SmartInfoEngine

@@ -387,36 +387,36 @@ Namespace Schedule
 			' view first. The three reads below then run concurrently.
 			Await Task.Yield
 
-			Dim result1 As Task(Of Boolean) = ReadAvailableClocksFromDatabaseAsync(silentMode)
+			Dim availableClocksTask As Task(Of Boolean) = ReadAvailableClocksFromDatabaseAsync(silentMode)
 
 			Dim setName As String = Me.ClockAssignmentSet?.SetName
 			' A negative SetReference skips the storage read, leaving the in-memory set in use.
-			Dim result2 As Task(Of ClockAssignmentSet) = If(Me.SetReference < 0, Task.FromResult(Of ClockAssignmentSet)(Nothing),
+			Dim assignmentSetTask As Task(Of ClockAssignmentSet) = If(Me.SetReference < 0, Task.FromResult(Of ClockAssignmentSet)(Nothing),
 															_MyriadDatabase.ScheduleStorage.ReadClockAssignmentSetAsync(Me.SetReference, Me.Station.FamilyStationId, silentMode))
 
 			' Station must not be Nothing here, and the database is already known to be set.
-			Dim result3 As Task(Of StationEnablerCodeInfo) = Me.MyriadDatabase.ReadStationEnablerCodeAsync(Me.Station.FamilyStationId, False, False, False)
+			Dim enablerCodeTask As Task(Of StationEnablerCodeInfo) = Me.MyriadDatabase.ReadStationEnablerCodeAsync(Me.Station.FamilyStationId, False, False, False)
 
-			Await Task.WhenAll(New Task() {result1, result2, result3})
+			Await Task.WhenAll(New Task() {availableClocksTask, assignmentSetTask, enablerCodeTask})
 
-			If result3.IsCompleted AndAlso result3.Result IsNot Nothing Then
-				Me.SchedulePlusFeaturesEnabled = result3.Result.SchedulePlus
+			If enablerCodeTask.IsCompleted AndAlso enablerCodeTask.Result IsNot Nothing Then
+				Me.SchedulePlusFeaturesEnabled = enablerCodeTask.Result.SchedulePlus
 			End If
 
 			' The read set replaces the current one only for a non-negative SetReference and a
 			' non-null result; otherwise the current set's items are relinked to the available
 			' clocks.
-			If Me.SetReference >= 0 AndAlso result2 IsNot Nothing AndAlso result2?.Result IsNot Nothing Then
+			If Me.SetReference >= 0 AndAlso assignmentSetTask IsNot Nothing AndAlso assignmentSetTask?.Result IsNot Nothing Then
 				' Fix info from storage
-				If result2.Result.SetReference = 0 Then
-					result2.Result.StationId = Me.Station.FamilyStationId
+				If assignmentSetTask.Result.SetReference = 0 Then
+					assignmentSetTask.Result.StationId = Me.Station.FamilyStationId
 					If setName > "" Then
-						result2.Result.SetName = setName
+						assignmentSetTask.Result.SetName = setName
 					End If
 				End If
 
 				' Fix info from storage
-				For Each hcl As ClockAssignmentItem In result2.Result.ClockAssignmentItems
+				For Each hcl As ClockAssignmentItem In assignmentSetTask.Result.ClockAssignmentItems
 
 					' ReadAvailableClocksFromDatabaseAsync assigns AvailableClockInfos before its
 					' task completes, so after WhenAll this is the freshly read list. Each item's
@@ -440,7 +440,7 @@ Namespace Schedule
 
 				Next
 
-				Me.ClockAssignmentSet = result2.Result
+				Me.ClockAssignmentSet = assignmentSetTask.Result
 			ElseIf Me.ClockAssignmentSet.ClockAssignmentItems IsNot Nothing Then
 
 				' Fix info from storage

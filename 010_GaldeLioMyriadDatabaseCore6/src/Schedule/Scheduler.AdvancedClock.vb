@@ -83,7 +83,7 @@ Partial Public Class Scheduler : Implements INotifyPropertyChanged
 					Case MyriadItemTypes.ClockShift
 						'If we get a clock shift we need to swap to it's corresponding ruleset
 
-						If clockItem.ItemStatus = 0 Then
+						If clockItem.ItemStatus = LogItemStatusEnum.Empty Then
 							clockItem.ItemStatus = Nothing
 							clockItem.SaveNeeded = True
 						End If

@@ -159,10 +159,10 @@ Partial Public Class Scheduler
                 readParams.AdditionalTestDateTimesUtc.AddRange(nextDayConsiderationsUtc)
 
                 '## PREVIOUS DAYS
-                For Each testDate1 As Date In previousDayConsiderationsUtc
+                For Each previousDayTestDate As Date In previousDayConsiderationsUtc
 
-                    Dim previousSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(testDate1.Subtract(sep))
-                    Dim nextSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(testDate1.Add(sep))
+                    Dim previousSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(previousDayTestDate.Subtract(sep))
+                    Dim nextSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(previousDayTestDate.Add(sep))
 
                     If chooseItemParams.RelatedSchedulingHours IsNot Nothing AndAlso chooseItemParams.RelatedSchedulingHoursContainsSequence(previousSequenceBase) AndAlso chooseItemParams.RelatedSchedulingHoursContainsSequence(nextSequenceBase) Then
 
@@ -175,12 +175,12 @@ Partial Public Class Scheduler
                             chooseItemParams.GetArtistPlaysFromRelatedSchedulingHours(previousSequenceBase, nextSequenceBase, itemType, artistId)
 
                         If Not artistPlays Is Nothing AndAlso artistPlays.Count <> 0 Then
-                            ' Seconds are absolute, so a play 600 seconds before testDate1 gives
-                            ' 600 and the first item is the play nearest testDate1 on either
+                            ' Seconds are absolute, so a play 600 seconds before previousDayTestDate gives
+                            ' 600 and the first item is the play nearest previousDayTestDate on either
                             ' side.
                             Dim nearestPlay =
                                 (From item In artistPlays
-                                 Let itemSeparationSeconds = Math.Abs((item.EstimatedStartDateTimeUtc - testDate1).TotalSeconds)
+                                 Let itemSeparationSeconds = Math.Abs((item.EstimatedStartDateTimeUtc - previousDayTestDate).TotalSeconds)
                                  Order By itemSeparationSeconds
                                  Select item, itemSeparationSeconds).
                                 FirstOrDefault
@@ -190,7 +190,7 @@ Partial Public Class Scheduler
                                 artistHistory.HistoryLastCheckedDateUtc = schedulingTestTimeUtc
                                 artistHistory.HistorySource = HistorySourceEnum.FromSchedulingHours
 
-                                If artistHistory.PreviousPlayUtc = Nothing OrElse nearestPlay.itemSeparationSeconds < artistHistory.PreviousSeparationSecondsFrom(testDate1) Then
+                                If artistHistory.PreviousPlayUtc = Nothing OrElse nearestPlay.itemSeparationSeconds < artistHistory.PreviousSeparationSecondsFrom(previousDayTestDate) Then
                                     artistHistory.PreviousPlayUtc = nearestPlay.item.EstimatedStartDateTimeUtc
                                 End If
                             End If
@@ -200,10 +200,10 @@ Partial Public Class Scheduler
 
 
                 '## NEXT DAYS
-                For Each testDate2 As Date In nextDayConsiderationsUtc
+                For Each nextDayTestDate As Date In nextDayConsiderationsUtc
 
-                    Dim previousSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(testDate2.Subtract(sep))
-                    Dim nextSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(testDate2.Add(sep))
+                    Dim previousSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(nextDayTestDate.Subtract(sep))
+                    Dim nextSequenceBase As Integer = LogItemSequence.GetSequenceBaseFromUtcDateTime(nextDayTestDate.Add(sep))
 
                     If chooseItemParams.RelatedSchedulingHours IsNot Nothing AndAlso chooseItemParams.RelatedSchedulingHoursContainsSequence(previousSequenceBase) AndAlso chooseItemParams.RelatedSchedulingHoursContainsSequence(nextSequenceBase) Then
 
@@ -219,7 +219,7 @@ Partial Public Class Scheduler
 
                             Dim nearestPlay =
                                 (From item In artistPlays
-                                 Let itemSeparationSeconds = Math.Abs((item.EstimatedStartDateTimeUtc - testDate2).TotalSeconds)
+                                 Let itemSeparationSeconds = Math.Abs((item.EstimatedStartDateTimeUtc - nextDayTestDate).TotalSeconds)
                                  Order By itemSeparationSeconds
                                  Select item, itemSeparationSeconds).
                                 FirstOrDefault
@@ -229,7 +229,7 @@ Partial Public Class Scheduler
                                 artistHistory.HistoryLastCheckedDateUtc = schedulingTestTimeUtc
                                 artistHistory.HistorySource = HistorySourceEnum.FromSchedulingHours
 
-                                If artistHistory.NextPlayUtc = Nothing OrElse nearestPlay.itemSeparationSeconds < artistHistory.NextSeparationSecondsFrom(testDate2) Then
+                                If artistHistory.NextPlayUtc = Nothing OrElse nearestPlay.itemSeparationSeconds < artistHistory.NextSeparationSecondsFrom(nextDayTestDate) Then
                                     artistHistory.NextPlayUtc = nearestPlay.item.EstimatedStartDateTimeUtc
                                 End If
                             End If
@@ -388,7 +388,7 @@ Partial Public Class Scheduler
                     ' lists; when both lists are empty none are kept, though the check time is
                     ' still stamped. These lists and the result lists must not be Nothing, as For
                     ' Each over Nothing throws.
-                    For Each testDate1 In previousDayConsiderationsUtc
+                    For Each previousDayTestDate In previousDayConsiderationsUtc
 
                         For Each playDate1 In chooseArtistReadResults.PreviousPlaysUtc
 
@@ -396,9 +396,9 @@ Partial Public Class Scheduler
                             If playDate1 > Nothing Then
                                 If artistHistory.PreviousPlayUtc <> Nothing Then
                                     ' Ties and farther plays keep the stored one; distance is
-                                    ' absolute, so a play on either side of testDate1 counts.
-                                    If Math.Abs((playDate1 - testDate1).TotalSeconds) >=
-                                    artistHistory.PreviousSeparationSecondsFrom(testDate1) Then
+                                    ' absolute, so a play on either side of previousDayTestDate counts.
+                                    If Math.Abs((playDate1 - previousDayTestDate).TotalSeconds) >=
+                                    artistHistory.PreviousSeparationSecondsFrom(previousDayTestDate) Then
                                         Continue For
                                     End If
                                 End If
@@ -408,13 +408,13 @@ Partial Public Class Scheduler
                         Next
                     Next
 
-                    For Each testDate2 In nextDayConsiderationsUtc
+                    For Each nextDayTestDate In nextDayConsiderationsUtc
 
                         For Each playDate2 In chooseArtistReadResults.NextPlaysUtc
 
                             ' Same rule for the next side, written as one condition.
                             If playDate2 > Nothing AndAlso (artistHistory.NextPlayUtc = Nothing OrElse
-                            Math.Abs((playDate2 - testDate2).TotalSeconds) < artistHistory.NextSeparationSecondsFrom(testDate2)) Then
+                            Math.Abs((playDate2 - nextDayTestDate).TotalSeconds) < artistHistory.NextSeparationSecondsFrom(nextDayTestDate)) Then
                                 artistHistory.NextPlayUtc = playDate2
                             End If
                         Next

@@ -271,7 +271,6 @@ Namespace Schedule
 					' The deck item's test count only rises when this check rejects.
 					selectedCatItem.MediaDeckItem?.IncrementCurrentTimesTested()
 
-					' * Issue 677:Requirement 6b
 					Dim rejectionReason As RuleBase.RuleNumberEnum
 					Select Case item.ItemType
 						Case MyriadItemTypes.Cut
@@ -296,7 +295,6 @@ Namespace Schedule
 					selectedCatItem.AlreadyHardRejected = True
 					selectedCatItem.MediaDeckItem?.IncrementCurrentTimesTested()
 
-					'* Issue 677:Requirement 6b
 					Dim rejectionReason As RuleBase.RuleNumberEnum
 					Select Case item.ItemType
 						Case MyriadItemTypes.Cut

@@ -40,8 +40,7 @@ WHERE StationId=@StationId"
                             ' The row count covers every set of the station, not only the new
                             ' default. A station with 4 sets returns 4, so True means the station
                             ' has sets, not that setReference was found.
-                            Dim ResultBool As Boolean = result > 0
-                            Return ResultBool
+                            Return result > 0
                         Catch ex As Exception
                             Call ReportError(String.Format(My.Resources.DatabaseResources.SettingNewDefaultClockassignmentsetsForStation0Text, stationId), ex, silentMode, False)
                             Call ExitMethod2(DebugMode.Database, "Failed to write (with exception)")

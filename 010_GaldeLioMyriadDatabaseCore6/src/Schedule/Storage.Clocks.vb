@@ -209,8 +209,7 @@ Partial Public Class Storage
                             ' Only the first matching row is used. No match returns Nothing.
                             If reader.Read Then
 
-                                Dim returnListing = FillClockAssignmentItemFromReader(reader)
-                                Return returnListing
+                                Return FillClockAssignmentItemFromReader(reader)
                             End If
                         End Using
                     Catch ex As Exception

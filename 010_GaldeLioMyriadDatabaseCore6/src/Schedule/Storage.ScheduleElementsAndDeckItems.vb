@@ -133,11 +133,11 @@ WHERE        (MediaDeck.StationId = @StationId) AND (MediaDeck.ItemType = @itemT
 							sqlText &= " ORDER by Position"
 					End Select
 					Dim returnList As New List(Of MediaDeckItemExtended)
-					Using sqlCommand1 As New SqlCommand(sqlText, myConnection)
-						sqlCommand1.Parameters.AddWithValue("@StationId", stationId)
-						sqlCommand1.Parameters.AddWithValue("@itemType", CInt(itemType))
-						sqlCommand1.Parameters.AddWithValue("@categoryNumber", categoryNumber)
-						Using myReader As SqlDataReader = Await DatabaseMethods.ExecuteReaderRetryAsync(sqlCommand1, 5, 250)
+					Using cmd As New SqlCommand(sqlText, myConnection)
+						cmd.Parameters.AddWithValue("@StationId", stationId)
+						cmd.Parameters.AddWithValue("@itemType", CInt(itemType))
+						cmd.Parameters.AddWithValue("@categoryNumber", categoryNumber)
+						Using myReader As SqlDataReader = Await DatabaseMethods.ExecuteReaderRetryAsync(cmd, 5, 250)
 							While Await myReader.ReadAsync
 								'CategoryIndex, Position, CurTimesTested, AvgTimesTestedBeforeSchedule, NumTimesInAverage, CurTimesPlayed,
 								'ItemTitle, ItemSubTitle, ExtroStart,

@@ -203,13 +203,13 @@ WHERE StationId=@StationId"
                                     End Using
 
                                 Catch ex As Exception
-                                    Dim result1 As New BooleanResult(False, ex)
+                                    Dim clocksResult As New BooleanResult(False, ex)
                                     ' Passing True as the last argument makes ReportError silent
                                     ' here and in the other handlers of this method. The message
                                     ' goes back in FailMessage.
-                                    result1.FailMessage = ReportError("updating clocks to use the default Station Rules", ex, True)
+                                    clocksResult.FailMessage = ReportError("updating clocks to use the default Station Rules", ex, True)
                                     ExitMethod2(5, "")
-                                    Return result1
+                                    Return clocksResult
                                 End Try
 
                                 ' remove clear from ScheduleRules
@@ -234,17 +234,17 @@ WHERE StationId=@StationId"
                                 End Using
                             End If
 
-                            Dim result4 As New BooleanResult(rowsAffected > 0)
+                            Dim deleteResult As New BooleanResult(rowsAffected > 0)
 
                             ' The log entry is written for both outcomes. It records Success only
                             ' when the rule set row itself was changed.
-                            If result4 IsNot Nothing Then MyriadDatabase.LogStationActionToHistory(2006, 56, stationId, String.Format(RuleResources.RulesReferenceColon0Text, rulesReference), If(result4.Result, DirectoryEventStatusEnum.Success, DirectoryEventStatusEnum.Fail))
-                            Return result4
+                            If deleteResult IsNot Nothing Then MyriadDatabase.LogStationActionToHistory(2006, 56, stationId, String.Format(RuleResources.RulesReferenceColon0Text, rulesReference), If(deleteResult.Result, DirectoryEventStatusEnum.Success, DirectoryEventStatusEnum.Fail))
+                            Return deleteResult
                         Catch ex As Exception
-                            Dim result3 As New BooleanResult(False, ex)
-                            result3.FailMessage = ReportError($"deleting the StationRules ({rulesReference}) from the database", ex, True)
+                            Dim failureResult As New BooleanResult(False, ex)
+                            failureResult.FailMessage = ReportError($"deleting the StationRules ({rulesReference}) from the database", ex, True)
                             ExitMethod2(5, "Failed to write (with exception)")
-                            Return result3
+                            Return failureResult
                         End Try
                     End Using
 

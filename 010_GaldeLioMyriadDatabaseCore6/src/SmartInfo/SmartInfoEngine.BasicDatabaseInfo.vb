@@ -121,21 +121,21 @@ Partial Public Class SmartInfoEngine : Implements INotifyPropertyChanged, IDispo
 					Using cmd As New SqlCommand(sql.ToString, conn)
 						cmd.Parameters.Add("@ArtistId", SqlDbType.Int).Value = re.SelectedArtistId
 						Try
-							Using info1 As SqlDataReader = Await cmd.ExecuteReaderRetryAsync(ct, 5, 250)
-							Do While Await info1.ReadAsync(ct)
-								Select Case SafeItem(Of ArtistExternalInfo.ExternalInfoTypesEnum)(info1, "ExternalInfoType", Nothing)
+							Using reader As SqlDataReader = Await cmd.ExecuteReaderRetryAsync(ct, 5, 250)
+							Do While Await reader.ReadAsync(ct)
+								Select Case SafeItem(Of ArtistExternalInfo.ExternalInfoTypesEnum)(reader, "ExternalInfoType", Nothing)
 									Case ArtistExternalInfo.ExternalInfoTypesEnum.Facebook
 									Case ArtistExternalInfo.ExternalInfoTypesEnum.Twitter
 									Case ArtistExternalInfo.ExternalInfoTypesEnum.WikipediaUrl
 										' Only the first non-empty row of each type is kept. The
 										' saved flag marks a value that came from the database.
 										If re.WikipediaPage = "" Then
-											re.WikipediaPage = SafeItem(info1, "information", "")
+											re.WikipediaPage = SafeItem(reader, "information", "")
 											If re.WikipediaPage > "" Then re.WikipediaPageSavedInDatabase = True
 										End If
 									Case ArtistExternalInfo.ExternalInfoTypesEnum.BlueskyHandle
 										If re.BlueskyHandle = "" Then
-											re.BlueskyHandle = SafeItem(info1, "information", "")
+											re.BlueskyHandle = SafeItem(reader, "information", "")
 											If re.BlueskyHandle > "" Then re.BlueskyHandleSavedInDatabase = True
 										End If
 									Case Else

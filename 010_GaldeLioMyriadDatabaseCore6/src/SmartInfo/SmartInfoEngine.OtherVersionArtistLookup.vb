@@ -9,52 +9,52 @@ Partial Public Class SmartInfoEngine
 
 #Region " Find Next Step "
 
-    Partial Friend NotInheritable Class ash
+    Partial Friend NotInheritable Class ArtistLookup
         ''' <summary>
         ''' Looks up the selected artist and fills in the encyclopedia page and Bluesky handle.
         ''' Returns False on cancellation or when no artist is found.
         ''' </summary>
-        Friend Async Function qie() As Task(Of Boolean)
+        Friend Async Function LookUpArtistAsync() As Task(Of Boolean)
             Dim searchResult As List(Of Artist) = Nothing
 
-            If Me.qid.qhw.qhr.IsCancellationRequested Then
+            If Me.Parent.Worker.CancelToken.IsCancellationRequested Then
                 Return False
             End If
 
             If searchResult Is Nothing OrElse searchResult.Count = 0 Then
-                searchResult = Await Api.GetArtistsAsync(Me.qid.qhv.SelectedArtistName, False, Me.qid.qhw.qhu._Settings.SearchMinimumCertainty, Me.qid.qhw.qhr, True)
+                searchResult = Await Api.GetArtistsAsync(Me.Parent.Item.SelectedArtistName, False, Me.Parent.Worker.Engine._Settings.SearchMinimumCertainty, Me.Parent.Worker.CancelToken, True)
             End If
 
             ' Checked again after the search so a cancelled lookup never changes the item or
             ' writes to the database.
-            If Me.qid.qhw.qhr.IsCancellationRequested Then
+            If Me.Parent.Worker.CancelToken.IsCancellationRequested Then
                 Return False
             End If
 
             If searchResult IsNot Nothing AndAlso searchResult.Count > 0 Then
 
                 ' Get WikipediaPage URL if available
-                If Me.qhx Then
+                If Me.GetWikipediaPage Then
                     ' VB treats a Nothing string as equal to "", so this skips artists without a
                     ' page. The first match in result order wins.
-                    Me.qid.qhv.WikipediaPage = searchResult.Where(Function(a) a.GetWikipediaPage > "").Select(Function(a) a.GetWikipediaPage).FirstOrDefault
-                    If Me.qid.qhw.qhu._MyriadDatabaseFull IsNot Nothing AndAlso Me.qid.qhw.qhu._Settings.AutoUpdateDatabase AndAlso Not String.IsNullOrWhiteSpace(Me.qid.qhv.WikipediaPage) Then
-                        Dim saved = Await Me.qid.qhw.qhu._MyriadDatabaseFull.Media.WriteArtistExternalInfoAsync(Me.qid.qhv.SelectedArtistId, ArtistExternalInfo.ExternalInfoTypesEnum.Wikipedia, Me.qid.qhv.WikipediaPage)
+                    Me.Parent.Item.WikipediaPage = searchResult.Where(Function(a) a.GetWikipediaPage > "").Select(Function(a) a.GetWikipediaPage).FirstOrDefault
+                    If Me.Parent.Worker.Engine._MyriadDatabaseFull IsNot Nothing AndAlso Me.Parent.Worker.Engine._Settings.AutoUpdateDatabase AndAlso Not String.IsNullOrWhiteSpace(Me.Parent.Item.WikipediaPage) Then
+                        Dim saved = Await Me.Parent.Worker.Engine._MyriadDatabaseFull.Media.WriteArtistExternalInfoAsync(Me.Parent.Item.SelectedArtistId, ArtistExternalInfo.ExternalInfoTypesEnum.Wikipedia, Me.Parent.Item.WikipediaPage)
                         ' The saved flag is set only on success. A failed write still lets the
                         ' method return True.
                         If GaldeLio.Common6.CommonMethods.IsSuccess(saved) Then
-                            Me.qid.qhv.WikipediaPageSavedInDatabase = True
+                            Me.Parent.Item.WikipediaPageSavedInDatabase = True
                         End If
                     End If
                 End If
 
                 ' Get Bluesky Handle if available
-                If Me.qhy Then
-                    Me.qid.qhv.BlueskyHandle = searchResult.Where(Function(a) a.GetBlueskyHandle > "").Select(Function(a) a.GetBlueskyHandle).FirstOrDefault
-                    If Me.qid.qhw.qhu._MyriadDatabaseFull IsNot Nothing AndAlso Me.qid.qhw.qhu._Settings.AutoUpdateDatabase AndAlso Not String.IsNullOrWhiteSpace(Me.qid.qhv.BlueskyHandle) Then
-                        Dim saved = Await Me.qid.qhw.qhu._MyriadDatabaseFull.Media.WriteArtistExternalInfoAsync(Me.qid.qhv.SelectedArtistId, ArtistExternalInfo.ExternalInfoTypesEnum.BlueskySocialId, Me.qid.qhv.BlueskyHandle)
+                If Me.GetBlueskyHandle Then
+                    Me.Parent.Item.BlueskyHandle = searchResult.Where(Function(a) a.GetBlueskyHandle > "").Select(Function(a) a.GetBlueskyHandle).FirstOrDefault
+                    If Me.Parent.Worker.Engine._MyriadDatabaseFull IsNot Nothing AndAlso Me.Parent.Worker.Engine._Settings.AutoUpdateDatabase AndAlso Not String.IsNullOrWhiteSpace(Me.Parent.Item.BlueskyHandle) Then
+                        Dim saved = Await Me.Parent.Worker.Engine._MyriadDatabaseFull.Media.WriteArtistExternalInfoAsync(Me.Parent.Item.SelectedArtistId, ArtistExternalInfo.ExternalInfoTypesEnum.BlueskySocialId, Me.Parent.Item.BlueskyHandle)
                         If GaldeLio.Common6.CommonMethods.IsSuccess(saved) Then
-                            Me.qid.qhv.BlueskyHandleSavedInDatabase = True
+                            Me.Parent.Item.BlueskyHandleSavedInDatabase = True
                         End If
                     End If
                 End If

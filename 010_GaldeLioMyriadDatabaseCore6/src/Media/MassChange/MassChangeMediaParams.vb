@@ -1546,9 +1546,9 @@ Namespace Media.MassChange
 					' is first built.
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 1 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Category AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By If(Me.SortAttributesAlphabetically = False, i.AttributeNumber, i.Description))
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 1, 0, "<" & MyriadDatabaseCore6.My.Resources.DatabaseResources.NoneHeldText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Category, 0, "<" & MyriadDatabaseCore6.My.Resources.DatabaseResources.NoneHeldText & ">")
 					' The placeholder always sits at index 0. The ItemType setter takes entry 0 as
 					' its default selection.
 					returnList.Insert(0, defaultItem)
@@ -1574,10 +1574,10 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 2 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Type AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By If(Me.SortAttributesAlphabetically = False, i.AttributeNumber, i.Description))
 
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 2, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Type, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._TypesByItemType.Add(Me.ItemType, returnList)
 					' A bound selector may already hold a Type value, so it is told to re-match
@@ -1604,9 +1604,9 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 3 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Gender AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By If(Me.SortAttributesAlphabetically = False, i.AttributeNumber, i.Description))
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 3, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Gender, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._GendersByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Gender")
@@ -1631,9 +1631,9 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 4 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Era AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By If(Me.SortAttributesAlphabetically = False, i.AttributeNumber, i.Description))
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 4, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Era, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._ErasByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Era")
@@ -1665,7 +1665,7 @@ Namespace Media.MassChange
 					' selected, and the wrapper gets OnSelectedTagChangedFunction as its callback.
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.SelectableStationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 99 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Tag AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By If(Me.SortAttributesAlphabetically = False, i.AttributeNumber, i.Description)
 					Select New MyriadMediaEngineCore6.SelectableStationAttribute(i, AddressOf Me.OnSelectedTagChangedFunction))
 
@@ -1955,9 +1955,9 @@ Namespace Media.MassChange
 					' to tempos, textures, moods and burnouts.
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 21 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Energy AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By i.AttributeNumber)
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 21, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Energy, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._EnergysByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Energy")
@@ -2008,9 +2008,9 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 23 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Tempo AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By i.AttributeNumber)
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 23, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Tempo, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._TemposByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Tempo")
@@ -2062,9 +2062,9 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 25 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Texture AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By i.AttributeNumber)
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 25, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Texture, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._TexturesByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Texture")
@@ -2115,9 +2115,9 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 27 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Mood AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By i.AttributeNumber)
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 27, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Mood, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._MoodsByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Mood")
@@ -2168,9 +2168,9 @@ Namespace Media.MassChange
 
 					returnList = New ObservableCollection(Of MyriadMediaEngineCore6.StationAttribute)(
 					From i In Me._AllStationAttributes
-					Where i.AttributeType = 29 AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
+					Where i.AttributeType = AttributeTypeInfo.AttributesTypeEnum.Burnout AndAlso i.ItemType = Me.ItemType AndAlso i.AttributeNumber > 0
 					Order By i.AttributeNumber)
-					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, 29, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
+					Dim defaultItem = New MyriadMediaEngineCore6.StationAttribute(Me.AttributesStationId, Me.ItemType, AttributeTypeInfo.AttributesTypeEnum.Burnout, 0, "<" & Localisation.My.Resources.GeneralResources.NoneText & ">")
 					returnList.Insert(0, defaultItem)
 					Me._BurnoutsByItemType.Add(Me.ItemType, returnList)
 					Me.NotifyPropertyChanged("Burnout")

@@ -151,7 +151,6 @@ Public Class ScheduledHourInformationReport
             ' Every week after the first gets a separator row, so no separator appears above the
             ' first week when results starts empty.
             If results.Count > 0 AndAlso ModGeneral.StartOfWeek(LocalDate) = LocalDate Then
-                Dim datefirmatText = Globalization.DateTimeFormatInfo.CurrentInfo.Calendar
                 Dim placeholder = New HourInformationReportItem(LocalDate, String.Format(Localisation.My.Resources.DateTimeResources.Week0Text, ModGeneral.GetIso8601WeekOfYear(LocalDate)))
                 placeholder.Header.IsSeparatorRow = True
                 placeholder.HourStatus.ForEach(Sub(i) i.IsSeparator = True)

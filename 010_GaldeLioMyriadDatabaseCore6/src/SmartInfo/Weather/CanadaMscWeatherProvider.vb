@@ -142,12 +142,12 @@ Namespace SmartInfo.Weather
         Dim failureParagraph As New WeatherReport.WeatherParagraph With {.Value = faultMessage, .Title = String.Format(Localisation.My.Resources.WeatherResources.CouldNotReadLatestWeatherFrom0Text, ProviderLongCaption)}
         ' The failure report is created through the application dispatcher, so it is built on the
         ' UI thread, and this call blocks until that thread has run it.
-        Dim wr2 As WeatherReport = Nothing : System.Windows.Application.Current.Dispatcher.Invoke(Sub() wr2 = New WeatherReport())
-        With wr2
+        Dim failureReport As WeatherReport = Nothing : System.Windows.Application.Current.Dispatcher.Invoke(Sub() failureReport = New WeatherReport())
+        With failureReport
           .WeatherHeadline = faultMessage
           .WeatherParagraphs = New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph) From {failureParagraph}
         End With
-        Return wr2
+        Return failureReport
       End Try
 
       Return wr
@@ -250,12 +250,12 @@ Namespace SmartInfo.Weather
       Catch ex As Exception
         Dim faultMessage As String = ___BRDebug.ReportError(String.Format(Localisation.My.Resources.WeatherResources.ReadingWeatherFrom0Text, url), ex, silentMode, False)
         Dim failureParagraph As New WeatherReport.WeatherParagraph With {.Value = faultMessage, .Title = String.Format(Localisation.My.Resources.WeatherResources.CouldNotReadLatestWeatherFrom0Text, ProviderLongCaption)}
-        Dim wr2 As WeatherReport = Nothing : System.Windows.Application.Current.Dispatcher.Invoke(Sub() wr2 = New WeatherReport())
-        With wr2
+        Dim failureReport As WeatherReport = Nothing : System.Windows.Application.Current.Dispatcher.Invoke(Sub() failureReport = New WeatherReport())
+        With failureReport
           .WeatherHeadline = faultMessage
           .WeatherParagraphs = New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph) From {failureParagraph}
         End With
-        Return wr2
+        Return failureReport
       End Try
 
       Return wr

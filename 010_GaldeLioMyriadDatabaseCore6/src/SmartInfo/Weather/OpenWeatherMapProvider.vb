@@ -60,39 +60,39 @@ Namespace SmartInfo.Weather
             If settings?.Weather Is Nothing Then Return Nothing
             Dim weatherSettings = settings.Weather : If weatherSettings.Provider <> StationSettings.WeatherProviderEnum.OpenWeatherMap Then Return Nothing
             If String.IsNullOrWhiteSpace(weatherSettings?.OpenWeatherMapSettings?.APIKey) Then
-                Dim resultReport1 As WeatherReport = Nothing
-                Dim WeatherParagraph1 As New WeatherReport.WeatherParagraph With {.Value = My.Resources.WeatherResources.YouHaveNotEnteredAnOpenWeatherApiKeyInStationSettingsText,
+                Dim failureReport As WeatherReport = Nothing
+                Dim FailureParagraph As New WeatherReport.WeatherParagraph With {.Value = My.Resources.WeatherResources.YouHaveNotEnteredAnOpenWeatherApiKeyInStationSettingsText,
                         .Title = String.Format(My.Resources.WeatherResources.CouldNotReadLatestWeatherFrom0Text, Me.ProviderLongCaption)}
-                ' Invoke blocks until the dispatcher has built the report, so resultReport1 is set
+                ' Invoke blocks until the dispatcher has built the report, so failureReport is set
                 ' before the next line uses it. This needs Application.Current to exist.
-                Windows.Application.Current.Dispatcher.Invoke(Sub() resultReport1 = New WeatherReport)
-                resultReport1.WeatherHeadline = WeatherParagraph1.Value
-                Dim WeatherParagraphCollection1 As New System.Collections.ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)({WeatherParagraph1})
-                resultReport1.WeatherParagraphs = WeatherParagraphCollection1
-                Return resultReport1
+                Windows.Application.Current.Dispatcher.Invoke(Sub() failureReport = New WeatherReport)
+                failureReport.WeatherHeadline = FailureParagraph.Value
+                Dim FailureParagraphs As New System.Collections.ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)({FailureParagraph})
+                failureReport.WeatherParagraphs = FailureParagraphs
+                Return failureReport
             End If
-            Dim resultReport As String = ""
+            Dim requestUri As String = ""
             Select Case settings.Weather.OpenWeatherMapSettings.Period
                 Case OpenWeatherMapPeriodEnum.CurrentDay
-                    resultReport = REQUEST_URI_ONE_DAY
+                    requestUri = REQUEST_URI_ONE_DAY
                 Case OpenWeatherMapPeriodEnum.Next5Days
-                    resultReport = REQUEST_URI_FIVE_DAY
+                    requestUri = REQUEST_URI_FIVE_DAY
                 ' An unknown period value produces no report at all.
                 Case Else
                     Return Nothing
             End Select
             ' The query needs dot-decimal coordinates whatever the machine culture, so both values
             ' pass through ToInvariantString.
-            resultReport = resultReport & String.Format("lat={0}&lon={1}", ToInvariantString(settings.InternetServices.LocationLatitude), ToInvariantString(settings.InternetServices.LocationLongitude))
-            resultReport = resultReport & "&appid=" & weatherSettings.OpenWeatherMapSettings.APIKey
-            resultReport = resultReport & "&mode=xml"
+            requestUri = requestUri & String.Format("lat={0}&lon={1}", ToInvariantString(settings.InternetServices.LocationLatitude), ToInvariantString(settings.InternetServices.LocationLongitude))
+            requestUri = requestUri & "&appid=" & weatherSettings.OpenWeatherMapSettings.APIKey
+            requestUri = requestUri & "&mode=xml"
             ' British is sent as "metric", so wind arrives in m/s and is converted to miles per
             ' hour further down.
-            resultReport = resultReport & "&units=" & If(weatherSettings.OpenWeatherMapSettings.Units = StationSettings.WeatherUnitsEnum.Imperial, "imperial", "metric")
+            requestUri = requestUri & "&units=" & If(weatherSettings.OpenWeatherMapSettings.Units = StationSettings.WeatherUnitsEnum.Imperial, "imperial", "metric")
             Try
                 Dim response As String = ""
-                Dim resultReport2 As WeatherReport = Nothing
-                Using downloadResponse = Await HttpController.Instance.GetAsync(resultReport)
+                Dim report As WeatherReport = Nothing
+                Using downloadResponse = Await HttpController.Instance.GetAsync(requestUri)
                     downloadResponse.EnsureSuccessStatusCode()
                     response = Await downloadResponse.Content.ReadAsStringAsync()
                     ' An empty body returns Nothing rather than an error report. A non-success
@@ -101,7 +101,7 @@ Namespace SmartInfo.Weather
                 End Using
                 ' Parsing runs off the calling thread. Any parse failure yields Nothing, not the
                 ' error report.
-                Dim doc1 = Await Task.Run(Function()
+                Dim doc = Await Task.Run(Function()
                                               Try
                                                   Using stringReader As New System.IO.StringReader(response)
                                                       Return XElement.Load(stringReader)
@@ -110,30 +110,30 @@ Namespace SmartInfo.Weather
                                                   Return Nothing
                                               End Try
                                           End Function)
-                If doc1 Is Nothing Then Return Nothing
-                ' Same dispatcher construction as above. resultReport2 must be set here before any
+                If doc Is Nothing Then Return Nothing
+                ' Same dispatcher construction as above. report must be set here before any
                 ' field is written.
-                Windows.Application.Current.Dispatcher.Invoke(Sub() resultReport2 = New WeatherReport)
+                Windows.Application.Current.Dispatcher.Invoke(Sub() report = New WeatherReport)
                 ' The time of this fetch, unless a lastupdate value below replaces it.
-                resultReport2.WeatherLastUpdated = Now
+                report.WeatherLastUpdated = Now
                 Dim WeatherParagraphCollection As New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)
                 Dim WeatherComponents As New List(Of String)
                 Dim WeatherLastUpdated As DateTime
                 Dim item_Symbol_data, item_Wind_Node, item_WindDirection_Data, item_WindSpeed_Data, item_Humidity_Data, item_WeatherNode, item_Temperature_data As XElement
                 If settings.Weather.OpenWeatherMapSettings.Period = OpenWeatherMapPeriodEnum.CurrentDay Then
                     Try
-                        Dim WeatherLastUpdatedElement = doc1.Descendants(XName.Get("lastupdate")).FirstOrDefault()
+                        Dim WeatherLastUpdatedElement = doc.Descendants(XName.Get("lastupdate")).FirstOrDefault()
                         ' A missing lastupdate passes Nothing to ToDateTime, which throws. The
                         ' empty catch leaves the time of this fetch in place.
                         WeatherLastUpdated = XmlConvert.ToDateTime(If(WeatherLastUpdatedElement Is Nothing, Nothing, WeatherLastUpdatedElement.@value), System.Xml.XmlDateTimeSerializationMode.Utc)
-                        resultReport2.WeatherLastUpdated = WeatherLastUpdated.ToLocalTime
+                        report.WeatherLastUpdated = WeatherLastUpdated.ToLocalTime
                     Catch ex As Exception
                     End Try
                     Dim WeatherParagraph As New WeatherReport.WeatherParagraph
                     'Gather the various sections of weather data to this collection, so they can easily be joined to form a WeatherParagraph
                     Dim thisWeatherComponent As String
                     'Collect the individual components of the weather and store them all here
-                    item_WeatherNode = doc1.Descendants(XName.Get("weather")).FirstOrDefault()
+                    item_WeatherNode = doc.Descendants(XName.Get("weather")).FirstOrDefault()
                     If item_WeatherNode IsNot Nothing Then
                         Dim Document As String = item_WeatherNode.@value
                         ' Comparing with "" treats Nothing as empty, so a missing or blank
@@ -142,15 +142,15 @@ Namespace SmartInfo.Weather
                             WeatherComponents.Add("Summary: " & StrConv(Document, VbStrConv.ProperCase))
                         End If
                     End If
-                    Dim item_FeelsLike_Data = doc1.Descendants(XName.Get("feels_like")).FirstOrDefault()
-                    item_Temperature_data = doc1.Descendants(XName.Get("temperature")).FirstOrDefault()
+                    Dim item_FeelsLike_Data = doc.Descendants(XName.Get("feels_like")).FirstOrDefault()
+                    item_Temperature_data = doc.Descendants(XName.Get("temperature")).FirstOrDefault()
                     If item_Temperature_data IsNot Nothing Then
                         WeatherParagraph.Temperature = Val(item_Temperature_data.@value)
                         ' Relies on TemperatureUnitEnum having 1 for imperial and 0 for the other
                         ' scale. British falls into 0 because it requests metric.
                         WeatherParagraph.TemperatureUnits = CType(If(settings.Weather.OpenWeatherMapSettings.Units = StationSettings.WeatherUnitsEnum.Imperial, 1, 0), TemperatureUnitEnum)
-                        resultReport2.WeatherTemperatureUnits = WeatherParagraph.TemperatureUnits
-                        resultReport2.WeatherTemperature = WeatherParagraph.Temperature
+                        report.WeatherTemperatureUnits = WeatherParagraph.TemperatureUnits
+                        report.WeatherTemperature = WeatherParagraph.Temperature
 
                         thisWeatherComponent = String.Format("Temperature {0}° {1}", WeatherParagraph.Temperature, item_Temperature_data.@unit)
                         ' Min and max are set only when the attributes exist, otherwise they keep
@@ -162,7 +162,7 @@ Namespace SmartInfo.Weather
                             ' Val returns a Double, and assigning it to an Integer rounds it. For
                             ' example 12.5 becomes 12 under banker's rounding.
                             Dim FeelsLike As Integer = Val(item_FeelsLike_Data.@value)
-                            resultReport2.WeatherTemperatureFeelsLike = FeelsLike
+                            report.WeatherTemperatureFeelsLike = FeelsLike
                             ' 3 is the tolerance passed to IsNumberNear. A feels-like value is
                             ' spoken only when this check fails.
                             If Not (IsNumberNear(FeelsLike, WeatherParagraph.Temperature.Value, 3)) Then
@@ -173,13 +173,13 @@ Namespace SmartInfo.Weather
                         WeatherComponents.Add(thisWeatherComponent)
                     End If
 
-                    item_Humidity_Data = doc1.Descendants(XName.Get("humidity")).FirstOrDefault()
+                    item_Humidity_Data = doc.Descendants(XName.Get("humidity")).FirstOrDefault()
                     If item_Humidity_Data IsNot Nothing Then
                         WeatherParagraph.Humidity = Val(item_Humidity_Data.@value)
                         thisWeatherComponent = String.Format("Humidity of {0}{1}", WeatherParagraph.Humidity, item_Humidity_Data.@unit)
                         WeatherComponents.Add(thisWeatherComponent)
                     End If
-                    item_Wind_Node = doc1.Descendants(XName.Get("wind")).FirstOrDefault()
+                    item_Wind_Node = doc.Descendants(XName.Get("wind")).FirstOrDefault()
                     If item_Wind_Node IsNot Nothing Then
                         '                       <wind>
                         '           <speed value="4.11" 
@@ -267,12 +267,12 @@ Namespace SmartInfo.Weather
 
                         WeatherComponents.Add(thisWeatherComponent)
                     End If
-                    item_Symbol_data = doc1.Descendants(XName.Get("clouds")).FirstOrDefault()
+                    item_Symbol_data = doc.Descendants(XName.Get("clouds")).FirstOrDefault()
                     If item_Symbol_data IsNot Nothing Then
                         thisWeatherComponent = String.Format("{0}", StrConv(item_Symbol_data.@name, VbStrConv.ProperCase))
                         WeatherComponents.Add(thisWeatherComponent)
                     End If
-                    Dim AreaTextCityNodes = doc1.Descendants(XName.Get("city"))
+                    Dim AreaTextCityNodes = doc.Descendants(XName.Get("city"))
                     Dim AreaTextCountryNodes = AreaTextCityNodes.Descendants(XName.Get("country"))
                     ' On a sequence of elements, @name and .Value read the first match. If the
                     ' city or country is missing, that part of the title is blank.
@@ -282,16 +282,16 @@ Namespace SmartInfo.Weather
                     ' parts with double spaces for a single line.
                     WeatherParagraph.Value = Join(WeatherComponents.ToArray, "." & vbLf)
                     WeatherParagraphCollection.Add(WeatherParagraph)
-                    resultReport2.WeatherHeadline = Join(WeatherComponents.ToArray, ".  ")
+                    report.WeatherHeadline = Join(WeatherComponents.ToArray, ".  ")
                 ElseIf settings.Weather.OpenWeatherMapSettings.Period = OpenWeatherMapPeriodEnum.Next5Days Then
-                    Dim AreaTextCityNodes = doc1.Descendants(XName.Get("location"))
+                    Dim AreaTextCityNodes = doc.Descendants(XName.Get("location"))
                     Dim AreaTextCityName = AreaTextCityNodes.Descendants(XName.Get("name"))
-                    Dim AreaTextCountryNodes = doc1.Descendants(XName.Get("location")).Descendants(XName.Get("country"))
+                    Dim AreaTextCountryNodes = doc.Descendants(XName.Get("location")).Descendants(XName.Get("country"))
                     ' The first paragraph is a title-only header with an empty Value, so forecast
                     ' slots start at the second entry.
                     WeatherParagraphCollection.Add(New WeatherReport.WeatherParagraph With {.Title = String.Format("Weather for the next 5 days around {0}, {1}", AreaTextCityName.Value, AreaTextCountryNodes.Value), .Value = ""})
                     Dim Document As String
-                    Dim forecast As IEnumerable(Of XElement) = doc1.Descendants(XName.Get("forecast"))
+                    Dim forecast As IEnumerable(Of XElement) = doc.Descendants(XName.Get("forecast"))
                     ' Report-level temperature, units and feels-like come from the first slot that
                     ' has a temperature. The flag is cleared only inside that block.
                     Dim AssignValuesOncePending As Boolean = True
@@ -331,7 +331,7 @@ Namespace SmartInfo.Weather
                             If item_FeelsLike_Data IsNot Nothing Then
                                 Dim FeelsLike As Integer = Val(item_FeelsLike_Data.@value)
                                 If AssignValuesOncePending Then
-                                    resultReport2.WeatherTemperatureFeelsLike = FeelsLike
+                                    report.WeatherTemperatureFeelsLike = FeelsLike
                                 End If
                                 If Not (IsNumberNear(FeelsLike, WeatherParagraph.Temperature.Value, 3)) Then
                                     If item_FeelsLike_Data IsNot Nothing Then Document = Document & String.Format(", but feeling like {0}°", FeelsLike)
@@ -340,8 +340,8 @@ Namespace SmartInfo.Weather
                             WeatherComponents.Add(Document)
                             WeatherParagraph.TemperatureUnits = CType(If(settings.Weather.OpenWeatherMapSettings.Units = StationSettings.WeatherUnitsEnum.Imperial, 1, 0), TemperatureUnitEnum)
                             If AssignValuesOncePending Then
-                                resultReport2.WeatherTemperatureUnits = WeatherParagraph.TemperatureUnits.Value
-                                resultReport2.WeatherTemperature = WeatherParagraph.Temperature.Value
+                                report.WeatherTemperatureUnits = WeatherParagraph.TemperatureUnits.Value
+                                report.WeatherTemperature = WeatherParagraph.Temperature.Value
                                 AssignValuesOncePending = False
                             End If
                         End If
@@ -451,28 +451,28 @@ Namespace SmartInfo.Weather
                         WeatherParagraph.Value = Join(WeatherComponents.ToArray, "." & vbLf)
                         WeatherParagraphCollection.Add(WeatherParagraph)
                         ' The headline comes only from the first forecast slot.
-                        If ForecastIndex = 0 Then resultReport2.WeatherHeadline = Join(WeatherComponents.ToArray, ".  ")
+                        If ForecastIndex = 0 Then report.WeatherHeadline = Join(WeatherComponents.ToArray, ".  ")
                         ForecastIndex += 1
                     Next
                 End If
 
-                resultReport2.WeatherParagraphs = WeatherParagraphCollection
-                Return resultReport2
+                report.WeatherParagraphs = WeatherParagraphCollection
+                Return report
 
             Catch ex As Exception
                 ' Hides the key before the address reaches the error text. The check against a
                 ' blank key at the start means APIKey is never empty here, so Replace cannot throw
                 ' for an empty search string.
-                Dim safeUri As String = resultReport.Replace(weatherSettings.OpenWeatherMapSettings.APIKey, "***")
+                Dim safeUri As String = requestUri.Replace(weatherSettings.OpenWeatherMapSettings.APIKey, "***")
                 Dim strDescription As String = ReportError($"reading the OpenWeatherMap weather from '{safeUri}'", ex, silentMode, False)
-                Dim resultReport1 As WeatherReport = Nothing
-                Dim WeatherParagraph1 As New WeatherReport.WeatherParagraph With {.Value = strDescription,
+                Dim failureReport As WeatherReport = Nothing
+                Dim FailureParagraph As New WeatherReport.WeatherParagraph With {.Value = strDescription,
                         .Title = String.Format("Could not read the latest weather from {0}", Me.ProviderLongCaption)}
-                Windows.Application.Current.Dispatcher.Invoke(Sub() resultReport1 = New WeatherReport)
-                resultReport1.WeatherHeadline = strDescription
-                Dim WeatherParagraphCollection1 As New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)({WeatherParagraph1})
-                resultReport1.WeatherParagraphs = WeatherParagraphCollection1
-                Return resultReport1
+                Windows.Application.Current.Dispatcher.Invoke(Sub() failureReport = New WeatherReport)
+                failureReport.WeatherHeadline = strDescription
+                Dim FailureParagraphs As New ObjectModel.ObservableCollection(Of WeatherReport.WeatherParagraph)({FailureParagraph})
+                failureReport.WeatherParagraphs = FailureParagraphs
+                Return failureReport
             End Try
         End Function
     End Class

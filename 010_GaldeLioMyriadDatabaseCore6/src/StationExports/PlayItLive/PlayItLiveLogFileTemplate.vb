@@ -257,9 +257,7 @@ Namespace StationExports.PlayItLive
         End Function
 
         Public Overrides Function RequiresAdditionalInfo() As LogItemAdditionalInfoEnum?
-            Dim additionalInfo As LogItemAdditionalInfoEnum = LogItemAdditionalInfoEnum.MediaAndScheduled
-
-            Return additionalInfo
+            Return LogItemAdditionalInfoEnum.MediaAndScheduled
         End Function
 
         Protected Overrides Function GenerateTextContentsForGroupedItems(logItems As List(Of LogItem)) As StringResult

@@ -32,8 +32,7 @@ Namespace Stations.Settings.Connections
             intSettings.StationReference = Me.StationReference
             intSettings.SendNowPlayingInformation = Me.SendNowPlayingInformation
             intSettings.ShowOCPWarnings = Me.ShowOCPWarnings
-            Dim strThese = Newtonsoft.Json.JsonConvert.SerializeObject(intSettings)
-            Return strThese
+            Return Newtonsoft.Json.JsonConvert.SerializeObject(intSettings)
 
         End Function
 
