@@ -13,7 +13,7 @@ Public Class AudioMonitorLineIn
     End Sub
 
     Public Sub New(settings As AudioMonitorSettings)
-        DirectCast(Me, AudioMonitorBase).Settings = settings
+        Me.Settings = settings
     End Sub
 #End Region
 #Region "Variable Stuff"
