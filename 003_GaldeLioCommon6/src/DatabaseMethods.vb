@@ -105,8 +105,7 @@ Public Module DatabaseMethods
                     ' same way.
                     guidText = guidText.Replace("{", "")
                     guidText = guidText.Replace("}", "")
-                    Dim newGuid = TypeDescriptor.GetConverter(GetType(T)).ConvertFromString(guidText)
-                    Return newGuid
+                    Return TypeDescriptor.GetConverter(GetType(T)).ConvertFromString(guidText)
                 Else
                     ' Any other value type is returned as stored. A stored type that does not
                     ' convert to T ends in the catch and gives defaultValue.
@@ -755,8 +754,7 @@ Public Module DatabaseMethods
     ''' </summary>
     <Obsolete("Deprecated due to returning wrong type, use ReadNumericSettingResultFromDatabase instead.", True)>
     Public Function ReadNumericSettingFromDatabase(ByVal connection As SqlConnection, ByVal itemName As String, ByVal defaultValue As Double, Optional ByVal useLegacySettings As Boolean = False) As String
-        Dim result = ReadNumericSettingResultFromDatabase(connection, itemName, defaultValue, useLegacySettings)?.Result
-        Return result
+        Return ReadNumericSettingResultFromDatabase(connection, itemName, defaultValue, useLegacySettings)?.Result
     End Function
 
     ''' <summary>
