@@ -37,8 +37,7 @@ Partial Public Class DirectoryDatabase
             cmd.Parameters.AddWithValue("@LoginName", loginName)
             Dim item = New Contact()
             If Await FillContactFromSqlCommandAsync(cmd, item, silentMode) Then
-                Dim contactVm = New ContactViewModel(item) With {.DirectoryDatabase = Me}
-                Return contactVm
+                Return New ContactViewModel(item) With {.DirectoryDatabase = Me}
             Else
                 Return Nothing
             End If

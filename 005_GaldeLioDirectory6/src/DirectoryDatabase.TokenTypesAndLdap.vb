@@ -216,8 +216,7 @@ Public Class MFAHandler
             Dim keyBytes As Byte() = OtpNet.Base32Encoding.ToBytes(otpKey)
             Dim totp As New OtpNet.Totp(keyBytes)
             Dim timeStepMatched As Long
-            Dim result As Boolean = totp.VerifyTotp(code, timeStepMatched, OtpNet.VerificationWindow.RfcSpecifiedNetworkDelay)
-            Return result
+            Return totp.VerifyTotp(code, timeStepMatched, OtpNet.VerificationWindow.RfcSpecifiedNetworkDelay)
         End If
 
     End Function

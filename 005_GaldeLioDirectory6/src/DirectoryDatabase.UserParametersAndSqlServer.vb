@@ -18,8 +18,8 @@ Partial Public Class DirectoryDatabase
             }
         End If
 
-        Dim cadet As Contact = Await ReadContactAsync(userParams.Reference, True)
-        If cadet Is Nothing Then
+        Dim user As Contact = Await ReadContactAsync(userParams.Reference, True)
+        If user Is Nothing Then
             ' These early returns sit outside the Try, so each one closes the debug scope
             ' itself.
             ___BRDebug.ExitMethod2(DebugMode.Verbose, "The user cannot be found.")
@@ -28,7 +28,7 @@ Partial Public Class DirectoryDatabase
         }
         End If
 
-        If cadet.IsSystemAccount Then
+        If user.IsSystemAccount Then
             ___BRDebug.ExitMethod2(DebugMode.Verbose, "You cannot change the password For that account because it Is a System Account.")
             Return New BooleanResult With {
             .FailMessage = DirectoryStringResources.CannotChangePasswordIsSystemAccountErrorText
@@ -54,7 +54,7 @@ Partial Public Class DirectoryDatabase
                                                 If(String.IsNullOrWhiteSpace(userParams.MetaChecksum2), CType(DBNull.Value, Object), userParams.MetaChecksum2))
                     ' Matches on the reference of the contact just read, not on the one passed
                     ' in.
-                    cmd.Parameters.AddWithValue("@Reference", cadet.Reference)
+                    cmd.Parameters.AddWithValue("@Reference", user.Reference)
 
                     ' False when no row matched, for example if the contact was removed after
                     ' it was read.
