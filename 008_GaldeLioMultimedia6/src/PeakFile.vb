@@ -190,8 +190,7 @@ Public Class PeakFile
             If Reader Is Nothing Then Return 0
 
             If Me.IsOpus Then
-                Dim shortsRead As ULong = DirectCast(Reader, OpusWaveReader).ReadShorts(outArray, numberSamples)
-                Return shortsRead
+                Return DirectCast(Reader, OpusWaveReader).ReadShorts(outArray, numberSamples)
             Else
                 Dim bytesOffset As Integer = numberSamples * 2
                 ' Rent may return a larger array, so only bytesOffset bytes are requested from the
@@ -203,8 +202,7 @@ Public Class PeakFile
                 Buffer.BlockCopy(audioBytes, 0, outArray, 0, bytesRead)
                 ArrayPool(Of Byte).Shared.Return(audioBytes)
 
-                Dim shortsRead As ULong = bytesRead / 2
-                Return shortsRead
+                Return bytesRead / 2
             End If
         End Function
 

@@ -22,7 +22,7 @@ Public Class ToneGenerator
         ' Frame count is the rate times the seconds, converted to Long; for example, 44100 Hz for
         ' 0.5 s gives 22050 frames.
         Dim numSamples As Long = outputFrequency * duration.TotalSeconds
-        Dim summpledValue As Integer
+        Dim sampledValue As Integer
         Dim T As Double = 1.0 / outputFrequency
         Dim t1 As Double = 0.0
         Dim retBuffer As New List(Of Short)
@@ -30,17 +30,17 @@ Public Class ToneGenerator
         ' Each pass adds one frame of two values, left then right, so the list length is twice the
         ' frame count.
         Do While retBuffer.Count < numSamples * 2
-            summpledValue = amplitude * Math.Sin(2 * Math.PI * sineFrequency * t1) * Short.MaxValue
+            sampledValue = amplitude * Math.Sin(2 * Math.PI * sineFrequency * t1) * Short.MaxValue
             Select Case channel
                 Case ChannelEnum.LeftOnly
-                    retBuffer.AddRange({summpledValue, 0})
+                    retBuffer.AddRange({sampledValue, 0})
                 Case ChannelEnum.RightOnly
-                    retBuffer.AddRange({0, summpledValue})
+                    retBuffer.AddRange({0, sampledValue})
                 Case ChannelEnum.Both
-                    retBuffer.AddRange({summpledValue, summpledValue})
+                    retBuffer.AddRange({sampledValue, sampledValue})
                 ' Any unlisted channel value is written to both channels.
                 Case Else
-                    retBuffer.AddRange({summpledValue, summpledValue})
+                    retBuffer.AddRange({sampledValue, sampledValue})
             End Select
             t1 += T
         Loop
