@@ -28,11 +28,11 @@ Public Class DateOffsetControl
 	End Sub
 
 	Private Shared Sub OnExpressionChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
-		Dim wtfh As DateOffsetControl = CType(d, DateOffsetControl)
+		Dim offsetControl As DateOffsetControl = CType(d, DateOffsetControl)
 		' Object.Equals tells Nothing from an empty string, so that switch also reaches the
 		' instance handler.
 		If Not Object.Equals(e.NewValue, e.OldValue) Then
-			wtfh.OnExpressionChanged(e.NewValue)
+			offsetControl.OnExpressionChanged(e.NewValue)
 		End If
 	End Sub
 

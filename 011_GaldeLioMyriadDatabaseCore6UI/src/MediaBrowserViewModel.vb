@@ -214,11 +214,9 @@ Public Class MediaBrowserViewModel
         ElseIf _MyriadDatabaseBasic Is Nothing Then
             Return False
         Else
-            Dim ret As Boolean
             ' MaxMediaId - NumberRows + 1 is the highest base that still fills a page. With max
             ' 100 and 20 rows that is 81, showing 81 to 100. Or evaluates both sides.
-            ret = _BaseId < _MyriadDatabaseBasic.MaxMediaId - _NumberRows + 1 Or _AllViewModelItems.SelectedIndex < _AllViewModelItems.Count - 1
-            Return ret
+            Return _BaseId < _MyriadDatabaseBasic.MaxMediaId - _NumberRows + 1 Or _AllViewModelItems.SelectedIndex < _AllViewModelItems.Count - 1
         End If
 
     End Function

@@ -817,9 +817,8 @@ Public Class MediaPlayerViewModel
 
             ' The TypeOf test is also false when no parent tile was found.
             If TypeOf targetView Is IViewTileStation Then
-                Dim t As IViewTileStation = DirectCast(targetView, IViewTileStation)
-                station = Max(t.StationId, 0)
-                feed = Max(t.AttributesStationId, 0)
+                station = Max(targetView.StationId, 0)
+                feed = Max(targetView.AttributesStationId, 0)
             End If
         End If
 

@@ -18,8 +18,7 @@ Namespace MediaImportWizard
     Private Async Function RunImportAsync() As Task(Of IntegerResult)
       ' ToList passes a new list of the queued items, so later changes to ImportItems do not alter
       ' this run.
-      Dim result = Await ViewModel.Importer.RunImportAsync(ViewModel.Importer.ImportItems.ToList, False)
-      Return result
+      Return Await ViewModel.Importer.RunImportAsync(ViewModel.Importer.ImportItems.ToList, False)
     End Function
 
     Public Enum ImportSourceTypeEnum As Integer

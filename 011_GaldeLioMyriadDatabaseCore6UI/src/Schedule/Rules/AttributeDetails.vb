@@ -117,10 +117,9 @@ Namespace Schedule.Rules
 
         If relatedAttributes IsNot Nothing Then
           For Each ea In relatedAttributes
-            Dim eca = ea
             ' Skips this attribute itself, so an attribute is never offered as following itself.
-            If Attribute Is Nothing OrElse eca.AttributeNumber <> Attribute.AttributeNumber Then
-              _CanBeFollowedBy.Add(New CanFollowClass With {.Attribute = eca, .IsSelected = Not item.PreventFollowBy.Any(Function(p) p = eca.AttributeNumber)})
+            If Attribute Is Nothing OrElse ea.AttributeNumber <> Attribute.AttributeNumber Then
+              _CanBeFollowedBy.Add(New CanFollowClass With {.Attribute = ea, .IsSelected = Not item.PreventFollowBy.Any(Function(p) p = ea.AttributeNumber)})
             End If
           Next
         End If
