@@ -49,7 +49,7 @@ Partial Public Class SmoothEditWindow
     Private Function IsActivePlayerForCurrentItem(p As MediaPlayerBase) As Boolean
         ' Because this uses And rather than AndAlso, p.State is read even when the ids differ,
         ' so it must not be Nothing.
-        Return p.MediaId = _MediaItem.MediaId And Not (p.State.Status = 4096)
+        Return p.MediaId = _MediaItem.MediaId And Not (p.State.Status = MediaPlayerState.StatusEnum.Playing)
     End Function
 
     Private Sub RefreshEditorCommands()

@@ -53,7 +53,7 @@ Partial Public Class SmoothEditWindow
             ' Audio content under this playout mode is stored as AudioFile, and the big content
             ' type selector is hidden.
             If (Me._MediaItem.ContentType = MediaContentTypesEnum.Audio AndAlso
-                Me.MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = 4096) Then
+                Me.MyriadDatabase.DatabaseSettings.Media.DatabasePlayoutMode = DatabasePlayoutModeEnum.ThirdParty) Then
                 Me._MediaItem.ContentType = MediaContentTypesEnum.AudioFile
                 Me.ViewModel.ShowBigContentTypeSelector = False
             End If
