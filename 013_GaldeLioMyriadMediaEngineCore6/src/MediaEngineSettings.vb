@@ -867,7 +867,7 @@ Public Class MediaEngineSettings
       ___BRDebug.ReportError(My.Resources.MediaEngineResources.ReadingListAvailableSoundDevicesText, ex, silentMode)
     End Try
 
-    ___BRDebug.Append("Number Suitable Playback Devices=" & CType(waveOutDeviceCount, Integer))
+    ___BRDebug.Append("Number Suitable Playback Devices=" & waveOutDeviceCount)
 
     Dim knownSoundDevice As KnownSoundDevicesEnum
     knownSoundDevice = KnownSoundDevicesEnum.Unknown

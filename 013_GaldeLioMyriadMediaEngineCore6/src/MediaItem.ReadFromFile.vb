@@ -228,19 +228,19 @@ Partial Public Class MediaItem
                                     For Each p In tag.Pictures
                                         Try
                                             Using mbs As New MemoryStream(p.Data.Data)
-                                                Dim oo As String = ""
+                                                Dim imageExtension As String = ""
                                                 ' Other MIME types get an empty extension but are
                                                 ' still written out.
                                                 If p.MimeType Like "image/*jpeg*" Then
-                                                    oo = "jpg"
+                                                    imageExtension = "jpg"
                                                 ElseIf p.MimeType Like "image/*bmp*" Then
-                                                    oo = "bmp"
+                                                    imageExtension = "bmp"
                                                 ElseIf p.MimeType Like "image/gif" Then
-                                                    oo = "gif"
+                                                    imageExtension = "gif"
                                                 ElseIf p.MimeType Like "image/png" Then
-                                                    oo = "png"
+                                                    imageExtension = "png"
                                                 End If
-                                                Dim tempName As String = GetTempFilename(oo)
+                                                Dim tempName As String = GetTempFilename(imageExtension)
                                                 Using fs = IO.File.Create(tempName)
                                                     mbs.CopyTo(fs)
                                                 End Using

@@ -744,8 +744,7 @@ Friend Class MediaPlayerAudio
   End Function
 
   Protected Overrides Async Function DoSeekWorkAsync(seekPosition As TimeSpan, actionSource As MediaPlayerState.PlayerEventArgs.ActionSourceEnum) As Task(Of Boolean)
-    Dim Result As Boolean = Await _SmoothPlayer.SeekTimeAsync(seekPosition)
-    Return Result
+    Return Await _SmoothPlayer.SeekTimeAsync(seekPosition)
   End Function
 
   Public Overrides Async Function CompleteActiveLoopAsync(jumpToLoopEnd As Boolean) As Task(Of Boolean)

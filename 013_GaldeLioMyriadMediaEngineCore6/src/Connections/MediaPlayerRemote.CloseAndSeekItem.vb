@@ -19,7 +19,7 @@ Partial Public Class MediaPlayerRemote
     ''' as does a null reply.
     ''' </summary>
     Public Overrides Async Function CloseAsync(Optional actionSource As MediaPlayerState.PlayerEventArgs.ActionSourceEnum = MediaPlayerState.PlayerEventArgs.ActionSourceEnum.System) As Task(Of Boolean)
-        ___BRDebug.EnterMethod2(CType(5, DebugMode), $"Player Reference {_Reference}")
+        ___BRDebug.EnterMethod2(DebugMode.Normal, $"Player Reference {_Reference}")
         ' Acquired before the Try so the Finally only releases a slot this call actually holds.
         Await _SendInProgressSlim.WaitAsync()
         Dim errorText As String = String.Format(My.Resources.MediaResources.CallingRemotePlayerEngine0ToCloseText, _Reference)
@@ -48,12 +48,12 @@ Partial Public Class MediaPlayerRemote
             Return False
         Finally
             _SendInProgressSlim.Release()
-            ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "")
         End Try
     End Function
 
     Public Overrides Async Function SeekItemAsync(newMediaItem As MediaItem, newPosition As TimeSpan, Optional params As ItemParams = Nothing) As Task(Of Boolean)
-        ___BRDebug.EnterMethod2(CType(5, DebugMode), $"Player Reference {_Reference}, {NameOf(newPosition)}:{newPosition}")
+        ___BRDebug.EnterMethod2(DebugMode.Normal, $"Player Reference {_Reference}, {NameOf(newPosition)}:{newPosition}")
 
         ' Resolution runs first so CheckCanProceed sees the resolved location.
         If ResolveMediaLocationAsync IsNot Nothing Then
@@ -99,7 +99,7 @@ Partial Public Class MediaPlayerRemote
         Finally
             IsSlowAsyncActionActive = False
             _SendInProgressSlim.Release()
-            ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "")
         End Try
     End Function
 
