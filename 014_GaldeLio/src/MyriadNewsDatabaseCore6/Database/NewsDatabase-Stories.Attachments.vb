@@ -87,8 +87,8 @@ Partial Public Class NewsDatabase
     End Function
 
     Public Async Function DeleteStoryImageAttachmentAsync(storyReference As Integer, filename As String) As Task(Of BooleanResult) Implements INewsDatabase.DeleteStoryImageAttachmentAsync
-        If storyReference <= 0 Then Return New BooleanResult(CBool(False), New ArgumentException(NameOf(storyReference)))
-        If String.IsNullOrWhiteSpace(filename) Then Return New BooleanResult(CBool(False), New ArgumentException(NameOf(filename)))
+        If storyReference <= 0 Then Return New BooleanResult(False, New ArgumentException(NameOf(storyReference)))
+        If String.IsNullOrWhiteSpace(filename) Then Return New BooleanResult(False, New ArgumentException(NameOf(filename)))
 
         Try
             Dim path As String = GetStoryFilePath(IO.Path.Combine(_FileLocations.News, "StoryFiles"), storyReference, filename)

@@ -29,7 +29,7 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
               ' RecordHDReference is text, and Val keeps only its leading number, so "123abc"
               ' becomes 123 and non-numeric text becomes 0.
               Dim Bulletin As New Bulletin() With {.Reference = reference, .Category = DatabaseMethods.SafeItem(Of Integer)(BulletinReader, "Category", 0), .Title = DatabaseMethods.SafeItem(Of String)(BulletinReader, "Title", Nothing),
-                .BulletinType = DatabaseMethods.SafeItem(Of Bulletin.BulletinTypeEnum)(BulletinReader, "BulletinType", CType(0, Bulletin.BulletinTypeEnum)), .BulletinTime = DatabaseMethods.SafeItem(Of Integer)(BulletinReader, "BulletinTime", 0),
+                .BulletinType = DatabaseMethods.SafeItem(Of Bulletin.BulletinTypeEnum)(BulletinReader, "BulletinType", Bulletin.BulletinTypeEnum.Dynamic), .BulletinTime = DatabaseMethods.SafeItem(Of Integer)(BulletinReader, "BulletinTime", 0),
                 .CreatedDateUtc = CDate(DatabaseMethods.SafeItem(Of String)(BulletinReader, "Created", Nothing)), .LastModifiedDateUtc = CDate(DatabaseMethods.SafeItem(Of String)(BulletinReader, "LastModified", Nothing)),
                 .UsedCount = DatabaseMethods.SafeItem(Of Integer)(BulletinReader, "UsedCount", 0), .UsedHistory = DatabaseMethods.SafeItem(Of String)(BulletinReader, "UsedHistory", Nothing),
                 .MaxRecordingLength = DatabaseMethods.SafeItem(Of Integer)(BulletinReader, "MaxRecordingLength", 0), .RecordingMediaId = CInt(Val(DatabaseMethods.SafeItem(Of String)(BulletinReader, "RecordHDReference", "0"))), .PadList = DatabaseMethods.SafeItem(Of String)(BulletinReader, "PadList", Nothing),

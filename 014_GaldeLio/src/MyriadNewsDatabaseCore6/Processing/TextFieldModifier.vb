@@ -68,8 +68,7 @@ Public Class TextFieldModifier
 
     Public Function ProcessField(Value As String) As String
         ' Unset parts add nothing, e.g. prefix "[", suffix "]" and "News" give "[News]".
-        Dim res As String = _prefix & Value & _suffix & ""
-        Return res
+        Return _prefix & Value & _suffix & ""
     End Function
 
     Public Function MatchesField(Value As String) As Boolean

@@ -39,7 +39,7 @@ Partial Public Class NewsSource
 
         If s Is Nothing Then Return False
 
-        Dim zzz As String = ""
+        Dim fieldText As String = ""
 
         Dim storyHasSucceeded As Boolean = False
 
@@ -202,18 +202,18 @@ Partial Public Class NewsSource
 
                                 Case TextFieldMemberEnum.CategoryCode
 
-                                    zzz = f.Field.GetField(storyInfo.StoryText, "")
-                                    If zzz > "" Then
+                                    fieldText = f.Field.GetField(storyInfo.StoryText, "")
+                                    If fieldText > "" Then
 
-                                        DoCategoryRouting(s, New String() {zzz}.ToList)
+                                        DoCategoryRouting(s, New String() {fieldText}.ToList)
                                     End If
 
                                 Case TextFieldMemberEnum.PriorityCode
 
-                                    zzz = f.Field.GetField(storyInfo.StoryText, "")
-                                    If zzz > "" Then
+                                    fieldText = f.Field.GetField(storyInfo.StoryText, "")
+                                    If fieldText > "" Then
 
-                                        DoPriorityRouting(s, zzz)
+                                        DoPriorityRouting(s, fieldText)
                                     End If
 
                                 Case TextFieldMemberEnum.Author
@@ -236,11 +236,11 @@ Partial Public Class NewsSource
 
                                     'First see if we have an existing MediaId
 
-                                    zzz = f.Field.GetField(storyInfo.StoryText, "").Trim
+                                    fieldText = f.Field.GetField(storyInfo.StoryText, "").Trim
                                     ' Text that is not numeric gives 0 and is skipped. Fractional
                                     ' ids are rounded by CInt, and a value too large for Integer
                                     ' throws into the outer Catch.
-                                    Dim mediaIdValue As Double = Val(zzz)
+                                    Dim mediaIdValue As Double = Val(fieldText)
                                     Dim foundMedia As MediaItem
 
                                     If mediaIdValue > 0 Then
@@ -255,15 +255,15 @@ Partial Public Class NewsSource
 
                                 Case TextFieldMemberEnum.AudioFile
 
-                                    zzz = f.Field.GetField(storyInfo.StoryText, s.OriginalAudioFile)
-                                    If zzz > "" Then
+                                    fieldText = f.Field.GetField(storyInfo.StoryText, s.OriginalAudioFile)
+                                    If fieldText > "" Then
 
                                         ' Check again after stripping, because the field may have
                                         ' held only line breaks and quotes.
-                                        zzz = zzz.Replace(vbCr, "").Replace(vbLf, "").Replace("'", "").Replace("""", "")
+                                        fieldText = fieldText.Replace(vbCr, "").Replace(vbLf, "").Replace("'", "").Replace("""", "")
 
-                                        If zzz > "" Then
-                                            s.OriginalAudioFile = zzz.Trim
+                                        If fieldText > "" Then
+                                            s.OriginalAudioFile = fieldText.Trim
                                             Dim audioFileItem As New RemoteAttachment
                                             audioFileItem.RemoteLocation = GetFullItemPath(Configuration.BasePath, Configuration.AudioConfiguration.SubPath, s.OriginalAudioFile)
                                             storyInfo.AudioFiles.Add(audioFileItem)
@@ -274,13 +274,13 @@ Partial Public Class NewsSource
                                 Case TextFieldMemberEnum.Time
 
                                     'Get the raw field
-                                    zzz = f.Field.GetField(storyInfo.StoryText, "")
+                                    fieldText = f.Field.GetField(storyInfo.StoryText, "")
 
                                     'Trim off any trailing characters - the TimeSpan.Parse will fail if there are trailing characters
-                                    For ctr As Integer = Len(zzz) To 1 Step -1
-                                        Dim z As String = Mid(zzz, ctr, 1)
+                                    For ctr As Integer = Len(fieldText) To 1 Step -1
+                                        Dim z As String = Mid(fieldText, ctr, 1)
                                         If z <> "." AndAlso z <> "," AndAlso z <> ":" AndAlso z <> "-" AndAlso z <> "@" Then
-                                            zzz = Left(zzz, ctr)
+                                            fieldText = Left(fieldText, ctr)
                                             Exit For
                                         End If
                                     Next
@@ -289,7 +289,7 @@ Partial Public Class NewsSource
                                     ' If parsing fails, ts stays at zero and the date is used on
                                     ' its own.
                                     Try
-                                        ts = TimeSpan.Parse(zzz)
+                                        ts = TimeSpan.Parse(fieldText)
                                     Catch ex As Exception
                                     End Try
 
@@ -297,13 +297,13 @@ Partial Public Class NewsSource
                                     Dim dTextField As TextFieldItem = Configuration.TextConfiguration.TextFields.Where(Function(tf) tf IsNot Nothing AndAlso tf.Type = TextFieldMemberEnum.Date).FirstOrDefault
                                     If dTextField IsNot Nothing Then
 
-                                        zzz = dTextField.Field.GetField(storyInfo.StoryText, "")
+                                        fieldText = dTextField.Field.GetField(storyInfo.StoryText, "")
 
                                         'Trim off any trailing characters - the Format.Date will fail if there are trailing characters
-                                        For ctr As Integer = Len(zzz) To 1 Step -1
-                                            Dim z As String = Mid(zzz, ctr, 1)
+                                        For ctr As Integer = Len(fieldText) To 1 Step -1
+                                            Dim z As String = Mid(fieldText, ctr, 1)
                                             If z <> "." AndAlso z <> "," AndAlso z <> ":" AndAlso z <> "-" AndAlso z <> "@" Then
-                                                zzz = Left(zzz, ctr)
+                                                fieldText = Left(fieldText, ctr)
                                                 Exit For
                                             End If
                                         Next
@@ -318,7 +318,7 @@ Partial Public Class NewsSource
 
                                     ' Day and month order follows the culture of the machine
                                     ' running the capture.
-                                    If Date.TryParse(zzz, Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.AllowInnerWhite Or Globalization.DateTimeStyles.AllowLeadingWhite Or Globalization.DateTimeStyles.AllowTrailingWhite Or Globalization.DateTimeStyles.AssumeLocal, d) Then
+                                    If Date.TryParse(fieldText, Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.AllowInnerWhite Or Globalization.DateTimeStyles.AllowLeadingWhite Or Globalization.DateTimeStyles.AllowTrailingWhite Or Globalization.DateTimeStyles.AssumeLocal, d) Then
 
                                         s.CreatedDateUtc = d.ToUniversalTime
                                         ' The time is added after converting to UTC. For example,
