@@ -7,15 +7,12 @@ Public Class StringListToStringConverter
   Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements Windows.Data.IValueConverter.Convert
 
     Dim oList As List(Of String) = TryCast(value, List(Of String))
-    Dim vReturnValue As Object
 
     If oList Is Nothing OrElse oList.Count = 0 Then
       Return ""
     End If
 
-    vReturnValue = Join(oList.ToArray, parameter)
-
-    Return vReturnValue
+    Return Join(oList.ToArray, parameter)
 
   End Function
 
