@@ -208,7 +208,7 @@ Public Class QaeCommandItem
 
                 Case Else
                     'if QAE not playing then check for chain command
-                    bPlayNext = (Me.LogItem.ChainType <> 0)
+                    bPlayNext = (Me.LogItem.ChainType <> LogItemChainTypeEnum.Stop)
 
             End Select
             Me.CueNextItemNeeded(CueNextItemNeededReasonEnum.ImmediateCueOnItemPlay, bPlayNext)

@@ -38,7 +38,6 @@ Public Class QaeSplitItem
 	' This should get called when QAE is closing - and by the QAE when this item is no longer current and there is nothing about to make it current (even though another item *might* want/try to make it current)
 	Protected Friend Overrides Sub DoCompletedWork()
 
-		' QNXT 7005
 		_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
 				MyriadNetworkStatus.DisplayEnum.NetworkFault, HardwareLineStateEnum.Off, TimeSpan.FromSeconds(1), "FromQAE")
 
@@ -437,7 +436,6 @@ Public Class QaeSplitItem
 				' The NetworkFault line is set On while the break plays. Close work and completed
 				' work turn it Off again.
 				If result Then
-					' QNXT 7005
 					_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
 						MyriadNetworkStatus.DisplayEnum.NetworkFault, HardwareLineStateEnum.On, TimeSpan.FromSeconds(1), "FromQAE")
 
@@ -460,7 +458,6 @@ Public Class QaeSplitItem
 				End If
 				result = Await _SplitManager.PlaySplitGroupAsync(saArgs)
 				If result Then
-					'QNXT 7005
 					If Not _ParentQae.Log.StationSettings.Split.WaitUntilComplete Then
 						StartNextItemNeeded(StartNextItemNeededReasonEnum.SplitItemNotWaitingForCompletion)
 					End If
@@ -517,7 +514,6 @@ Public Class QaeSplitItem
 		End If
 
 		If _LogItem.ItemType = MyriadItemTypes.SplitBreak Then
-			' QNXT 7005
 			_ParentQae?.HardwareManager?.SetHardwareStatusLines(Of MyriadNetworkStatus)(
 				MyriadNetworkStatus.DisplayEnum.NetworkFault, HardwareLineStateEnum.Off, TimeSpan.FromSeconds(1), "FromQAE")
 			' The SplitDumped pulse is sent only when the item is closed with Dump.

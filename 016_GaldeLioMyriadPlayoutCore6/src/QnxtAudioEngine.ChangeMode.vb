@@ -158,7 +158,7 @@ Partial Public Class QnxtAudioEngine
                     DebugAppend("Have On-Air Control so Removing Play Markers")
                     Dim clearPlayMarkerResult = Await FullLog.RemoveItemsPlayMarkersAsync(changeModeArgs.StartSequence)
                     If Not SilentMode AndAlso Not IsSuccess(clearPlayMarkerResult) Then
-                        MessageBox.Show(clearPlayMarkerResult.FailOrExceptionMessage, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)    '@ 2020-02-05 issue#23
+                        MessageBox.Show(clearPlayMarkerResult.FailOrExceptionMessage, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     End If
                 End If
 

@@ -167,7 +167,7 @@ Partial Public Class QnxtAudioEngine
                 ' to standby, so we should ignore this even until Standby changes.
                 ' In Instant mode we keep requesting StartNextItem, so if state is standby - exit
 
-                If _QaeState.Mode = DbCoreShared.QaeModeEnum.PlayoutDefaultList AndAlso sender.LogItem.ChainType = 0 Then Exit Select
+                If _QaeState.Mode = DbCoreShared.QaeModeEnum.PlayoutDefaultList AndAlso sender.LogItem.ChainType = LogItemChainTypeEnum.Stop Then Exit Select
 
                 ' Reached only for the current item, and never for a chain type 0 item in default
                 ' list mode.
@@ -433,7 +433,7 @@ Partial Public Class QnxtAudioEngine
             If QaeNewCurrentItem.LogItem IsNot Nothing Then
 
                 ' If we're in lineOutMode then always send the audio deck now playing information, so that we can see what's happening on the seach deck.
-                If QaeNewCurrentItem.HasChainType And QaeNewCurrentItem.LogItem.ChainType = 0 And _QaeState.Mode = DbCoreShared.QaeModeEnum.PlayoutDefaultList Then
+                If QaeNewCurrentItem.HasChainType And QaeNewCurrentItem.LogItem.ChainType = LogItemChainTypeEnum.Stop And _QaeState.Mode = DbCoreShared.QaeModeEnum.PlayoutDefaultList Then
                     includeAudioDeckInNowPlaying = True
                 Else
 

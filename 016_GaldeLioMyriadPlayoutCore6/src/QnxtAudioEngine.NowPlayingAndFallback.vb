@@ -68,7 +68,7 @@ Partial Public Class QnxtAudioEngine
                 ElseIf sendCurrentHourInfo Then
                     Dim task3 = connection.SendCurrentShowInfoAsync()
                     If task3 IsNot Nothing Then
-                        tasks.Add(CType(task3, Task))
+                        tasks.Add(task3)
                     End If
                 End If
             Next

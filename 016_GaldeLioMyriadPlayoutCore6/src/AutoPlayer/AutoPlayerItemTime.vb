@@ -102,8 +102,7 @@ Namespace AutoPlayer
     ''' gives 604740, not Sunday.
     ''' </summary>
     Public Function AddSeconds(ByRef seconds As Integer) As AutoPlayerItemTime
-      Dim newTime As New AutoPlayerItemTime(Me.StartTime.TotalSeconds + seconds)
-      Return newTime
+      Return New AutoPlayerItemTime(Me.StartTime.TotalSeconds + seconds)
     End Function
 
     Public Property SecondInHour As Double

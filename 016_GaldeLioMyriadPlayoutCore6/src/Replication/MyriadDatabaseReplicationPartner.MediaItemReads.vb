@@ -11,26 +11,22 @@ Namespace Replication
 
 
     Public Async Function ReadMediaItemAsync(mediaId As Integer, additionalInfo As MediaItemAdditionalInfoEnum, useReadCache As Boolean) As Task(Of ObjectResult(Of MediaItem)) Implements IReplicationPartner.ReadMediaItemAsync
-      Dim result = Await MyriadDatabase.Media.ReadItemAsync(mediaId, 0, 0, additionalInfo, MediaItemExtraInfoEnum.None, useReadCache)
-      Return result
+      Return Await MyriadDatabase.Media.ReadItemAsync(mediaId, 0, 0, additionalInfo, MediaItemExtraInfoEnum.None, useReadCache)
     End Function
 
     Public Async Function WriteMediaItemAsync(mediaItem As MediaItem, additionalInfo As MediaItemAdditionalInfoEnum, flags As WriteMediaItemFlags) As Task(Of BooleanResult) Implements IReplicationPartner.WriteMediaItemAsync
       ' The write runs synchronously on the caller's thread; the awaited completed task only
       ' fulfils the Async signature, and exceptions still surface through the returned task.
       Await Task.CompletedTask
-      Dim result As New BooleanResult(MyriadDatabase.Media.WriteItem(mediaItem, additionalInfo, flags))
-      Return result
+      Return New BooleanResult(MyriadDatabase.Media.WriteItem(mediaItem, additionalInfo, flags))
     End Function
 
     Public Async Function ReadEntireMediaItemAsync(mediaId As Integer) As Task(Of ObjectResult(Of MediaItem)) Implements IReplicationPartner.ReadEntireMediaItemAsync
-      Dim result = Await MyriadDatabase.Media.ReadEntireItemAsync(mediaId)
-      Return result
+      Return Await MyriadDatabase.Media.ReadEntireItemAsync(mediaId)
     End Function
 
     Public Async Function ReadMediaItemsAsync(mediaIds As List(Of Integer), stationId As Integer, populateMissingItems As Boolean, mediaItemAdditionalInfoEnum As MediaItemAdditionalInfoEnum) As Task(Of ObjectResult(Of MediaItems)) Implements IReplicationPartner.ReadMediaItemsAsync
-      Dim result = Await MyriadDatabase.Media.ReadItemsAsync(mediaIds, stationId, populateMissingItems, mediaItemAdditionalInfoEnum)
-      Return result
+      Return Await MyriadDatabase.Media.ReadItemsAsync(mediaIds, stationId, populateMissingItems, mediaItemAdditionalInfoEnum)
     End Function
 
 
@@ -49,8 +45,7 @@ Namespace Replication
       ' No time-zone conversion is applied on read, unlike the write below, so the value comes
       ' back as stored.
       Dim serverUTCNow = MyriadDatabase.ReadMediaSyncLastCheckedDate(groupName)
-      Dim result = New DateTimeResult(serverUTCNow)
-      Return result
+      Return New DateTimeResult(serverUTCNow)
     End Function
 
     Public Async Function WriteMediaSyncLastCheckedDateAsync(groupName As String, utcNow As DateTime) As Task(Of BooleanResult) Implements IReplicationPartner.WriteMediaSyncLastCheckedDateAsync
@@ -58,8 +53,7 @@ Namespace Replication
       Await Task.CompletedTask
       ' ToUniversalTime leaves a Utc value unchanged but treats Unspecified and Local values as
       ' local time and shifts them, so callers should pass a DateTimeKind.Utc value.
-      Dim result = New BooleanResult(MyriadDatabase.WriteMediaSyncLastCheckedDate(groupName, utcNow.ToUniversalTime))
-      Return result
+      Return New BooleanResult(MyriadDatabase.WriteMediaSyncLastCheckedDate(groupName, utcNow.ToUniversalTime))
     End Function
 
   End Class

@@ -120,7 +120,7 @@ Namespace Replication
 
                             ' Artist IDs inside the group are remapped against the destination's
                             ' artist list. This is skipped when Artists is Nothing.
-                            If newDestinationStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newDestinationStationCopy, localArtists, DirectCast(Me.LocalReplication, IReplicationPartner))
+                            If newDestinationStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newDestinationStationCopy, localArtists, Me.LocalReplication)
                             Dim result As IntegerResult = Await Me.LocalReplication.WriteArtistGroupAsync(newDestinationStationCopy, WriteArtistGroupFlags.ReplicationUpdate)
 
                             ' A missing result or a result of 0 counts as failure. Otherwise
@@ -147,7 +147,7 @@ Namespace Replication
                             End If
                             Dim newDestinationStationCopy As ArtistGroupInfo = localArtistGroup.GetCopy
                             newDestinationStationCopy.ArtistGroupId = remoteId
-                            If newDestinationStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newDestinationStationCopy, remoteArtists, DirectCast(Me.RemoteReplication, IReplicationPartner))
+                            If newDestinationStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newDestinationStationCopy, remoteArtists, Me.RemoteReplication)
                             Dim result As IntegerResult = Await remotePartner.WriteArtistGroupAsync(newDestinationStationCopy, WriteArtistGroupFlags.ReplicationUpdate)
                             If result IsNot Nothing AndAlso result.Result <> 0 Then
                                 RaiseLogEvent(String.Format(PlayoutStringResources.SentLocalArtistGroup0ToRemoteStationText, newDestinationStationCopy.ArtistGroupName), LogEventLevelEnum.Healthy)
@@ -206,7 +206,7 @@ Namespace Replication
                             End If
                             Dim newSourceStationCopy As ArtistGroupInfo = remoteArtistGroup.GetCopy
                             newSourceStationCopy.ArtistGroupId = localId
-                            If newSourceStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newSourceStationCopy, localArtists, DirectCast(Me.LocalReplication, IReplicationPartner))
+                            If newSourceStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newSourceStationCopy, localArtists, Me.LocalReplication)
                             Dim result As IntegerResult = Await Me.LocalReplication.WriteArtistGroupAsync(newSourceStationCopy, WriteArtistGroupFlags.ReplicationUpdate)
                             If result IsNot Nothing AndAlso result.Result <> 0 Then
                                 RaiseLogEvent(String.Format(PlayoutStringResources.DownloadedArtistGroup0FromRemoteStationToLocalDatabaseText, If(newSourceStationCopy Is Nothing, Nothing, newSourceStationCopy.ArtistGroupName)), LogEventLevelEnum.Healthy)
@@ -222,7 +222,7 @@ Namespace Replication
                             End If
                             Dim newSourceStationCopy As ArtistGroupInfo = localArtistGroup.GetCopy
                             newSourceStationCopy.ArtistGroupId = remoteId
-                            If newSourceStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newSourceStationCopy, remoteArtists, DirectCast(Me.RemoteReplication, IReplicationPartner))
+                            If newSourceStationCopy.Artists IsNot Nothing Then Await Me.ResolveArtistIdsAsync(newSourceStationCopy, remoteArtists, Me.RemoteReplication)
                             Dim result2 As IntegerResult = Await remotePartner.WriteArtistGroupAsync(newSourceStationCopy, WriteArtistGroupFlags.ReplicationUpdate)
                             If result2 IsNot Nothing AndAlso result2.Result <> 0 Then
                                 RaiseLogEvent(String.Format(PlayoutStringResources.SentNewArtistGroup0ToRemoteStationText, If(newSourceStationCopy Is Nothing, Nothing, newSourceStationCopy.ArtistGroupName)), LogEventLevelEnum.Healthy)

@@ -20,8 +20,7 @@ Partial Public Class ResReplicationPartner
     ''' The client's result is returned as is, failures included.
     ''' </summary>
     Public Async Function GetDatabaseDescriptionAsync() As Task(Of ObjectResult(Of DatabaseDescription)) Implements IReplicationPartner.GetDatabaseDescriptionAsync
-        Dim resData As ObjectResult(Of DatabaseDescription) = Await _ResClient.GetDatabaseDescriptionAsync()
-        Return resData
+        Return Await _ResClient.GetDatabaseDescriptionAsync()
     End Function
 
 #End Region
@@ -36,8 +35,7 @@ Partial Public Class ResReplicationPartner
                                                               Optional ByVal modifiedSinceUtc As Date? = Nothing) As Task(Of ObjectResult(Of List(Of ScheduleItemsModifiedSinceResult))) _
                                                               Implements IReplicationPartner.ReadScheduleItemsModifiedSinceAsync
 
-        Dim resData As ObjectResult(Of List(Of ScheduleItemsModifiedSinceResult)) = Await _ResClient.ReadScheduleItemsModifiedSinceAsync(stationId, itemType, modifiedSinceUtc)
-        Return resData
+        Return Await _ResClient.ReadScheduleItemsModifiedSinceAsync(stationId, itemType, modifiedSinceUtc)
     End Function
 
 #End Region
@@ -47,8 +45,7 @@ Partial Public Class ResReplicationPartner
     Public Async Function ReadStationsAsync(ByVal params As MyriadDatabaseBase.ReadStationsParams) _
         As Task(Of ObjectResult(Of List(Of StationInfo))) Implements IReplicationPartner.ReadStationsAsync
 
-        Dim resData As ObjectResult(Of List(Of StationInfo)) = Await _ResClient.ReadStationsAsync(params)
-        Return resData
+        Return Await _ResClient.ReadStationsAsync(params)
     End Function
 
     Public Async Function ReadStationInfoAsync(ByVal stationId As Integer) As Task(Of ObjectResult(Of StationInfo)) _
@@ -73,8 +70,7 @@ Partial Public Class ResReplicationPartner
     End Function
 
     Public Async Function CreateStationWithParamsAsync(ByVal params As MyriadDatabase.CreateStationParams) As Task(Of BooleanResult) Implements IReplicationPartner.CreateStationWithParamsAsync
-        Dim res As BooleanResult = Await _ResClient.CreateStationWithParamsAsync(params)
-        Return res
+        Return Await _ResClient.CreateStationWithParamsAsync(params)
     End Function
 
     Public Async Function WriteStationInfoAsync(ByVal info As StationInfo) As Task(Of BooleanResult) Implements IReplicationPartner.WriteStationInfoAsync
@@ -82,8 +78,7 @@ Partial Public Class ResReplicationPartner
         Await Task.CompletedTask
         ' Remote updating of station details always fails with this message, and the given info is
         ' ignored.
-        Dim res As New BooleanResult With {.FailMessage = My.Resources.PlayoutStringResources.ResReplicationPartnerDoesNotSupportRemotelyUpdatingStationDetailsText}
-        Return res
+        Return New BooleanResult With {.FailMessage = My.Resources.PlayoutStringResources.ResReplicationPartnerDoesNotSupportRemotelyUpdatingStationDetailsText}
     End Function
 
     Public Async Function ReadStationEnablerCodeAsync(ByVal stationId As Integer) As Task(Of ObjectResult(Of StationEnablerCodeInfo)) Implements IReplicationPartner.ReadStationEnablerCodeAsync

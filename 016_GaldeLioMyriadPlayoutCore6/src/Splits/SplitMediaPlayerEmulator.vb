@@ -237,7 +237,7 @@ Namespace Splits
             ' Once MediaItem is Nothing, a tick that fires after this reset exits before it can
             ' reschedule the timer.
             State.MediaItem = Nothing
-            State.Status = 0
+            State.Status = MediaPlayerState.StatusEnum.Closed
             State.MediaEndReached = False
 
             ' Trigger the close event

@@ -97,7 +97,7 @@ Namespace Connections.SignalR
                         ReportError(My.Resources.PlayoutStringResources.ConnectingToOnairMyriadPlayoutText,
                                     connectResult.ToString,
                                     silentMode)
-                        ___BRDebug.ExitMethod2(DebugMode.Connections, "GetSettings failed - " & CStr(connectResult.FailOrExceptionMessage))
+                        ___BRDebug.ExitMethod2(DebugMode.Connections, "GetSettings failed - " & connectResult.FailOrExceptionMessage)
                         Return ConnectResultEnum.OnAirMyriadDatabaseIncorrect
                     End If
 

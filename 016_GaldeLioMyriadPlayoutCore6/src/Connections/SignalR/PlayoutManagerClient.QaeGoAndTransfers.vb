@@ -97,8 +97,7 @@ Partial Public Class PlayoutManagerClient
     If _HubProxy Is Nothing Then Return New BooleanResult(False, Localisation.My.Resources.GeneralResources.NotConnectedText)
 
     Try
-      Dim Result = Await _HubProxy.Invoke(Of BooleanResult)("QaeStartSmartTransfer", destLocationId)
-      Return Result
+      Return Await _HubProxy.Invoke(Of BooleanResult)("QaeStartSmartTransfer", destLocationId)
 
     Catch ex As Exception
       ReportError("requesting Log Playback to be transferred", ex, True, False)
@@ -110,8 +109,7 @@ Partial Public Class PlayoutManagerClient
     If _HubProxy Is Nothing Then Return New BooleanResult(False, Localisation.My.Resources.GeneralResources.NotConnectedText)
 
     Try
-      Dim Result = Await _HubProxy.Invoke(Of BooleanResult)("QaeCompleteSmartTransfer")
-      Return Result
+      Return Await _HubProxy.Invoke(Of BooleanResult)("QaeCompleteSmartTransfer")
 
     Catch ex As Exception
       ReportError("requesting completion of Log Playback transfer", ex, True, False)
@@ -123,8 +121,7 @@ Partial Public Class PlayoutManagerClient
     If _HubProxy Is Nothing Then Return New BooleanResult(False, Localisation.My.Resources.GeneralResources.NotConnectedText)
 
     Try
-      Dim Result = Await _HubProxy.Invoke(Of BooleanResult)("QaeCancelSmartTransfer")
-      Return Result
+      Return Await _HubProxy.Invoke(Of BooleanResult)("QaeCancelSmartTransfer")
 
     Catch ex As Exception
       ReportError("requesting cancellation of Log Playback transfer", ex, True, False)

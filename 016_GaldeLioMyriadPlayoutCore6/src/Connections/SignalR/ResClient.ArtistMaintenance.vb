@@ -18,13 +18,12 @@ Namespace Connections.SignalR
                 ' SignalR matches the hub method name and arguments by position, so they must
                 ' match the server hub exactly. A mismatch or a dropped connection throws and is
                 ' handled below.
-                Dim result As IntegerResult = Await _HubProxy.Invoke(Of IntegerResult)("DeleteAllUnusedArtists")
-                Return result
+                Return Await _HubProxy.Invoke(Of IntegerResult)("DeleteAllUnusedArtists")
             Catch ex As Exception
-                Dim reportSEvenDebug As String = ___BRDebug.ReportError("deleting unused Artists", ex, True, False)
+                Dim errorReport As String = ___BRDebug.ReportError("deleting unused Artists", ex, True, False)
                 ' Failures come back as a result, not an exception. The count is 0 and the
                 ' ReportError text becomes the message the caller shows.
-                Return New IntegerResult(0, ex) With {.FailMessage = reportSEvenDebug}
+                Return New IntegerResult(0, ex) With {.FailMessage = errorReport}
             End Try
         End Function
         Public Async Function MergeArtistsAsync(artistIds As List(Of ArtistInfo), destinationArtistInfo As ArtistInfo) As Task(Of IntegerResult)
@@ -33,22 +32,20 @@ Namespace Connections.SignalR
             Try
                 ' Arguments are sent in this order: the artists to merge first, then the
                 ' destination artist.
-                Dim result As IntegerResult = Await _HubProxy.Invoke(Of IntegerResult)("MergeArtists", artistIds, destinationArtistInfo)
-                Return result
+                Return Await _HubProxy.Invoke(Of IntegerResult)("MergeArtists", artistIds, destinationArtistInfo)
             Catch ex As Exception
-                Dim reportSEvenDebug As String = ___BRDebug.ReportError("merging the Artists", ex, True, False)
-                Return New IntegerResult(0, ex) With {.FailMessage = reportSEvenDebug}
+                Dim errorReport As String = ___BRDebug.ReportError("merging the Artists", ex, True, False)
+                Return New IntegerResult(0, ex) With {.FailMessage = errorReport}
             End Try
         End Function
         Public Async Function TitleCaseArtistsAsync(artistIds As List(Of Integer)) As Task(Of IntegerResult)
             If _HubProxy Is Nothing Then Return New IntegerResult With {.FailMessage = My.Resources.GeneralResources.NotConnectedText}
 
             Try
-                Dim result As IntegerResult = Await _HubProxy.Invoke(Of IntegerResult)("TitleCaseArtists", artistIds)
-                Return result
+                Return Await _HubProxy.Invoke(Of IntegerResult)("TitleCaseArtists", artistIds)
             Catch ex As Exception
-                Dim reportSEvenDebug As String = ___BRDebug.ReportError("updating the Title casing of the Artists", ex, True, False)
-                Return New IntegerResult(0, ex) With {.FailMessage = reportSEvenDebug}
+                Dim errorReport As String = ___BRDebug.ReportError("updating the Title casing of the Artists", ex, True, False)
+                Return New IntegerResult(0, ex) With {.FailMessage = errorReport}
             End Try
         End Function
 
@@ -56,11 +53,10 @@ Namespace Connections.SignalR
             If _HubProxy Is Nothing Then Return New IntegerResult With {.FailMessage = My.Resources.GeneralResources.NotConnectedText}
 
             Try
-                Dim result As IntegerResult = Await _HubProxy.Invoke(Of IntegerResult)("TitleCaseItemTitles", ItemTitleIds)
-                Return result
+                Return Await _HubProxy.Invoke(Of IntegerResult)("TitleCaseItemTitles", ItemTitleIds)
             Catch ex As Exception
-                Dim reportSEvenDebug As String = ___BRDebug.ReportError("updating the Title casing of the ItemTitles", ex, True, False)
-                Return New IntegerResult(0, ex) With {.FailMessage = reportSEvenDebug}
+                Dim errorReport As String = ___BRDebug.ReportError("updating the Title casing of the ItemTitles", ex, True, False)
+                Return New IntegerResult(0, ex) With {.FailMessage = errorReport}
             End Try
         End Function
         Public Async Function ReadItemsByArtistAsync(artistId As Integer) As Task(Of ObjectResult(Of MediaItems))
@@ -68,13 +64,12 @@ Namespace Connections.SignalR
             If _HubProxy Is Nothing Then Return New ObjectResult(Of MediaItems)() With {.FailMessage = My.Resources.GeneralResources.NotConnectedText}
 
             Try
-                Dim result As ObjectResult(Of MediaItems) = Await _HubProxy.Invoke(Of ObjectResult(Of MediaItems))("ReadItemsByArtist", artistId)
-                Return result
+                Return Await _HubProxy.Invoke(Of ObjectResult(Of MediaItems))("ReadItemsByArtist", artistId)
             Catch ex As Exception
-                Dim reportSEvenDebug As String = ___BRDebug.ReportError("reading items by the artist", ex, True, False)
+                Dim errorReport As String = ___BRDebug.ReportError("reading items by the artist", ex, True, False)
                 ' As with the count methods, the reported text and exception go into the result,
                 ' so callers check it instead of catching.
-                Return New ObjectResult(Of MediaItems)(reportSEvenDebug, ex)
+                Return New ObjectResult(Of MediaItems)(errorReport, ex)
             End Try
         End Function
 
@@ -82,11 +77,10 @@ Namespace Connections.SignalR
             If _HubProxy Is Nothing Then Return New ObjectResult(Of List(Of ArtistExternalInfo))() With {.FailMessage = My.Resources.GeneralResources.NotConnectedText}
 
             Try
-                Dim result As ObjectResult(Of List(Of ArtistExternalInfo)) = Await _HubProxy.Invoke(Of ObjectResult(Of List(Of ArtistExternalInfo)))("ReadArtistExternalInfo", artistId)
-                Return result
+                Return Await _HubProxy.Invoke(Of ObjectResult(Of List(Of ArtistExternalInfo)))("ReadArtistExternalInfo", artistId)
             Catch ex As Exception
-                Dim reportSEvenDebug As String = ___BRDebug.ReportError("reading the external information for the artist", ex, True, False)
-                Return New ObjectResult(Of List(Of ArtistExternalInfo))(reportSEvenDebug, ex)
+                Dim errorReport As String = ___BRDebug.ReportError("reading the external information for the artist", ex, True, False)
+                Return New ObjectResult(Of List(Of ArtistExternalInfo))(errorReport, ex)
             End Try
         End Function
         ''' <summary>

@@ -135,8 +135,7 @@ Partial Public Class ResClient
         If rulesReference <= 0 Then Return New ObjectResult(Of MyriadDatabaseCore6.Schedule.Rules.StationRules) With {.FailMessage = My.Resources.PlayoutStringResources.InvalidStationRulesReferenceText}
 
         Try
-            Dim result As ObjectResult(Of MyriadDatabaseCore6.Schedule.Rules.StationRules) = Await _HubProxy.Invoke(Of ObjectResult(Of MyriadDatabaseCore6.Schedule.Rules.StationRules))("ReadStationRules", rulesReference)
-            Return result
+            Return Await _HubProxy.Invoke(Of ObjectResult(Of MyriadDatabaseCore6.Schedule.Rules.StationRules))("ReadStationRules", rulesReference)
 
         Catch ex As Exception
             Dim FailMessage As String = ReportError("reading the Station Rules from the remote connection", ex, True, False)
@@ -156,8 +155,7 @@ Partial Public Class ResClient
         Try
             ' The includeDeleted flag is passed straight through. Whether deleted rules appear in
             ' the list depends only on the server's handling of it.
-            Dim result As ObjectResult(Of List(Of MyriadDatabaseCore6.Schedule.Rules.StationRulesInformation)) = Await _HubProxy.Invoke(Of ObjectResult(Of List(Of MyriadDatabaseCore6.Schedule.Rules.StationRulesInformation)))("ReadAllStationRulesInformation", stationId, includeDeleted)
-            Return result
+            Return Await _HubProxy.Invoke(Of ObjectResult(Of List(Of MyriadDatabaseCore6.Schedule.Rules.StationRulesInformation)))("ReadAllStationRulesInformation", stationId, includeDeleted)
 
         Catch ex As Exception
             Dim FailMessage As String = ReportError("reading the Station Rules information from the remote connection", ex, True, False)
