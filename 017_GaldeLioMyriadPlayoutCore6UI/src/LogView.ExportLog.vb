@@ -17,8 +17,7 @@ Partial Public Class LogView
 
 
   Private Async Function JumpToLiveRemoteMode(qae As IQae, sequenceToStartPlayoutFrom As LogItemSequence) As Task(Of Boolean)
-    Dim isOk As Boolean = Await CType(qae, QaeBase).ChangeModeAsync(sequenceToStartPlayoutFrom, DbCoreShared.QaeModeEnum.Towards, IQae.ChangeModeReasonEnum.JumpToLiveNotRunning, True, False, False)
-    Return isOk
+    Return Await CType(qae, QaeBase).ChangeModeAsync(sequenceToStartPlayoutFrom, DbCoreShared.QaeModeEnum.Towards, IQae.ChangeModeReasonEnum.JumpToLiveNotRunning, True, False, False)
   End Function
 
 

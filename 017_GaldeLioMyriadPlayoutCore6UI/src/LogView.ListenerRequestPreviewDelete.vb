@@ -71,13 +71,13 @@ Partial Public Class LogView
 
         ' The log is captured once, so the call after the await works on the log current at
         ' the start.
-        Dim Me_Log As MyriadLog = Me.Log
+        Dim currentLog As MyriadLog = Me.Log
 
         Dim dcResult As BooleanResult = Nothing
         ' The wait cursor stays until the awaited update finishes, because disposal happens
         ' after the await.
         Using (New WaitCursor(Me))
-            dcResult = Await Me_Log.UpdateItemWithListenerRequestAsync(itemVm.LogItem, False, True)
+            dcResult = Await currentLog.UpdateItemWithListenerRequestAsync(itemVm.LogItem, False, True)
         End Using
 
         ' A Nothing result shows no message. An error message wins over a false result.
