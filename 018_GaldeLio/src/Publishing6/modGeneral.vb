@@ -418,8 +418,7 @@ Namespace Global.GaldeLio.Common6
             Using md5 As MD5 = MD5.Create()
                 Dim data As Byte() = md5.ComputeHash(Encoding.UTF8.GetBytes(text))
                 ' The result is 32 uppercase hex characters built from the UTF-8 bytes.
-                Dim checkSum As String = String.Concat(data.Select(Function(x As Byte) x.ToString("X2")))
-                Return checkSum
+                Return String.Concat(data.Select(Function(x As Byte) x.ToString("X2")))
             End Using
         End Function
         Public Function GetGuidForString(ByVal text As String) As Guid
