@@ -601,7 +601,7 @@ Public NotInheritable Class SmxPlayer
       ' Failing to register for endpoint notifications is logged but does not stop the open. The
       ' flag records whether CloseRenderDevice has to unregister.
       lInitHResult = Smx.MMDeviceEnumerator.RegisterEndpointNotificationCallback(Me)
-      _mmNotificationRegistered = (lInitHResult = 0)
+      _mmNotificationRegistered = (lInitHResult = SmxTypes.S_OK)
       If Not _mmNotificationRegistered Then
         ___BRDebug.Append2(___BRDebug.DebugMode, $"Failed to register rendering device for notification callback: 0x{lInitHResult.ToString("X8")} {Marshal.GetExceptionForHR(lInitHResult).Message}")
       End If
@@ -1472,7 +1472,7 @@ Public NotInheritable Class SmxPlayer
       End If
 
       lResult = _AudioClient.GetCurrentPadding(_clientPadding)
-      If lResult <> 0 Then
+      If lResult <> SmxTypes.S_OK Then
         Marshal.ThrowExceptionForHR(lResult)
       End If
 
@@ -1515,7 +1515,7 @@ Public NotInheritable Class SmxPlayer
         ' Get destination buffer
         lResult = _AudioRenderClient.GetBuffer(CUInt(lCopyFrames), _pClientData)
 
-        If lResult = 0 Then
+        If lResult = SmxTypes.S_OK Then
           ' Copy local buffer to audio buffer
           Marshal.Copy(lNextBuffer.Data, lNextBuffer.DataOffset, _pClientData, lDataInts)
           ' Release buffer to send to render device
@@ -1670,7 +1670,7 @@ Public NotInheritable Class SmxPlayer
       Return lResult.Task
     End If
 
-    Dim lRuh As Integer = 0
+    Dim lStartResult As Integer = 0
 
     Dim lThread As New Thread(Sub()
 
@@ -1689,13 +1689,13 @@ Public NotInheritable Class SmxPlayer
                                     ' The starvation timer is reset before starting, so time
                                     ' spent paused or cued is not counted as starvation.
                                     _lastBufferRenderTimeUtc = Date.UtcNow
-                                    lRuh = StartAudioClient()
+                                    lStartResult = StartAudioClient()
                                     _lastPlayStartTimeUtc = Date.UtcNow
                                     SetState(Smx.PlayerStateEnum.Playing)
                                     RaiseStartedEvent()
                                   End If
 
-                                  lResult.SetResult(lRuh)
+                                  lResult.SetResult(lStartResult)
 
                                 Catch ex As Exception
                                   ___BRDebug.Append2(DebugMode.Verbose, $"0x{ex.HResult.ToString("X8")} : {ex.Message}")
@@ -1746,7 +1746,7 @@ Public NotInheritable Class SmxPlayer
           Dim lChannelCount As UInteger = CUInt(lOpenParams.Channels * 2)
           newVolume = Math.Min(Math.Max(newVolume, 0), 1)
           lResult = _AudioStreamVolume.SetChannelVolume(lChannelCount, newVolume)
-          If lResult = 0 Then
+          If lResult = SmxTypes.S_OK Then
             lResult = _AudioStreamVolume.SetChannelVolume(CUInt(lChannelCount + 1), newVolume)
             ' LastSetVolume changes only when the first channel was set successfully.
             _LastSetVolume = newVolume
@@ -1973,7 +1973,7 @@ Public NotInheritable Class SmxPlayer
 
     Try
       StartAudioClient()
-      If _AudioRenderClient.GetBuffer(CType(lPseudoSampleCount, UInteger), lResult) = 0 Then
+      If _AudioRenderClient.GetBuffer(CType(lPseudoSampleCount, UInteger), lResult) = SmxTypes.S_OK Then
         _AudioRenderClient.ReleaseBuffer(CType(lPseudoSampleCount, UInteger), Wasapi.AudioClientBufferFlags.AUDCLNT_BUFFERFLAGS_SILENT)
       End If
       StopAudioClientWithReset()
@@ -2538,10 +2538,10 @@ Public NotInheritable Class SmxPlayer
                                 Try
                                   Dim lSelected As Boolean
                                   Dim lStreamDescriptor As MediaFoundation.IMFStreamDescriptor = Nothing
-                                  Dim lSteamIdentifier As UInt32
+                                  Dim lStreamIdentifier As UInt32
                                   _PresentationDescriptor.GetStreamDescriptorByIndex(0, lSelected, lStreamDescriptor)
-                                  lStreamDescriptor.GetStreamIdentifier(lSteamIdentifier)
-                                  _MetadataProvider.GetMFMetadata(_PresentationDescriptor, lSteamIdentifier, 0, lMetaData)
+                                  lStreamDescriptor.GetStreamIdentifier(lStreamIdentifier)
+                                  _MetadataProvider.GetMFMetadata(_PresentationDescriptor, lStreamIdentifier, 0, lMetaData)
                                   lMetaData.GetAllPropertyNames(lPropVariant)
                                   lNameOfsetsAddressList = lPropVariant.blobVal.Data
                                   For i As Integer = 0 To lPropVariant.blobVal.Length - 1
@@ -3182,7 +3182,7 @@ Public NotInheritable Class SmxPlayer
         ___BRDebug.Append2(___BRDebug.DebugMode, "Source Reader reached end of source.")
         Return
 
-      ElseIf pSample.HResult <> 0 Then
+      ElseIf pSample.HResult <> SmxTypes.S_OK Then
         Me.IsEof = True
         _endReachedReason = SmxTypes.AudioEndReachedReasonEnum.SourceError
         EndReachedDescription = New Win32Exception(pSample.HResult).Message
