@@ -18,9 +18,9 @@ Imports GaldeLio.MyriadMediaEditorCore6.UI
 
 Partial Friend Class DesktopAppShared
 
-    Partial Friend NotInheritable Class cb
+    Partial Friend NotInheritable Class ReplicationEventLogger
         Inherits System.Object
-        Public yo As GaldeLio.MyriadMediaEngineCore6.AppLog
+        Public AppLog As GaldeLio.MyriadMediaEngineCore6.AppLog
 
         ''' <summary>
         ''' Fail and Warn block on a topmost message box before logging. Info is only logged.
@@ -35,8 +35,8 @@ Partial Friend Class DesktopAppShared
                 Case Replication.ReplicationClient.LogEventLevelEnum.Info
             End Select
 
-            ' When yo is Nothing, nothing is logged, and Info events leave no trace at all.
-            yo?.Add(GaldeLio.MyriadMediaEngineCore6.AppLogItemStruct.SourceTypeEnum.Playout, level.EnumName, eventText)
+            ' When AppLog is Nothing, nothing is logged, and Info events leave no trace at all.
+            AppLog?.Add(GaldeLio.MyriadMediaEngineCore6.AppLogItemStruct.SourceTypeEnum.Playout, level.EnumName, eventText)
         End Sub
     End Class
 

@@ -24,7 +24,7 @@ Imports GaldeLio.Licensing6.UI
 Partial Class MainWindow
     Inherits System.Windows.Window
 
-    Private Function mi(s As StationInfo) As StationInfoViewModel
+    Private Function GetStationInfoViewModel(s As StationInfo) As StationInfoViewModel
         Return _MyriadDatabase.GetStationInfoViewModel(s.StationId)
     End Function
 

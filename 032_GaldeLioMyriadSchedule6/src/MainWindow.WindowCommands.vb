@@ -89,8 +89,7 @@ Partial Class MainWindow
 #Region " Media Engine Settings "
 
     Private Function CanExecuteEditMediaEngineSettings() As Boolean
-        Dim b As Boolean = True
-        Return b
+        Return True
     End Function
 
     ''' <summary>

@@ -218,8 +218,7 @@ Partial Public Class SmoothEditWindow
     End Property
 
     Private Function CanRunArtistHistoryReport(artist As ArtistInfo) As Boolean
-        Dim result As Boolean = True
-        Return result
+        Return True
     End Function
 
     Public ReadOnly Property DisplayPlayLogsReportCommand As Prism.Commands.DelegateCommand
