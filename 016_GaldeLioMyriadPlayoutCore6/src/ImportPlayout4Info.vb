@@ -152,7 +152,7 @@ Public Class ImportPlayout4Info
 
 		Const TRACENAME As String = "RunImportAsync"
 
-		Dim traceMode As DebugMode = CType(5, DebugMode)
+		Dim traceMode As DebugMode = DebugMode.Normal
 		EnterMethod2(traceMode, "", TRACENAME, "D:\Developer\Repos\MyriadPlayout6\MyriadPlayoutCore6\Reports\Media\ImportPlayout4Info.vb", 91)
 		_Failed = False
 		Dim result As Integer
@@ -300,7 +300,7 @@ LEFT OUTER JOIN Artists AS Artists_3 ON Songs.ArtistNumber3 = Artists_3.ArtistNu
 										' without failing the run.
 										If mi Is Nothing Then
 											Dim failMessage As String = String.Format("Failed to read Media Item {0}", ToInvariantString(_MediaIds(mediaIdIndex)))
-											Append2(CType(5, DebugMode), failMessage)
+											Append2(DebugMode.Normal, failMessage)
 											Continue For
 										End If
 										Dim theCurrentMediaItem As GaldeLio.MyriadMediaEngineCore6.MediaItem = mi
@@ -735,7 +735,7 @@ LEFT OUTER JOIN Artists AS Artists_3 ON Songs.ArtistNumber3 = Artists_3.ArtistNu
 															' run continues.
 															If _SilentMode Then
 																Console.WriteLine(message)
-																Append2(CType(5, DebugMode), message)
+																Append2(DebugMode.Normal, message)
 															Else
 																' In interactive mode the user may stop after a
 																' failed write. Answering No returns the count
@@ -773,7 +773,7 @@ LEFT OUTER JOIN Artists AS Artists_3 ON Songs.ArtistNumber3 = Artists_3.ArtistNu
 				Throw
 			End Try
 		Finally
-			ExitMethod2(CType(5, DebugMode), String.Format("{0} items modified", ToInvariantString(result)), TRACENAME, "D:\Developer\Repos\MyriadPlayout6\MyriadPlayoutCore6\Reports\Media\ImportPlayout4Info.vb", 756)
+			ExitMethod2(DebugMode.Normal, String.Format("{0} items modified", ToInvariantString(result)), TRACENAME, "D:\Developer\Repos\MyriadPlayout6\MyriadPlayoutCore6\Reports\Media\ImportPlayout4Info.vb", 756)
 		End Try
 		Return result
 	End Function

@@ -143,7 +143,7 @@ Friend Class SmxNetworkLineInReader
     Private Sub EnsurePropertyStore()
         If (_pPropertyStore Is Nothing) Then
             Dim pPropertyStore As IntPtr
-            ___BRDebug.Append2(CType(5, DebugMode), "Creating Property Store")
+            ___BRDebug.Append2(DebugMode.Normal, "Creating Property Store")
             Marshal.ThrowExceptionForHR(NativeMethods.PSCreateMemoryPropertyStore(Guids.IID_IPropertyStore, pPropertyStore), New IntPtr(-1))
             _pPropertyStore = TryCast(Marshal.GetObjectForIUnknown(pPropertyStore), IPropertyStore)
             If _params.SourceType = SmxTypes.AudioSourceTypeEnum.AudioStream Then
@@ -153,14 +153,14 @@ Friend Class SmxNetworkLineInReader
     End Sub
 
     Private Sub SetNetworkSourceProperties(ByVal store As IPropertyStore)
-        ___BRDebug.Append2(CType(5, DebugMode), "Setting network source properties")
-        ___BRDebug.Append2(CType(5, DebugMode), $"Auto-reconnect limit: {_params.OpenPlayerParams.MaxConnectAttemptCount}")
+        ___BRDebug.Append2(DebugMode.Normal, "Setting network source properties")
+        ___BRDebug.Append2(DebugMode.Normal, $"Auto-reconnect limit: {_params.OpenPlayerParams.MaxConnectAttemptCount}")
         ' The count logged above is not what is stored. The store gets 0, so the network source's
         ' own reconnect limit is zero, and retries are driven by the loop in ConnectAndReadThread.
         SmxMethods.AddProperty(store, Guids.Attributes.MFNETSOURCE_AUTORECONNECTLIMIT, 0, VarEnum.VT_I4, 0I)
-        ___BRDebug.Append2(CType(5, DebugMode), $"Buffering time: {CInt(Smx.MFNETSOURCE_BUFFERINGTIME.TotalSeconds)}s")
+        ___BRDebug.Append2(DebugMode.Normal, $"Buffering time: {CInt(Smx.MFNETSOURCE_BUFFERINGTIME.TotalSeconds)}s")
         SmxMethods.AddProperty(store, Guids.Attributes.MFNETSOURCE_BUFFERINGTIME, 0, VarEnum.VT_I4, CInt(Smx.MFNETSOURCE_BUFFERINGTIME.TotalSeconds))
-        ___BRDebug.Append2(CType(5, DebugMode), $"Max Buffering time: {Smx.MFNETSOURCE_MAXBUFFERTIMEMS}ms")
+        ___BRDebug.Append2(DebugMode.Normal, $"Max Buffering time: {Smx.MFNETSOURCE_MAXBUFFERTIMEMS}ms")
         SmxMethods.AddProperty(store, Guids.Attributes.MFNETSOURCE_MAXBUFFERTIMEMS, 0, VarEnum.VT_I4, Smx.MFNETSOURCE_MAXBUFFERTIMEMS)
         ' CInt(True) is -1 in Visual Basic, so Math.Abs turns True into 1 and False into 0, as
         ' VT_I4 expects.
@@ -176,7 +176,7 @@ Friend Class SmxNetworkLineInReader
     End Sub
 
     Private Sub ConnectAndReadThread()
-        ___BRDebug.EnterMethod2(CType(5, DebugMode), "")
+        ___BRDebug.EnterMethod2(DebugMode.Normal, "")
 
         Dim disconnectTestTimer As New ManualResetEventSlim(True)
 
@@ -281,7 +281,7 @@ Friend Class SmxNetworkLineInReader
             End Select
         Loop
 
-        ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
+        ___BRDebug.ExitMethod2(DebugMode.Normal, "")
     End Sub
 
     Private _connectStartTimeUtc As DateTime
@@ -337,7 +337,7 @@ Friend Class SmxNetworkLineInReader
                         ' resolver returned.
                         _SourceResolver.CancelObjectCreation(cancelCookie)
 
-                        ___BRDebug.Append2(CType(5, DebugMode), $"A ({_params.OpenPlayerParams.OpenTimeout.ToString()}) timeout occurred resolving {_params.OpenPlayerParams.AudioSource}")
+                        ___BRDebug.Append2(DebugMode.Normal, $"A ({_params.OpenPlayerParams.OpenTimeout.ToString()}) timeout occurred resolving {_params.OpenPlayerParams.AudioSource}")
                     End If
                 End If
             End If
@@ -352,7 +352,7 @@ Friend Class SmxNetworkLineInReader
                 End If
             End If
         Catch ex As Exception
-            ___BRDebug.Append2(CType(5, DebugMode), "Failed to resolve source:")
+            ___BRDebug.Append2(DebugMode.Normal, "Failed to resolve source:")
             ___BRDebug.AppendException2(ex)
             If ConnectionState = ISmxSourceReader.ConnectionStateEnum.Connecting Then
                 ConnectionState = ISmxSourceReader.ConnectionStateEnum.Disconnected
@@ -590,7 +590,7 @@ Friend Class SmxNetworkLineInReader
     ''' kept for reconnects.
     ''' </summary>
     Private Sub CloseSource()
-        ___BRDebug.Append2(CType(5, DebugMode), "Disconnected from source")
+        ___BRDebug.Append2(DebugMode.Normal, "Disconnected from source")
         _CanSeek = False
         _CanPause = False
         _duration = TimeSpan.Zero
@@ -612,7 +612,7 @@ Friend Class SmxNetworkLineInReader
     End Sub
 
     Public Function CreateSourceReader() As Integer
-        ___BRDebug.EnterMethod2(CType(5, DebugMode), "Creating reader from audio source")
+        ___BRDebug.EnterMethod2(DebugMode.Normal, "Creating reader from audio source")
         Dim hr = 1
 
         Dim mediaType As IMFMediaType = Nothing
@@ -736,7 +736,7 @@ Friend Class SmxNetworkLineInReader
             SmxMethods.FinalReleaseComObject(decoderOutputType, "mediaType")
             SmxMethods.FinalReleaseComObject(mediaType, "mediaType")
             COM.NativeMethods.PropVariantClear(_mediaSourcePropVar)
-            ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "")
         End Try
 
         Return hr
@@ -747,7 +747,7 @@ Friend Class SmxNetworkLineInReader
         _connectAttempts += 1
 
         Dim msg = If(_wasConnected, "Reconnecting", "Connecting")
-        ___BRDebug.EnterMethod2(CType(5, DebugMode), $"{msg} to source {_params.OpenPlayerParams.AudioSource} ({_params.SourceType}) attempt {_connectAttempts} of {_params.OpenPlayerParams.MaxConnectAttemptCount}...")
+        ___BRDebug.EnterMethod2(DebugMode.Normal, $"{msg} to source {_params.OpenPlayerParams.AudioSource} ({_params.SourceType}) attempt {_connectAttempts} of {_params.OpenPlayerParams.MaxConnectAttemptCount}...")
 
         If _wasConnected Then
             _params.Player.RaiseReconnectStartedEvent(_connectAttempts)
@@ -762,7 +762,7 @@ Friend Class SmxNetworkLineInReader
     Private Sub OnConnected()
         _wasConnected = True
         _params.Player.OnMFSourceOpened(_MediaSource, DateTime.UtcNow - _connectStartTimeUtc)
-        ___BRDebug.Append2(CType(5, DebugMode), $"Connected to {_params.OpenPlayerParams.AudioSource}, took {(DateTime.UtcNow - _lastSourceOpenAttemptUtc).TotalMilliseconds}ms")
+        ___BRDebug.Append2(DebugMode.Normal, $"Connected to {_params.OpenPlayerParams.AudioSource}, took {(DateTime.UtcNow - _lastSourceOpenAttemptUtc).TotalMilliseconds}ms")
     End Sub
 
     Private Sub OnDisconnected()
@@ -907,7 +907,7 @@ Friend Class SmxNetworkLineInReader
             Dim t = New Thread(Sub()
                                    Try
                                        _sourceReaderInterface.Flush(&HFFFFFFFDUI)
-                                       ___BRDebug.Append2(CType(5, DebugMode), "Flushed source reader")
+                                       ___BRDebug.Append2(DebugMode.Normal, "Flushed source reader")
                                    Catch ex As Exception
                                        ___BRDebug.Append2(___BRDebug.DebugMode, $"Failed to flush source reader wrapper: {ex.Message}")
                                    End Try
@@ -919,7 +919,7 @@ Friend Class SmxNetworkLineInReader
     End Sub
 
     Private Sub SeekInternal()
-        ___BRDebug.EnterMethod2(CType(5, DebugMode), _seekTo.ToString)
+        ___BRDebug.EnterMethod2(DebugMode.Normal, _seekTo.ToString)
 
         Try
             ' A VT_I8 position in 100 ns units, with Guid.Empty as the time format. A 90 s seek
@@ -937,12 +937,12 @@ Friend Class SmxNetworkLineInReader
             ' The request is cleared even when the seek fails, so it is not retried on every loop
             ' pass.
             _seekTo = TimeSpan.FromSeconds(-1)
-            ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "")
         End Try
     End Sub
 
     Public Function Seek(ByVal position As System.TimeSpan) As Boolean Implements ISmxSourceReader.Seek
-        ___BRDebug.Append2(CType(5, DebugMode), $"Setting seek position to {position}")
+        ___BRDebug.Append2(DebugMode.Normal, $"Setting seek position to {position}")
         ' Only records the target. The connect thread applies it when Connected and Started. A
         ' negative _seekTo means no seek is pending.
         _seekTo = position
@@ -961,7 +961,7 @@ Friend Class SmxNetworkLineInReader
         ElseIf ConnectionState = ISmxSourceReader.ConnectionStateEnum.Closed Then
 
         Else
-            ___BRDebug.EnterMethod2(CType(5, DebugMode), "")
+            ___BRDebug.EnterMethod2(DebugMode.Normal, "")
             ReadState = ISmxSourceReader.ReadStateEnum.Stopped
 
             ' Closing makes the connect loop exit. Join waits for it, so the objects it uses are
@@ -1029,7 +1029,7 @@ Friend Class SmxNetworkLineInReader
             ConnectionState = ISmxSourceReader.ConnectionStateEnum.Closed
             IsEof = True
 
-            ___BRDebug.ExitMethod2(CType(5, DebugMode), "")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "")
             ' Keeps the instance reachable until the cleanup above has finished.
             GC.KeepAlive(Me)
         End If
@@ -1064,7 +1064,7 @@ Friend Class SmxNetworkLineInReader
 
         If (dwStreamFlags And MF_SOURCE_READER_FLAG.MF_SOURCE_READERF_ENDOFSTREAM) = MF_SOURCE_READER_FLAG.MF_SOURCE_READERF_ENDOFSTREAM Then
             If Not IsEof Then
-                ___BRDebug.Append2(CType(5, DebugMode), "End of audio source detected")
+                ___BRDebug.Append2(DebugMode.Normal, "End of audio source detected")
             End If
 
             Select Case _params.SourceType
@@ -1147,12 +1147,12 @@ Friend Class SmxNetworkLineInReader
 
             If hrStatus <> ErrorCodes.S_OK Then
                 statusMessage = New Win32Exception(hrStatus).Message
-                ___BRDebug.Append2(CType(5, DebugMode), $"Source Reader Event: 0x{hrStatus:X8} {statusMessage}")
+                ___BRDebug.Append2(DebugMode.Normal, $"Source Reader Event: 0x{hrStatus:X8} {statusMessage}")
             End If
 
             Select Case eventType
                 Case MediaEventType.MEError
-                    ___BRDebug.EnterMethod2(CType(5, DebugMode), $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
+                    ___BRDebug.EnterMethod2(DebugMode.Normal, $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
 
                     _params.Player.RaiseConnectFailedEvent()
 
@@ -1161,13 +1161,13 @@ Friend Class SmxNetworkLineInReader
                 Case MediaEventType.MEBufferingStopped
                     BufferingState = ISmxSourceReader.BufferingStateEnum.Idle
                 Case MediaEventType.MEConnectStart
-                    ___BRDebug.EnterMethod2(CType(5, DebugMode), $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
+                    ___BRDebug.EnterMethod2(DebugMode.Normal, $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
 
                 Case MediaEventType.MEConnectEnd
-                    ___BRDebug.EnterMethod2(CType(5, DebugMode), $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
+                    ___BRDebug.EnterMethod2(DebugMode.Normal, $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
 
                 Case MediaEventType.MESourceMetadataChanged
-                    ___BRDebug.EnterMethod2(CType(5, DebugMode), $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
+                    ___BRDebug.EnterMethod2(DebugMode.Normal, $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
                     ' Metadata is fetched only when enabled both globally and for this open.
                     ' Line-in always disables it.
                     If Smx.EnableMfStreamMetadata AndAlso _params.OpenPlayerParams.ReadMetadata Then
@@ -1176,14 +1176,14 @@ Friend Class SmxNetworkLineInReader
 
 
                 Case MediaEventType.MESourceSeeked
-                    ___BRDebug.EnterMethod2(CType(5, DebugMode), $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
+                    ___BRDebug.EnterMethod2(DebugMode.Normal, $" Player ({_params.Player.PlayerNumber}) event: {eventType} status: 0x{hrStatus:X8} message: {statusMessage}")
 
                 Case MediaEventType.MESourceStarted
 
             End Select
         Catch ex As Exception
             ' Exceptions are caught here so none propagates into the Media Foundation callback.
-            ___BRDebug.Append($"EXCEPTION: Source Reader Event: 0x{ex.HResult.ToString("X8")} {ex.Message}", CType(5, DebugMode), CType(0, DebugIndent))
+            ___BRDebug.Append($"EXCEPTION: Source Reader Event: 0x{ex.HResult.ToString("X8")} {ex.Message}", DebugMode.Normal, CType(0, DebugIndent))
         End Try
     End Sub
 
@@ -1208,7 +1208,7 @@ Friend Class SmxNetworkLineInReader
         If pAsyncResult Is Nothing Then
             ' Returns without setting the wait event, so OpenSource then waits out the full
             ' OpenTimeout.
-            ___BRDebug.ExitMethod2(CType(5, DebugMode), "No async result")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "No async result")
             Exit Sub
         End If
 
@@ -1224,7 +1224,7 @@ Friend Class SmxNetworkLineInReader
 
                 ' MF_OBJECT_MEDIASOURCE
                 If objType = 0 Then
-                    ___BRDebug.Append2(CType(5, DebugMode), "Created Media Source from audio source")
+                    ___BRDebug.Append2(DebugMode.Normal, "Created Media Source from audio source")
 
                     _MediaSource = DirectCast(source, IMFMediaSource)
                 End If

@@ -108,7 +108,7 @@ Public Class RefreshLogMyriadTask
 
     Protected Overrides Async Function DoPrepareWorkAsync(params As MyriadTaskParamsBase) As Task(Of BooleanResult)
 
-        Const debugLevel As DebugMode = CType(5, DebugMode)
+        Const debugLevel As DebugMode = DebugMode.Normal
 
         ___BRDebug.EnterMethod2(debugLevel, "", "DoPrepareWorkAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\MyriadTasks\Tasks\RefreshLogMyriadTask.vb", 99)
 
@@ -166,7 +166,7 @@ Public Class RefreshLogMyriadTask
 
     Protected Overrides Async Function DoTaskWorkAsync() As Task(Of BooleanResult)
 
-        Const debugLevel As DebugMode = CType(5, DebugMode)
+        Const debugLevel As DebugMode = DebugMode.Normal
 
         ___BRDebug.EnterMethod2(debugLevel, "", "DoTaskWorkAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\MyriadTasks\Tasks\RefreshLogMyriadTask.vb", 149)
 

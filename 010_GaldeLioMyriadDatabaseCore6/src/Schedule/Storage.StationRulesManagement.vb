@@ -95,9 +95,9 @@ Namespace Schedule
 
         Public Async Function SetStationRulesAsDefaultAsync(stationId As Integer, rulesReference As Integer, silentMode As Boolean) As Task(Of Boolean)
             '  this is the function that runs when the user wants to make the current station rules the default. 
-            EnterMethod2(5, $"StationId: {stationId}, rulesReference: {rulesReference}")
+            EnterMethod2(DebugMode.Normal, $"StationId: {stationId}, rulesReference: {rulesReference}")
             If _MyriadDatabase Is Nothing Then
-                ExitMethod2(5, "No database object")
+                ExitMethod2(DebugMode.Normal, "No database object")
                 Return False
             End If
 
@@ -128,7 +128,7 @@ WHERE StationId=@StationId"
                             Return result > 0
                         Catch ex As Exception
                             ReportError(String.Format(RuleResources.SettingNewDefaultStationrulesForStation0Text, stationId), ex, silentMode)
-                            ExitMethod2(5, "Failed to write (with exception)")
+                            ExitMethod2(DebugMode.Normal, "Failed to write (with exception)")
                             Return False
                         End Try
                     End Using
@@ -137,7 +137,7 @@ WHERE StationId=@StationId"
 
             Catch ex As Exception
                 ReportError(String.Format(RuleResources.GettingConnectionToDatabaseToSetNewDefaultStationrulesForStation0Text, stationId), ex, silentMode)
-                ExitMethod2(5, "Failed to connect (with exception)")
+                ExitMethod2(DebugMode.Normal, "Failed to connect (with exception)")
                 Return False
             End Try
         End Function
@@ -147,9 +147,9 @@ WHERE StationId=@StationId"
             'Clocks contain a reference to a StationRule so we can not delete unless we change the reference on all Clocks first
             ' This will stop a constraint error when we delete a rule contained in one (or more) Clocks
 
-            EnterMethod2(5, $"rulesReference: {rulesReference}")
+            EnterMethod2(DebugMode.Normal, $"rulesReference: {rulesReference}")
             If _MyriadDatabase Is Nothing Then
-                ExitMethod2(5, "No database object")
+                ExitMethod2(DebugMode.Normal, "No database object")
                 Return New BooleanResult(False, DatabaseResources.NoDatabaseObjectText)
             End If
             Try
@@ -208,7 +208,7 @@ WHERE StationId=@StationId"
                                     ' here and in the other handlers of this method. The message
                                     ' goes back in FailMessage.
                                     clocksResult.FailMessage = ReportError("updating clocks to use the default Station Rules", ex, True)
-                                    ExitMethod2(5, "")
+                                    ExitMethod2(DebugMode.Normal, "")
                                     Return clocksResult
                                 End Try
 
@@ -243,7 +243,7 @@ WHERE StationId=@StationId"
                         Catch ex As Exception
                             Dim failureResult As New BooleanResult(False, ex)
                             failureResult.FailMessage = ReportError($"deleting the StationRules ({rulesReference}) from the database", ex, True)
-                            ExitMethod2(5, "Failed to write (with exception)")
+                            ExitMethod2(DebugMode.Normal, "Failed to write (with exception)")
                             Return failureResult
                         End Try
                     End Using
@@ -253,7 +253,7 @@ WHERE StationId=@StationId"
             Catch ex As Exception
                 Dim result As New BooleanResult(False, ex)
                 result.FailMessage = ReportError($"getting a connection to the database to delete StationRules ({rulesReference}) from the database", ex, True)
-                ExitMethod2(5, "Failed to connect (with exception)")
+                ExitMethod2(DebugMode.Normal, "Failed to connect (with exception)")
                 Return result
             Finally
                 ' The event is raised on every exit path, including failures and zero rows. It

@@ -586,7 +586,7 @@ Exit2:
         Finally
 
             ' Runs on every exit path, including each Exit Try.
-            ___BRDebug.ExitMethod2(5, "")
+            ___BRDebug.ExitMethod2(DebugMode.Normal, "")
 
         End Try
 
