@@ -445,7 +445,6 @@ Partial Public Class MyriadLog
                                             Exit While
                                         End If
 
-
                                         '  Check the Item status
                                         If followingItemTiming.ItemStatus = LogItemStatusEnum.Good AndAlso followingItemTiming.ItemType <> MyriadItemTypes.AlbumSpot Then
                                             If followingItemTiming.ItemType <> MyriadItemTypes.IntroOutroLink OrElse followingItemTiming.MediaItemTiming IsNot Nothing Then
