@@ -221,6 +221,7 @@ Namespace Connections.SignalR
                     {"ApplicationType", CInt(_ApplicationType).ToString(CultureInfo.InvariantCulture)},
                     {"MultiStationId", _MultiStationId.ToString(CultureInfo.InvariantCulture)}}
                 Dim connection As New HubConnection(ResolvedServerBasePath, queryString)
+                connection.JsonSerializer.SerializationBinder = New SuiteTypesBinder()
                 _HubProxy = connection.CreateHubProxy(HubName)
                 RegisterCallbacks(_HubProxy)
                 AddHandler connection.StateChanged, AddressOf Connection_StateChanged
@@ -351,6 +352,31 @@ Namespace Connections.SignalR
         End Sub
 
 #End Region
+
+        ''' <summary>
+        ''' Binds the type names of a reply read with TypeNameHandling.Auto to the suite's own
+        ''' types alone, with generic arguments that are the suite's own types or simple values.
+        ''' </summary>
+        Private Class SuiteTypesBinder
+            Inherits Newtonsoft.Json.Serialization.DefaultSerializationBinder
+
+            Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+                Dim boundType As Type = If(IsSuiteAssembly(assemblyName), MyBase.BindToType(assemblyName, typeName), Nothing)
+                If boundType Is Nothing OrElse Not IsSuiteType(boundType) Then
+                    Throw New Newtonsoft.Json.JsonSerializationException(String.Format("The type {0}, {1} is not one of the suite's own types.", typeName, assemblyName))
+                End If
+                Return boundType
+            End Function
+
+            Private Shared Function IsSuiteAssembly(assemblyName As String) As Boolean
+                Return assemblyName IsNot Nothing AndAlso assemblyName.StartsWith("GaldeLio.", StringComparison.Ordinal)
+            End Function
+
+            Private Shared Function IsSuiteType(candidate As Type) As Boolean
+                Return (IsSuiteAssembly(candidate.Assembly.GetName().Name) OrElse candidate.IsPrimitive OrElse candidate Is GetType(String)) AndAlso
+                    candidate.GenericTypeArguments.All(AddressOf IsSuiteType)
+            End Function
+        End Class
 
     End Class
 
