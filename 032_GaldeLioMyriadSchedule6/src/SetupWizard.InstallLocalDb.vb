@@ -46,9 +46,9 @@ Partial Friend Class SetupWizard
             _WebClient = New WebClient
             DownloadUrl = ""
             If Environment.Is64BitOperatingSystem = True Then
-                DownloadUrl = "http://downloads.example/SQLLocDB16"
+                DownloadUrl = "https://downloads.example/SQLLocDB16"
             Else
-                DownloadUrl = "http://downloads.example/SQLLocDB12"
+                DownloadUrl = "https://downloads.example/SQLLocDB12"
             End If
             Try
                 Dim u As New Uri(DownloadUrl)
