@@ -615,13 +615,11 @@ Public Class EncoDADDatabase
             If thisCut.SegueStartValue IsNot Nothing Then
                 newImportSettings.Settings.ForceExtro = thisCut.SegueStartValue.Value
             End If
-            ' Zero bytes are counted in the first 2,048 bytes, header included, and the file is
-            ' flagged as Unicode when more than a third are zero. For example, a full 2,048-byte
-            ' read needs at least 683 zero bytes.
-            If thisCut.EndTimeValue IsNot Nothing AndAlso thisCut.EndTimeValue.Value.TotalSeconds < (endTime.TotalSeconds / 2) Then
+            Dim endTalk As TimeSpan? = EncoParsers.ParseSeconds(thisCut.ENDTALK)
+            If thisCut.StartTalkValue IsNot Nothing AndAlso endTalk IsNot Nothing AndAlso endTalk.Value.TotalSeconds < (endTime.TotalSeconds / 2) Then
                 ' Only data ahead of 50% of the check value will be accepted
                 newImportSettings.Settings.ForceIntroStart = thisCut.StartTalkValue.Value
-                newImportSettings.Settings.ForceIntroEnd = thisCut.EndTimeValue.Value
+                newImportSettings.Settings.ForceIntroEnd = endTalk.Value
             End If
 
             If thisCut.HookStartValue IsNot Nothing AndAlso thisCut.HookEndValue IsNot Nothing Then
