@@ -245,7 +245,7 @@ Public Class FtpHelper
 			If String.IsNullOrWhiteSpace(_Username) Then
 				' Uri.Port is -1 when the scheme has no default port, and 0 lets the client choose
 				' its own default.
-				_FtpClient = New AsyncFtpClient(_Host, If(u.Port > 0, u.Port, 0), Nothing, Nothing)
+				_FtpClient = New AsyncFtpClient(u.Host, If(u.Port > 0, u.Port, 0), Nothing, Nothing)
 			Else
 				_FtpClient = New AsyncFtpClient(u.Host, New NetworkCredential(_Username, _Password), If(u.Port > 0, u.Port, 0), Nothing, Nothing)
 			End If
