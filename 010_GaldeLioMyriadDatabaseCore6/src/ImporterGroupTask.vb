@@ -103,7 +103,6 @@ Public Class ImporterGroupTask
 
     Protected Overrides Async Function DoPrepareWorkAsync(params As MyriadTaskParamsBase) As Task(Of BooleanResult)
         EnterMethod2(DebugMode.Tasks, "")
-        ' Completes without yielding, which keeps PrepareTaskIsSynchronous True accurate.
         Await Task.CompletedTask
 
         Try
@@ -121,7 +120,11 @@ Public Class ImporterGroupTask
                 .UsingExternalProgress = True,
                 .Settings = _Params.Params}
 
-            ' PrepareAsync has done all the setup it needs to do (none) so set the state to Prepared.
+            ' The group is prepared and validated: its source must start before the state is Prepared.
+            If Not Await _ImporterGroup.InitialiseGroupAsync(Nothing, True) Then
+                SetStatus(TaskStatusEnum.Faulted)
+                Return BooleanResult.FalseResult
+            End If
             SetStatus(TaskStatusEnum.Prepared)
             Return BooleanResult.TrueResult
         Catch ex As Exception
