@@ -127,7 +127,7 @@ Partial Public Class MyriadLog
          Do While hourStart <= maxDateUtc
             If .Progress IsNot Nothing Then
                .Progress.CurrentActionCaption = String.Format(My.Resources.DatabaseResources.Importing0Text, hourStart.ToLocalTime.ToString("g"))
-               .Progress.CurrentActionProgress = 100 * ((hourStart - importBaseDateUtc).TotalHours / (maxDateUtc - importBaseDateUtc).TotalHours)
+               .Progress.CurrentActionProgress = If(maxDateUtc > importBaseDateUtc, 100 * ((hourStart - importBaseDateUtc).TotalHours / (maxDateUtc - importBaseDateUtc).TotalHours), 0)
             End If
 
             Dim cli As New LogItems
