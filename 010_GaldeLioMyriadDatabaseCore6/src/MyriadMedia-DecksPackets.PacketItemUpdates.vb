@@ -151,8 +151,8 @@ WHERE PacketReference=@PacketReference AND MediaId=@MediaId;"
                     Dim countValue As Object = rresult
                     ' This branch runs when the count is missing, non-numeric or zero, meaning no
                     ' packet of this station still holds the item. Re-decking, the attribute
-                    ' reset, PacketItemsChanged and the metrics event all happen only here. If
-                    ' another packet still holds the item, nothing is raised.
+                    ' reset and the metrics event happen only here; PacketItemsChanged is raised
+                    ' below for this packet either way.
                     If Not (countValue IsNot Nothing AndAlso IsNumeric(countValue) AndAlso Convert.ToInt32(countValue) <> 0) Then
                         Dim siblingStations As List(Of Integer) = GetSameFamilyStationIds(packet.StationId)
                         For Each siblingStationId In siblingStations
@@ -179,10 +179,10 @@ WHERE PacketReference=@PacketReference AND MediaId=@MediaId;"
                             Dim ars As Integer = Await DatabaseMethods.ExecuteNonQueryRetryAsync(attributesCommand, 5, 250)
                         End Using
 
-                        Dim e As New MyriadMediaActionEventArgs(MyriadMediaEventArgsBase.ActionFlags.PacketItemsChanged) With {.StationId = packet.StationId, .ParamValue = packet.PacketReference, .ParamObject = packet}
-                        RaiseEvent ActionEvent(Me, e)
                         _MyriadDatabase.MetricsWatcher.TrackEvent("RemoveItemFromMediaPacketAsync", Metrics.GetPropertiesFromPairsArray("ItemType", packet.ItemType.EnumName), Nothing)
                     End If
+                    Dim e As New MyriadMediaActionEventArgs(MyriadMediaEventArgsBase.ActionFlags.PacketItemsChanged) With {.StationId = packet.StationId, .ParamValue = packet.PacketReference, .ParamObject = packet}
+                    RaiseEvent ActionEvent(Me, e)
                 End Using
 
             End Using
