@@ -24,12 +24,12 @@ Public Module MultimediaApi
     ' * constants used with waveOutGetDevCaps and WAVEOUTCAPS structure
     Public Enum WaveFormatsEnum
         WAVE_INVALIDFORMAT = &H0 '       /* invalid format */
-        WAVE_FORMAT_1M16 = &H4 '         /* 44.1kHz, Mono, 16-bit  */
-        WAVE_FORMAT_1S16 = &H8 '         /* 44.1kHz, Stereo, 16-bit */
+        WAVE_FORMAT_1M16 = &H4 '         /* 11.025kHz, Mono, 16-bit  */
+        WAVE_FORMAT_1S16 = &H8 '         /* 11.025kHz, Stereo, 16-bit */
         WAVE_FORMAT_2M16 = &H40 '        /* 22.05kHz, Mono, 16-bit  */
         WAVE_FORMAT_2S16 = &H80 '        /* 22.05kHz, Stereo, 16-bit */
-        WAVE_FORMAT_4M16 = &H400 '       /* 11.025kHz, Mono, 16-bit  */
-        WAVE_FORMAT_4S16 = &H800 '       /* 11.025kHz, Stereo, 16-bit */
+        WAVE_FORMAT_4M16 = &H400 '       /* 44.1kHz, Mono, 16-bit  */
+        WAVE_FORMAT_4S16 = &H800 '       /* 44.1kHz, Stereo, 16-bit */
         WAVE_FORMAT_96M16 = &H40000     '  /* 96kHz, Mono, 16-bit */
         WAVE_FORMAT_96S16 = &H80000     '  /* 96kHz, Stereo, 16-bit */
         WAVE_FORMAT_48M16 = &H4000     '  /* 48kHz, Mono, 16-bit */
