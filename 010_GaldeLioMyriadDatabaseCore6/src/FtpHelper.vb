@@ -259,7 +259,7 @@ Public Class FtpHelper
 			If _PassiveMode Then
 				_FtpClient.Config.DataConnectionType = FtpDataConnectionType.PASVEX
 			Else
-				_FtpClient.Config.DataConnectionType = FtpDataConnectionType.PASV
+				_FtpClient.Config.DataConnectionType = FtpDataConnectionType.AutoActive
 			End If
 
 			' Server times are read as UTC, which is why the listing marks unspecified dates as

@@ -27,7 +27,7 @@ Namespace MyriadDatabaseCore6
                         Case "PWD" : writer.WriteLine("257 ""/""")
                         Case "SYST" : writer.WriteLine("215 UNIX")
                         Case "QUIT" : writer.WriteLine("221 Bye") : Exit Do
-                        Case "FEAT", "AUTH" : writer.WriteLine("500 Not understood")
+                        Case "FEAT", "AUTH", "PASV", "EPSV", "EPRT", "PORT" : writer.WriteLine("500 Not understood")
                         Case Else : writer.WriteLine("200 OK")
                     End Select
                 Loop
@@ -53,6 +53,30 @@ Namespace MyriadDatabaseCore6
                     Assert.True(result.Result, result.FailOrExceptionMessage)
                 End Using
                 Assert.Contains("DELE /imports/song.mp3", commands)
+            Finally
+                listener.Stop()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub AHelperWithoutPassiveModeAsksForAnActiveDataConnection()
+            Dim listener As New TcpListener(IPAddress.Loopback, 0)
+            listener.Start()
+            Dim commands As New List(Of String)
+            Dim server As New Thread(Sub()
+                                         Try
+                                             Serve(listener, commands)
+                                         Catch ex As Exception
+                                         End Try
+                                     End Sub) With {.IsBackground = True}
+            server.Start()
+            Try
+                Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
+                Using helper As New FtpHelper($"ftp://localhost:{port}", False)
+                    helper.GetListingAsync("/imports").Wait()
+                End Using
+                Assert.Contains(commands, Function(c) c.StartsWith("EPRT ") OrElse c.StartsWith("PORT "))
+                Assert.DoesNotContain(commands, Function(c) c.StartsWith("PASV") OrElse c.StartsWith("EPSV"))
             Finally
                 listener.Stop()
             End Try
