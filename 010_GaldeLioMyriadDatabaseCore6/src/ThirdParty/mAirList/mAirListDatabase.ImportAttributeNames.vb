@@ -22,16 +22,17 @@ Partial Public Class mAirListDatabase
 
             Dim dbAttributes = Await _MyriadDatabase.ReadStationAttributesAsync(-1, CType(-1, MediaItemTypes), CType(-1, AttributeTypeInfo.AttributesTypeEnum), True)
 
-            ' Delete existing attributes from the database to start with a clean install
+            ' Delete existing attributes from the database to start with a clean install. The
+            ' deletes and the writes are one transaction, committed only at scope.Complete.
 
-            Using cn = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
+            Using scope = DatabaseMethods.CreateTransactionScope(System.Transactions.IsolationLevel.ReadCommitted), cn = Await _MyriadDatabase.GetNewDbConnectionAsync(False)
 
                 ' Delete attributes from the database
 
                 For Each item In dbAttributes
                     ' Every existing station attribute is deleted before the import source is even
-                    ' opened. If a later step throws, the deletions are not restored and the
-                    ' function returns False.
+                    ' opened. If a later step throws, the scope is left uncompleted, the deletions
+                    ' are rolled back and the function returns False.
                     Await _MyriadDatabase.DeleteStationAttributeByCnAsync(cn, item, True)
                 Next
 
@@ -176,6 +177,7 @@ Partial Public Class mAirListDatabase
                     ImportedAttributes.AddRange(attributes)
 
                 End Using
+                scope.Complete()
             End Using
 
             Return True
