@@ -190,10 +190,9 @@ Partial Public Class IxdeLinDatabase
                                     Dim newattribute As StationAttribute = New NMAttribute(stationId, MediaItemTypes.Music,
                                               AttributesTypeEnum.Category, genericBasicCategoryC,
                               reader("CategoryName"), reader("CategoryID"))
-                                    ' BackColor must convert to Integer. A NULL here throws, which
-                                    ' ends the whole read, and the attributes gathered so far are
-                                    ' returned.
-                                    newattribute.BackColor = convertIntegerToColor(reader("BackColor"))
+                                    ' BackColor must convert to Integer. A NULL leaves the
+                                    ' attribute without a colour.
+                                    If Not IsDBNull(reader("BackColor")) Then newattribute.BackColor = convertIntegerToColor(reader("BackColor"))
                                     attributes.Value.Add(newattribute)
                                     genericBasicCategoryC = genericBasicCategoryC + 1
                                 ' Random and Uncategorized categories produce no attribute and use
@@ -204,7 +203,7 @@ Partial Public Class IxdeLinDatabase
                                     Dim newattribute As StationAttribute = New NMAttribute(stationId, MediaItemTypes.Category,
                                               AttributesTypeEnum.Category, genericCategoryC,
                               reader("CategoryName"), reader("CategoryID"))
-                                    newattribute.BackColor = convertIntegerToColor(reader("BackColor"))
+                                    If Not IsDBNull(reader("BackColor")) Then newattribute.BackColor = convertIntegerToColor(reader("BackColor"))
                                     attributes.Value.Add(newattribute)
                                     genericCategoryC = genericCategoryC + 1
                             End Select
@@ -213,15 +212,15 @@ Partial Public Class IxdeLinDatabase
                 End Using
             End Using
         Catch ex As Exception
-            ' Every failure, including a lost connection or a bad column, is logged here and not
-            ' rethrown. The import carries on with whatever was read.
+            ' Every failure, including a lost connection or a bad column, is logged here and
+            ' rethrown, so the caller does not import a partial list as if it were whole.
             ___BRDebug.AppendException2(ex)
+            Throw
         Finally
             ___BRDebug.ExitMethod2(DebugMode.Database, "", "ReadAttributesAsync", "D:\Developer\Repos\MyriadPlayout6\MyriadDatabaseCore6\MediaImportWizard\OtherSystems\IxdeLin\IxdeLinDatabase.vb", 279)
         End Try
         ' The list is created only by the first Add, so Nothing comes back when no row produced an
-        ' attribute, whether the tables were empty or the first query failed. Callers must handle
-        ' Nothing as well as an empty or partial list.
+        ' attribute. Callers must handle Nothing as well as a list.
         If (attributes.IsValueCreated) Then
             Return attributes.Value
         End If
