@@ -91,14 +91,13 @@ Namespace Schedule
 
 				End Select
 
-				' Takes every positive attribute number on the candidate, not only those of
-				' attributeTypeToCheck. Each attribute must be a SimpleItemAttribute or the cast
-				' throws.
-				Dim idsToAvoid = selectedCatItemMediaInfo.ItemAttributes.Where(Function(a) CType(a, SimpleItemAttribute).AttributeNumber > 0).Select(Function(a) CType(a, SimpleItemAttribute).AttributeNumber).ToList
+				' Takes the candidate's positive attribute numbers of attributeTypeToCheck. Each
+				' such attribute must be a SimpleItemAttribute or the cast throws.
+				Dim idsToAvoid = selectedCatItemMediaInfo.ItemAttributes.Where(Function(a) a.AttributeType = attributeTypeToCheck AndAlso CType(a, SimpleItemAttribute).AttributeNumber > 0).Select(Function(a) CType(a, SimpleItemAttribute).AttributeNumber).ToList
 
-				' ToList never yields Nothing. A candidate with no positive attributes ends the
-				' check with no rejection.
-				If idsToAvoid Is Nothing OrElse idsToAvoid.Count = 0 Then Return Nothing
+				' ToList never yields Nothing. A candidate with no positive attributes of this type
+				' moves on to the next type.
+				If idsToAvoid Is Nothing OrElse idsToAvoid.Count = 0 Then Continue For
 
 				Dim attributeCriteria = currentRules?.Settings?.GetAttributeTypeCriteria(itemType, attributeTypeToCheck)
 
