@@ -149,12 +149,15 @@ Namespace ScheduledLog
         Public Cancelled As Boolean
 
         Private Sub ProcessOk()
-            ' The selection replaces the stored presenters entirely. A stored presenter is kept
-            ' only if its contact was loaded and is still selected.
-            Me.HourStart.ShowPresenters.Clear()
-            For Each s As Contact In Me.ShowPresenterComboBox.SelectedItems
-                Me.HourStart.ShowPresenters.Add(s.Reference)
-            Next
+            ' Once the user list is in the selector, the selection replaces the stored presenters
+            ' entirely: a stored presenter is kept only if its contact was loaded and is still
+            ' selected. Before that, the stored presenters stay as they are.
+            If Me.ShowPresenterComboBox.ItemsSource IsNot Nothing Then
+                Me.HourStart.ShowPresenters.Clear()
+                For Each s As Contact In Me.ShowPresenterComboBox.SelectedItems
+                    Me.HourStart.ShowPresenters.Add(s.Reference)
+                Next
+            End If
 
             Dim p As New Dictionary(Of String, String)
             Dim m As New Dictionary(Of String, Double)
