@@ -224,9 +224,6 @@ Partial Public Class SmoothEditWindow
                     .AnalogWaveform = &HFF9BA3
                 End If
 
-                ' Clearing the override here means the next SetupMediaDevices falls back to the
-                ' settings path or the system temp path.
-                TemporaryPathOverride = ""
                 .Cursor = Office2019Palette.Palette.MainForegroundColor.ToRgb()
                 .PlayCursor = Office2019Palette.Palette.MainForegroundColor.ToRgb()
                 .SelectDigitalWaveform = &HFFFFFF

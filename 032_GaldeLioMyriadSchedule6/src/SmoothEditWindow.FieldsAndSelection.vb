@@ -211,7 +211,6 @@ Partial Public Class SmoothEditWindow
                     .DigitalWaveform = &HFF9BA3
                     .AnalogWaveform = &HFF9BA3
                 End If
-                TemporaryPathOverride = ""
                 .Cursor = HelperWpf.ToRgb(Telerik.Windows.Controls.Office2019Palette.Palette.MainForegroundColor)
                 .PlayCursor = HelperWpf.ToRgb(Telerik.Windows.Controls.Office2019Palette.Palette.MainForegroundColor)
                 .SelectDigitalWaveform = &HFFFFFF
