@@ -811,6 +811,7 @@ Partial Public Class SmoothEditWindow
                                     If copyComplete Then SaveMediaItem()
 
                                 Catch ex As Exception
+                                    ReportError("normalising the audio", ex)
                                 End Try
 
                             Catch ex As Exception
