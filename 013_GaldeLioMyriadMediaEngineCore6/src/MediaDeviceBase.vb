@@ -262,12 +262,12 @@ Public Class MediaDevices
 
 
     Public Function GetAvailableDeviceIndex(ByVal mediaContentType As MediaContentTypesEnum) As Integer
-        Return GetAvailableDeviceIndex(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, Devices.Count, False)
+        Return GetAvailableDeviceIndex(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, Devices.Keys.DefaultIfEmpty.Max, False)
     End Function
 
     Public Function GetAvailableDeviceIndex(ByVal mediaContentType As MediaContentTypesEnum,
                                    ByVal minimumStatus As MediaDeviceBase.StatusBaseEnum) As Integer
-        Return GetAvailableDeviceIndex(mediaContentType, minimumStatus, 1, Devices.Count, False)
+        Return GetAvailableDeviceIndex(mediaContentType, minimumStatus, 1, Devices.Keys.DefaultIfEmpty.Max, False)
     End Function
 
     Public Function GetAvailableDeviceIndex(ByVal mediaContentType As MediaContentTypesEnum,
@@ -286,10 +286,11 @@ Public Class MediaDevices
         End If
 
 
-        ' Both ends are clamped to 1..Count and used as dictionary keys, so devices are
-        ' expected to be keyed 1 to Count with no gaps. The direction comes from the unclamped
-        ' values. For example, start 5 and last 2 with 3 devices scans 3, 2.
-        For indexDevice = ModGeneral.ToRange(startIndex, 1, _Devices.Count) To ModGeneral.ToRange(lastIndex, 1, _Devices.Count) Step IIf(startIndex > lastIndex, -1, 1)
+        ' Both ends are clamped to 1..the highest key and used as dictionary keys; a key left
+        ' free by RemoveDevice is skipped. The direction comes from the unclamped values. For
+        ' example, start 5 and last 2 with devices keyed 1 to 3 scans 3, 2.
+        For indexDevice = ModGeneral.ToRange(startIndex, 1, _Devices.Keys.Max) To ModGeneral.ToRange(lastIndex, 1, _Devices.Keys.Max) Step IIf(startIndex > lastIndex, -1, 1)
+            If Not _Devices.ContainsKey(indexDevice) Then Continue For
             With _Devices.Item(indexDevice)
                 ' A device passes if its content type matches and its status is at or below
                 ' the bound. When skipDevicesWithLogReference is set, any device with a
@@ -305,7 +306,7 @@ Public Class MediaDevices
     End Function
 
     Public Function GetAvailableDevice(ByVal mediaContentType As MediaContentTypesEnum) As MediaDeviceBase
-        Return GetAvailableDevice(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, Devices.Count)
+        Return GetAvailableDevice(mediaContentType, MediaDeviceBase.StatusBaseEnum.Closed, 1, Devices.Keys.DefaultIfEmpty.Max)
     End Function
 
     Public Function GetAvailableDevice(ByVal mediaContentType As MediaContentTypesEnum,

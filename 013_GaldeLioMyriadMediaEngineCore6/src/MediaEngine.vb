@@ -637,7 +637,7 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
             Try
                 With _MediaRecorders
                     While .Devices.Count <> 0
-                        Dim recorder As MediaRecorderAudio = CType(.Devices(.Devices.Count), MediaRecorderAudio)
+                        Dim recorder As MediaRecorderAudio = CType(.Devices(.Devices.Keys.ElementAtOrDefault(.Devices.Count - 1)), MediaRecorderAudio)
 
                         ' A recorder still holding a media item abandons it before
                         ' termination, so the recording is not finalised.
