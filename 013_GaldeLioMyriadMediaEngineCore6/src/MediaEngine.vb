@@ -385,7 +385,7 @@ Public Class MediaEngine : Implements INotifyPropertyChanged
         _MetricsWatcher.TrackEvent("CreateRecorders", Nothing, metrics)
 
         ' Send metrics to the MediaEngine host
-        SendMetricsStatistics(GetPropertiesFromPairsArray("reason", "createRecorders"))
+        If result Then SendMetricsStatistics(GetPropertiesFromPairsArray("reason", "createRecorders"))
 
         Return result
     End Function
