@@ -100,7 +100,7 @@ Partial Public Class ResClient
         End If
         Try
             Return Await _HubProxy.Invoke(Of ObjectResult(Of MyriadMediaEngineCore6.MediaItem))("ReadMediaItem", mediaId,
-                                                                                                additionalInfo, True)
+                                                                                                additionalInfo, useReadCache)
         Catch ex As Exception
             Dim FailMessage As String =
                     ReportError($"reading Media Item {mediaId.ToInvariantString}", ex, True, False)
