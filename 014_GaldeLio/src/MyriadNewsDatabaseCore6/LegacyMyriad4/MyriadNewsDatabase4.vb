@@ -220,7 +220,7 @@ Namespace MyriadNewsDatabaseCore6.LegacyMyriad4
             Catch ex As Exception
                 ' Any failure, including connection or query errors, comes back as an error result
                 ' instead of being thrown.
-                Return New ObjectResult(Of List(Of StoryInfo))(ex)
+                Return New INewsDatabase.SearchNewsStoriesResults(Nothing, ex.Message)
             End Try
         End Function
 
