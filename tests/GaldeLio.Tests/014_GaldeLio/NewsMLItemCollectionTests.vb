@@ -116,6 +116,19 @@ Public Class NewsMLItemCollectionTests
     End Sub
 
     <Fact>
+    Public Sub SkippedG2ItemsLeaveTheOtherItemsOfTheMessage()
+        Dim item = G2Story.Substring(G2Story.IndexOf("<newsItem"), G2Story.IndexOf("</itemSet>") - G2Story.IndexOf("<newsItem"))
+        Dim xml = G2Story.Replace("</itemSet>",
+                                  item.Replace("stat:usable", "stat:canceled").Replace("Council vote", "Cancelled") &
+                                  item.Replace("ninat:text", "ninat:picture").Replace("Council vote", "Picture") &
+                                  item.Replace("Council vote", "Second vote") & "</itemSet>")
+        Dim items As New NewsMLItemCollection
+        items.AddFromString(xml, "g2.xml")
+
+        Assert.Equal({"Council vote", "Second vote"}, items.Select(Function(i) i.Title))
+    End Sub
+
+    <Fact>
     Public Sub G2ItemOfAnotherStandardIsRefused()
         Dim items As New NewsMLItemCollection
         Assert.Throws(Of FormatException)(Function() items.AddFromString(G2Story.Replace("NewsML-G2", "NITF"), "g2.xml"))

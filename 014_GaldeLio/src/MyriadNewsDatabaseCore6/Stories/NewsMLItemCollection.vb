@@ -392,7 +392,7 @@ Public Class NewsMLItemCollection
                         Dim status As String = GetQCodeValue(code)
                         If status = "canceled" OrElse status = "withheld" OrElse status = "cancelled" Then
                             Append2(DebugMode.Import, $"PubStatus:{code}")
-                            Exit Sub
+                            Continue For
                         End If
                     End If
 
@@ -400,7 +400,7 @@ Public Class NewsMLItemCollection
                     If itemClass.Count > 0 Then
                         If Not LCase(itemClass(0).Attribute("qcode")?.Value) Like "*text" Then
                             Append2(DebugMode.Import, "Not a text item")
-                            Exit Sub
+                            Continue For
                         End If
                     End If
 
