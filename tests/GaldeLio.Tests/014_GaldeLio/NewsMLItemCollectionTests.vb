@@ -105,7 +105,7 @@ Public Class NewsMLItemCollectionTests
         Assert.Equal("Politics", item.Category)
         Assert.Equal(New Date(2024, 6, 1, 8, 0, 0, DateTimeKind.Utc), item.CreateDateUtc)
         Assert.Equal("The council voted.", item.Body)
-        Assert.Equal("audio/vote.mp3", Assert.Single(item.AudioFiles).RemoteLocation)
+        Assert.Equal("Audio/Vote.MP3", Assert.Single(item.AudioFiles).RemoteLocation)
     End Sub
 
     <Fact>

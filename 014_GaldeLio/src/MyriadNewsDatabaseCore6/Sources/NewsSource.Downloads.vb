@@ -36,7 +36,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 						' The temp file is listed before the download starts, so it is listed even
 						' when the download below fails.
 						_TempFiles.Add(tempFilename)
-						Dim location As String = f.RemoteLocation.ToLower
+						Dim location As String = f.RemoteLocation
 
 						Try
 

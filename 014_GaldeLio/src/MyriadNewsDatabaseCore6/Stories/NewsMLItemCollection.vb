@@ -801,7 +801,7 @@ Public Class NewsMLItemCollection
                         Case "contenttype"
                             contentType = att.Value.ToLower
                         Case "href"
-                            href = att.Value.ToLower
+                            href = att.Value
                     End Select
                 Next
 
@@ -868,10 +868,10 @@ Public Class NewsMLItemCollection
 
                 Dim hrefValue As String = ""
                 Dim hrefAttribute As XAttribute = remoteContent(n).Attributes.Where(Function(a As XAttribute) a.Name.LocalName.ToLower = "href").FirstOrDefault
-                If hrefAttribute IsNot Nothing Then hrefValue = hrefAttribute.Value.ToLower
+                If hrefAttribute IsNot Nothing Then hrefValue = hrefAttribute.Value
 
                 If Not foundaudio Then
-                    Select Case Right(hrefValue, 4)
+                    Select Case LCase(Right(hrefValue, 4))
                         Case ".wav", ".mp3", ".wma", ".mp2", ".ogg"
                             foundaudio = True
                     End Select
