@@ -194,7 +194,7 @@ Partial Public Class ManageMediaInfoWindow
             Dim result As Boolean? = win.ShowDialog()
             If result = False Then Return
 
-            Await ImportArtistGroupsAsync(allGroupsFromFile)
+            Await ImportArtistGroupsAsync(updatedGroups.Where(Function(group) group.IsSelected).Select(Function(group) group.ArtistGroup).ToList)
 
         Catch ex As Exception
             ' Any failure while reading, parsing or importing ends up here instead of escaping the
