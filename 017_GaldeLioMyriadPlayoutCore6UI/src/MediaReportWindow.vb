@@ -124,13 +124,13 @@ Partial Public Class MediaReportWindow
 
         Dim cannotChange = GetCannotEditItems(massChangeList)
         If Not cannotChange Is Nothing AndAlso cannotChange.Count > 0 Then
-            ' No is the default. Answering No asks a second question: Yes deselects the uneditable
-            ' items and continues, while No cancels the whole mass change.
+            ' No is the default. Answering No cancels the whole mass change; a second question
+            ' first asks whether the uneditable items should be deselected in the grid.
             If MessageBox.Show(String.Format(My.Resources.PlayoutStringResources.ThereAre0ItemsThatYouDoNotHavePermissionToEditDeleteTheseWillNotBeChangedDoYouWantToContinueQuestionText, cannotChange.Count), GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
                 If MessageBox.Show(My.Resources.PlayoutStringResources.DoYouWantItemsThatYouDontHavePermissionToEditToBeDeSelectedQuestionText, GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.Yes Then
 
                     cannotChange.ForEach(AddressOf UnselectGridItem)
-
+                    Exit Sub
                 Else
                     Exit Sub
                 End If
