@@ -114,91 +114,96 @@ Partial Public Class LogView
 
         Dim readItems As List(Of LogItem)
 
-        If log Is Nothing Then
-            ___BRDebug.ExitMethod2(DebugMode.LogView, "")
-            Return False
-        End If
-
-
-        If AdvancedLogDisplayMode Then
-            ' in full log view show all history
-
-            If _FirstHourUtc.Equals(DateTime.MinValue) Then
-                ' For example, with 3 hours at 14:25 UTC the view starts at 11:00 UTC.
-                FirstHourUtc = RoundDownToHour(DateTime.UtcNow).AddHours(-1 * AdvancedViewNumberOfHours)
-                _BaseLogItemSequence = MyriadLog.GetSequenceWithHourStartIndex(FirstHourUtc)
-            ElseIf itemSelection = PreserveLogViewSelection.ResetToFirst Then
-                ' this correct for reload of view after database change on over advanced view
-                _BaseLogItemSequence = MyriadLog.GetSequenceWithHourStartIndex(FirstHourUtc)
-            End If
-
-            Dim NewLastHourUtc As DateTime = FirstHourUtc.AddHours(AdvancedViewNumberOfHours - 1).ToLocalTime
-            ' The view stays within the local day of its first hour. For example, a first hour of
-            ' 20:00 local with 6 hours would end at 01:00, so it is clipped to 23:00.
-            If NewLastHourUtc.Date > FirstHourUtc.ToLocalTime.Date Then
-                NewLastHourUtc = FirstHourUtc.ToLocalTime.Date.AddHours(23)
-            End If
-
-            LastHourUtc = NewLastHourUtc.ToUniversalTime
-
-            If AdvancedViewNumberOfHours > 6 Then
-                Try
-                    ' Queued without waiting, so long reads do not hold up this method. Failures
-                    ' to queue are ignored.
-                    Me.Dispatcher.InvokeAsync(Function() GaldeLio.Common6.UI.KeepAlive.SendKeepAliveClientMessagesAsync)
-                Catch ex As Exception
-                End Try
-            End If
-        Else
-            Dim newFirstHourUtc As DateTime = _FirstHourUtc
-            Dim newLastHourUtc As DateTime = _LastHourUtc
-
-            ' Only on the very first display is the base sequence taken from the current time.
-            If _FirstHourUtc.Equals(DateTime.MinValue) AndAlso _BaseLogItemSequence.SequenceBase = 0 Then
-                ' haven't displayed a log in the past, set up the base display time first time start up
-                _BaseLogItemSequence = New LogItemSequence(LogItemSequence.GetSequenceBaseFromUtcDateTime(DateTime.UtcNow), MyriadLog.HourStartIndex)
+        Try
+            If log Is Nothing Then
+                ___BRDebug.ExitMethod2(DebugMode.LogView, "")
+                Return False
             End If
 
 
-            Dim NumberOfItems As Integer = _NumberItemsToDisplay
-            Dim PastNumberOfItems As Integer = NumberOfItems
-            ' temp code to limit log size for large periods
-            Dim TempMaxPreviousNumberOfLogItems As Integer = Me._NumberItemsToDisplay * 3
-            Dim ReadStartingPointUtc As DateTime = LogItemSequence.GetUtcDateTimeFromSequenceBase(_BaseLogItemSequence.SequenceBase)
-            Dim index As Integer = Await log.ReadNearestItemSequenceBaseByOffsetAsync(_BaseLogItemSequence, -1 * _NumberItemsToDisplay, -1 * PastNumberOfItems)
+            If AdvancedLogDisplayMode Then
+                ' in full log view show all history
 
-            If index = 0 Then
-                newFirstHourUtc = ReadStartingPointUtc.AddHours(-1 * PastNumberOfItems)
+                If _FirstHourUtc.Equals(DateTime.MinValue) Then
+                    ' For example, with 3 hours at 14:25 UTC the view starts at 11:00 UTC.
+                    FirstHourUtc = RoundDownToHour(DateTime.UtcNow).AddHours(-1 * AdvancedViewNumberOfHours)
+                    _BaseLogItemSequence = MyriadLog.GetSequenceWithHourStartIndex(FirstHourUtc)
+                ElseIf itemSelection = PreserveLogViewSelection.ResetToFirst Then
+                    ' this correct for reload of view after database change on over advanced view
+                    _BaseLogItemSequence = MyriadLog.GetSequenceWithHourStartIndex(FirstHourUtc)
+                End If
+
+                Dim NewLastHourUtc As DateTime = FirstHourUtc.AddHours(AdvancedViewNumberOfHours - 1).ToLocalTime
+                ' The view stays within the local day of its first hour. For example, a first hour of
+                ' 20:00 local with 6 hours would end at 01:00, so it is clipped to 23:00.
+                If NewLastHourUtc.Date > FirstHourUtc.ToLocalTime.Date Then
+                    NewLastHourUtc = FirstHourUtc.ToLocalTime.Date.AddHours(23)
+                End If
+
+                LastHourUtc = NewLastHourUtc.ToUniversalTime
+
+                If AdvancedViewNumberOfHours > 6 Then
+                    Try
+                        ' Queued without waiting, so long reads do not hold up this method. Failures
+                        ' to queue are ignored.
+                        Me.Dispatcher.InvokeAsync(Function() GaldeLio.Common6.UI.KeepAlive.SendKeepAliveClientMessagesAsync)
+                    Catch ex As Exception
+                    End Try
+                End If
             Else
-                newFirstHourUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(index)
+                Dim newFirstHourUtc As DateTime = _FirstHourUtc
+                Dim newLastHourUtc As DateTime = _LastHourUtc
+
+                ' Only on the very first display is the base sequence taken from the current time.
+                If _FirstHourUtc.Equals(DateTime.MinValue) AndAlso _BaseLogItemSequence.SequenceBase = 0 Then
+                    ' haven't displayed a log in the past, set up the base display time first time start up
+                    _BaseLogItemSequence = New LogItemSequence(LogItemSequence.GetSequenceBaseFromUtcDateTime(DateTime.UtcNow), MyriadLog.HourStartIndex)
+                End If
+
+
+                Dim NumberOfItems As Integer = _NumberItemsToDisplay
+                Dim PastNumberOfItems As Integer = NumberOfItems
+                ' temp code to limit log size for large periods
+                Dim TempMaxPreviousNumberOfLogItems As Integer = Me._NumberItemsToDisplay * 3
+                Dim ReadStartingPointUtc As DateTime = LogItemSequence.GetUtcDateTimeFromSequenceBase(_BaseLogItemSequence.SequenceBase)
+                Dim index As Integer = Await log.ReadNearestItemSequenceBaseByOffsetAsync(_BaseLogItemSequence, -1 * _NumberItemsToDisplay, -1 * PastNumberOfItems)
+
+                If index = 0 Then
+                    newFirstHourUtc = ReadStartingPointUtc.AddHours(-1 * PastNumberOfItems)
+                Else
+                    newFirstHourUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(index)
+                End If
+
+                Dim TempLastBaseLogItemSequence As LogItemSequence = _BaseLogItemSequence
+                ' Index 0 names no item, so the forward read starts from the last entry of that base.
+                If TempLastBaseLogItemSequence.SequenceIndex = 0 Then
+                    ' if no index then look at the last entry in this sequenceBase
+                    TempLastBaseLogItemSequence = MyriadLog.GetSequencesLastIndex(TempLastBaseLogItemSequence.SequenceBase)
+                End If
+
+                ' Reads forward 2N+1 items, limited to 3N. For example, N = 10 gives 21 forward and a
+                ' limit of 30.
+                index = Await log.ReadNearestItemSequenceBaseByOffsetAsync(TempLastBaseLogItemSequence, (_NumberItemsToDisplay * 2) + 1, TempMaxPreviousNumberOfLogItems)
+
+                If index = 0 Then
+                    newLastHourUtc = ReadStartingPointUtc.AddHours(TempMaxPreviousNumberOfLogItems)
+                Else
+                    newLastHourUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(index)
+                End If
+                If WaitCursor IsNot Nothing Then
+                    WaitCursor.Dispose()
+                    WaitCursor = Nothing
+                End If
+
+                ' assign read hour
+                FirstHourUtc = newFirstHourUtc
+                LastHourUtc = newLastHourUtc
+
             End If
-
-            Dim TempLastBaseLogItemSequence As LogItemSequence = _BaseLogItemSequence
-            ' Index 0 names no item, so the forward read starts from the last entry of that base.
-            If TempLastBaseLogItemSequence.SequenceIndex = 0 Then
-                ' if no index then look at the last entry in this sequenceBase
-                TempLastBaseLogItemSequence = MyriadLog.GetSequencesLastIndex(TempLastBaseLogItemSequence.SequenceBase)
-            End If
-
-            ' Reads forward 2N+1 items, limited to 3N. For example, N = 10 gives 21 forward and a
-            ' limit of 30.
-            index = Await log.ReadNearestItemSequenceBaseByOffsetAsync(TempLastBaseLogItemSequence, (_NumberItemsToDisplay * 2) + 1, TempMaxPreviousNumberOfLogItems)
-
-            If index = 0 Then
-                newLastHourUtc = ReadStartingPointUtc.AddHours(TempMaxPreviousNumberOfLogItems)
-            Else
-                newLastHourUtc = LogItemSequence.GetUtcDateTimeFromSequenceBase(index)
-            End If
-            If WaitCursor IsNot Nothing Then
-                WaitCursor.Dispose()
-                WaitCursor = Nothing
-            End If
-
-            ' assign read hour
-            FirstHourUtc = newFirstHourUtc
-            LastHourUtc = newLastHourUtc
-
-        End If
+        Finally
+            ' Released on every way out, also in the advanced view and when a read throws.
+            WaitCursor?.Dispose()
+        End Try
 
         Dim firstSequence = LogItemSequence.GetSequenceBaseFromUtcDateTime(_FirstHourUtc)
         Dim LastSequence = LogItemSequence.GetSequenceBaseFromUtcDateTime(_LastHourUtc)
