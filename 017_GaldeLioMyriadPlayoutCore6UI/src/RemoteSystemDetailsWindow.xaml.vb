@@ -293,6 +293,10 @@ Partial Public Class RemoteSystemDetailsWindow : Implements INotifyPropertyChang
                         ' close database
                         database.CloseDatabase()
                     Catch ex As Exception
+                        busyCursor.DisableCursorOverride = True
+                        ReportError(String.Format(MyriadDatabaseCore6.My.Resources.RemoteResources.OpeningDatabaseValueText, RemotePlayoutServerDetails.DatabaseName),
+                                    ex, False, False)
+                        Exit Sub
                     Finally
                         remoteDirectory.CloseDatabaseAsync(False)
                     End Try
