@@ -99,6 +99,10 @@ Partial Public Class MyriadLog
                         ' Any exception here is swallowed and leaves foundMediaItemId at 0, which
                         ' the check below reports as no free slot.
                         foundMediaItemId = _MyriadDatabase.Media.FindFirstAvailableIdByItemType(MyriadItemTypes.AiVoiceLink, excludeDeletedItems:=False, excludeUnusedItems:=True, excludeItemsWithExpiringEmbargoes:=True)
+                        ' The slot is written while the lock is held, so a link searching next finds
+                        ' it taken and does not claim the same id. A slot that gets no audio is
+                        ' given back at the end.
+                        If foundMediaItemId > 0 Then _MyriadDatabase.Media.WriteItem(New MediaItem(foundMediaItemId) With {.ItemType = MyriadItemTypes.AiVoiceLink, .IsSweeper = True}, Nothing, MyriadMedia.WriteMediaItemFlags.InhibitRecycle Or MyriadMedia.WriteMediaItemFlags.SilentMode)
                     Catch ex As Exception
 
                     Finally
@@ -117,8 +121,8 @@ Partial Public Class MyriadLog
                         Return New ObjectResult(Of MediaItem) With {.FailMessage = message}
                     End If
 
-                    ' The chosen slot is written back to the item, so a later call with this item
-                    ' skips the search and reuses the same slot.
+                    ' The chosen slot is written back to the item, so once its audio is saved a
+                    ' later call with this item skips the search and reuses the same slot.
                     item.MediaId = foundMediaItemId
                 End If
 
@@ -428,6 +432,7 @@ Partial Public Class MyriadLog
                         logItem.Information(4) = item.Status
                         logItem.MediaId = mediaItem.MediaId
                         logItem.MediaItem = mediaItem
+                        foundMediaItemId = 0
                     End If
 
                     If progress IsNot Nothing Then
@@ -497,6 +502,10 @@ Partial Public Class MyriadLog
             Dim message = ___BRDebug.ReportError("generating the AI Voice Link", ex, True, False)
             Return New ObjectResult(Of MediaItem)(ex) With {.FailMessage = message}
         Finally
+            If foundMediaItemId > 0 Then
+                item.MediaId = 0
+                _MyriadDatabase.Media.DeleteItemAsync(foundMediaItemId, Nothing, True)
+            End If
             ___BRDebug.ExitMethod2(DebugMode.Log, $"StationId:{StationId}, {logItem}")
         End Try
     End Function
