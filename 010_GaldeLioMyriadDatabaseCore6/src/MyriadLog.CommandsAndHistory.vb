@@ -435,11 +435,18 @@ Partial Public Class MyriadLog
         ' The following entry's index is the upper bound for the new indexes.
         Dim seqAfterSource As LogItemSequence = ReadNextItemSequence(itemSequence)
         ' When there is no following entry, a base or index of 0 comes back, and the gap is
-        ' measured against GetSequencesLastIndex instead.
-        If seqAfterSource.SequenceBase = 0 Or seqAfterSource.SequenceIndex = 0 Then seqAfterSource = GetSequencesLastIndex(itemSequence)
+        ' measured against GetSequencesLastIndex instead, as it is when the following entry lies
+        ' in a later hour.
+        If seqAfterSource.SequenceBase <> itemSequence.SequenceBase Or seqAfterSource.SequenceIndex = 0 Then seqAfterSource = GetSequencesLastIndex(itemSequence)
 
-        ' determine a spacing for the new items
-        Dim spacing = CInt((seqAfterSource.SequenceIndex - itemSequence.SequenceIndex) / (items.Count + 3))
+        ' determine a spacing for the new items, at least 1 so each keeps its own index; with no
+        ' room for them all before the following entry nothing is written
+        Dim spacing = Math.Max(CInt((seqAfterSource.SequenceIndex - itemSequence.SequenceIndex) / (items.Count + 3)), 1)
+        If items.Count > 1 AndAlso (items.Count - 1) * spacing >= seqAfterSource.SequenceIndex - itemSequence.SequenceIndex Then
+            dbgMsg = "no room for the items before the following entry"
+            ExitMethod(dbgMsg)
+            Return False
+        End If
 
         Dim index = itemSequence.SequenceIndex
         With items
