@@ -238,7 +238,8 @@ Public Class GenerateAiVoiceLinksMyriadTask
 
     ''' <summary>
     ''' Runs the pending steps in order: script, then audio, then placement. It returns on the first
-    ''' failed step. The item is written only when at least one step succeeded and none failed.
+    ''' failed step. The item is written when at least one step succeeded and none failed, or when
+    ''' only the placement failed.
     ''' </summary>
     Private Async Function GenerateAiVoiceLinkAsync(playoutLog As MyriadLog, logItem As LogItem, relatedItems As List(Of LogItem)) As Task(Of MyriadLog.AiVoiceLinkResult)
 
@@ -321,6 +322,11 @@ Public Class GenerateAiVoiceLinksMyriadTask
                         Progress.CurrentActionSuccess = ProgressItem.SuccessEnum.Error
                     End If
                     Debug.Append($"Failed to place Ai Voice Link: {PlaceResult?.FailOrExceptionMessage}")
+                    ' The script and audio already made are kept, so a retry does not make them
+                    ' again, and the item is marked as failed.
+                    ai.SetIntoLogItem(logItem)
+                    playoutLog.WriteItem(logItem, True, True)
+                    Await playoutLog.SetItemFailureCodeAsync(logItem.ItemSequence, LogItemFailureCodeFlags.AiMediaGenerationFailed)
                     Return New MyriadLog.AiVoiceLinkResult(PlaceResult)
                 End If
             End If
