@@ -185,10 +185,10 @@ Public Class GenerateAiVoiceLinksMyriadTask
                                 End If
                             Next
                             SetStatus(TaskStatusEnum.Finished)
-                            ' One successful item makes the whole run succeed. It returns False
-                            ' when nothing was generated, including when every matching item was
+                            ' One successful item makes the whole run succeed, and so does a run
+                            ' in which nothing failed, such as one where every matching item was
                             ' already Ready.
-                            If didGenerate Then
+                            If didGenerate OrElse result Is Nothing Then
                                 TaskResult = New MyriadLog.AiVoiceLinkResult With {.Result = True}
                                 Return New BooleanResult(True)
                             Else

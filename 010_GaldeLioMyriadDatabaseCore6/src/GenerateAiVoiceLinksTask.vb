@@ -166,7 +166,7 @@ Public Class GenerateAiVoiceLinksTask
                             ' outcome is carried by the returned result instead.
                             SetStatus(TaskStatusEnum.Finished)
 
-                            If success Then
+                            If success OrElse errorResult Is Nothing Then
                                 Me.TaskResult = New GaldeLio.MyriadDatabaseCore6.MyriadLog.AiVoiceLinkResult With {.Result = True}
                                 Return New Common6.BooleanResult(True)
                             Else
