@@ -817,8 +817,8 @@ Partial Public Class MyriadMedia
                                     End If
                                     Continue Do
                                 ElseIf searchParams.AdvancedMode AndAlso searchParams.UseTimingDiscrepancies Then
-                                    If item.ShouldHaveMediaLength Then
-                                        Await Task.Run(Sub() item.CheckTimingDiscrepancies(maxDiscrepancySeconds:=2))
+                                    If item.ShouldHaveMediaLength AndAlso Await Task.Run(Function() item.CheckTimingDiscrepancies(maxDiscrepancySeconds:=2)) Then
+                                        results.Add(item)
                                     End If
                                     Continue Do
                                 End If
