@@ -215,9 +215,7 @@ Public Class UkMetOfficeDataHubWeatherProvider
                         sb.Append(".")
                     Else
                         sb.Append($", with a speed of around {_TextCreator.ConvertWindSpeed(spot.windSpeed10m.Value, 0)}.")
-                        ' The cast rounds to the nearest integer, with halves going to even. For
-                        ' example 12.5 gives 12.
-                        weatherParagraph.WindSpeed = CType(spot.windSpeed10m, Integer?)
+                        weatherParagraph.WindSpeed = LabelledWindSpeed(spot.windSpeed10m.Value)
                         weatherParagraph.WindSpeedUnits = If(_StationSettings.Weather.UkMetOfficeSettings.WeatherUnits = StationSettings.WeatherUnitsEnum.Imperial, WindSpeedUnitEnum.MilesPerHour, WindSpeedUnitEnum.KilometersPerHour)
                     End If
 
@@ -347,7 +345,7 @@ Public Class UkMetOfficeDataHubWeatherProvider
                 s = _TextCreator.GetWind(spot.Midday10MWindDirection, spot.Midday10MWindSpeed, spot.Midday10MWindGust)
                 If s IsNot Nothing Then
                     sb.AppendLine(s)
-                    If spot.Midday10MWindSpeed.HasValue Then weatherParagraph.WindSpeed = CInt(spot.Midday10MWindSpeed.Value)
+                    If spot.Midday10MWindSpeed.HasValue Then weatherParagraph.WindSpeed = LabelledWindSpeed(spot.Midday10MWindSpeed.Value)
                     If spot.Midday10MWindDirection.HasValue Then weatherParagraph.WindDirection = _TextCreator.DirectionNameFromAngle(spot.Midday10MWindDirection.Value)
                 End If
 
@@ -431,7 +429,7 @@ Public Class UkMetOfficeDataHubWeatherProvider
                 s = _TextCreator.GetWind(spot.Midnight10MWindDirection, spot.Midnight10MWindSpeed, spot.Midnight10MWindGust)
                 If s IsNot Nothing Then
                     sb.AppendLine(s)
-                    If spot.Midnight10MWindSpeed.HasValue Then weatherParagraph.WindSpeed = CInt(spot.Midnight10MWindSpeed.Value)
+                    If spot.Midnight10MWindSpeed.HasValue Then weatherParagraph.WindSpeed = LabelledWindSpeed(spot.Midnight10MWindSpeed.Value)
                     If spot.Midnight10MWindDirection.HasValue Then weatherParagraph.WindDirection = _TextCreator.DirectionNameFromAngle(spot.Midnight10MWindDirection.Value)
                 End If
 
@@ -530,6 +528,15 @@ Public Class UkMetOfficeDataHubWeatherProvider
         End If
 
         Return True
+    End Function
+
+    ''' <summary>
+    ''' Converts a feed wind speed to the unit the paragraphs are labelled with: mph for imperial,
+    ''' km/h otherwise. CInt rounds halves to even, so 12.5 gives 12.
+    ''' </summary>
+    Private Function LabelledWindSpeed(speed As Single) As Integer
+        Dim mph As Single = If(_TextCreator.SourceWindSpeedUnits = WindSpeedUnitEnum.MilesPerHour, speed, _TextCreator.ConvertMetresPerSecondToMph(speed))
+        Return CInt(If(_StationSettings.Weather.UkMetOfficeSettings.WeatherUnits = StationSettings.WeatherUnitsEnum.Imperial, mph, _TextCreator.ConvertMphToKph(mph)))
     End Function
 
     ''' <summary>
