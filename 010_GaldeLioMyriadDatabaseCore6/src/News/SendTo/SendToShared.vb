@@ -63,9 +63,9 @@ Namespace News.SendTo
                 End If
 
                 ' Get field mappings from the ini
-                .TitleField = ini("FieldMappings")?("TitleField")
-                .AbstractField = ini("FieldMappings")?("AbstractField")
-                .BodyField = ini("FieldMappings")?("BodyField")
+                .TitleField = If(ini("FieldMappings")?("TitleField"), .TitleField)
+                .AbstractField = If(ini("FieldMappings")?("AbstractField"), .AbstractField)
+                .BodyField = If(ini("FieldMappings")?("BodyField"), .BodyField)
 
 
                 ' Default field values
