@@ -236,7 +236,8 @@ Namespace Scheduling
                                 itemNotes = itemInfo.Notes
                             End If
 
-                            If Not Equals(logNotes, itemNotes) Then
+                            ' Notes are compared by type and text, which is what the log stores.
+                            If Not If(logNotes, New List(Of ItemNote)).Select(Function(n) (n.NoteType, If(n.Notes, ""))).SequenceEqual(If(itemNotes, New ObjectModel.ObservableCollection(Of MediaNote)).Select(Function(n) (n.NoteType, If(n.Notes, "")))) Then
                                 logItem.Notes = New ObjectModel.ObservableCollection(Of ItemNote)(itemInfo.Notes)
                                 sendUpdates = True
                             End If
