@@ -75,7 +75,7 @@ Namespace MyriadNewsDatabaseCore6.Database
             ' TOP (50000) caps each delete; the loop repeats until a pass removes nothing.
             ' Example: 120,000 rows go as 50,000, 50,000, 20,000, then 0 ends it.
             pSQL = "DELETE TOP (50000) e FROM EditHistory e LEFT OUTER JOIN"
-            pSQL &= " Stories s ON e.Reference = s.Reference"
+            pSQL &= " Stories s ON e.ItemReference = s.Reference"
             pSQL &= " WHERE (e.ItemType = @ItemType) And (e.ActionDateUtc <= DATEADD(yy, -1, GETUTCDATE()))"
             ' The LEFT JOIN with IS NULL keeps only history rows with no matching Stories row.
             pSQL &= " AND s.Reference IS NULL"
@@ -103,7 +103,9 @@ Namespace MyriadNewsDatabaseCore6.Database
             'Purge bulletin history
             pTotalItems = 0
 
-            ' The same statement runs again with the Bulletin item type and a fresh total.
+            ' The same statement runs again with the Bulletin item type, joined to the Bulletins
+            ' table, and a fresh total.
+            pSQL = pSQL.Replace(" Stories s ", " Bulletins s ")
             RaiseEvent HouseKeepingCategory(Me, New HousekeepingEventArgs(NewsItemTypeEnum.Bulletin, 0, "Purging Bulletin edit history", Nothing))
 
             Try
