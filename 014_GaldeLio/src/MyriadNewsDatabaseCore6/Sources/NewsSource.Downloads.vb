@@ -44,7 +44,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 
 								Dim filename As String = IO.Path.GetFileName(location).Replace("  ", " ")
 
-								Dim result As FluentFTP.FtpStatus = Await FtpClient.DownloadFile(tempFilename, location, token:=CheckForNewStoriesCts.Token)
+								Dim result As FluentFTP.FtpStatus = Await FtpClient.DownloadFile(tempFilename, Uri.UnescapeDataString(New Uri(location).AbsolutePath), token:=CheckForNewStoriesCts.Token)
 
 								If result = FluentFTP.FtpStatus.Failed Then
 									Throw New FluentFTP.Exceptions.FtpException(FtpClient.LastReply.ErrorMessage)
