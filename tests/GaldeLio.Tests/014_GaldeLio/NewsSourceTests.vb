@@ -144,4 +144,27 @@ Public Class NewsSourceTests
         End Using
     End Function
 
+    <Fact>
+    Public Async Function AttachmentAnsweredWithAnErrorStatusIsNotTakenAsDownloaded() As Task
+        Using listener As New HttpListener
+            Dim uri = $"http://127.0.0.1:{18000 + New Random().Next(2000)}/files/"
+            listener.Prefixes.Add(uri)
+            listener.Start()
+            Dim serve = Task.Run(Sub()
+                                     Dim context = listener.GetContext()
+                                     context.Response.StatusCode = 404
+                                     context.Response.Close()
+                                 End Sub)
+
+            Dim source = NewSource(New TextSourceFiles, NewsSourceTextBase.TextSourceTypeEnum.Folder)
+            Dim info As New NewStoryInfo With {.StoryObject = New GaldeLio.MyriadDatabaseCore6.News.Stories.Story With {.Title = "Fire"}}
+            info.Attachments.Add(New RemoteAttachment With {.RemoteLocation = uri & "missing.jpg"})
+            Dim download = GetType(NewsSource).GetMethod("DownloadStoryAttachmentFilesAsync", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Await DirectCast(download.Invoke(source, {info}), Task)
+            Await serve
+
+            Assert.Equal("", info.Attachments(0).LocalTempLocation)
+        End Using
+    End Function
+
 End Class

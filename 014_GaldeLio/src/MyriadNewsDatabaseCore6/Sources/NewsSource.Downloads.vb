@@ -53,6 +53,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 							ElseIf location.StartsWith("http://", StringComparison.InvariantCultureIgnoreCase) OrElse location.StartsWith("https://", StringComparison.InvariantCultureIgnoreCase) Then
 
 								Using response As Net.Http.HttpResponseMessage = Await HttpController.Instance.GetAsync(location)
+									response.EnsureSuccessStatusCode()
 									Using fs As New IO.FileStream(tempFilename, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.None)
 										Await response.Content.CopyToAsync(fs)
 									End Using
@@ -104,6 +105,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
 				If {"http", "https"}.Contains(uri.Scheme) Then
 					Progress.MultiLineCaption = $"Downloading audio {IO.Path.GetFileName(remoteFile.RemoteLocation)}..."
 					Using result As Net.Http.HttpResponseMessage = Await HttpController.Instance.GetAsync(remoteFile.RemoteLocation, CheckForNewStoriesCts.Token)
+						result.EnsureSuccessStatusCode()
 						Using fs As New IO.FileStream(tempFilename, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.None)
 							Await result.Content.CopyToAsync(fs)
 						End Using
