@@ -159,6 +159,17 @@ Public Class NewsMLItemCollectionTests
     End Sub
 
     <Fact>
+    Public Sub EachG2ItemTakesItsOwnCustomSection()
+        Dim item = G2Story.Substring(G2Story.IndexOf("<newsItem"), G2Story.IndexOf("</itemSet>") - G2Story.IndexOf("<newsItem"))
+        Dim xml = G2Story.Replace("</newsItem>", "<prinoVikCustom><priority>3</priority></prinoVikCustom></newsItem>").
+            Replace("</itemSet>", item.Replace("</newsItem>", "<prinoVikCustom><priority>4</priority></prinoVikCustom></newsItem>") & "</itemSet>")
+        Dim items As New NewsMLItemCollection
+        items.AddFromString(xml, "g2.xml")
+
+        Assert.Equal({3, 4}, items.Select(Function(i) i.Priority))
+    End Sub
+
+    <Fact>
     Public Sub CompactXmlDateWithZoneIsConvertedToUtc()
         Dim items As New NewsMLItemCollection
         ' The compact form the AAP writes: 05/03/2024 14:30:00 at UTC+10.

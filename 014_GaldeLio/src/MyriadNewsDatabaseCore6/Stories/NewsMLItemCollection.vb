@@ -608,7 +608,7 @@ Public Class NewsMLItemCollection
 
                     ' PRINOVIK CUSTOM METADATA
                     '=========================
-                    tmplist = XQueryToList(el.CreateNavigator, "//nml:prinoVikCustom")
+                    tmplist = XQueryToList(navigator, "//nml:prinoVikCustom")
                     If tmplist.Any Then
                         Try
                             Dim nav As XPath.XPathNavigator = tmplist.First.CreateNavigator
