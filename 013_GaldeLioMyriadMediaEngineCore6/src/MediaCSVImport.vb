@@ -15,7 +15,7 @@ Imports CsvHelper.Configuration.Attributes
 Public Class SimpleMediaCSV
 #Region "Properties"
 
-    <Name("Album ID")> Public Property AlbumID As Integer 'Populated with the ISBN number (NB not validated)
+    <Name("Album ID")> Public Property AlbumID As Long 'Populated with the ISBN number (NB not validated)
     <Name("Track No")> Public Property TrackNo As Integer 'Track No of the track on the Album (NB not validated)
     <Name(New String() {"Title", "Song Title", "Item Title", "ItemTitle", "songtitle"})> Public Property SongTitle As String
     <Name(New String() {"displayas", "display as"})> Public Property DisplayAs As String 'Display As comment

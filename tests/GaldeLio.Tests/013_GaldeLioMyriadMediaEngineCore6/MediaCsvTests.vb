@@ -35,6 +35,24 @@ Public Class MediaCsvTests
     End Sub
 
     <Fact>
+    Public Sub SimpleMediaCsvReadsARowWhoseAlbumIdIsAnIsbn()
+        Dim csvText = "Album ID,Title" & vbCrLf & "9780306406157,Night Drive" & vbCrLf
+        Dim config As New CsvConfiguration(CultureInfo.InvariantCulture) With {
+            .MissingFieldFound = Nothing,
+            .PrepareHeaderForMatch = Function(header) header.Header.ToLower()
+        }
+        Using csv As New CsvReader(New StringReader(csvText), config)
+            Assert.True(csv.Read())
+            csv.ReadHeader()
+            Assert.True(csv.Read())
+            Dim record = csv.GetRecord(Of SimpleMediaCSV)()
+
+            Assert.Equal(9780306406157L, record.AlbumID)
+            Assert.Equal("Night Drive", record.SongTitle)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ILikeMusicCsvReadsTheSuppliersColumns()
         Dim csvText = "Album ID|Track No|Song Title|Artist Name|Composer(s)|Publisher(s)|Label|ISRC|PRS TuneCode|ISWC Number|Album Title|Duration|Product Artist|Track No|Work Title|Track Release Year|Product Release Year" & vbCrLf &
                       "501|3|Night Drive|The Band|A. Writer|Pub Co|Label Co|GBAAA0000001|123456AB|T-000000001-0|Roads|00:03:30|The Band|3|Night Drive|2019|2020" & vbCrLf
