@@ -275,6 +275,11 @@ Partial Public Class QnxtAudioEngine
                 ExitMethod2(DebugMode.Normal, $"(Seq:{currentSeqCount}) Failed to do re-read of timing information after main item change")
                 Return False
             End If
+            currentQaeState.BaseTimeRemain = updateStartTimesParams.RetTotalItemDurationUntilNextTime
+            currentQaeState.BaseTimeToNextStop = updateStartTimesParams.RetTotalItemDurationUntilNextStop
+            currentQaeState.NextTimeItemSequence = updateStartTimesParams.RetNextTimeEventSequence
+            currentQaeState.NextTimeItemDateTimeUtc = updateStartTimesParams.RetNextTimeEventDateTimeUtc
+            currentQaeState.NextTimeItemType = updateStartTimesParams.RetNextTimeItemType
         End If
 
         If token.IsCancellationRequested Then
