@@ -157,8 +157,8 @@ Public Module SmoothStreamMethods
 
         ' Decodes a legacy number. 1302 gives index (1302 - 1000) \ 100 = 3 and sub 1302 Mod
         ' 100 = 2, so the result is "<Id>|2". Values below 1000 are used directly as the
-        ' index.
-        Dim subId = deviceId Mod 100
+        ' index, with sub 0.
+        Dim subId = If(deviceId >= 1000, deviceId Mod 100, 0)
 
         If deviceId >= 1000 Then
             deviceId = (deviceId - 1000) \ 100
