@@ -1259,14 +1259,18 @@ Partial Public Class Application
 
 #Region "System Shutdown Handling"
 
-  Private Async Sub Application_Exit(ByVal sender As Object, ByVal e As ExitEventArgs) Handles Me.Exit
+  Private Sub Application_Exit(ByVal sender As Object, ByVal e As ExitEventArgs) Handles Me.Exit
     ___BRDebug.EnterMethod2(DebugMode.Visible, $"Exit Code: {e.ApplicationExitCode}")
     ' this will be called with ExitCode = 99 if its already running if we shutdown(99)
     If _IsShutdown OrElse e.ApplicationExitCode = 99 Then Return
     ' ExitInProgress is already True when the exit came through ShutdownApplicationAsync or the
     ' updater's close handler, so the work is not repeated.
     If ExitInProgress Then Return
-    Await ShutdownApplicationAsync()
+    ' The process ends when this handler returns, so the dispatcher runs here until the shutdown
+    ' work, which awaits the capture engine, has finished.
+    Dim frame As New DispatcherFrame()
+    ShutdownApplicationAsync().ContinueWith(Sub(t) frame.Continue = False)
+    Dispatcher.PushFrame(frame)
   End Sub
 
 #End Region
