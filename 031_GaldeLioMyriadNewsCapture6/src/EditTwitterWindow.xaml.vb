@@ -198,8 +198,9 @@ Implements INotifyPropertyChanged
         saveAnyway = (MessageBox.Show(errorMessage,
                              ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Exclamation) = MessageBoxResult.Yes)
       End If
-      ' Save if the user user selects to or the Twitter user's valid
-      If saveAnyway Then
+      ' Save if the user user selects to or the Twitter user's valid. A window closed while the
+      ' check ran takes no result.
+      If saveAnyway AndAlso Not _closingWindow Then
         ' Setting DialogResult closes a window shown with ShowDialog and returns True to the
         ' caller.
         Me.DialogResult = True
