@@ -756,11 +756,10 @@ Partial Public Class SmoothEditWindow
                                 ' The threshold is 0.5 percent, expressed in dB for the scanner.
                                 Dim result = levelScanner.ScanFile(tempFilename, MultimediaApi.ConvertPercentageToDecibels(0.5), Progress.Actions?.FirstOrDefault)
 
-                                ' Return leaves the whole method, so the original is not replaced,
-                                ' the waveform is not rescanned, the item is not reopened and
-                                ' ShowAllTracks is not queued.
+                                ' A failed scan is reported through the Catch below, so the original
+                                ' is not replaced, the temp file is deleted and the item is reopened.
                                 If result?.Result = False OrElse levelScanner.Levels Is Nothing Then
-                                    Return
+                                    Throw New InvalidOperationException()
                                 End If
 
                                 If _MediaItem.Levels Is Nothing Then _MediaItem.Levels = New MediaItemLevels
@@ -823,6 +822,7 @@ Partial Public Class SmoothEditWindow
                     Catch ex As Exception
                         _CopyAudioFile?.Dispose()
                         _CopyAudioFile = Nothing
+                        DFSDelete(tempFilename)
                         ReportError("normalising the audio", ex)
 
                     End Try
