@@ -472,7 +472,7 @@ Partial Public Class MediaReportWindow
                         Dim allItemsSearch As New SearchMediaParams()
                         allItemsSearch.AdvancedMode = True
                         allItemsSearch.UseItemType = True
-                        allItemsSearch.ItemType = MediaItemTypes.AllItems
+                        allItemsSearch.ItemType = MediaItemTypes.Song
                         SavePreset(Path.Combine(GetPresetsPath(), "All Songs.mrs"), allItemsSearch)
                         Dim allLinksSearch As New SearchMediaParams()
                         allLinksSearch.AdvancedMode = True
