@@ -276,16 +276,14 @@ Public Class GenerateAiVoiceLinksTask
                         Progress.CurrentActionSuccess = Common6.ProgressItem.SuccessEnum.Failed
                     End If
                     ___BRDebug.Append2(___BRDebug.DebugMode, $"Failed to place Ai Voice Link: {placeResult?.FailOrExceptionMessage}")
-                    ' The script and audio already made are kept, so a retry does not make them
-                    ' again.
-                    aiVoiceLink.SetIntoLogItem(logItem)
-                    playoutLog.WriteItem(logItem, True, True)
-                    Return New MyriadLog.AiVoiceLinkResult(placeResult)
+                    ' The script and audio already made are written below, so a retry does not
+                    ' make them again.
+                    result = New MyriadLog.AiVoiceLinkResult(placeResult)
                 End If
             End If
-            ' SaveNeeded is set by whichever step succeeded. Every failure returns before this
-            ' point, so when the audio step fails, a script made in the same call is not written.
-            ' A failed placement writes the script and audio itself before it returns.
+            ' SaveNeeded is set by whichever step succeeded. Every failure but the placement's
+            ' returns before this point, so when the audio step fails, a script made in the same
+            ' call is not written.
             If logItem.SaveNeeded Then
                 ' The link state is copied back into the item before writing, otherwise the write
                 ' would not carry the updated link fields.
