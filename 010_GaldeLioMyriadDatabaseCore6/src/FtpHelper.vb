@@ -52,8 +52,11 @@ Public Class FtpHelper
 	Protected Overridable Sub Dispose(disposing As Boolean)
 		If Not Me.disposedValue Then
 			If disposing Then
-				' The client reference is dropped here, and a later call would create a new one.
+				' The client is disconnected and disposed and its reference dropped, so a later call
+				' would create a new one.
+				_FtpClient?.Dispose()
 				_FtpClient = Nothing
+				_Cts?.Dispose()
 			End If
 
 			Me.disposedValue = True

@@ -166,6 +166,8 @@ Namespace StationExports
 				Catch ex As Exception
 					Dim message = ___BRDebug.ReportError($"Failed to upload file '{localFileLocation}' to FTP server '{location.FtpHost}': {ex.Message}", ex, True, False)
 					Return New ObjectResult(Of List(Of String))(message, ex)
+				Finally
+					site.Dispose()
 				End Try
 
 			Next

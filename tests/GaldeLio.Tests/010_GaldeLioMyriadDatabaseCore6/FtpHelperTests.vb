@@ -59,6 +59,30 @@ Namespace MyriadDatabaseCore6
         End Sub
 
         <Fact>
+        Public Sub DisposingTheHelperClosesItsConnection()
+            Dim listener As New TcpListener(IPAddress.Loopback, 0)
+            listener.Start()
+            Dim commands As New List(Of String)
+            Dim server As New Thread(Sub()
+                                         Try
+                                             Serve(listener, commands)
+                                         Catch ex As Exception
+                                         End Try
+                                     End Sub) With {.IsBackground = True}
+            server.Start()
+            Try
+                Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
+                Using helper As New FtpHelper($"ftp://localhost:{port}", True)
+                    helper.DeleteFileAsync("/imports/song.mp3").Wait()
+                End Using
+                Assert.True(server.Join(5000), "the connection is still open")
+                Assert.Contains("QUIT", commands)
+            Finally
+                listener.Stop()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub AHelperWithoutPassiveModeAsksForAnActiveDataConnection()
             Dim listener As New TcpListener(IPAddress.Loopback, 0)
             listener.Start()
