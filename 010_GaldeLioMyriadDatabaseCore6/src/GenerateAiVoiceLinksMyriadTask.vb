@@ -222,6 +222,7 @@ Public Class GenerateAiVoiceLinksMyriadTask
                             SetStatusWithException(TaskStatusEnum.Faulted, res?.Exception)
                             Return res
                         End If
+                        SetStatus(TaskStatusEnum.Finished)
                         Return res
                     End If
                 Case Else

@@ -118,6 +118,7 @@ Public Class GenerateAiVoiceLinksTask
                         SetStatusWithException(TaskStatusEnum.Faulted, aiResult?.Exception)
                         Return aiResult
                     End If
+                    SetStatus(TaskStatusEnum.Finished)
                     Return aiResult
                 Case GenerateAiVoiceLinksTask.GenerateAiVoiceLinksTaskParams.GenerateModeEnum.DateRange
                     ' The read is widened by an hour on each side, so a 10:00–12:00 range reads
