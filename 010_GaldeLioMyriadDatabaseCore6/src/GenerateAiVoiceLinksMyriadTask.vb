@@ -198,8 +198,10 @@ Public Class GenerateAiVoiceLinksMyriadTask
                         End If
                         ' An empty window or an empty read counts as success and leaves TaskResult
                         ' unchanged.
+                        SetStatus(TaskStatusEnum.Finished)
                         Return New BooleanResult(True)
                     End If
+                    SetStatus(TaskStatusEnum.Finished)
                     Return New BooleanResult(True)
                 Case GenerateAiVoiceLinksTaskParams.GenerateModeEnum.SingleItem
                     If _Params.LogReference <= 0 Then

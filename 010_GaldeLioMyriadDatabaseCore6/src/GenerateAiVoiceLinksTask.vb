@@ -175,9 +175,11 @@ Public Class GenerateAiVoiceLinksTask
                                 Return New Common6.BooleanResult(False)
                             End If
                         End If
+                        SetStatus(TaskStatusEnum.Finished)
                         Return New Common6.BooleanResult(True)  ' no items but no error
                     End If
                     ' empty items but no error
+                    SetStatus(TaskStatusEnum.Finished)
                     Return New Common6.BooleanResult(True)
                 Case Else
                     Return New Common6.BooleanResult(False) With {.FailMessage = $"Unsupported generation mode"}
