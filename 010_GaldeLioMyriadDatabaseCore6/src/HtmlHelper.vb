@@ -113,13 +113,15 @@ Public Class HtmlHelper
                                     End If
                                 Next
 
-                                ' For "Arial", bold, not italic and size 12, this builds
-                                ' "font-family:Arial;font-weight:bold;font-size:12pt;". It
-                                ' replaces each element's whole inline style.
+                                ' For "Arial", bold, not italic, size 12, black on white, this
+                                ' builds "font-family:Arial;font-weight:bold;font-size:12pt;
+                                ' color:#000000;background-color:White;". It replaces each
+                                ' element's whole inline style.
                                 st = $"font-family:{family};"
                                 If bold Then st += "font-weight:bold;"
                                 If italic Then st += "font-style:italic;"
                                 st += $"font-size:{size}pt;"
+                                st += $"color:{ColorTranslator.ToHtml(fontColour)};background-color:{ColorTranslator.ToHtml(documentBackround)};"
                                 For Each element In allElements
                                     element.Style = st
                                 Next
