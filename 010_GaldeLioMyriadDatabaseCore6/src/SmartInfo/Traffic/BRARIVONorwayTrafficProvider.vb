@@ -256,6 +256,7 @@ Public Class BRARIVONorwayTrafficProvider
 
         Try
             For Each situation As BRARIVONorwayService.Situation In situations
+                Try
                 Dim traffInc As New TrafficIncident
                 ' Newest record by version time. It sets the headline, priority and additional
                 ' information. First cannot throw because the filter kept only situations with
@@ -699,6 +700,9 @@ Public Class BRARIVONorwayTrafficProvider
                 traffInc.FirstIssuedDateUtc = (From item In situation.situationRecord Order By item.situationRecordCreationTime.ToUniversalTime Select item.situationRecordCreationTime).FirstOrDefault
                 traffInc.LastUpdatedUtc = (From item In situation.situationRecord Order By item.situationRecordVersionTime.ToUniversalTime Descending Select item.situationRecordVersionTime).FirstOrDefault()
                 _currentReport.Incidents.Add(traffInc)
+                Catch ex As Exception
+                    AppendException2(ex)
+                End Try
 
             Next
 
