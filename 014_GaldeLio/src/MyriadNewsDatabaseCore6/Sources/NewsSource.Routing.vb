@@ -200,7 +200,10 @@ Partial Public Class NewsSource
     Private Async Function UpdateLastRecordedMediaIdAsync(mediaId As Integer) As Task
         Configuration.LastCapturedMediaId = mediaId
         LastSuccessfulImportMediaId = mediaId
-        If Not String.IsNullOrWhiteSpace(ConfigurationFile) Then Configuration.Save(ConfigurationFile)
+        If Not String.IsNullOrWhiteSpace(ConfigurationFile) Then
+            Dim saved = Configuration.Save(ConfigurationFile)
+            If Not saved.Result Then AddToLog($"Could not save the source settings '{ConfigurationFile}': {saved.FailOrExceptionMessage}")
+        End If
         Await NewsDatabase.SetLastCapturedAudioAsync(mediaId, Date.UtcNow)
     End Function
 

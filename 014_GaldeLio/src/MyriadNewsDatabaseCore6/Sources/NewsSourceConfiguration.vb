@@ -732,7 +732,7 @@ Namespace MyriadNewsDatabaseCore6.Sources
       Return BooleanResult.TrueResult
     End Function
 
-    Public Sub Save(configFile As String)
+    Public Function Save(configFile As String) As BooleanResult
       Debug.EnterMethod()
       ' Root element matching the newsSource/configuration path that ReadFromXmlFile expects.
       Dim rootconfig As New XElement("newsSource") With {.Value = ""}
@@ -745,12 +745,15 @@ Namespace MyriadNewsDatabaseCore6.Sources
         File.WriteAllText(_configFilename, config.ToString)
       Catch ex As Exception
         Debug.AppendException(ex)
+        ' A failed write leaves the configuration edited and hands the failure to the caller.
+        Debug.ExitMethod()
+        Return New BooleanResult(ex)
       End Try
 
-      ' Cleared whether or not the write at 681 succeeded. Write errors are only logged.
       IsEdited = False
       Debug.ExitMethod()
-    End Sub
+      Return BooleanResult.TrueResult
+    End Function
     Public Function ToXElement() As XElement
       Dim config As New XElement("configuration") With {.Value = ""}
 
