@@ -767,7 +767,7 @@ Partial Public Class SmoothEditWindow
                                 ' Stored to one decimal place, e.g. -17.26 becomes -17.3.
                                 _MediaItem.Levels.LevelsSummary = levelScanner.Levels.RoundValuesToDecimalPlaces(1)
 
-                                Dim mediaPlayGain = MyriadMedia.GetCustomGainForLevels(currentRange.Settings.Normalisation, _MediaItem?.Levels?.LevelsSummary)
+                                Dim mediaPlayGain = MyriadMedia.GetCustomGainForLevels(currentRange?.Settings.Normalisation, _MediaItem?.Levels?.LevelsSummary)
 
                                 If mediaPlayGain.HasValue Then
 
