@@ -549,7 +549,7 @@ Partial Public Class SmoothEditWindow
 
                 If _CurrentUser IsNot Nothing Then
                     With _CurrentUser.Preferences.SmoothEdit
-                        thresholddB = .CustomPreference("DeleteSilenceThresholddB", 20).ToRange(-92, 0)
+                        thresholddB = .CustomPreference("DeleteSilenceThresholddB", CInt(thresholddB)).ToRange(-92, 0)
                         attackCurve = .CustomPreference("DeleteSilenceAttackms", 100).ToRange(0, 1048576)
                         releaseCurve = .CustomPreference("DeleteSilenceReleasems", 25).ToRange(0, 1048576)
                     End With
