@@ -42,7 +42,7 @@ Partial Public Class SmoothEditWindow
 
             'Detect if currently paused or playing and start playback at cursor
             Select Case _AxEditor.Status
-                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.stPlaying
+                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.Playing
                     Try
                         ' Serialises transport calls with other code that drives the editor
                         ' under _AxEditorTransportLock.
@@ -54,7 +54,7 @@ Partial Public Class SmoothEditWindow
                         TransportStatus = MyriadPlayoutCore6.UI.SmoothEditTransportStatusEnum.Paused
                     Catch ex As Exception
                     End Try
-                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.stPaused
+                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.Paused
                     Try
                         SyncLock _AxEditorTransportLock
                             _AxEditor.Continue()
@@ -130,8 +130,8 @@ Partial Public Class SmoothEditWindow
 
             'Detect if currently paused or playing and start playback at cursor
             Select Case _AxEditor.Status
-                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.stPlaying
-                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.stPaused
+                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.Playing
+                Case MyriadAXWrappers.PSQAudioEditorAx.PSQAudioEditorStatus.Paused
                     Try
                         SyncLock _AxEditorTransportLock
                             _AxEditor.Continue()

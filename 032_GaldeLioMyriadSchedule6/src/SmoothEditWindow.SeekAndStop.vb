@@ -123,7 +123,7 @@ Partial Public Class SmoothEditWindow
             _AxEditor.Stop()
 
             TransportStatus = SmoothEditTransportStatusEnum.Stopped
-            If PreviousStatus = PSQAudioEditorStatus.psPlaying Then
+            If PreviousStatus = PSQAudioEditorStatus.Playing Then
                 CheckAndUpdateTimes(IsPlaying:=True) 'Immediate status change and readback into fields - Playing will change but if we don't start paused waveform stop because the times haven't been checked
             End If
             UpdateButtons()
