@@ -286,9 +286,9 @@ Partial Public Class SmoothEditWindow
 						' Need to update header row because TOTAL_LENGTH didn't match file length
 						___BRDebug.Append("Updating Cart header due to length mismatch")
 
-						' Subtracting -0.05 s adds 0.05 s. With an old length of 30 s, an end
-						' of 30.05 s or more, or of 0.05 s or less, moves to the new length.
-						If .MediaLength.End >= oldLength - TimeSpan.FromSeconds(-0.05) Or .MediaLength.End.TotalSeconds <= 0.05 Then
+						' With an old length of 30 s, an end of 29.95 s or more, or of 0.05 s
+						' or less, moves to the new length.
+						If .MediaLength.End >= oldLength - TimeSpan.FromSeconds(0.05) Or .MediaLength.End.TotalSeconds <= 0.05 Then
 							' it was to end of file to means it is changed now it has a length (from new drag & drop into wave)
 							' OR it was zero so much so it is in the realm of confusion, so just make this and end of file
 
@@ -297,7 +297,7 @@ Partial Public Class SmoothEditWindow
 
 						' This uses the end just set above, so it must come after the media
 						' length step.
-						If .Extro.Start >= oldLength - TimeSpan.FromSeconds(-0.05) Or .Extro.Start.TotalSeconds <= 0.05 Then
+						If .Extro.Start >= oldLength - TimeSpan.FromSeconds(0.05) Or .Extro.Start.TotalSeconds <= 0.05 Then
 							' Was END which was changed to Length, is now Length (drag and drop into wave)
 							' OR it was close to 0, so make it 0 again
 
