@@ -324,8 +324,8 @@ Public Class AudioFormat
     ''' </summary>
     ReadOnly Property BytesPerSecond As Integer
         Get
-            ' Wav is always sized as 16-bit, whatever BitsPerSample holds. Before SetAutoParams,
-            ' 44.1kHz stereo gives 44100 × 2 × 2 = 176400.
+            ' PCM Wav is sized by BitsPerSample, other Wav tags as 16-bit: 44.1kHz 16-bit stereo
+            ' gives 44100 × 2 × 2 = 176400.
             Select Case _FormatType
                 Case FormatTypeEnum.Wav
                     Dim wfx As New MultimediaApi.WAVEFORMATEX
@@ -334,7 +334,7 @@ Public Class AudioFormat
                     wfx.nSamplesPerSec = CUInt(_SampleRate)
                     wfx.nAvgBytesPerSec = CUInt(wfx.nSamplesPerSec * wfx.nChannels * 2)
                     wfx.nBlockAlign = CUShort(wfx.nChannels * 2)
-                    wfx.wBitsPerSample = 16
+                    wfx.wBitsPerSample = CUShort(If(_WavFormatTag = WavFormatTagsEnum.PCM, _BitsPerSample, 16))
                     wfx.cbSize = 0
                     wfx.SetAutoParams()
                     Return CInt(wfx.nAvgBytesPerSec)

@@ -97,6 +97,12 @@ Namespace Multimedia6
         End Sub
 
         <Fact>
+        Public Sub AudioFormat_BytesPerSecondFollowsBitsPerSample()
+            Dim wav24 As New AudioFormat(AudioFormat.FormatTypeEnum.Wav, AudioFormat.SamplerateEnum.FQ_48_KHZ, AudioFormat.ChannelsEnum.Stereo) With {.BitsPerSample = 24}
+            Assert.Equal(288000, wav24.BytesPerSecond)
+        End Sub
+
+        <Fact>
         Public Sub PeakFile_WrittenInRealTimeReadsBackItsLevelsAndHeader()
             Dim audioFile = MakeWave("take.wav")
 
