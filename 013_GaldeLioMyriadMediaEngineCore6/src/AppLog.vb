@@ -325,7 +325,7 @@ Public Class AppLog
         Do While tmpDate <= endDate
             fileTemplate = tmpDate.ToString("yyyy-MM-dd")
 
-            ' No title suffix is added to this pattern.
+            ' Any title suffix matches, as the pattern ends in "*".
             If (fileFlags And AppLog.FileFlags.UseComputerName) Then
                 If computerName > "" Then
                     fileTemplate &= "-" & computerName
@@ -337,7 +337,7 @@ Public Class AppLog
             If (fileFlags And AppLog.FileFlags.UseUniqueFileIndex) Then
                 fileTemplate &= "-???"
             End If
-            fileTemplate &= ".log"
+            fileTemplate &= "*.log"
 
             ' EnumerateFiles throws DirectoryNotFoundException if logPath is missing, and that is
             ' not caught here.

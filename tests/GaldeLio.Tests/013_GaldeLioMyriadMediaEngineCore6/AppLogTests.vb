@@ -49,6 +49,17 @@ Public Class AppLogTests
     End Sub
 
     <Fact>
+    Public Sub ReadLogItemsForADateFindsFilesWithATitleSuffix()
+        Directory.CreateDirectory(_Folder)
+        File.WriteAllText(Path.Combine(_Folder, "2024-03-05-Studio.log"), "14:05:09|MediaPlayer|Player 1|Cued item 42" & Environment.NewLine)
+
+        Dim items = AppLog.ReadLogItems(_Folder, #2024-03-05#, AppLog.FileFlags.UseFilePerDay, True)
+        Assert.Single(items)
+        Assert.Equal(#2024-03-05 14:05:09#, items(0).ItemDateTime)
+        Assert.Equal("Cued item 42", items(0).Details)
+    End Sub
+
+    <Fact>
     Public Sub WithoutSetupNothingIsWrittenAndBatchesAreDropped()
         Dim log As New AppLog(True)
         Assert.False(log.SetupLogging(""))
