@@ -38,7 +38,7 @@ Partial Public Class MyriadDatabaseReplicationPartner
         Dim log = Me.MyriadDatabase.GetSharedPlayoutLog(stationId, True)
         If log Is Nothing Then Return New ObjectResult(Of LogItems) With {.FailMessage = String.Format(PlayoutStringResources.Station0CouldNotBeFoundText, stationId)}
         Dim result = Await log.ReadItemsAsync(startSequence, endSequence, additionalInfo, additionalWhereSQL)
-        Return New ObjectResult(Of LogItems)(result?.Result.LogItems)
+        Return New ObjectResult(Of LogItems)(result?.Result?.LogItems, result?.FailMessage, result?.Exception)
     End Function
 
     Public Async Function DeleteLogHoursAsync(params As MyriadLog.DeleteHoursParams) As Task(Of BooleanResult) Implements IReplicationPartner.DeleteLogHoursAsync
