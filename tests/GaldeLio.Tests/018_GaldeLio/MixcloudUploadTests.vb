@@ -59,6 +59,17 @@ Namespace Publishing6
         End Sub
 
         <Fact>
+        Public Sub Sections_KeepsEverySectionAddedInOrderThroughAHeldReference()
+            Dim upload As New MixcloudUpload
+            Dim sections = upload.Sections
+
+            sections.Add(New MixcloudUploadSection With {.IsChapter = True, .ChapterName = "Intro"})
+            sections.Add(New MixcloudUploadSection With {.IsChapter = True, .ChapterName = "News", .StartTime = TimeSpan.FromMinutes(1)})
+
+            Assert.Equal({"Intro", "News"}, upload.Sections.Select(Function(s) s.TitleString).ToArray)
+        End Sub
+
+        <Fact>
         Public Sub Validate_RefusesEachBadInputWithItsReason()
             Dim upload = CompleteUpload()
             upload.AudioFile = MakeFile("show.flac")

@@ -291,8 +291,9 @@ Public Class MixcloudUpload
                            Return x
                        End If
                    End Function)
-        ' Every sort replaces Sections with a new instance and raises PropertyChanged("Sections").
-        ' After that, the old instance is no longer the watched one.
+        ' A collection cannot be reordered while it raises CollectionChanged, so only a sort that
+        ' changes the order swaps in a new instance and raises PropertyChanged("Sections").
+        If _list.SequenceEqual(_Sections) Then Exit Sub
         Sections = New TrulyObservableCollection(Of MixcloudUploadSection)(_list)
     End Sub
 
@@ -531,8 +532,8 @@ Public Class MixcloudUpload
     End Function
 
     ''' <summary>
-    ''' Fires on every add, remove or move. This causes a full re-sort and replaces the collection,
-    ''' as SortSections does.
+    ''' Fires on every add, remove or move. This causes a full re-sort, which replaces the
+    ''' collection when the order changes.
     ''' </summary>
     Private Sub _Sections_CollectionChanged(ByVal sender As Object, ByVal e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _Sections.CollectionChanged
         SortSections()
