@@ -34,11 +34,11 @@ Namespace MyriadDatabaseCore6
             End Using
         End Sub
 
-        <Fact>
-        Public Sub AnAnonymousHelperConnectsToTheHostOfItsUriAndDeletes()
-            Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        ''' <summary>
+        ''' Starts the listener and a background thread that serves one session on it.
+        ''' </summary>
+        Private Shared Function StartServer(listener As TcpListener, commands As List(Of String)) As Thread
             listener.Start()
-            Dim commands As New List(Of String)
             Dim server As New Thread(Sub()
                                          Try
                                              Serve(listener, commands)
@@ -46,6 +46,14 @@ Namespace MyriadDatabaseCore6
                                          End Try
                                      End Sub) With {.IsBackground = True}
             server.Start()
+            Return server
+        End Function
+
+        <Fact>
+        Public Sub AnAnonymousHelperConnectsToTheHostOfItsUriAndDeletes()
+            Dim listener As New TcpListener(IPAddress.Loopback, 0)
+            Dim commands As New List(Of String)
+            StartServer(listener, commands)
             Try
                 Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
                 Using helper As New FtpHelper($"ftp://localhost:{port}", True)
@@ -61,15 +69,8 @@ Namespace MyriadDatabaseCore6
         <Fact>
         Public Sub DisposingTheHelperClosesItsConnection()
             Dim listener As New TcpListener(IPAddress.Loopback, 0)
-            listener.Start()
             Dim commands As New List(Of String)
-            Dim server As New Thread(Sub()
-                                         Try
-                                             Serve(listener, commands)
-                                         Catch ex As Exception
-                                         End Try
-                                     End Sub) With {.IsBackground = True}
-            server.Start()
+            Dim server = StartServer(listener, commands)
             Try
                 Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
                 Using helper As New FtpHelper($"ftp://localhost:{port}", True)
@@ -85,15 +86,8 @@ Namespace MyriadDatabaseCore6
         <Fact>
         Public Sub AHelperWithoutPassiveModeAsksForAnActiveDataConnection()
             Dim listener As New TcpListener(IPAddress.Loopback, 0)
-            listener.Start()
             Dim commands As New List(Of String)
-            Dim server As New Thread(Sub()
-                                         Try
-                                             Serve(listener, commands)
-                                         Catch ex As Exception
-                                         End Try
-                                     End Sub) With {.IsBackground = True}
-            server.Start()
+            StartServer(listener, commands)
             Try
                 Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
                 Using helper As New FtpHelper($"ftp://localhost:{port}", False)
